@@ -1,0 +1,4 @@
+Partial Class frmOptions
+    Inherits DevComponents.DotNetBar.Office2007Form
+
+End Class

@@ -1,0 +1,11 @@
+using System.Xml.Serialization;
+
+namespace EDMD
+{
+	/// <summary>
+	/// Common base for shared design objects.
+	/// </summary>
+	public abstract class EDMDCollaborationObject : EDMDExtensibleObject
+	{
+	}
+}

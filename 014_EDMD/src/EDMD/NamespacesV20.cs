@@ -1,0 +1,26 @@
+namespace EDMD {
+    /// <summary>
+    /// Fixed 2.0 URIs, identical to what Namespaces yields after SchemaNo is set to v20; keep both
+    /// in step.
+    /// </summary>
+    public class NamespacesV20 {
+        /// <summary>
+        /// idx is the same in every schema version.
+        /// </summary>
+        public const string idx = "http://www.ptc.com/edmd/1.0/idx";
+        public const string ws = "http://www.prostep.org/ecad-mcad/edmd/2.0/ws";
+        public const string xsi = "http://www.w3.org/2001/XMLSchema-instance";
+        public const string xsd = "http://www.w3.org/2001/XMLSchema";
+        public const string administration = "http://www.prostep.org/ecad-mcad/edmd/2.0/administration";
+        public const string annotation = "http://www.prostep.org/ecad-mcad/edmd/2.0/annotation";
+        public const string computational = "http://www.prostep.org/ecad-mcad/edmd/2.0/computational";
+        public const string d2 = "http://www.prostep.org/ecad-mcad/edmd/2.0/geometry.d2";
+        public const string external = "http://www.prostep.org/ecad-mcad/edmd/2.0/external";
+        public const string foundation = "http://www.prostep.org/ecad-mcad/edmd/2.0/foundation";
+        public const string grouping = "http://www.prostep.org/ecad-mcad/edmd/2.0/grouping";
+        public const string material = "http://www.prostep.org/ecad-mcad/edmd/2.0/material";
+        public const string pdm = "http://www.prostep.org/ecad-mcad/edmd/2.0/pdm";
+        public const string prop = "http://www.prostep.org/ecad-mcad/edmd/2.0/property";
+        public const string text = "http://www.prostep.org/ecad-mcad/edmd/2.0/text";
+    }
+}
