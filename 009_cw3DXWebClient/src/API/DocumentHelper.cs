@@ -1,4 +1,3 @@
-using _cw3DXWebClient.API.Helper;
 using _cw3DXWebClient.API.Interfaces;
 using _cw3DXWebClient.Models;
 using Newtonsoft.Json;
@@ -23,6 +22,11 @@ namespace _cw3DXWebClient.API
         EDMD_ChangeResponse,
         EDMD_ChangeClearance,
         EDMD_Layer,
+        MAIN = EDMD_Baseline,
+        SECONDARY = EDMD_ChangeProposal,
+        IDX3 = EDMD_ChangeProposal,
+        Assigned = EDMD_ChangeProposal,
+        Completed = EDMD_ChangeResponse,
     }
 }
 

@@ -5,7 +5,6 @@ using System.Net.Http.Headers;
 using Newtonsoft.Json.Linq;
 
 using _cw3DXWebClient.Models;
-using _cw3DXWebClient.API.Helper;
 
 namespace _cw3DXWebClient.API
 {
@@ -21,7 +20,26 @@ namespace _cw3DXWebClient.API
         ToDo,
         InWork,
         InApproval,
-        Completed
+        Completed,
+        // Other spellings of the same states: a new task is pulled once it is assigned, a
+        // response hands it back for review.
+        Create = ToDo,
+        Open = ToDo,
+        Reviewed = InApproval,
+        IsAssignedToSupervisor = InApproval,
+        Done = Completed
+    }
+
+    /// <summary>
+    /// Keys of the sign-in values the CAD host hands out, in the order InitializePlatform takes
+    /// them: the tenant's space URL, the user name, the sign-in cookie and the passport URL.
+    /// </summary>
+    public enum UserLoginInfoType
+    {
+        Tenant,
+        Username,
+        Password,
+        RoleName
     }
 }
 
@@ -60,11 +78,11 @@ namespace _cw3DXWebClient.API.Interfaces
         /// <summary>
         /// Initializes the connection to 3DPlatform.
         /// </summary>
-        /// <param name="CASCookie">string, authentication cookie value</param>
-        /// <param name="PassportURL">string, PassportURL</param>
         /// <param name="SpaceUrl">string, Space URL</param>
         /// <param name="MCADUserName">string, Mcad system logged in user name.</param>
-        void InitializePlatform(string CASCookie, string PassportURL, string SpaceUrl, string MCADUserName);
+        /// <param name="CASCookie">string, authentication cookie value</param>
+        /// <param name="PassportURL">string, PassportURL</param>
+        void InitializePlatform(string SpaceUrl, string MCADUserName, string CASCookie, string PassportURL);
 
         /// <summary>
         /// Executes the REST API operations

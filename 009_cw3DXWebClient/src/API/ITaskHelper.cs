@@ -1,4 +1,3 @@
-using _cw3DXWebClient.API.Helper;
 using _cw3DXWebClient.Models;
 using System;
 using System.Collections;
@@ -19,7 +18,10 @@ namespace _cw3DXWebClient.API
         EDMD_Baseline,
         EDMD_Incremental,
         EDMD_Request,
-        EDMD_BaselineForCompare
+        EDMD_BaselineForCompare,
+        COMMIT = EDMD_Baseline,
+        INCREMENT = EDMD_Incremental,
+        UNKNOWN = None
     }
 }
 

@@ -102,7 +102,7 @@ namespace _cw3DXWebClient.API
         /// Only the first call builds the helpers and stores the user name. Later calls keep the
         /// first session and the first user name, and only write the log line.
         /// </summary>
-        public void InitializePlatform(string CASCookie, string PassportURL, string SpaceUrl, string MCADUserName)
+        public void InitializePlatform(string SpaceUrl, string MCADUserName, string CASCookie, string PassportURL)
         {
 
             if (_loginHelper == null)

@@ -1,0 +1,107 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using _cw3DXWebClient.API;
+using _cw3DXWebClient.API.Interfaces;
+using Xunit;
+
+namespace cw3DXWebClient.Tests
+{
+    /// <summary>
+    /// The client against the platform stand-in on a free loopback port, with two users: the
+    /// mechanical designer who pushes and the electronic designer the task is assigned to.
+    /// </summary>
+    public class PlatformClientTests : IDisposable
+    {
+        private readonly PlatformServer.PlatformServer _server;
+        private readonly string _folder = Path.Combine(Path.GetTempPath(), "cw3dx-" + Guid.NewGuid().ToString("N"));
+        private const string Assembly = "ASM-0001";
+
+        public PlatformClientTests()
+        {
+            var users = new Dictionary<string, string> { ["mcad"] = "ticket-m", ["ecad"] = "ticket-e" };
+            _server = new PlatformServer.PlatformServer(PlatformServer.PlatformServer.FreePort(), users);
+            _server.Start();
+            Directory.CreateDirectory(_folder);
+        }
+
+        public void Dispose()
+        {
+            _server.Dispose();
+            Directory.Delete(_folder, true);
+        }
+
+        private IPlatformClient SignIn(string user, string ticket)
+        {
+            IPlatformClient client = new PlatformClient();
+            client.InitializePlatform(_server.SpaceUrl, user, ticket, _server.PassportUrl);
+            return client;
+        }
+
+        private string WriteIdx(string name, string text)
+        {
+            string path = Path.Combine(_folder, name);
+            File.WriteAllText(path, text);
+            return path;
+        }
+
+        /// <summary>
+        /// The designer pushes a baseline to the electronic designer, who pulls it.
+        /// </summary>
+        private IPlatformClient PushAndPull(out string pulled)
+        {
+            var mcad = SignIn("mcad", "ticket-m");
+            mcad.CollaboratorID = mcad.SearchCollaboratorName("ECA").Single().Key;
+            mcad.CreateTaskAndUploadDeliverableFile(WriteIdx("board.idx", "<EDMDDataSet>baseline</EDMDDataSet>"), Assembly, DocumentAttribute.MAIN, TaskSynopsis.COMMIT);
+
+            var ecad = SignIn("ecad", "ticket-e");
+            Assert.True(ecad.IsTaskAvailableToPull(Assembly));
+            string target = Directory.CreateDirectory(Path.Combine(_folder, "ecad")).FullName;
+            pulled = ecad.DownloadAssignedTaskDeliverableFile(TaskState.Create, Assembly, target, TaskSynopsis.UNKNOWN);
+            return ecad;
+        }
+
+        [Fact]
+        public void SignInGetsSecurityContextAndToken()
+        {
+            Assert.True(SignIn("mcad", "ticket-m").IsPlatformInitialized);
+        }
+
+        [Fact]
+        public void SignInWithWrongTicketFails()
+        {
+            Assert.False(SignIn("mcad", "not-the-ticket").IsPlatformInitialized);
+        }
+
+        [Fact]
+        public void TaskWithUploadedIdxIsDownloadedByAssignee()
+        {
+            PushAndPull(out string pulled);
+
+            Assert.Equal("board.idx", Path.GetFileName(pulled));
+            Assert.Equal("<EDMDDataSet>baseline</EDMDDataSet>", File.ReadAllText(pulled));
+        }
+
+        [Fact]
+        public void ResponseGoesBackToOwnerWhoCompletesTask()
+        {
+            var ecad = PushAndPull(out _);
+            // The pull moved the task to work; the response finds it there and hands it back.
+            ecad.SearchUserAssignedTask((TaskState)2, Assembly, "mcad", (TaskSynopsis)0);
+            ecad.UpdateTaskAndUploadDeliverableFile(WriteIdx("board_response.idx", "<EDMDDataSet>response</EDMDDataSet>"), TaskState.IsAssignedToSupervisor, TaskSynopsis.UNKNOWN);
+            Assert.False(ecad.IsTaskAvailableToPull(Assembly));
+
+            var mcad = SignIn("mcad", "ticket-m");
+            Assert.True(mcad.IsTaskAvailableToPull(Assembly));
+            string target = Directory.CreateDirectory(Path.Combine(_folder, "mcad")).FullName;
+            string pulled = mcad.DownloadAssignedTaskDeliverableFile(TaskState.IsAssignedToSupervisor, Assembly, target, TaskSynopsis.UNKNOWN);
+            Assert.Equal("<EDMDDataSet>response</EDMDDataSet>", File.ReadAllText(pulled));
+
+            mcad.MarkTaskAsComplete();
+            Assert.False(mcad.IsTaskAvailableToPull(Assembly));
+            // A completed task can no longer be undone.
+            Assert.False(mcad.UNDOCreatedTask());
+        }
+    }
+}
