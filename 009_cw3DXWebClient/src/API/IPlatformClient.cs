@@ -29,18 +29,6 @@ namespace _cw3DXWebClient.API
         IsAssignedToSupervisor = InApproval,
         Done = Completed
     }
-
-    /// <summary>
-    /// Keys of the sign-in values the CAD host hands out, in the order InitializePlatform takes
-    /// them: the tenant's space URL, the user name, the sign-in cookie and the passport URL.
-    /// </summary>
-    public enum UserLoginInfoType
-    {
-        Tenant,
-        Username,
-        Password,
-        RoleName
-    }
 }
 
 namespace _cw3DXWebClient.API.Interfaces
