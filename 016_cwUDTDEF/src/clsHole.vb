@@ -1,0 +1,58 @@
+''' <summary>A drilled hole: plated or not, with its owner, and the component instance it belongs to.</summary>
+Public Class clsHole
+    Inherits clsBaseComponent
+
+    Public Enum enmHoleOwner
+        Unknown = 0
+        enmUnkown = Unknown
+        ECAD = 1
+        Board = ECAD
+        PCB = ECAD
+        MCAD = 2
+        enmMCAD = MCAD
+    End Enum
+
+    Public Enum enmHoleType
+        Undefined = 0
+        enmUndefined = Undefined
+        HOLE = 1
+        enmHole = HOLE
+        Via = 2
+        enmVia = Via
+        ElectricalPin = 3
+        enmPinHole = ElectricalPin
+        Tooling = 4
+        enmToolingHole = Tooling
+        Mounting = 5
+        NONPLATED = 6
+        Non_Plated = NONPLATED
+        Cutout = 7
+    End Enum
+
+    Public Enum enmTypes
+        Cutout = 0
+    End Enum
+
+    Public customName As String = Nothing
+    Public SWSketchId As String = ""
+    ''' <summary>Name of the CAD feature the hole was made from.</summary>
+    Public ParentFeature As String = ""
+    Public Plated As Boolean = False
+    Public HoleOwner As enmHoleOwner = enmHoleOwner.Unknown
+    Public HoleType As enmHoleType = enmHoleType.Undefined
+    Public AssociatedPart As String = ""
+    Public AssociatedInstance As clsInstance = Nothing
+
+    Public Sub SetSketchId(ByVal IdIn As String)
+        SWSketchId = IdIn
+    End Sub
+
+    Public Sub SetId(ByVal IdIn As String)
+        ID = IdIn
+    End Sub
+
+    Public Shadows Function CopyOf() As clsHole
+        Return CType(MyBase.CopyOf(), clsHole)
+    End Function
+
+End Class
