@@ -8,17 +8,15 @@ Public Class clsECADRevisions
     ''' <summary>Format of the file a design was read from or is written to.</summary>
     Public Enum eSourceFormat
         Unknown = 0
-        IDF2 = 1
-        IDF3 = 2
-        IDF4 = 3
-        PADS = 4
-        Cwx = 5
-        CircuitWorksBaseline = 6
-        HYP = 7
-        NexusAscii = 8
-        CPX = 9
+        ' The main window's open passes 1 (.cwx), 4 (.idf) and 5 (.asc, read by the PADS reader) as plain numbers.
+        Cwx = 1
+        IDF2 = 2
+        IDF3 = 3
+        IDF4 = 4
+        HYP = 5
+        PADS = 6
+        CircuitWorksBaseline = 7
         IPC2581B = 10
-        inputFiles = 11
         eSourceTWPCB_API = 12
         IDX = 20
         edmdXML = 21
@@ -28,7 +26,10 @@ Public Class clsECADRevisions
 
         Version2 = IDF2
         Version3 = IDF3
-        IDF = IDF3
+        IDF = IDF4
+        NexusAscii = HYP
+        CPX = IDX
+        inputFiles = IDX
         srIDF = IDF3
         CWUDT = Cwx
         CircuitWorks = Cwx
