@@ -1,5 +1,6 @@
 ''' <summary>Base of every board entity (component, hole, keep-out, trace, pad, via, filled area, note):
 ''' its type, name, shape, instances, properties, filter state and change state.</summary>
+<Serializable>
 Public Class clsBaseComponent
 
     ''' <summary>Kind of a board entity. Importers and writers of each format use their own spellings:

@@ -1,5 +1,6 @@
 ''' <summary>The shape of an entity: its position (from clsLocation) and the extrusions (outlines with a
 ''' height) that make it up.</summary>
+<Serializable>
 Public Class clsBaseGeometry
     Inherits clsLocation
 
@@ -11,21 +12,12 @@ Public Class clsBaseGeometry
         Silhouette = 3
     End Enum
 
-    Private m_Extrusions As clsExtrusion() = New clsExtrusion() {}
+    ''' <summary>The extrusions that make up the shape.</summary>
+    Public Extrusions As clsExtrusion() = New clsExtrusion() {}
     Public Source As SourceType = SourceType.ECAD
     Public parentComponent As clsBaseComponent = Nothing
     ''' <summary>Reference name of the shape in the file it was read from.</summary>
     Public Ref As String = ""
-
-    ''' <summary>The extrusions that make up the shape.</summary>
-    Public Property Extrusions() As clsExtrusion()
-        Get
-            Return m_Extrusions
-        End Get
-        Set(ByVal value As clsExtrusion())
-            m_Extrusions = value
-        End Set
-    End Property
 
     ''' <summary>Number of extrusions; setting it cuts the list or pads it with empty places.</summary>
     Public Property nExtrusions() As Integer
@@ -162,7 +154,7 @@ Public Class clsBaseGeometry
     End Function
 
     ''' <summary>Appends an extrusion made elsewhere and returns it.</summary>
-    Public Function AddExistingExtrusion(ByVal ExtrusionIn As clsExtrusion) As clsExtrusion
+    Public Function AddExistingExtrusion(ByRef ExtrusionIn As clsExtrusion) As clsExtrusion
         ExtrusionIn.parentGeometry = Me
         ReDim Preserve Extrusions(Extrusions.Length)
         Extrusions(Extrusions.Length - 1) = ExtrusionIn

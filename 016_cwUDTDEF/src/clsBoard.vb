@@ -3,6 +3,7 @@
 ''' components, holes, keep-ins and keep-outs, traces, pads, vias, filled areas and notes on it.
 ''' Each kind of entity is kept in its own array, with a count beside it.
 ''' </summary>
+<Serializable>
 Public Class clsBoard
     Inherits clsBaseComponent
 

@@ -1,5 +1,6 @@
 ''' <summary>A part placed on the board: its name, part number, shape, height, properties, CAD model path and
 ''' configuration, and its placements (instances), found by reference designator.</summary>
+<Serializable>
 Public Class clsComponent
     Inherits clsBaseComponent
 
@@ -11,7 +12,6 @@ Public Class clsComponent
         Side = 3
     End Enum
 
-    Public Configuration As String = ""
     Public RefDesPrefix As String = ""
     Public DeviceClass As String = ""
     ''' <summary>Names of the configurations of the CAD model and their heights.</summary>

@@ -1,4 +1,5 @@
 ''' <summary>One closed or open outline (line segments and arcs) extruded between zMin and zMax.</summary>
+<Serializable>
 Public Class clsExtrusion
 
     ''' <summary>What the extrusion does to the model.</summary>
@@ -194,9 +195,11 @@ Public Class clsExtrusion
         Return zMax - zMin
     End Function
 
-    ''' <summary>Adds a new segment at the end of the outline and returns it.</summary>
-    Public Function AddLineSegment() As clsLineSegment
-        Return AddExistingLineSegment(New clsLineSegment)
+    ''' <summary>Adds a new segment of type TypeIn at the end of the outline and returns it.</summary>
+    Public Function AddLineSegment(Optional ByVal TypeIn As clsLineSegment.enumsegType = clsLineSegment.enumsegType.Line) As clsLineSegment
+        Dim objSegment As clsLineSegment = AddExistingLineSegment(New clsLineSegment)
+        objSegment.segType = TypeIn
+        Return objSegment
     End Function
 
     ''' <summary>Appends a copy of SegmentIn to the outline and returns the copy.</summary>
@@ -219,10 +222,11 @@ Public Class clsExtrusion
         m_FilteredOut = True
     End Sub
 
-    ''' <summary>Turns every segment by AngleIn degrees (counter-clockwise) about the origin.</summary>
-    Public Sub Rotate(ByVal AngleIn As Double)
+    ''' <summary>Turns every segment by AngleIn degrees (counter-clockwise) about the point (cx, cy), by
+    ''' default the origin.</summary>
+    Public Sub Rotate(ByVal AngleIn As Double, Optional ByVal cx As Double = 0, Optional ByVal cy As Double = 0)
         For Each objSegment As clsLineSegment In LineSegments
-            If objSegment IsNot Nothing Then objSegment.Rotate(AngleIn)
+            If objSegment IsNot Nothing Then objSegment.Rotate(AngleIn, cx, cy)
         Next
     End Sub
 

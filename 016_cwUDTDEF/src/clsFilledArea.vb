@@ -1,4 +1,5 @@
 ''' <summary>A copper filled area on a layer.</summary>
+<Serializable>
 Public Class clsFilledArea
     Inherits clsBaseComponent
 

@@ -1,4 +1,5 @@
 ''' <summary>A drilled hole: plated or not, with its owner, and the component instance it belongs to.</summary>
+<Serializable>
 Public Class clsHole
     Inherits clsBaseComponent
 

@@ -1,5 +1,6 @@
 ''' <summary>A hole feature of the CAD model as the export lists it: its names, whether it is
 ''' exported, and the point that highlights it.</summary>
+<Serializable>
 Public Class clsHolesInfo
     Public SWFeatureName As String = ""
     Public CircuitWorksFeatureName As String = ""

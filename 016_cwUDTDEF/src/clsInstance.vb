@@ -1,5 +1,6 @@
 ''' <summary>One placement of a component or other entity on the board: position, rotation, side,
 ''' reference designator, owner, and its change and review state between revisions.</summary>
+<Serializable>
 Public Class clsInstance
     Inherits clsBaseComponent
 
@@ -170,11 +171,13 @@ Public Class clsInstance
     Public AssembleToName As String = ""
     Public isMechComp As Boolean = False
     Public filterStatus As enmFilterStatus = enmFilterStatus.Placed
+    <NonSerialized>
     Public compAssociatedChanges As New List(Of Object)
     Public compAssociatedHoles As New List(Of Tuple(Of String, ComponentType))
     Public compAssociatedKeepInKeepOuts As New List(Of Tuple(Of String, ComponentType))
     Public Placement As InstancePlacement = InstancePlacement.Unknown
     Public Selected As Boolean = False
+    <NonSerialized>
     Public Tag As Object = Nothing
     Public EDMDChangeNote As String = ""
     Public EDMDResponseNote As String = ""

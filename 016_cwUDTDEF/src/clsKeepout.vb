@@ -1,4 +1,5 @@
 ''' <summary>A keep-in or keep-out area (routing, placement, via, hole...) on one or more layers.</summary>
+<Serializable>
 Public Class clsKeepout
     Inherits clsBaseComponent
 

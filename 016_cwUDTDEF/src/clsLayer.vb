@@ -2,6 +2,7 @@
 ''' One layer of the board stack: its kind, name, height and the z range it takes, and the traces,
 ''' pads and filled areas that lie on it.
 ''' </summary>
+<Serializable>
 Public Class clsLayer
 
     ''' <summary>Kind of a layer.</summary>

@@ -1,6 +1,7 @@
 ''' <summary>One piece of an outline: a straight line from (x1, y1) to (x2, y2); an arc from (x1, y1) to
 ''' (x2, y2) turning IncludeAngle degrees (positive counter-clockwise); or a circle with centre (x1, y1)
 ''' and Diameter.</summary>
+<Serializable>
 Public Class clsLineSegment
 
     Public Enum enumsegType
@@ -92,29 +93,48 @@ Public Class clsLineSegment
         End Get
     End Property
 
+    ''' <summary>A point in double precision.</summary>
+    Private Structure XY
+        Public X As Double
+        Public Y As Double
+        Public Sub New(ByVal xIn As Double, ByVal yIn As Double)
+            X = xIn
+            Y = yIn
+        End Sub
+    End Structure
+
     ''' <summary>Centre of an arc or circle; the mid point of a line.</summary>
-    Public Function GetCentre() As PointF
-        If IsCircle Then Return New PointF(CSng(x1), CSng(y1))
-        If Not IsArc Then Return New PointF(CSng((x1 + x2) / 2), CSng((y1 + y2) / 2))
+    Private Function Centre() As XY
+        If IsCircle Then Return New XY(x1, y1)
+        If Not IsArc Then Return New XY((x1 + x2) / 2, (y1 + y2) / 2)
         Dim mx As Double = (x1 + x2) / 2
         Dim my As Double = (y1 + y2) / 2
         Dim c As Double = Chord()
-        If c = 0 Then Return New PointF(CSng(x1), CSng(y1))
+        If c = 0 Then Return New XY(x1, y1)
         ' Distance from the chord's mid point to the centre, on the left of the chord for a
         ' counter-clockwise (positive) arc of less than 180 degrees.
         Dim d As Double = (c / 2) / Math.Tan(IncludeAngle * Math.PI / 360)
-        Return New PointF(CSng(mx - d * (y2 - y1) / c), CSng(my + d * (x2 - x1) / c))
+        Return New XY(mx - d * (y2 - y1) / c, my + d * (x2 - x1) / c)
+    End Function
+
+    ''' <summary>Centre of an arc or circle into (x, y); True for an arc or circle, False for a line (whose mid
+    ''' point is given).</summary>
+    Public Function GetCentre(ByRef x As Double, ByRef y As Double) As Boolean
+        Dim c As XY = Centre()
+        x = c.X
+        y = c.Y
+        Return IsCircle OrElse IsArc
     End Function
 
     Public ReadOnly Property CenterX() As Double
         Get
-            Return GetCentre().X
+            Return Centre().X
         End Get
     End Property
 
     Public ReadOnly Property CenterY() As Double
         Get
-            Return GetCentre().Y
+            Return Centre().Y
         End Get
     End Property
 
@@ -138,7 +158,7 @@ Public Class clsLineSegment
         xMin = Math.Min(x1, x2) : xMax = Math.Max(x1, x2)
         yMin = Math.Min(y1, y2) : yMax = Math.Max(y1, y2)
         If Not (IsCircle OrElse IsArc) Then Exit Sub
-        Dim c As PointF = GetCentre()
+        Dim c As XY = Centre()
         Dim r As Double = Radius()
         If IsCircle Then
             xMin = c.X - r : xMax = c.X + r : yMin = c.Y - r : yMax = c.Y + r
@@ -173,7 +193,7 @@ Public Class clsLineSegment
     ''' <summary>Distance between the point (x, y) and the nearest point of the segment.</summary>
     Public Function GetDistance(ByVal x As Double, ByVal y As Double) As Double
         If IsCircle OrElse IsArc Then
-            Dim c As PointF = GetCentre()
+            Dim c As XY = Centre()
             Dim ToCircle As Double = Math.Abs(Math.Sqrt((x - c.X) ^ 2 + (y - c.Y) ^ 2) - Radius())
             If IsCircle Then Return ToCircle
             ' Inside the sweep the nearest point is on the arc, outside it is one of the end points.
@@ -236,15 +256,16 @@ Public Class clsLineSegment
         Return True
     End Function
 
-    ''' <summary>Turns the segment by AngleIn degrees (counter-clockwise) about the origin.</summary>
-    Public Sub Rotate(ByVal AngleIn As Double)
+    ''' <summary>Turns the segment by AngleIn degrees (counter-clockwise) about the point (cx, cy), by
+    ''' default the origin.</summary>
+    Public Sub Rotate(ByVal AngleIn As Double, Optional ByVal cx As Double = 0, Optional ByVal cy As Double = 0)
         Dim r As Double = AngleIn * Math.PI / 180
         Dim c As Double = Math.Cos(r)
         Dim s As Double = Math.Sin(r)
-        Dim nx1 As Double = x1 * c - y1 * s
-        Dim ny1 As Double = x1 * s + y1 * c
-        Dim nx2 As Double = x2 * c - y2 * s
-        Dim ny2 As Double = x2 * s + y2 * c
+        Dim nx1 As Double = cx + (x1 - cx) * c - (y1 - cy) * s
+        Dim ny1 As Double = cy + (x1 - cx) * s + (y1 - cy) * c
+        Dim nx2 As Double = cx + (x2 - cx) * c - (y2 - cy) * s
+        Dim ny2 As Double = cy + (x2 - cx) * s + (y2 - cy) * c
         x1 = nx1 : y1 = ny1 : x2 = nx2 : y2 = ny2
     End Sub
 

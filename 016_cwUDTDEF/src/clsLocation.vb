@@ -1,4 +1,5 @@
 ''' <summary>Where a shape sits on the board: position, height, rotation and side.</summary>
+<Serializable>
 Public Class clsLocation
 
     Public Xpos As Double

@@ -1,5 +1,6 @@
 ''' <summary>The keep-outs of a CAD model whose export settings were changed: each keep-out's name,
 ''' the side of the board it is on.</summary>
+<Serializable>
 Public Class clsModifiedKeepouts
 
     Public Class clsModifiedKeepout

@@ -1,4 +1,5 @@
 ''' <summary>A text note on the board.</summary>
+<Serializable>
 Public Class clsNote
     Inherits clsBaseComponent
 

@@ -1,4 +1,5 @@
 ''' <summary>Orientation of a design in the CAD model.</summary>
+<Serializable>
 Public Class clsOrientation
 
     ''' <summary>The axis the board's normal is aligned with.</summary>

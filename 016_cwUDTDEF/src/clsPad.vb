@@ -1,4 +1,5 @@
 ''' <summary>A copper pad on a layer, with the pin it belongs to.</summary>
+<Serializable>
 Public Class clsPad
     Inherits clsBaseComponent
 

@@ -1,4 +1,5 @@
 ''' <summary>A named property (attribute) of a component or board, e.g. a part property read from the ECAD file.</summary>
+<Serializable>
 Public Class clsProperty
 
     Public Name As String = ""

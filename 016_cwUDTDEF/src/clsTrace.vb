@@ -1,4 +1,5 @@
 ''' <summary>A copper trace on a layer, and the vias it connects to.</summary>
+<Serializable>
 Public Class clsTrace
     Inherits clsBaseComponent
 

@@ -1,6 +1,7 @@
 ''' <summary>
 ''' One ECAD design: its boards and its layer stack, with the header data of the file it came from.
 ''' </summary>
+<Serializable>
 Public Class clsUDTDEF
 
     Public Boards As clsBoard() = New clsBoard() {}

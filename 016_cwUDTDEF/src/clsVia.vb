@@ -1,4 +1,5 @@
 ''' <summary>A via between layers: its position (Xpos, Ypos), its pads and its drilled barrel.</summary>
+<Serializable>
 Public Class clsVia
     Inherits clsBaseComponent
 
