@@ -1,4 +1,4 @@
-Imports cwDatabase.DatabaseHelperFunctions
+Imports belbeLor.DatabaseHelperFunctions
 
 Public Class ComponentData
     Inherits DatabaseBase

@@ -1,4 +1,4 @@
-Imports cwDatabase.DatabaseHelperFunctions
+Imports belbeLor.DatabaseHelperFunctions
 
 ''' <summary>
 ''' The Idea for the database object data structures, is to extend the functionality to the more

@@ -16,6 +16,7 @@ Public Class clsDatabase
     Public Enum DatabaseTypeEnum
         OleDb = 0
         Sql = 1
+        SQLServer = Sql
         Sqlite = 2
     End Enum
 

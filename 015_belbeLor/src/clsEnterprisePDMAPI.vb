@@ -269,6 +269,10 @@ Public Class clsEnterprisePDMAPI
         Return False
     End Function
 
+    Private Function ExistsInVault(ByVal Filename As String, Optional ByVal Revision As Object = Nothing) As Boolean Implements IPdm.ExistsInPDM
+        Return ExistsInPDM(Filename, Revision)
+    End Function
+
     'Retrieve the file from the vault
     Public Function GetFile(ByVal Filename As String, ByVal destFolder As String, Optional Revision As Object = Nothing) As Boolean Implements IPdm.GetFile
 

@@ -22,12 +22,12 @@ Public Class clsPDMWAPI
     ''' </summary>
     Public Function GetAllDocNames(Optional ByVal ProjectName As String = "") As String()
         Connect(mUserName, mPassword, mServerName)
-        Dim docs As pdmworks.IPDMWDocuments
+        Dim docs As PDMWorks.Interop.pdmworks.IPDMWDocuments
         If ProjectName <> "" Then
-            Dim proj As pdmworks.PDMWProject = CType(DirectCast(Connection, pdmworks.IPDMWConnection).Projects.Item(ProjectName), pdmworks.PDMWProject)
-            docs = DirectCast(proj, pdmworks.IPDMWProject).Documents
+            Dim proj As PDMWorks.Interop.pdmworks.PDMWProject = CType(DirectCast(Connection, PDMWorks.Interop.pdmworks.IPDMWConnection).Projects.Item(ProjectName), PDMWorks.Interop.pdmworks.PDMWProject)
+            docs = DirectCast(proj, PDMWorks.Interop.pdmworks.IPDMWProject).Documents
         Else
-            docs = DirectCast(Connection, pdmworks.IPDMWConnection).Documents("")
+            docs = DirectCast(Connection, PDMWorks.Interop.pdmworks.IPDMWConnection).Documents("")
         End If
         If docs Is Nothing Then Return Nothing
         ' Returns Nothing, not an empty array, when there are no documents.
@@ -42,7 +42,7 @@ Public Class clsPDMWAPI
     Public Function ExistsInPDM(Filename As String, Optional Revision As Object = Nothing) As Boolean Implements IPdm.ExistsInPDM
         Connect(mUserName, mPassword, mServerName)
         ' Only the file name is looked up; any folder in Filename is ignored.
-        Dim ver = DirectCast(Connection, pdmworks.IPDMWConnection).GetSpecificDocument(IO.Path.GetFileName(Filename), Revision)
+        Dim ver = DirectCast(Connection, PDMWorks.Interop.pdmworks.IPDMWConnection).GetSpecificDocument(IO.Path.GetFileName(Filename), Revision)
         If ver Is Nothing Then Return False
         Return True
     End Function
@@ -57,7 +57,7 @@ Public Class clsPDMWAPI
         Dim myver As PDMWorks.Interop.pdmworks.PDMWDocument
         ' Lookup and save failures return False instead of throwing.
         Try
-            myver = DirectCast(Connection, pdmworks.IPDMWConnection).GetSpecificDocument(filenameonly, Revision)
+            myver = DirectCast(Connection, PDMWorks.Interop.pdmworks.IPDMWConnection).GetSpecificDocument(filenameonly, Revision)
         Catch ex As Exception
             Return False
         End Try
@@ -65,7 +65,7 @@ Public Class clsPDMWAPI
 
 
             Try
-                DirectCast(myver, pdmworks.IPDMWDocument).Save(destFolder)
+                DirectCast(myver, PDMWorks.Interop.pdmworks.IPDMWDocument).Save(destFolder)
             Catch
                 Return False
             End Try
@@ -92,9 +92,9 @@ Public Class clsPDMWAPI
         ' Login runs only while no connection object exists. Reading Connection creates one, so
         ' later calls only Refresh the session and x stays 0.
         If mConn Is Nothing Then
-            x = DirectCast(Connection, pdmworks.IPDMWConnection).Login(Username, Password, VaultServername, 40000, 30000)
+            x = DirectCast(Connection, PDMWorks.Interop.pdmworks.IPDMWConnection).Login(Username, Password, VaultServername, 40000, 30000)
         Else
-            DirectCast(Connection, pdmworks.IPDMWConnection).Refresh()
+            DirectCast(Connection, PDMWorks.Interop.pdmworks.IPDMWConnection).Refresh()
         End If
 
         Return x
@@ -108,7 +108,7 @@ Public Class clsPDMWAPI
     End Property
     Public Function CheckIn(Filename As String, KeepCheckedOut As Boolean, RemoveLocalCopy As Boolean) As Boolean Implements IPdm.CheckIn
 
-        Dim newversion As pdmworks.PDMWDocument = Nothing
+        Dim newversion As PDMWorks.Interop.pdmworks.PDMWDocument = Nothing
 
         Dim filenameonly As String = IO.Path.GetFileName(Filename)
 
