@@ -16,7 +16,7 @@ Public Class clsBaseComponent
         eBDFAnnotation = Note
         GEO_ANNOTATION = Note
         enm_Annotation = Note
-        Area = 3
+        Area = BOARD
         Assembly = 4
         ctAssembly = Assembly
         Bend = 5
@@ -33,7 +33,7 @@ Public Class clsBaseComponent
         cwBoardCoponentKeepIn = 10
         cwBoardComponentKeepOut = 11
         cwBoardDIP = 12
-        Board_Fill = 13
+        Board_Fill = BOARD
         BoardForm = 14
         BOARDGEOMETRICALOUTLINE = 15
         cwBoardHole = 16
@@ -113,7 +113,7 @@ Public Class clsBaseComponent
         COMPONENT_OUTLINE = 68
         enm_ComponentOutline = COMPONENT_OUTLINE
         COMPONENT_PAD = 69
-        COMPONENT_PCB = 70
+        COMPONENT_PCB = Component
         enm_ComponentPin = 71
         ComponentPlacement = 72
         ComponentPlacementObs = 73
@@ -308,7 +308,7 @@ Public Class clsBaseComponent
         enm_PadstackInstance = 207
         PANEL = 208
         enm_Panel = PANEL
-        Part = 209
+        Part = Component
         CWPART = Part
         ctPart = Part
         PartInstance = 210
@@ -358,7 +358,7 @@ Public Class clsBaseComponent
         GEO_PLATEDHOLE = PlatedThroughHole
         PLATED_HOLE = PlatedThroughHole
         PLATTED_HOLE = PlatedThroughHole
-        cwRBComponent = 231
+        cwRBComponent = BOARD
         RefPadstack = 232
         RefVariant = 233
         ReusableFeatureInstance = 234

@@ -4,6 +4,10 @@
 Public Class clsComponent
     Inherits clsBaseComponent
 
+    Public Sub New()
+        Type = ComponentType.Component
+    End Sub
+
     ''' <summary>View the CAD model of the part is built in.</summary>
     Public Enum enmOrientation
         NotSpecified = 0

@@ -58,7 +58,7 @@ Public Class clsRevision
         Not_Set = 0
         ECAD = 1
         MCAD = 2
-        Owned_By_eDMD = 3
+        Owned_By_eDMD = 4
 
         cwECAD = ECAD
         eECADTool = ECAD

@@ -22,6 +22,20 @@ namespace EDMD {
         /// Grows the array by one and puts item last, returning the new length, or -1 for a null
         /// item. Each call reallocates, so adding n items one by one copies O(n²) elements.
         /// </summary>
+        /// <summary>
+        /// Adds item last without setting an id; returns the new length.
+        /// </summary>
+        public static int AddItem<T>(ref T[] objects, T item) {
+            return AddItem<T>(ref objects, item, "", false);
+        }
+
+        /// <summary>
+        /// Adds item last and sets its id to idname (when not empty); returns the new length.
+        /// </summary>
+        public static int AddItem<T>(ref T[] objects, T item, string idname) {
+            return AddItem<T>(ref objects, item, idname, false);
+        }
+
         public static int AddItem<T>(ref T[] objects, T item, string idname, bool appendIdWithIdx) {
             if (item == null) return -1;
             if (objects != null)

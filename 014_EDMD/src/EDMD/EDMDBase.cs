@@ -20,7 +20,10 @@ namespace EDMD
 			/// range.
 			/// </summary>
 			Rads = 1,
-			TenthsDegs = 3
+			TenthsDegs = 3,
+			// Other spellings used by the files.
+			Degrees = Degs,
+			euDegrees = Degs
 		}
 
 		/// <summary>

@@ -408,12 +408,12 @@ namespace EDMD
                         // null, so every shape on the stratum is processed.
                         while (curveSet != null)
                         {
-                            CompCurves = curveSet.GetCompositeCurves(CompositeCurves());
+                            CompCurves = GetCompositeCurves(curveSet);
                             if (CompCurves == null)
                             {
                                 // A dielectric stratum with no curves only raises the top layer of
                                 // the board's first extrusion.
-                                if (udtlayer.type == clsLayer.layerType.DIELECTRIC & udtObj.Boards[0] != null)
+                                if (udtlayer.type == clsLayer.layerType.Dielectric & udtObj.Boards[0] != null)
                                 {
                                     if (udtObj.Boards[0].Shape.nExtrusions > 0)
                                     {
@@ -613,7 +613,7 @@ namespace EDMD
                 curveType = curve.Curve[0];
             }
 
-            if (layer.type == clsLayer.layerType.DIELECTRIC)
+            if (layer.type == clsLayer.layerType.Dielectric)
             {
                 // The board outline is cleared only once for each ToUDTLayers run. The ref flag
                 // carries that state between calls.
@@ -705,7 +705,7 @@ namespace EDMD
                 {
                     lb = ub;
                     ub += EDMDBase.ConvertUnits(udtLayers[l].height, UnitsEnum.Metric, units);
-                    if (udtLayers[l].type == clsLayer.layerType.DIELECTRIC)
+                    if (udtLayers[l].type == clsLayer.layerType.Dielectric)
                     {
                         this.AddStratum(EDMDStratum.CreateDielectricStratum(
                             "LAYER_" + l.ToString(),

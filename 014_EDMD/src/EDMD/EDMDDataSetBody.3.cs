@@ -237,8 +237,8 @@ namespace EDMD {
                     {
                         components = rev.objECAD.Boards[0].CompKeepOuts; break;
                     }
-                case cwUDTDEF.clsBaseComponent.ComponentType.COMPONENT:
-                case cwUDTDEF.clsBaseComponent.ComponentType.PACKAGE:
+                case cwUDTDEF.clsBaseComponent.ComponentType.Component:
+                case cwUDTDEF.clsBaseComponent.ComponentType.Package:
                     {
                         components = rev.objECAD.Boards[0].Components; break;
                     }
@@ -578,7 +578,7 @@ namespace EDMD {
                                 // A revision found only by transaction id is ignored if it is
                                 // already ACCEPTED, so a new revision is added instead of changing
                                 // an accepted one.
-                                if (existingRev.GetRevisionStatus() == cwUDTDEF.clsRevision.RevisionStatus.ACCEPTED)
+                                if (existingRev.GetRevisionStatus() == cwUDTDEF.clsRevision.RevisionStatus.Accepted)
                                 {
                                     existingRev = null;
                                 }
@@ -732,7 +732,7 @@ namespace EDMD {
 
                 // The owner from System.id is overridden by the actor of the first change when one
                 // is given.
-                rev.Owner = GetUDTOwner(this.System.id);
+                rev.Owner = (cwUDTDEF.clsRevision.RevisionOwner)(GetUDTOwner(this.System.id));
 
                 // Transaction ids already on a reused revision are kept and never merged with the
                 // ids of this import.
@@ -749,7 +749,7 @@ namespace EDMD {
                     {
                         if(!string.IsNullOrEmpty(changes.AbstractChanges[0].Actor))
                         {
-                            rev.Owner = GetUDTOwner(changes.AbstractChanges[0].Actor);
+                            rev.Owner = (cwUDTDEF.clsRevision.RevisionOwner)(GetUDTOwner(changes.AbstractChanges[0].Actor));
                         }
                     }
                 }
@@ -805,11 +805,11 @@ namespace EDMD {
                 // it is treated as fully synchronised below.
                 if (hasRejections)
                 {
-                    revStatus = cwUDTDEF.clsRevision.RevisionStatus.REJECTED;
+                    revStatus = cwUDTDEF.clsRevision.RevisionStatus.Rejected;
                 }
                 else
                 {
-                    revStatus = cwUDTDEF.clsRevision.RevisionStatus.ACCEPTED;
+                    revStatus = cwUDTDEF.clsRevision.RevisionStatus.Accepted;
                 }
             }
 

@@ -5,7 +5,6 @@ using cwUDTDEF;
 using System.Diagnostics;
 using System.ComponentModel;
 using System.Xml.Schema;
-using Xceed.Zip;
 
 namespace EDMD
 {
@@ -453,7 +452,7 @@ namespace EDMD
 					return "PLACEMENT OUTLINE" + appendStr;
 				case clsBaseComponent.ComponentType.ROUTE_OBSTRUCT:
 					return "PLACEMENT OBSTRUCT" + appendStr;
-				case clsBaseComponent.ComponentType.COMPONENT:
+				case clsBaseComponent.ComponentType.Component:
 					return "ELECTRIC COMPONENT" + appendStr;
 				case clsBaseComponent.ComponentType.FILLED_AREA:
 					return "FILLED AREA" + appendStr;
@@ -517,7 +516,7 @@ namespace EDMD
 					return "ROUTEOUTLINE";
 				case clsBaseComponent.ComponentType.ROUTE_OBSTRUCT:
 					return "ROUTE OBSTRUCT";
-				case clsBaseComponent.ComponentType.COMPONENT:
+				case clsBaseComponent.ComponentType.Component:
 					return "ELECTRIC COMPONENT";
 				case clsBaseComponent.ComponentType.FILLED_AREA:
 					return "FILLED AREA";
@@ -995,7 +994,7 @@ namespace EDMD
 				case clsBaseComponent.ComponentType.VIA_KEEPOUT:
 					boardItemDesc = "KEEPOUT";
 					break;
-				case clsBaseComponent.ComponentType.COMPONENT:
+				case clsBaseComponent.ComponentType.Component:
 					boardItemDesc = "COMPONENT";
 					break;
 				case clsBaseComponent.ComponentType.MECHANICAL:

@@ -213,7 +213,7 @@ namespace EDMD
                                 definitionId = AddKeepIn(geometry, shape.id);
                                 definitionType = "KEEPOUT";
                                 break;
-                            case clsBaseComponent.ComponentType.ComponentKeepOut:
+                            case clsBaseComponent.ComponentType.COMPONENTKEEPOUT:
                                 definitionId = AddKeepOut(geometry, shape.id);
                                 definitionType = "KEEPOUT";
                                 break;
@@ -233,7 +233,7 @@ namespace EDMD
                                 definitionId = AddKeepOut(geometry, shape.id);
                                 definitionType = "KEEPOUT";
                                 break;
-                            case clsBaseComponent.ComponentType.Trace:
+                            case clsBaseComponent.ComponentType.TRACE:
                                 definitionId = AddKeepOut(geometry, shape.id);
                                 definitionType = "KEEPOUT";
                                 break;
@@ -414,7 +414,7 @@ namespace EDMD
                             // except in Version2 where it is written anyway.
                             if (sequence == 0)
                             {
-                                if (inst.Changed != clsInstance.InstanceChanged.Added || version == Namespaces.EDMDSchemaVersion.Version2)
+                                if (inst.Changed != clsInstance.InstanceChanged.ADDED || version == Namespaces.EDMDSchemaVersion.Version2)
                                 {
                                     change.PredecessorItem = assyItem.Identifier.ToPredecessorItem();
                                 }
@@ -568,7 +568,7 @@ namespace EDMD
         private EDMDCurveSet2d UDTExtrusionToCurveSet(clsExtrusion ext, ref EDMDCurveSet2d curveSet, 
                 EDMDBase.UnitsEnum units, EDMDBase.AngularUnitsEnum angUnits,
                 double xOffset, double yOffset, string prefix, bool useCompositeCurves, 
-                bool closeLoop, string objectName, bool zeroPoints)
+                bool closeLoop, string objectName, bool zeroPoints = false)
         {
             EDMDCartesianPoint[] points = PointArrayFromUDTLineSegments(ext.LineSegments, units, angUnits, xOffset, yOffset, prefix, zeroPoints);
             EDMDCompositeCurve[] cv = null;

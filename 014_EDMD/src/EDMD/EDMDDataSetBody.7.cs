@@ -85,7 +85,7 @@ namespace EDMD
                             keepout = GetKeepoutFromCurves(cCurves, ki.ToUDTGeometryType(), ki.ToUDTKeepoutType(), "KeepIn " + cnt2, false);
                             keepout.Shape.Extrusions[0].zMax = EDMDBase.ConvertUnits(StringToDouble(defShape.UpperBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
                             keepout.Shape.Extrusions[0].zMin = EDMDBase.ConvertUnits(StringToDouble(defShape.LowerBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
-                            keepout.Owner = GetUDTOwner(item.Identifier.SystemScope);
+                            keepout.Owner = (cwUDTDEF.clsKeepout.KeepoutOwner)(GetUDTOwner(item.Identifier.SystemScope));
                             if (insts != null)
                             {
                                 foreach (EDMDItemInstance ii in insts)
@@ -109,7 +109,7 @@ namespace EDMD
                                     if (prevRevs == null)
                                         curInst.Changed = clsInstance.InstanceChanged.NoChange;
                                     else if (prevInst == null)
-                                        curInst.Changed = clsInstance.InstanceChanged.New;
+                                        curInst.Changed = clsInstance.InstanceChanged.NEW;
                                     else if (IsInstanceDeleted(curInst))
                                         curInst.Changed = clsInstance.InstanceChanged.Deleted;
                                     else if (IsResponse())
@@ -194,7 +194,7 @@ namespace EDMD
                             keepout = GetKeepoutFromCurves(cCurves, ko.ToUDTGeometryType(), ko.ToUDTKeepoutType(), "KeepOut " + cnt2, false);
                             keepout.Shape.Extrusions[0].zMax = EDMDBase.ConvertUnits(StringToDouble(defShape.UpperBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
                             keepout.Shape.Extrusions[0].zMin = EDMDBase.ConvertUnits(StringToDouble(defShape.LowerBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
-                            keepout.Owner = GetUDTOwner(item.Identifier.SystemScope);
+                            keepout.Owner = (cwUDTDEF.clsKeepout.KeepoutOwner)(GetUDTOwner(item.Identifier.SystemScope));
                             if (insts != null)
                             {
                                 foreach (EDMDItemInstance ii in insts)
@@ -212,7 +212,7 @@ namespace EDMD
                                     if (prevRevs == null)
                                         curInst.Changed = clsInstance.InstanceChanged.NoChange;
                                     else if (prevInst == null)
-                                        curInst.Changed = clsInstance.InstanceChanged.New;
+                                        curInst.Changed = clsInstance.InstanceChanged.NEW;
                                     else if (IsInstanceDeleted(curInst))
                                         curInst.Changed = clsInstance.InstanceChanged.Deleted;
                                     else if (IsResponse())
@@ -368,7 +368,7 @@ namespace EDMD
                                     holeComps.Instances[0].ID = ii.InstanceName.ObjectName;
                                     holeComps.Instances[0].EDMDAssemblyID = GetItemByInstance(ii, Items()).Identifier.Number;
                                     holeComps.Instances[0].Owner = GetUDTOwner(ii.InstanceName.SystemScope);
-                                    holeComps.HoleOwner = holeComps.Instances[0].Owner;
+                                    holeComps.HoleOwner = (cwUDTDEF.clsHole.enmHoleOwner)(holeComps.Instances[0].Owner);
                                     // A deleted cutout is never looked up in earlier revisions.
                                     // Every other cutout starts as New and becomes Revised once a
                                     // previous instance is found.
@@ -378,7 +378,7 @@ namespace EDMD
                                         holeComps.Instances[0].Changed = clsInstance.InstanceChanged.Deleted;
                                     else
                                     {
-                                        holeComps.Instances[0].Changed = clsInstance.InstanceChanged.New;
+                                        holeComps.Instances[0].Changed = clsInstance.InstanceChanged.NEW;
                                         prevInst = FindInstanceInPreviousRevision(boardInfo, compType, holeComps.Instances[0], prevRevs, ref prevShape);
                                     }
                                     if (prevInst != null)
@@ -600,7 +600,7 @@ namespace EDMD
                 compInst.OnTop = true;
                 compInst.ID = brdItm.Identifier.Number;
                 compInst.EDMDAssemblyID = brdItm.Identifier.Number;
-                board.Type = clsBaseComponent.ComponentType.Board;
+                board.Type = clsBaseComponent.ComponentType.BOARD;
                 board.Name = boardInfo.boardName;
                 if (board.Shape.nExtrusions == 0)
                     shape = board.Shape.AddExtrusion();
@@ -733,7 +733,7 @@ namespace EDMD
                                 case clsBaseComponent.ComponentType.CutOut:
                                     compObjs = brd.NonPlatedHoles;
                                     break;
-                                case clsBaseComponent.ComponentType.Pad:
+                                case clsBaseComponent.ComponentType.PAD:
                                     compObjs = brd.Pads;
                                     break;
                                 case clsBaseComponent.ComponentType.PlatedCutOut:

@@ -525,7 +525,7 @@ public partial class EDMDDataSetBody : EDMDBase {
                                 udtInst.Changed = clsInstance.InstanceChanged.NoChange;
                             }
                             else if (foundinst == null) { 
-                                udtInst.Changed = clsInstance.InstanceChanged.Added;
+                                udtInst.Changed = clsInstance.InstanceChanged.ADDED;
                             }
                             else if (IsInstanceDeleted(udtInst)) {
                                 udtInst.Changed = clsInstance.InstanceChanged.Deleted;
@@ -537,10 +537,10 @@ public partial class EDMDDataSetBody : EDMDBase {
                                 // Any instance that is found, not deleted, and not a response is
                                 // marked Moved even if its position is identical, which leaves a
                                 // zero delta.
-                                udtInst.Changed = clsInstance.InstanceChanged.Moved;
+                                udtInst.Changed = clsInstance.InstanceChanged.MOVED;
                             }
 
-                            if (udtInst.Changed == clsInstance.InstanceChanged.Moved) {
+                            if (udtInst.Changed == clsInstance.InstanceChanged.MOVED) {
                                 // The delta is previous minus current. For example, a previous X
                                 // of 10 and a current X of 12 give -2.
                                 udtInst.dLocation.Xpos = foundinst.Xpos - ConvertUnits(xpos, units, UnitsEnum.Metric);

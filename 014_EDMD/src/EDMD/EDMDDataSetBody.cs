@@ -2,8 +2,8 @@ using System;
 using System.Collections;
 using System.Xml.Serialization;
 using System.Windows.Forms;
-using uddt = calteRio;
-using Namespaces;
+using uddt = cwUDTDEF;
+using static EDMD.Namespaces;
 
 namespace EDMD
 {

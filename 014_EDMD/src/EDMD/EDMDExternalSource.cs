@@ -24,7 +24,7 @@ public class EDMDExternalSource : EDMDExtensibleObject {
     /// </summary>
     public string GetExternalPath() {
         string path = this.Location;
-        EDMDUserProperty prop = EDMDExtensibleObject.GetPropertyByName("IDX_DESIGN_FILE", this.UserProperty);
+        EDMDUserProperty prop = GetPropertyByName("IDX_DESIGN_FILE", this.UserProperty);
         if(prop != null)
             path = path+"\\"+prop.GetValue();
         return path;
@@ -67,7 +67,7 @@ public class EDMDExternalSource : EDMDExtensibleObject {
     /// IDX_DESIGN_FILE. An empty location clears Location and leaves the property untouched.
     /// </summary>
     public void SetLocation(string location, string scope) {
-        EDMDUserProperty prop = EDMDUserProperty.GetPropertyByName("IDX_DESIGN_FILE", this.UserProperty);
+        EDMDUserProperty prop = GetPropertyByName("IDX_DESIGN_FILE", this.UserProperty);
         string fileName = "";
         string path = "";
 

@@ -49,7 +49,7 @@ public class EDMDItem : EDMDExtensibleObject {
 	/// </summary>
 	public void SetProperties(string partNum, string pkgName, string scope, Namespaces.EDMDSchemaVersion version) {
         if (version != Namespaces.EDMDSchemaVersion.ISO10303_442_2_Edition_1) {
-            EDMDUserProperty prop = EDMDUserProperty.GetPropertyByName("PARTNUM", this.UserProperty);
+            EDMDUserProperty prop = GetPropertyByName("PARTNUM", this.UserProperty);
             if (prop != null) {
                 prop.SetValue(partNum);
             }
@@ -64,7 +64,7 @@ public class EDMDItem : EDMDExtensibleObject {
 	public void SetAccept(cwUDTDEF.clsInstance.RevisionStatus status, cwUDTDEF.clsRevision.RevisionStatus revStatus) {
 		// A newly created property stores revStatus, but an existing one is overwritten with
 		// status instead, so the two paths write different enums.
-		EDMDUserProperty prop = EDMDUserProperty.GetPropertyByName("SolidWorksRevisionStatus", this.UserProperty);
+		EDMDUserProperty prop = GetPropertyByName("SolidWorksRevisionStatus", this.UserProperty);
 		if (prop == null) {
 			prop = new EDMDUserSimpleProperty10(false, false, new EDMDName("MCADSYSTEM", "SolidWorksRevisionStatus"), ((byte)revStatus).ToString());
 			Common.AddItem(ref this.UserProperty, prop);
@@ -118,7 +118,7 @@ public class EDMDItem : EDMDExtensibleObject {
 		cwUDTDEF.clsRevision.RevisionStatus revStat = cwUDTDEF.clsRevision.RevisionStatus.NoChange;
         EDMDUserProperty prop = null;
 		if (this.Accept != null) {
-            prop = EDMDUserProperty.GetPropertyByName("SolidWorksRevisionStatus", this.UserProperty);
+            prop = GetPropertyByName("SolidWorksRevisionStatus", this.UserProperty);
 			if (prop != null) {
                 revStat = (cwUDTDEF.clsRevision.RevisionStatus)byte.Parse(prop.GetValue());
                 if (cwUDTDEF.clsRevision.RevisionStatus.NoChange == revStat) {

@@ -2,7 +2,6 @@ using cwOPTDEF;
 using System;
 using System.Xml.Serialization;
 using cwUDTDEF;
-using EDMDInterface;
 
 namespace EDMD
 {

@@ -586,7 +586,7 @@ namespace EDMD
         /// with one existing entry gets "LAYER_2_1". It takes its bounds from this stratum and its
         /// NET description from the component name.
         /// </summary>
-        public void AddShapeElement(EDMDDataSetBody body, EDMDBase.UnitsEnum units, clsBaseComponent comp, bool withCurveSet)
+        public void AddShapeElement(EDMDDataSetBody body, EDMDBase.UnitsEnum units, clsBaseComponent comp, bool withCurveSet = true)
         {
             int n = 0;
             if (this.ShapeElement != null)
@@ -668,7 +668,7 @@ namespace EDMD
             }
             else
             {
-                retLayer.type = clsLayer.layerType.CONDUCTOR;
+                retLayer.type = clsLayer.layerType.Conductor;
             }
             // Height is upper minus lower bound, converted from unitsIn to Metric. Bounds 0.065
             // and 0.1 give a thickness of 0.035 before conversion.

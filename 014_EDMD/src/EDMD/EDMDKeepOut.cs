@@ -1,7 +1,6 @@
 using cwUDTDEF;
 using System;
 using System.Xml.Serialization;
-using Charon;
 
 
 namespace EDMD

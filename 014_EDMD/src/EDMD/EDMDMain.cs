@@ -257,7 +257,7 @@ namespace EDMD
 						}
 					}
 
-					cwLanguage.Common.AddItem<EDMDMain>(ref revisions, newRev);
+					Common.AddItem<EDMDMain>(ref revisions, newRev);
 				}
 			}
 			if (revisions == null)
@@ -296,7 +296,7 @@ namespace EDMD
                         chgTable.Add(curPrefix, curChg);
                     }
 
-					cwLanguage.Common.AddItem<EDMDTransaction>(ref curChg.AbstractChanges, tx);
+					Common.AddItem<EDMDTransaction>(ref curChg.AbstractChanges, tx);
 				}
 			}
 
@@ -304,7 +304,7 @@ namespace EDMD
 			{
 				foreach(EDMDChanges chg in chgTable.Values)
 				{
-					cwLanguage.Common.AddItem<EDMDChanges>(ref chgArray, chg);
+					Common.AddItem<EDMDChanges>(ref chgArray, chg);
 				}
                 chgTable.Clear();
 			}
@@ -725,8 +725,8 @@ namespace EDMD
 
                     objRevs.Revisions[i].ECADFilePath = newRev.fileName;
 
-                    cwLanguage.Common.AddItem<EDMDMain>(ref EDMDRevs, newRev);
-                    cwLanguage.Common.AddItem<clsRevision>(ref revisions, objRevs.Revisions[i]);
+                    Common.AddItem<EDMDMain>(ref EDMDRevs, newRev);
+                    Common.AddItem<clsRevision>(ref revisions, objRevs.Revisions[i]);
                 }
             }
 
@@ -1037,7 +1037,7 @@ namespace EDMD
 					if (foundItem != null)
 					{
 						outListItems.Add(foundItem);
-						cwLanguage.Common.AddItem<EDMDMain>(ref sortedRevs, foundItem);
+						Common.AddItem<EDMDMain>(ref sortedRevs, foundItem);
 					}
 					i++;
 					// The minimum is reset before each pass so the next pass finds the smallest
@@ -1206,7 +1206,7 @@ namespace EDMD
                     
                     if (changesObj != null)
 					{
-						this.dataset.CopyChangesTo(ref changesObj.dataset);
+						this.dataset.CopyChangesTo(ref changesObj.dataset, false);
 						sc.DataSet    = changesObj.dataset;
 						sc.Changes    = changesObj.changes;
 						fileName = changesObj.fileName;
@@ -1376,7 +1376,7 @@ namespace EDMD
 					// first one.
 					errors = null;
 					clsImportError ie = clsImportError.GetBadEDMDFileError(fileName, (i == 0));
-					cwLanguage.Common.AddItem<clsImportError>(ref errors, ie);
+					Common.AddItem<clsImportError>(ref errors, ie);
 				}
 				else 
 				{
@@ -1400,7 +1400,7 @@ namespace EDMD
 							string tempNm = curRev.boardInfo.boardName;
 						}
 						if (!curRev.ExistsInUDTRevs(curRevs))
-							cwLanguage.Common.AddItem<EDMDMain>(ref revList, curRev);
+							Common.AddItem<EDMDMain>(ref revList, curRev);
 					}
 				}
 				i++;
@@ -1437,7 +1437,7 @@ namespace EDMD
 			{
 				foreach(string f in altFiles)
 				{
-					cwLanguage.Common.AddItem<string>(ref files, f);
+					Common.AddItem<string>(ref files, f);
 				}
 			}
 
@@ -1468,7 +1468,7 @@ namespace EDMD
 					{
 						errors = null;
 						clsImportError ie = clsImportError.GetBadEDMDFileError(fn, (i == 0));
-						cwLanguage.Common.AddItem<clsImportError>(ref errors, ie);
+						Common.AddItem<clsImportError>(ref errors, ie);
 					} 
 					else 
 					{
@@ -1492,7 +1492,7 @@ namespace EDMD
 							}
 						}
 						if (!curRev.ExistsInUDTRevs(curRevs))
-							cwLanguage.Common.AddItem<EDMDMain>(ref revList, curRev);
+							Common.AddItem<EDMDMain>(ref revList, curRev);
 					}
 					i++;
 				}
@@ -1564,7 +1564,7 @@ namespace EDMD
                     // prefix.
                     if (rev.changes == null)
                     {
-                        cwLanguage.Common.AddItem<EDMDMain>(ref newRevisions, rev);
+                        Common.AddItem<EDMDMain>(ref newRevisions, rev);
                         break;
                     }
                 }
@@ -1575,7 +1575,7 @@ namespace EDMD
                     {
                         foreach (EDMDMain rev in splitRevisions)
                         {
-                            cwLanguage.Common.AddItem<EDMDMain>(ref newRevisions, rev);
+                            Common.AddItem<EDMDMain>(ref newRevisions, rev);
                         }
                     }
                 }
@@ -1586,7 +1586,7 @@ namespace EDMD
                     {
                         foreach (EDMDMain rev in splitRevisions)
                         {
-                            cwLanguage.Common.AddItem<EDMDMain>(ref newRevisions, rev);
+                            Common.AddItem<EDMDMain>(ref newRevisions, rev);
                         }
                     }
                 }
@@ -1624,7 +1624,7 @@ namespace EDMD
 								{
 									if (revisions[i2].dataset.Body.ChangeExistsInDataSet(c))
 									{
-										revisions[i2].dataset.Body.CopyCompleteItemTo(c, ref revisions[i1].dataset.Body);
+										revisions[i2].dataset.Body.CopyCompleteItemTo(c, ref revisions[i1].dataset.Body, false);
 										break;
 									}
 									i2--;

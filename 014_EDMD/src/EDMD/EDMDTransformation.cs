@@ -1,5 +1,4 @@
 using System;
-using Charon;
 using System.Xml.Serialization;
 
 

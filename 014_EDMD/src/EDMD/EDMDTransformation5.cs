@@ -1,4 +1,3 @@
-using Charon;
 
 
 namespace EDMD

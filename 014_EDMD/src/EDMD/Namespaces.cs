@@ -10,7 +10,20 @@ namespace EDMD {
             [StringValue("2.0")]
             v20,
             [StringValue("3.0")]
-            v30
+            v30,
+            // No version given: nothing version-specific (process instruction) is written.
+            NotSpecified = -1,
+            // Other spellings used by the files.
+            [StringValue("2.0")]
+            Version2 = v20,
+            [StringValue("3.0")]
+            EDMD30 = v30,
+            [StringValue("1.2")]
+            EDMD52 = v12,
+            [StringValue("1.2")]
+            v5 = v12,
+            [StringValue("1.2")]
+            ISO10303_442_2_Edition_1 = v12
         }
         private static EDMDSchemaVersion mSchemaNo = EDMDSchemaVersion.v12;
 

@@ -9,7 +9,6 @@ using System.Windows.Forms;
 using System.Xml;
 using System.Xml.Serialization;
 using cwOPTDEF;
-using Xceed.Zip;
 
 namespace EDMD
 {

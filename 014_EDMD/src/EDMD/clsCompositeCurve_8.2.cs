@@ -282,13 +282,13 @@ namespace EDMD
         {
         }
         /// <summary>
-        /// Only version Five writes a unit; other versions omit it, leaving readers to fall back to
+        /// Only version 3.0 writes a unit; other versions omit it, leaving readers to fall back to
         /// the caller's default units.
         /// </summary>
         public EDMDLengthProperty(double value, EDMDBase.UnitsEnum units)
         {
             this.Value = value.ToString();
-            if (EDMDMain.Version == EDMDMain.EDMVersion.Five)
+            if (EDMDMain.Version == Namespaces.EDMDSchemaVersion.v30)
                 this.Unit = EDMDBase.UnitsToSmallString(units);
             else
                 this.Unit = null;

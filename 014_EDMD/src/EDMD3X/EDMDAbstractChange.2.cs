@@ -407,7 +407,10 @@ namespace EDMD3X
         {
             Degs = 0,
             Rads = 1,
-            TenthsDegs = 3
+            TenthsDegs = 3,
+            // Other spellings used by the files.
+            Degrees = Degs,
+            euDegrees = Degs
         }
         public enum UnitsEnum
         {

@@ -12,6 +12,16 @@ namespace EDMD3X
     [EDMDRoot("foundation")]
     public class EDMDDataSet : EDMDBase
     {
+        /// <summary>
+        /// The sequence an item is written under: NONE (0) is the baseline side of a change,
+        /// CHANGECOMPRESPONSE (1) the changed side.
+        /// </summary>
+        public enum ChangeImpactEnum
+        {
+            NONE = 0,
+            CHANGECOMPRESPONSE = 1
+        }
+
         public EDMDHeader Header;
         public EDMDDataSetBody Body;
         public EDMDProcessInstruction ProcessInstruction;
@@ -188,7 +198,7 @@ namespace EDMD3X
             string rootItemNumber = "";
 
             //1. Search for Allegro info
-            if (EDMDMain.Version != EDMDMain.EDMDVersion.IDX40)
+            if (EDMDMain.Version != Namespaces.EDMDSchemaVersion.v12)
             {
                 info = this.GetBoardParamsFromAllegro();
             }

@@ -566,7 +566,7 @@ namespace EDMD3X
                             if (sequence == 0)
                             {
                                 // An added instance has no predecessor except under schema 2.1.
-                                if (inst.Changed != cwUDTDEF.clsInstance.InstanceChanged.Added || version == Namespaces.EDMDSchemaVersion.X_2_1)
+                                if (inst.Changed != cwUDTDEF.clsInstance.InstanceChanged.ADDED || version == Namespaces.EDMDSchemaVersion.X_2_1)
                                 {
                                     change.PredecessorItem = asyItem.Identifier.ToPredecessorItem();
                                 }

@@ -282,7 +282,7 @@ namespace EDMD3X
             prop1.Value = objLayer.upperBound.ToString();
             prop2.Value = objLayer.lowerBound.ToString();               
             // Any layer type other than DIELECTRIC, including SURFACE, is written as "Signal".
-            if (objLayer.type == cwUDTDEF.clsLayer.layerType.DIELECTRIC)
+            if (objLayer.type == cwUDTDEF.clsLayer.layerType.Dielectric)
             {
                 prop3.Value = "Dielectric";
             }
@@ -342,7 +342,7 @@ namespace EDMD3X
         /// updated by reference and returned. The extrusion z values are treated as metric and
         /// converted to units.
         /// </summary>
-        private EDMDCurveSet2d UDTExtrusionToCurveSet(cwUDTDEF.clsExtrusion ext, ref EDMDCurveSet2d curveSet, UnitsEnum units, AngularUnitsEnum angUnits, double xOffset, double yOffset, string prefix, bool useCompositeCurves, bool closeLoop, string objectName, bool zeroPoints)
+        private EDMDCurveSet2d UDTExtrusionToCurveSet(cwUDTDEF.clsExtrusion ext, ref EDMDCurveSet2d curveSet, UnitsEnum units, AngularUnitsEnum angUnits, double xOffset, double yOffset, string prefix, bool useCompositeCurves, bool closeLoop, string objectName, bool zeroPoints = false)
         {
             EDMDCartesianPoint[] points = PointArrayFromUDTLineSegments(ext.LineSegments, units, angUnits, xOffset, yOffset, prefix, zeroPoints);
             EDMDCompositeCurve[] curveArray = null;

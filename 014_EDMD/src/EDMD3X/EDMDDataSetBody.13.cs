@@ -124,7 +124,7 @@ namespace EDMD3X
                             // 1.6.
                             keepOut.Shape.Extrusions[0].zMax = EDMDBase.ConvertUnits(StringToDouble(def.UpperBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
                             keepOut.Shape.Extrusions[0].zMin = EDMDBase.ConvertUnits(StringToDouble(def.LowerBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
-                            keepOut.Owner = GetUDTOwner(item.Identifier.SystemScope);
+                            keepOut.Owner = (cwUDTDEF.clsKeepout.KeepoutOwner)(GetUDTOwner(item.Identifier.SystemScope));
                             if (insts != null)
                             {
                                 foreach (EDMDItemInstance inst in insts)
@@ -300,7 +300,7 @@ namespace EDMD3X
                             keepOut = GetKeepoutFromCurves(comps, keepOutr.ToUDTGeometryType(), keepOutr.ToUDTKeepoutType(), "KeepOut " + j.ToString(), false);
                             keepOut.Shape.Extrusions[0].zMax = EDMDBase.ConvertUnits(StringToDouble(def.UpperBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
                             keepOut.Shape.Extrusions[0].zMin = EDMDBase.ConvertUnits(StringToDouble(def.LowerBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
-                            keepOut.Owner = GetUDTOwner(item.Identifier.SystemScope);
+                            keepOut.Owner = (cwUDTDEF.clsKeepout.KeepoutOwner)(GetUDTOwner(item.Identifier.SystemScope));
                             if (insts != null)
                             {
                                 foreach (EDMDItemInstance inst in insts)
@@ -421,7 +421,7 @@ namespace EDMD3X
                                 keepOut = GetKeepoutFromCurves(comps, roomKeepOut.ToUDTRoomKeepoutType(), roomKeepOut.ToUDTRoomKeepoutType(), "KeepOut " + j.ToString(), false);
                                 keepOut.Shape.Extrusions[0].zMax = EDMDBase.ConvertUnits(StringToDouble(def.UpperBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
                                 keepOut.Shape.Extrusions[0].zMin = EDMDBase.ConvertUnits(StringToDouble(def.LowerBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
-                                keepOut.Owner = GetUDTOwner(item.Identifier.SystemScope);
+                                keepOut.Owner = (cwUDTDEF.clsKeepout.KeepoutOwner)(GetUDTOwner(item.Identifier.SystemScope));
                                 if (insts != null)
                                 {
                                     foreach (EDMDItemInstance inst in insts)
@@ -667,7 +667,7 @@ namespace EDMD3X
                                     hole.Instances[0].ID = inst.InstanceName.ObjectName;
                                     hole.Instances[0].EDMDAssemblyID = GetItemByInstance(inst, this.Items()).Identifier.Number;
                                     hole.Instances[0].Owner = GetUDTOwner(inst.InstanceName.SystemScope);
-                                    hole.HoleOwner = hole.Instances[0].Owner;
+                                    hole.HoleOwner = (cwUDTDEF.clsHole.enmHoleOwner)(hole.Instances[0].Owner);
                                     if (prevRevs == null)
                                         hole.Instances[0].Changed = clsInstance.InstanceChanged.ICUnchanged;
                                     else

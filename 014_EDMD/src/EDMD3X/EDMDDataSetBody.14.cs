@@ -97,7 +97,7 @@ namespace EDMD3X
                             {
                                 curves = GetCompositeCurves(GetDefiningShape(shapes[i]));
                                 boardExt = outBoard.Shape.AddExtrusion();
-                                boardExt.ExtrudeType = clsExtrusion.enmExtrudeType.SUBTRACT;
+                                boardExt.ExtrudeType = clsExtrusion.enmExtrudeType.Subtract;
                                 ShapeFromCompositeCurves(curves, boardExt);
                             }
                         }
@@ -252,7 +252,7 @@ namespace EDMD3X
                                                     // skipped, so the scan goes on to older revisions.
                                                     // This lets an item that was deleted and then
                                                     // re-added match its last live placement.
-                                                    if (prevInst.Changed != clsInstance.InstanceChanged.DELETED)
+                                                    if (prevInst.Changed != clsInstance.InstanceChanged.Deleted)
                                                     {
                                                         foundInst = prevInst;
 
@@ -273,7 +273,7 @@ namespace EDMD3X
                                             {
                                                 if (inst.ID == prevInst.ID)
                                                 {
-                                                    if (prevInst.Changed != clsInstance.InstanceChanged.DELETED)
+                                                    if (prevInst.Changed != clsInstance.InstanceChanged.Deleted)
                                                     {
                                                         foundInst = prevInst;
 
@@ -448,7 +448,7 @@ namespace EDMD3X
                     }
                 }
         }
-        void ShapeFromCompositeCurve(EDMDCompositeCurve cCurve, clsExtrusion ext, EDMDTransformation transform)
+        void ShapeFromCompositeCurve(EDMDCompositeCurve cCurve, clsExtrusion ext, EDMDTransformation transform = null)
         {
             EDMDPolyLine polyLine = GetPolyLine(cCurve);
             EDMDAngleProperty arc = null;
@@ -922,7 +922,7 @@ namespace EDMD3X
                                     else if (prevInstance == null)
                                         instance.Changed = clsInstance.InstanceChanged.ADDED;
                                     else if (IsInstanceDeleted(instance))
-                                        instance.Changed = clsInstance.InstanceChanged.DELETED;
+                                        instance.Changed = clsInstance.InstanceChanged.Deleted;
                                     else if (!IsResponse())
                                         instance.Changed = clsInstance.InstanceChanged.MOVED;
                                     else
@@ -944,7 +944,7 @@ namespace EDMD3X
 
                                     instance.OnTop = (side == "TOP");
 
-                                    instance.Placement = clsInstance.InstancePlacement.PLACED;
+                                    instance.Placement = clsInstance.InstancePlacement.Placed;
                                     instance.Owner = GetUDTOwner(itemInstance.InstanceName.SystemScope);
                                     instance.Zpos = mountOffset;
 

@@ -5,7 +5,7 @@ using System.Windows.Forms;
 using cwUDTDEF;
 using static System.Decimal;
 using System.Runtime.InteropServices.ComTypes;
-using EDMD3X.Namespaces;
+using static EDMD3X.Namespaces;
 
 namespace EDMD3X
 {

@@ -3,11 +3,8 @@ using System.Collections;
 using System.Xml;
 using System.Collections.Generic;
 using System.Xml.Serialization;
-using EDMDUDT;
 using cwLanguage;
-using cwTables;
 using cwUDTDEF;
-using EDMDInterfaceUtilities;
 using cwOPTDEF;
 
 

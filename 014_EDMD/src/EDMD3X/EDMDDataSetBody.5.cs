@@ -26,7 +26,7 @@ namespace EDMD3X
 
             // A null layer is routed here before any branch reads layer.number. The later branches
             // dereference layer without a check.
-            if (layer == null || layer.type == clsLayer.layerType.DIELECTRIC)
+            if (layer == null || layer.type == clsLayer.layerType.Dielectric)
             {
                 // The board extrusions are cleared only on the first outline curve. The flag is
                 // then set false, so later outline curves add to the outline rather than wiping it
@@ -142,12 +142,12 @@ namespace EDMD3X
                 {
                     thickness1 = thickness2;
                     thickness2 += EDMDBase.ConvertUnits(udtLayers[i].height, UnitsEnum.Metric, units);
-                    if (udtLayers[i].type == clsLayer.layerType.DIELECTRIC)
+                    if (udtLayers[i].type == clsLayer.layerType.Dielectric)
                     {
                         AddStratum(EDMDStratum.CreateDielectricStratum("LAYER_" + i.ToString(), i, nLayers,
                             thickness1, thickness2, units, udtLayers[i].name));
                     }
-                    else if (udtLayers[i].type == clsLayer.layerType.CONDUCTOR)
+                    else if (udtLayers[i].type == clsLayer.layerType.Conductor)
                     {
                         AddStratum(EDMDStratum.CreateConductiveStratum("LAYER_" + i.ToString(), i, nLayers,
                             thickness1, thickness2, units, udtLayers[i].name));
@@ -771,7 +771,7 @@ namespace EDMD3X
             {
                 case clsBaseComponent.ComponentType.BOARD:
                     return rev.objECAD.Boards[0];
-                case clsBaseComponent.ComponentType.COMPONENTKEEPIN:
+                case clsBaseComponent.ComponentType.ComponentKeepIn:
                     components = rev.objECAD.Boards[0].CompKeepIns;
                     break;
                 case clsBaseComponent.ComponentType.COMPONENTKEEPOUT:
@@ -781,34 +781,34 @@ namespace EDMD3X
                 case clsBaseComponent.ComponentType.INDUCTOR:
                     components = rev.objECAD.Boards[0].Components;
                     break;
-                case clsBaseComponent.ComponentType.HOLEKEEPOUT:
+                case clsBaseComponent.ComponentType.HoleKeepOut:
                     components = rev.objECAD.Boards[0].HoleKeepOuts;
                     break;
                 case clsBaseComponent.ComponentType.HOLENONPLATED:
                     components = rev.objECAD.Boards[0].NonPlatedHoles;
                     break;
-                case clsBaseComponent.ComponentType.OTHEROUTLINE:
+                case clsBaseComponent.ComponentType.OtherOutline:
                     components = rev.objECAD.Boards[0].OtherOutlines;
                     break;
                 case clsBaseComponent.ComponentType.PLATEDHOLE:
                     components = rev.objECAD.Boards[0].PlatedHoles;
                     break;
-                case clsBaseComponent.ComponentType.ROUTEKEEPIN:
+                case clsBaseComponent.ComponentType.RouteKeepIn:
                     components = rev.objECAD.Boards[0].RouteKeepIns;
                     break;
-                case clsBaseComponent.ComponentType.ROUTEKEEPOUT:
+                case clsBaseComponent.ComponentType.RouteKeepOut:
                     components = rev.objECAD.Boards[0].RouteKeepOuts;
                     break;
-                case clsBaseComponent.ComponentType.SILKKEEPOUT:
+                case clsBaseComponent.ComponentType.SilkKeepOut:
                     components = rev.objECAD.Boards[0].SilkKeepOuts;
                     break;
-                case clsBaseComponent.ComponentType.TESTPOINTKEEPOUT:
+                case clsBaseComponent.ComponentType.TestPointKeepOut:
                     components = rev.objECAD.Boards[0].TestPKeepOuts;
                     break;
-                case clsBaseComponent.ComponentType.TRACEKEEPOUT:
+                case clsBaseComponent.ComponentType.TraceKeepOut:
                     components = rev.objECAD.Boards[0].TraceKeepOuts;
                     break;
-                case clsBaseComponent.ComponentType.VIAKEEPOUT:
+                case clsBaseComponent.ComponentType.ViaKeepOut:
                     components = rev.objECAD.Boards[0].ViaKeepOuts;
                     break;
 

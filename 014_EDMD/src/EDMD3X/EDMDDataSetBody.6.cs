@@ -3,7 +3,6 @@ using System.IO;
 using System.Collections;
 using System.Xml;
 using System.Windows.Forms;
-using org.edmdi.edmd3.namespaces.edmdStandard;
 
 using cwUDTDEF;
 
@@ -243,11 +242,11 @@ namespace EDMD3X
                     ((cwUDTDEF.clsRevision) rev).EDMDChangeObject = changes;
                     // The actor of the first abstract change decides ownership last and overrides
                     // the rule above. An empty actor leaves that rule in effect.
-                    if (((cwUDTDEF.clsRevision) rev).EDMDChangeObject.AbstractChanges != null
-                        && !string.IsNullOrEmpty(((cwUDTDEF.clsRevision) rev).EDMDChangeObject.AbstractChanges[0]
+                    if (((EDMDChanges)((cwUDTDEF.clsRevision) rev).EDMDChangeObject).AbstractChanges != null
+                        && !string.IsNullOrEmpty(((EDMDChanges)((cwUDTDEF.clsRevision) rev).EDMDChangeObject).AbstractChanges[0]
                             .Actor))
                         ((cwUDTDEF.clsRevision) rev).Owner =
-                            GetUDTOwner(((cwUDTDEF.clsRevision) rev).EDMDChangeObject.AbstractChanges[0].Actor);
+                            (cwUDTDEF.clsRevision.RevisionOwner)(GetUDTOwner(((EDMDChanges)((cwUDTDEF.clsRevision) rev).EDMDChangeObject).AbstractChanges[0].Actor));
                 }
 
 				// Null entries in the converted arrays are skipped rather than added to the board.

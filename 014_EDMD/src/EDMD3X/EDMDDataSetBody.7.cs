@@ -113,7 +113,7 @@ namespace EDMD3X
                     returnString = "UNKNOWN" + appendStr;
                     break;
 
-                case clsComponent.ComponentType.VIA:
+                case clsComponent.ComponentType.Via:
                     // VIA shares the "ROUTE OBSTRUCT" label with ROUTE_OBSTRUCT, so the text alone
                     // cannot tell the two apart.
                     returnString = "ROUTE OBSTRUCT" + appendStr;
@@ -228,7 +228,7 @@ namespace EDMD3X
                     returnString = "UNKNOWN";
                     break;
 
-                case clsComponent.ComponentType.VIA:
+                case clsComponent.ComponentType.Via:
                     returnString = "ROUTE OBSTRUCT";
                     break;
 
@@ -262,7 +262,7 @@ namespace EDMD3X
                     returnString = "ComponentPlacement";
                     break;
 
-                case clsComponent.ComponentType.VIA:
+                case clsComponent.ComponentType.Via:
                     returnString = "Via";
                     break;
 

@@ -65,10 +65,10 @@ namespace EDMD3X
                 case cwUDTDEF.clsBaseComponent.ComponentType.COMPONENTKEEPOUT:
                     returnType = "KEEPOUT";
                     break;
-                case cwUDTDEF.clsBaseComponent.ComponentType.COMPONENT:
+                case cwUDTDEF.clsBaseComponent.ComponentType.Component:
                     returnType = "COMPONENT";
                     break;
-                case cwUDTDEF.clsBaseComponent.ComponentType.PACKAGE:
+                case cwUDTDEF.clsBaseComponent.ComponentType.Package:
                     returnType = "COMPONENT";
                     break;
                 case cwUDTDEF.clsBaseComponent.ComponentType.BOARDGEOMETRICALOUTLINE:

@@ -4,7 +4,7 @@ using System.Xml.Serialization;
 using cwUDTDEF;
 using belbeLor;
 using System.Runtime.CompilerServices;
-using EDMD3X.Namespaces;
+using static EDMD3X.Namespaces;
 
 namespace EDMD3X
 {
@@ -158,7 +158,7 @@ namespace EDMD3X
                         // id, so each one must be added before the next one refers to it.
                         if (changedAllInstancesMoved)
                         {
-                            var extSource4 = new EDMDExternalSource4("EXTERNALSOURCE", "");
+                            var extSource4 = new EDMDExternalSource4("EXTERNALSOURCE", "", "", null);
                             EDMD.Common.AddItem(ref ExternalSource5, extSource4, "EXTERNALSOURCE", true);
                             var extGeometricModel = new EDMDExternalGeometricModel("EXTERNALGEOMETRY", "ExternalGeometricModel", extSource4.id);
                             EDMD.Common.AddItem(ref ExternalGeometricModels, extGeometricModel, "EXTERNALGEOMETRY", true);
@@ -174,7 +174,7 @@ namespace EDMD3X
                             if (se == null)
                             {
                                 //  should never fire                            
-                                var extSource4 = new EDMDExternalSource4("EXTERNALSOURCE", "");
+                                var extSource4 = new EDMDExternalSource4("EXTERNALSOURCE", "", "", null);
                                 EDMD.Common.AddItem(ref ExternalSource5, extSource4, "EXTERNALSOURCE", true);
                                 var extGeometricModel = new EDMDExternalGeometricModel("EXTERNALGEOMETRY", "ExternalGeometricModel", extSource4.id);
                                 EDMD.Common.AddItem(ref ExternalGeometricModels, extGeometricModel, "EXTERNALGEOMETRY", true);
@@ -439,11 +439,11 @@ namespace EDMD3X
                             {
                                 item.SetAccept(iInstance.Status, revStatus);
 
-                                if (iInstance.Status == clsInstance.RevisionStatus.ACCEPTED)
+                                if (iInstance.Status == clsInstance.RevisionStatus.Accepted)
                                 {
                                     transactionState = EDMDChange.EDMDTransactionStateEnum.Accept;
                                 }
-                                else if (iInstance.Status == clsInstance.RevisionStatus.REJECTED)
+                                else if (iInstance.Status == clsInstance.RevisionStatus.Rejected)
                                 {
                                     transactionState = EDMDChange.EDMDTransactionStateEnum.Reject;
                                 }
@@ -470,7 +470,7 @@ namespace EDMD3X
                                 if (sequence == 0)
                                 {
                                     //added instances get a predecessor only for EDMD V3.2
-                                    if ((iInstance.Changed != clsInstance.InstanceChanged.IcAdded) | (version == EDMDSchemaVersion.V32))
+                                    if ((iInstance.Changed != clsInstance.InstanceChanged.ICAdded) | (version == EDMDSchemaVersion.V32))
                                     {
                                         ch.PredecessorItem = item.Identifier.ToPredecessorItem();
                                     }

@@ -2,8 +2,6 @@ using System;
 using System.Xml;
 using System.Xml.Serialization;
 using EDMD;
-using Xceed.Zip;
-using Xceed.FileSystem;
 
 namespace EDMD3X
 {
@@ -626,7 +624,7 @@ namespace EDMD3X
             // ToString uses the current culture, and the parsing elsewhere uses it too. Both sides
             // must run under the same culture.
             this.Value = value.ToString();
-            if (EDMDMain.Version == EDMDMain.EdmFormatEnum.EDMD3)
+            if (EDMDMain.Version == Namespaces.EDMDSchemaVersion.v30)
             {
                 this.Unit = UnitsToSmallString(units);
             }

@@ -75,7 +75,7 @@ namespace EDMD3X
             // rejection.
             if(status != clsInstance.RevisionStatus.notdefined)
             {
-                if (status == clsInstance.RevisionStatus.accepted)
+                if (status == clsInstance.RevisionStatus.Accepted)
                     accept = true;
                 else
                     accept = false;
@@ -96,16 +96,16 @@ namespace EDMD3X
             {
                 // bool.Parse throws unless the value is "true" or "false" in any letter case.
                 if (bool.Parse(this.Accept.Value))
-                    status = cwUDTDEF.clsInstance.RevisionStatus.accepted;
+                    status = cwUDTDEF.clsInstance.RevisionStatus.Accepted;
                 else
-                    status = cwUDTDEF.clsInstance.RevisionStatus.rejected;
+                    status = cwUDTDEF.clsInstance.RevisionStatus.Rejected;
             }
             else if(changes != null && changes.GetAcceptedById(this.Identifier.Number, out accept))
             {
                 if (accept)
-                    status = cwUDTDEF.clsInstance.RevisionStatus.accepted;
+                    status = cwUDTDEF.clsInstance.RevisionStatus.Accepted;
                 else
-                    status = cwUDTDEF.clsInstance.RevisionStatus.rejected;
+                    status = cwUDTDEF.clsInstance.RevisionStatus.Rejected;
             }
             return status;
         }
@@ -124,7 +124,7 @@ namespace EDMD3X
                     status = (clsRevision.RevisionStatus)Byte.Parse(rs.GetValue());
                     // A stored notdefined is reported as deleted.
                     if(status == clsRevision.RevisionStatus.notdefined)
-                        status = cwUDTDEF.clsRevision.RevisionStatus.deleted;
+                        status = cwUDTDEF.clsRevision.RevisionStatus.Deleted;
                 }
                 else
                 {

@@ -77,9 +77,9 @@ namespace EDMD3X
     /// Under IDX3_4x, the X position goes into the XLOC user property and Transformation stays
     /// untouched. Other schemas create a Transformation on demand.
     /// </summary>
-    public void SetX(double x, string scope, EDMD.Namespaces.EDMDSchemaVersion ver)
+    public void SetX(double x, string scope, Namespaces.EDMDSchemaVersion ver)
     {
-      if (ver == EDMD.Namespaces.EDMDSchemaVersion.IDX3_4x)
+      if (ver == Namespaces.EDMDSchemaVersion.IDX3_4x)
       {
         EDMDUserProperty u = this.GetPropertyByName("XLOC", this.UserProperty);
         if (u != null)
@@ -105,9 +105,9 @@ namespace EDMD3X
     /// <summary>
     /// Same as SetX, but for YLOC and the Y position.
     /// </summary>
-    public void SetY(double y, string scope, EDMD.Namespaces.EDMDSchemaVersion ver)
+    public void SetY(double y, string scope, Namespaces.EDMDSchemaVersion ver)
     {
-      if (ver == EDMD.Namespaces.EDMDSchemaVersion.IDX3_4x)
+      if (ver == Namespaces.EDMDSchemaVersion.IDX3_4x)
       {
         EDMDUserProperty u = this.GetPropertyByName("YLOC", this.UserProperty);
         if (u != null)
@@ -131,9 +131,9 @@ namespace EDMD3X
     /// Under IDX3_4x the rotation is stored unconverted and side and units are ignored. Otherwise
     /// side and units pass to the transformation.
     /// </summary>
-    public void SetRotation(double rotation, string scope, string side, EDMDBase.AngularUnitsEnum units, EDMD.Namespaces.EDMDSchemaVersion ver)
+    public void SetRotation(double rotation, string scope, string side, EDMDBase.AngularUnitsEnum units, Namespaces.EDMDSchemaVersion ver)
     {
-      if (ver == EDMD.Namespaces.EDMDSchemaVersion.IDX3_4x)
+      if (ver == Namespaces.EDMDSchemaVersion.IDX3_4x)
       {
         EDMDUserProperty u = this.GetPropertyByName("ROTATION", this.UserProperty);
         if (u != null)
@@ -279,7 +279,7 @@ namespace EDMD3X
       string note = "";
       if (changes != null)
       {
-        EDMDItem[] foundItems = EDMDItemInstance.GetItemsByInstanceName(this, items);
+        EDMDItem[] foundItems = GetItemsByInstanceName(this, items);
         if (foundItems == null && mParentItem != null)
         {
           EDMD.Common.AddItem<EDMDItem>(ref foundItems, mParentItem, "", false);
@@ -305,7 +305,7 @@ namespace EDMD3X
     /// </summary>
     public cwUDTDEF.clsInstance.RevisionStatus GetStatus(EDMDItem[] items, ref bool hasRejections, EDMDChanges changes, bool isChangeFile)
     {
-      EDMDItem[] foundItems = EDMDItemInstance.GetItemsByInstanceName(this, items);
+      EDMDItem[] foundItems = GetItemsByInstanceName(this, items);
       if (foundItems == null && this.GetParent() != null)
       {
         EDMD.Common.AddItem<EDMDItem>(ref foundItems, this.GetParent(), "", false);
@@ -380,7 +380,7 @@ namespace EDMD3X
     /// Under IDX3_4x, part data goes into user properties. Otherwise only refdes is kept, as Name.
     /// Placement is written afterwards through the version-aware setters.
     /// </summary>
-    public EDMDItemInstance(string item, EDMDName name, double xLoc, double yLoc, double rotation, int mirror, string refdes, string partnum, string pkgname, bool onTop, double mntoffset, string scope, EDMDBase.AngularUnitsEnum angUnits, EDMD.Namespaces.EDMDSchemaVersion version)
+    public EDMDItemInstance(string item, EDMDName name, double xLoc, double yLoc, double rotation, int mirror, string refdes, string partnum, string pkgname, bool onTop, double mntoffset, string scope, EDMDBase.AngularUnitsEnum angUnits, Namespaces.EDMDSchemaVersion version)
     {
       string side = cwUDTDEF.clsCommonBoardDefs.cnTop;
       if (!onTop)
@@ -390,7 +390,7 @@ namespace EDMD3X
 
       this.Item = item;
       this.InstanceName = name;
-      if (version == EDMD.Namespaces.EDMDSchemaVersion.IDX3_4x)
+      if (version == Namespaces.EDMDSchemaVersion.IDX3_4x)
       {
         EDMD.Common.AddItem<EDMDUserProperty>(ref this.UserProperty, new EDMDUserSimpleProperty10(false, false, new EDMDName(scope, "MIRROR"), mirror.ToString()), "", false);
         EDMD.Common.AddItem<EDMDUserProperty>(ref this.UserProperty, new EDMDUserSimpleProperty10(false, false, new EDMDName(scope, "REFDES"), refdes), "", false);
@@ -414,7 +414,7 @@ namespace EDMD3X
     /// Mounting hole instance, always placed on the top side. MHNAME and PADSTACK are appended
     /// regardless of schema version.
     /// </summary>
-    public EDMDItemInstance(string item, EDMDName name, double xLoc, double yLoc, double rotation, string scope, string mtgHoleName, string padstack, EDMD.Namespaces.EDMDSchemaVersion version, EDMDBase.AngularUnitsEnum angUnits) : this(item, name)
+    public EDMDItemInstance(string item, EDMDName name, double xLoc, double yLoc, double rotation, string scope, string mtgHoleName, string padstack, Namespaces.EDMDSchemaVersion version, EDMDBase.AngularUnitsEnum angUnits) : this(item, name)
     {
       this.SetX(xLoc, scope, version);
       this.SetY(yLoc, scope, version);
@@ -466,13 +466,13 @@ namespace EDMD3X
     /// Replaces any user properties with exactly TYPE and THICKNESS. Outside IDX3_4x the instance
     /// is renamed "BoardOutline".
     /// </summary>
-    public static EDMDItemInstance GetDefaultBoardInstance(double thickness, EDMDMain.EDMDBoardInfo boardInfo, string boardGeometryItem, string scope, EDMD.Namespaces.EDMDSchemaVersion version)
+    public static EDMDItemInstance GetDefaultBoardInstance(double thickness, EDMDMain.EDMDBoardInfo boardInfo, string boardGeometryItem, string scope, Namespaces.EDMDSchemaVersion version)
     {
       EDMDItemInstance itemInstance =  new EDMDItemInstance(boardGeometryItem, new EDMDName(scope, boardInfo.ToString()));
       itemInstance.UserProperty = new EDMDUserSimpleProperty10[2];
       itemInstance.UserProperty[0] = new EDMDUserSimpleProperty10(false, false, new EDMDName(scope, "TYPE"), "BOARDOUTLINE");
       itemInstance.UserProperty[1] = new EDMDUserSimpleProperty10(false, false, new EDMDName(scope, "THICKNESS"), thickness.ToString());
-      if (version != EDMD.Namespaces.EDMDSchemaVersion.IDX3_4x)
+      if (version != Namespaces.EDMDSchemaVersion.IDX3_4x)
       {        
         itemInstance.InstanceName.ObjectName = "BoardOutline";
       }

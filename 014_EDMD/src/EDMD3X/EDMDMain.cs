@@ -7,7 +7,6 @@ using cwUDTDEF;
 using cwOPTDEF;
 using System.Globalization;
 using System.Threading;
-using Xceed.Zip;
 
 
 namespace EDMD3X

@@ -6,7 +6,7 @@ namespace EDMD3X
     /// <summary>
     /// Summary description for EDMDPerson.
     /// </summary>
-    public class EDMDPerson: cwUDTDEF.EDMDBase
+    public class EDMDPerson: EDMDBase
     {
         /// <summary>
         /// Serialized as an XML attribute rather than an element, so it can be referenced by other

@@ -5,7 +5,7 @@ namespace EDMD3X
 	/// <summary>
 	/// Summary description for EDMDRole.
 	/// </summary>
-    public class EDMDRole: cwUDTDEF.EDMDBase
+    public class EDMDRole: EDMDBase
     {
         /// <summary>
         /// Every member maps to an element in the "administration" namespace; unset members are

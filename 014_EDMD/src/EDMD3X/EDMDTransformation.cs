@@ -87,8 +87,8 @@ namespace EDMD3X
 			: base()
 		{
 		}	        
-        public EDMDTransformation(bool onTop, double x, double y, double rotation, 
-            EDMDBase.AngularUnitsEnum angUnits)
+        public EDMDTransformation(bool onTop, double x, double y, double rotation = 0, 
+            EDMDBase.AngularUnitsEnum angUnits = EDMDBase.AngularUnitsEnum.Degs)
 		{
             string side = "TOP";
             if (!onTop)

@@ -383,7 +383,7 @@ namespace EDMD3X
         /// shapes, so the ids run id_0, id_1 and so on. The shape, and its curve set if one exists,
         /// are also registered in the data set body.
         /// </summary>
-        public void AddShapeElement(EDMDDataSetBody body, EDMDBase.UnitsEnum units, clsBaseComponent comp, bool withCurveSet)
+        public void AddShapeElement(EDMDDataSetBody body, EDMDBase.UnitsEnum units, clsBaseComponent comp, bool withCurveSet = true)
         {
             int i = 0;
             if (ShapeElement != null) i = ShapeElement.Length;

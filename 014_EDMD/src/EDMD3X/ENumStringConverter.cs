@@ -24,7 +24,7 @@ namespace EDMD3X
         /// Returns the text of the first StringValue attribute on the enum member, or null when the
         /// member has none.
         /// </summary>
-        public static string GetStringValue(Enum value)
+        public static string GetStringValue(this Enum value)
         {
             string output = null;
 

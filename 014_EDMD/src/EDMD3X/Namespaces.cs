@@ -1,6 +1,5 @@
 namespace EDMD3X
 {
-    using Xceed.Zip;
 
     public class Namespaces
     {
@@ -26,6 +25,19 @@ namespace EDMD3X
            v20,
             [StringValue("3.0")]
             v30,
+            // Other spellings used by the files.
+            [StringValue("2.0")]
+            X_2_1 = v20,
+            [StringValue("2.0")]
+            V32 = v20,
+            [StringValue("1.2")]
+            IDX32 = v12,
+            [StringValue("1.2")]
+            IDX3_4x = v12,
+            [StringValue("1.2")]
+            Version_3_0_0 = v12,
+            [StringValue("1.2")]
+            version1 = v12,
         }
 
         /// <summary>

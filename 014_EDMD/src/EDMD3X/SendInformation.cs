@@ -1,4 +1,3 @@
-using Xceed.Zip;
 using System;
 using System.Collections;
 using System.IO;

@@ -155,7 +155,7 @@ namespace LORRELIO
                                                     {
                                                         retComp.Instances[0].Status = GetStatusFromAssemblyItem(change.NewItem.Number);
 
-                                                        if (retComp.Instances[0].Status == cwUDTDEF.clsInstance.RevisionStatus.REJECTED)
+                                                        if (retComp.Instances[0].Status == cwUDTDEF.clsInstance.RevisionStatus.Rejected)
                                                         {
                                                             hasRejections = true;
                                                         }
@@ -169,7 +169,7 @@ namespace LORRELIO
                                                     {
                                                         retComp.Instances[0].Status = cwUDTDEF.clsInstance.RevisionStatus.IN_PROCESS;
                                                     }
-                                                    retComp.Instances[0].Changed = cwUDTDEF.clsInstance.InstanceChanged.DELETED;
+                                                    retComp.Instances[0].Changed = cwUDTDEF.clsInstance.InstanceChanged.Deleted;
                                                     retComp.Instances[0].EDMDChangeNote = GetChangeNoteFromHistoryRecord(change, false);
                                                     break;
                                                 }
@@ -211,7 +211,7 @@ namespace LORRELIO
                                                 {
                                                     retParts[m].Instances[retParts[m].nInstances].Status = cwUDTDEF.clsInstance.RevisionStatus.IN_PROCESS;
                                                 }
-                                                retParts[m].Instances[retParts[m].nInstances].Changed = cwUDTDEF.clsInstance.InstanceChanged.DELETED;
+                                                retParts[m].Instances[retParts[m].nInstances].Changed = cwUDTDEF.clsInstance.InstanceChanged.Deleted;
                                                 retParts[m].Instances[retParts[m].nInstances].EDMDChangeNote = GetChangeNoteFromHistoryRecord(change, false);
                                                 retParts[m].nInstances += 1;
                                                 found = true;
@@ -263,7 +263,7 @@ namespace LORRELIO
                     }
                     else if (item.Accept.Value == "false")
                     {
-                        retStatus = cwUDTDEF.clsInstance.RevisionStatus.REJECTED;
+                        retStatus = cwUDTDEF.clsInstance.RevisionStatus.Rejected;
                         break;
                     }
                     break;
@@ -604,7 +604,7 @@ namespace LORRELIO
                 }
                 else
                 {
-                    retStatus = cwUDTDEF.clsInstance.RevisionStatus.REJECTED;
+                    retStatus = cwUDTDEF.clsInstance.RevisionStatus.Rejected;
                 }
             }
             else if (changes != null && changes.GetAcceptedById(this.Identifier.Number, out refIsAccept))
@@ -615,7 +615,7 @@ namespace LORRELIO
                 }
                 else
                 {
-                    retStatus = cwUDTDEF.clsInstance.RevisionStatus.REJECTED;
+                    retStatus = cwUDTDEF.clsInstance.RevisionStatus.Rejected;
                 }
             }
 
@@ -640,7 +640,7 @@ namespace LORRELIO
                     retStatus = (cwUDTDEF.clsRevision.RevisionStatus)byte.Parse(prop.GetValue());
                     if (retStatus == cwUDTDEF.clsRevision.RevisionStatus.IN_PROCESS)
                     {
-                        retStatus = cwUDTDEF.clsRevision.RevisionStatus.REJECTED;
+                        retStatus = cwUDTDEF.clsRevision.RevisionStatus.Rejected;
                     }
                 }
                 else

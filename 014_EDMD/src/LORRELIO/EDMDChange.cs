@@ -1,7 +1,5 @@
 using System;
 using EDMD;
-using EDMD.Util;
-using cwDatabase.Common;
 using System.Globalization;
 using System.Windows.Forms;
 using cwOPTDEF;
@@ -160,7 +158,7 @@ namespace LORRELIO
             if (DeletedInstanceName != null)
             {
                 subType = EDMDTransactionTypeEnum.IDX_TRANSACTION_TYPE_DELETE;
-                if (objEntityType == cwUDTDEF.clsBaseComponent.ComponentType.Board)
+                if (objEntityType == cwUDTDEF.clsBaseComponent.ComponentType.BOARD)
                     DeletedInstanceName = null;
             }
             else if (PredecessorItem != null && !isNewInstance)

@@ -208,7 +208,7 @@ namespace LORRELIO
                 }
                 item.AssembleToName = objCompInst.AssembleToName;
                 EDMD.Common.AddItem(ref Item5, item, "ITEM", true);
-            } else if (objCompInst.Changed == clsInstance.InstanceChanged.DELETED) {
+            } else if (objCompInst.Changed == clsInstance.InstanceChanged.Deleted) {
                 // A deleted component has no geometry of its own. An empty external source and
                 // model are created so the shape element has something to reference, and they are
                 // added in dependency order: source, model, then shape.
@@ -319,7 +319,7 @@ namespace LORRELIO
                 emdlChangeMain.Change[0].NewItem.Version = 1;
                 emdlChangeMain.Change[0].NewItem.Revision = 0;
                 emdlChangeMain.Change[0].NewItem.Sequence = 1;
-                if (objCompInst.Changed == clsInstance.InstanceChanged.DELETED) {
+                if (objCompInst.Changed == clsInstance.InstanceChanged.Deleted) {
                     emdlChangeMain.Change[0].DeletedInstanceName = new EDMDName(scope, instId);
                 }
                 if (msgType == "Change" || msgType == "Response") {
@@ -361,7 +361,7 @@ namespace LORRELIO
                     if (geometry.Changed == clsInstance.InstanceChanged.ADDED) {
                         emdlChangeMain.Change[0].SetProperties(transactionID, "ECADSYSTEM", "SolidWorks", "", "",
                             EDMDChange.EDMDTransactionTypeEnum.IDX_TRANSACTION_TYPE_ADD, EDMDChange.EDMDTransactionStateEnum.Baseline, histories, clsBaseComponent.ComponentType.CELL, false);
-                    }else if (geometry.Changed == clsInstance.InstanceChanged.DELETED) {
+                    }else if (geometry.Changed == clsInstance.InstanceChanged.Deleted) {
                         emdlChangeMain.Change[0].SetProperties("", "ECADSYSTEM", "SolidWorks", "", "",
                             EDMDChange.EDMDTransactionTypeEnum.IDX_OBJECT_COMPONENT, EDMDChange.EDMDTransactionStateEnum.Baseline, histories, default(clsBaseComponent.ComponentType), false);
                     }else {
@@ -383,7 +383,7 @@ namespace LORRELIO
                     changeType.IsMoved = true;
                 } else if (inst.Changed == clsInstance.InstanceChanged.ADDED) {
                     changeType.IsAdded = true;
-                } else if (inst.Changed == clsInstance.InstanceChanged.DELETED) {
+                } else if (inst.Changed == clsInstance.InstanceChanged.Deleted) {
                     changeType.IsDeleted = true;
                 }
             }

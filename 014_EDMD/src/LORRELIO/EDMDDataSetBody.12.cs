@@ -445,7 +445,7 @@ namespace LORRELIO
 
                                 // Need to deal with instances that got changed in EDMD as they should
                                 // return to there pre-changed state in the MCAD-SW set.
-                                if (inst.Changed == cwUDTDEF.clsInstance.InstanceChanged.Moved)
+                                if (inst.Changed == cwUDTDEF.clsInstance.InstanceChanged.MOVED)
                                 {
                                     if (sequence == 0)
                                     {
@@ -511,7 +511,7 @@ namespace LORRELIO
                                 if (sequence == 0)
                                 {
                                     // Skip recording pure Add predecessors as they don't exist in SW.
-                                    if (inst.Changed != cwUDTDEF.clsInstance.InstanceChanged.Added || version == EDMDSchemaVersion.V3_0)
+                                    if (inst.Changed != cwUDTDEF.clsInstance.InstanceChanged.ADDED || version == EDMDSchemaVersion.V3_0)
                                     {
                                         edmdChange.PredecessorItem = instanceItem.Identifier.ToPredecessorItem();
                                     }
@@ -519,7 +519,7 @@ namespace LORRELIO
                                 else
                                 {
                                     edmdChange.NewItem = instanceItem.Identifier.ToNewItem();
-                                    if (inst.Changed == cwUDTDEF.clsInstance.InstanceChanged.Moved)
+                                    if (inst.Changed == cwUDTDEF.clsInstance.InstanceChanged.MOVED)
                                     {
                                         edmdChange.DeletedInstanceName = instanceItem.Identifier.ToDeletedInstanceName();
                                     }

@@ -106,21 +106,21 @@ namespace LORRELIO
                             addItem = false;
                         }
 
-                        // For the Future version a moved instance is written as a delete in
+                        // For version 3.0 a moved instance is written as a delete in
                         // sequence 0. Its shape becomes an external-geometry placeholder and its
                         // real geometry is not written.
-                        if (changeType.IsMoved && version == Future)
+                        if (changeType.IsMoved && version == Namespaces.EDMDSchemaVersion.v30)
                         {
                             alwaysDelete = true;
                         }
-                        else if (changeType.IsDeleted && version != Future)
+                        else if (changeType.IsDeleted && version != Namespaces.EDMDSchemaVersion.v30)
                         {
                             // For other versions an instance deleted in sequence 0 produces
                             // nothing at all, not even the board item or change record.
                             return;
                         }
                     }
-                    else if (changeType.IsDeleted && !changeType.IsAdded && !changeType.IsMoved && version == Future)
+                    else if (changeType.IsDeleted && !changeType.IsAdded && !changeType.IsMoved && version == Namespaces.EDMDSchemaVersion.v30)
                     {
                         alwaysDelete = true;
                     }
@@ -662,11 +662,11 @@ namespace LORRELIO
                         if (objChange != null)
                         {
                             // Sequence 0 fills the predecessor side. A deleted instance gets no
-                            // predecessor, except for the Future version.
+                            // predecessor, except for version 3.0.
                             if (sequence == 0)
                             {
                                 // In a change data-set store the previous item information if applicable.
-                                if ((inst.Changed != cwUDTDEF.clsInstance.InstanceChanged.enDeleted || version == Future))
+                                if ((inst.Changed != cwUDTDEF.clsInstance.InstanceChanged.enDeleted || version == Namespaces.EDMDSchemaVersion.v30))
                                     objChange.PredecessorItem = brdItem.Identifier.ToPredecessorItem();
                             }
                             else
@@ -875,7 +875,7 @@ namespace LORRELIO
                                         if (EDMDMain.rotateBottomComponents)
                                         {
                                             //move matrix back to moved position before we apply reverse BOM
-                                            if (EDMDMain.Version == Baseline)
+                                            if (EDMDMain.Version == Namespaces.EDMDSchemaVersion.v12)
                                             {
                                                 rOffset = -inst.Rotation;
                                             }

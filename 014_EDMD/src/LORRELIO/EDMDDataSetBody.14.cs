@@ -3,7 +3,6 @@ using System.Xml.Serialization;
 using cwUDTDEF;
 using cwOPTDEF;
 using belbeLor;
-using Xceed.Zip;
 using System.Windows.Forms;
 using cwLanguage;
 
@@ -320,7 +319,7 @@ namespace LORRELIO
             upLowerBound.Value = objLayer.lowerBound.ToString();
 
             // Every layer type other than dielectric, including core, is reported as Signal.
-            if (objLayer.type == clsLayer.layerType.dielectric)
+            if (objLayer.type == clsLayer.layerType.Dielectric)
             {
                 upLayerType.Value = "Dielectric";
             }

@@ -78,7 +78,7 @@ namespace LORRELIO
                                 {
                                     transType = "IDX_TRANSACTION_TYPE_DELETE";
                                 }
-                                else if (inst.Changed == clsInstance.InstanceChanged.Added)
+                                else if (inst.Changed == clsInstance.InstanceChanged.ADDED)
                                 {
                                     transType = "IDX_TRANSACTION_TYPE_ADD";
                                 }
@@ -281,7 +281,7 @@ namespace LORRELIO
                                     // whatever its change state was. msgType is overwritten with
                                     // "Change", and that value also holds for all later instances
                                     // in this call.
-                                    inst.Changed = clsInstance.InstanceChanged.Added;
+                                    inst.Changed = clsInstance.InstanceChanged.ADDED;
                                     msgType = "Change";
                                     AddChangedCompItem(comp,
                                                               inst,
@@ -369,7 +369,7 @@ namespace LORRELIO
                             // Heights are stored in metric, converted from the file's units.
                             keepout.Shape.Extrusions[0].zMax = EDMDBase.ConvertUnits(StringToDouble(curveSet.UpperBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
                             keepout.Shape.Extrusions[0].zMin = EDMDBase.ConvertUnits(StringToDouble(curveSet.LowerBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
-                            keepout.Owner = GetUDTOwner(item.Identifier.SystemScope);
+                            keepout.Owner = (cwUDTDEF.clsKeepout.KeepoutOwner)(GetUDTOwner(item.Identifier.SystemScope));
                             if (instances != null)
                             {
                                 foreach (EDMDItemInstance inst in instances)
@@ -408,7 +408,7 @@ namespace LORRELIO
                                     }
                                     else if (prevInst == default(clsInstance))
                                     {
-                                        instance.Changed = clsInstance.InstanceChanged.Added;
+                                        instance.Changed = clsInstance.InstanceChanged.ADDED;
                                     }
                                     else if (IsInstanceDeleted(instance))
                                     {
@@ -514,7 +514,7 @@ namespace LORRELIO
                             keepout = GetKeepoutFromCurves(curves, element.ToUDTGeometryType(), element.ToUDTKeepoutType(), "KeepOut " + nKeepout.ToString(), false);
                             keepout.Shape.Extrusions[0].zMax = EDMDBase.ConvertUnits(StringToDouble(curveSet.UpperBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
                             keepout.Shape.Extrusions[0].zMin = EDMDBase.ConvertUnits(StringToDouble(curveSet.LowerBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
-                            keepout.Owner = GetUDTOwner(item.Identifier.SystemScope);
+                            keepout.Owner = (cwUDTDEF.clsKeepout.KeepoutOwner)(GetUDTOwner(item.Identifier.SystemScope));
                             if (instances != null)
                             {
                                 foreach (EDMDItemInstance inst in instances)
@@ -544,7 +544,7 @@ namespace LORRELIO
                                     }
                                     else if (prevInst == default(clsInstance))
                                     {
-                                        instance.Changed = clsInstance.InstanceChanged.Added;
+                                        instance.Changed = clsInstance.InstanceChanged.ADDED;
                                     }
                                     else if (IsInstanceDeleted(instance))
                                     {
@@ -680,7 +680,7 @@ namespace LORRELIO
                                 keepout = GetKeepoutFromCurves(curves, element.ToUDTRoomKeepoutType(), element.ToUDTRoomKeepoutType(), "KeepOut " + nKeepout.ToString(), false);
                                 keepout.Shape.Extrusions[0].zMax = EDMDBase.ConvertUnits(StringToDouble(curveSet.UpperBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
                                 keepout.Shape.Extrusions[0].zMin = EDMDBase.ConvertUnits(StringToDouble(curveSet.LowerBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
-                                keepout.Owner = GetUDTOwner(item.Identifier.SystemScope);
+                                keepout.Owner = (cwUDTDEF.clsKeepout.KeepoutOwner)(GetUDTOwner(item.Identifier.SystemScope));
                                 if (instances != null)
                                 {
                                     foreach (EDMDItemInstance inst in instances)
@@ -705,7 +705,7 @@ namespace LORRELIO
                                         }
                                         else if (prevInst == default(clsInstance))
                                         {
-                                            instance.Changed = clsInstance.InstanceChanged.Added;
+                                            instance.Changed = clsInstance.InstanceChanged.ADDED;
                                         }
                                         else if (IsInstanceDeleted(instance))
                                         {

@@ -1,8 +1,6 @@
 using System;
 using System.Linq;
 using cwUDTDEF;
-using Xceed.Zip;
-using Xceed.FileSystem;
 using System.Windows.Forms;
 using cwLanguage;
 

@@ -1,10 +1,7 @@
 using System;
 using System.Xml.Serialization;
-using Xceed.Zip;
-using Xceed.FileSystem;
 using System.Reflection;
 using belbeLor;
-using cwLanguagePlugInAPI;
 using System.Data;
 using System.Windows.Forms;
 using cwUDTDEF;

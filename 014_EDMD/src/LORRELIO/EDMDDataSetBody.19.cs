@@ -442,7 +442,7 @@ namespace LORRELIO
             clsComponent[] comps = null;
 
             AddMechanicalComponentsToAssembly();
-            if (base.AssemblyComponents() != null)
+            if (this.AssemblyComponents() != null)
             {
                 foreach (EDMDAssemblyComponent assyCompItem in this.AssemblyComponents())
                 {
@@ -506,8 +506,8 @@ namespace LORRELIO
                             comp.Height = EDMDBase.ConvertUnits(height, this.mUnits, EDMDBase.UnitsEnum.Metric);
                         }
                         comp.ID = assyCompItem.id;
-                        shapes = base.GetDefiningShape(base.GetShapeById(assyCompItem.ShapeElement));
-                        ccurves = base.GetCompositeCurves(shapes);
+                        shapes = this.GetDefiningShape(this.GetShapeById(assyCompItem.ShapeElement));
+                        ccurves = this.GetCompositeCurves(shapes);
                         partNum_UpperName = base.GetPropertyValueByName("PARTNUM", compItem.UserProperty);
 
                         // The stored height is set only when no earlier branch has filled it.
@@ -563,7 +563,7 @@ namespace LORRELIO
                             if (compItemInstances != null)
                             {
                                 isMechanical = this.IsMechanicalComponent(ref compItem);
-                                if (isMechanical) { comp.Type = clsBaseComponent.ComponentType.Mechanical; }
+                                if (isMechanical) { comp.Type = clsBaseComponent.ComponentType.MECHANICAL; }
                                 foreach (EDMDItemInstance instListItem in compItemInstances)
                                 {
                                     num1 = instListItem.GetX(this.mUnits, EDMDBase.UnitsEnum.Metric);
@@ -688,11 +688,11 @@ namespace LORRELIO
                                     // previous status is kept.
                                     if (null == prevRevs)
                                     {
-                                        item.Changed = clsInstance.InstanceChanged.New;
+                                        item.Changed = clsInstance.InstanceChanged.NEW;
                                     }
                                     else if (udtInstance == null)
                                     {
-                                        item.Changed = clsInstance.InstanceChanged.Added;
+                                        item.Changed = clsInstance.InstanceChanged.ADDED;
                                     }
                                     else if (this.IsInstanceDeleted(item))
                                     {
@@ -739,18 +739,18 @@ namespace LORRELIO
                                         item.Placement = clsInstance.InstancePlacement.Unplaced;
                                     }
 
-                                    item.Owner = base.GetUDTOwner(instListItem.InstanceName.SystemScope);
+                                    item.Owner = this.GetUDTOwner(instListItem.InstanceName.SystemScope);
                                     // height now holds MNTOFFSET, not the component height.
                                     item.Zpos = height;
                                     item.PartNumber = pn;
-                                    EDMDStratum stratumFromName = base.GetStratumFromName(instListItem.GetStratumName());
+                                    EDMDStratum stratumFromName = this.GetStratumFromName(instListItem.GetStratumName());
                                     if (stratumFromName != null)
                                     {
                                         item.Location.layer = stratumFromName.GetLayerNo();
                                     }
                                     if (this.mChanges != null)
                                     {
-                                        if (!base.IsResponse())
+                                        if (!this.IsResponse())
                                         {
                                             item.EDMDChangeNote = instListItem.GetChangeNote(Items(), mChanges, false);
                                         }

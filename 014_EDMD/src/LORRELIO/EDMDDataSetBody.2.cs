@@ -699,7 +699,7 @@ namespace LORRELIO
 									extraPre="";
 								}
 							
-								if(comp1.Type == clsBaseComponent.ComponentType.CUTOUT)
+								if(comp1.Type == clsBaseComponent.ComponentType.CutOut)
 									usedPad = true;
 
 								// A shape element is added only for the first extrusion. It gets a
@@ -825,8 +825,8 @@ namespace LORRELIO
 							// A copy is used so that switching the Z definitions to absolute
 							// leaves the original trace unchanged.
 							clsExtrusion extru1copy = extru1.Copy();
-							extru1copy.zMaxDef = clsExtrusion.enmZdefinition.Absolute;
-							extru1copy.zMinDef = clsExtrusion.enmZdefinition.Absolute;
+							extru1copy.zMaxDef = clsExtrusion.enmZdefinition.absolute;
+							extru1copy.zMinDef = clsExtrusion.enmZdefinition.absolute;
 
 							#region Create the ShapeElement
 							EDMDShapeElement shpElem = new EDMDShapeElement();

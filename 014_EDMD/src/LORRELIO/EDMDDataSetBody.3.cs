@@ -3,7 +3,7 @@ using System.Xml.Serialization;
 using System.Xml.Schema;
 using cwUDTDEF;
 using EDMD;
-using LORRELIO.Namespaces;
+using static LORRELIO.Namespaces;
 using System.Linq;
 using Microsoft.Win32;
 

@@ -1,21 +1,14 @@
 using EDMD;
-using LORRELIO.Board_Layout_Project;
-using LORRELIO.Board_Outline_Project;
-using LORRELIO.Config;
-using LORRELIO.Project;
-using LORRELIO.Project.Properties;
 using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Diagnostics;
-using Xceed.Zip;
 using System.Xml;
 using System.Xml.Serialization;
 using belbeLor;
 using cwUDTDEF;
 using cwOPTDEF;
 using cwLanguage;
-using LORRELIO.IDX.Project;
 
 namespace LORRELIO
 {
@@ -617,7 +610,7 @@ namespace LORRELIO
                         }
                         // Shapes on a dielectric layer are named as PCB regions, and those on
                         // other layers as PCB features.
-                        if (udtLayer.type == clsLayer.layerType.dielectric)  //if Dielectric then componenttype is regiontype
+                        if (udtLayer.type == clsLayer.layerType.Dielectric)  //if Dielectric then componenttype is regiontype
                             compType = clsBaseComponent.ComponentType.ComponentType_PCBregion;
                         else
                             compType = clsBaseComponent.ComponentType.ComponentType_PCB;
@@ -630,7 +623,7 @@ namespace LORRELIO
                             {
                                 // A dielectric shape with no curves raises the top of the board's
                                 // first extrusion to this layer.
-                                if (udtLayer.type == clsLayer.layerType.dielectric && udtObj.Boards[0] != null)
+                                if (udtLayer.type == clsLayer.layerType.Dielectric && udtObj.Boards[0] != null)
                                 {
                                     if (udtObj.Boards[0].Shape.nExtrusions > 0)
                                         udtObj.Boards[0].Shape.Extrusions[0].zMaxLayer = udtLayer.number;
@@ -694,7 +687,7 @@ namespace LORRELIO
 
                                         // A second or later extrusion of a pad, or any curve whose
                                         // id contains "CUTOUT", is subtracted from the shape.
-                                        if ((isPad && !newExtrusion) || compCurve.ContainsId("CUTOUT"))
+                                        if ((isPad && !newExtrusion) || compCurve.ContainsId("CUTOUT", false))
                                             udtExt.ExtrudeType = clsExtrusion.enmExtrudeType.Subtract;
 
                                         if (compCurve.polyLineObj != null)
@@ -1013,10 +1006,10 @@ namespace LORRELIO
                                             tempLayer = new clsLayer();
                                             if (String.Compare(layerType, "Dielectric", true) == 0)
                                             {
-                                                tempLayer.type = clsLayer.layerType.dielectric;
+                                                tempLayer.type = clsLayer.layerType.Dielectric;
                                             }
                                             else
-                                                tempLayer.type = clsLayer.layerType.conductor;
+                                                tempLayer.type = clsLayer.layerType.Conductor;
 
                                             // Height is upper minus lower, converted to metric.
                                             // For example, upper 630 and lower -670 give 1300
@@ -1081,7 +1074,7 @@ namespace LORRELIO
                             {
                                 // udtLayer is null when no layer was assigned in this method. In
                                 // that case, the board's first extrusion is capped at layer 0.
-                                if ((udtLayer == null || udtLayer.type == clsLayer.layerType.dielectric) && udtObj.Boards[0] != null)
+                                if ((udtLayer == null || udtLayer.type == clsLayer.layerType.Dielectric) && udtObj.Boards[0] != null)
                                 {
                                     if (udtObj.Boards[0].Shape.nExtrusions > 0)
                                         if (udtLayer != null)
@@ -1149,7 +1142,7 @@ namespace LORRELIO
                                         }
 
 
-                                        if ((isPad && !newExtrusion) || compCurve.ContainsId("CUTOUT"))
+                                        if ((isPad && !newExtrusion) || compCurve.ContainsId("CUTOUT", false))
                                             udtExt.ExtrudeType = clsExtrusion.enmExtrudeType.Subtract;
 
                                         if (compCurve.polyLineObj != null)

@@ -85,7 +85,7 @@ namespace LORRELIO
                         // Leading cutout extrusions follow the outline's new z-range. The counter
                         // i then tells how many trailing extrusions get their zMax capped at
                         // sLowerBound.
-                        while (udtObj.Boards[0].Shape.Extrusions[i].ExtrudeType == clsExtrusion.enmExtrudeType.CUTOUT)
+                        while (udtObj.Boards[0].Shape.Extrusions[i].ExtrudeType == clsExtrusion.enmExtrudeType.Cutout)
                         {
                             udtObj.Boards[0].Shape.Extrusions[i].zMin = newHeight;
                             udtObj.Boards[0].Shape.Extrusions[i].zMax = udtObj.Layers[1].upperBound;

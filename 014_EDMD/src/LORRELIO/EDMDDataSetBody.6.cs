@@ -8,7 +8,6 @@ using System.ComponentModel;
 using System.IO;
 using System.Windows.Forms;
 using System.Xml.Serialization;
-using Xceed.Zip;
 
 namespace LORRELIO
 {
@@ -69,7 +68,7 @@ namespace LORRELIO
                 EDMDCartesianPoint[] points = GetPointsFromCurve(curve, out layerName);
                 // Reuses a pad already built from the same points and layer name. A new pad is
                 // added only when none matches.
-                newObj = (clsPad)GetObjectFromPoints(clsBaseComponent.ComponentType.Pad, udtObj, points, layerName);
+                newObj = (clsPad)GetObjectFromPoints(clsBaseComponent.ComponentType.PAD, udtObj, points, layerName);
                 if (newObj is null)
                 {
                     newObj = udtObj.Boards[0].AddPad();
@@ -1023,7 +1022,7 @@ namespace LORRELIO
             }
             switch (comp.Type)
             {
-                case clsBaseComponent.ComponentType.Board: //2
+                case clsBaseComponent.ComponentType.BOARD: //2
                     return rev.objECAD.Boards[0];
                 case clsBaseComponent.ComponentType.CompKeepIn: //6
                     tableOfComps = rev.objECAD.Boards[0].CompKeepIns;
@@ -1163,7 +1162,7 @@ namespace LORRELIO
             if (existingComp != null)
             {
                 // For a board, only the change note of the first instance is carried over.
-                if (existingComp.Type == clsBaseComponent.ComponentType.Board)
+                if (existingComp.Type == clsBaseComponent.ComponentType.BOARD)
                 {
                     if ((newComp.Instances != null && existingComp.Instances is not null))
                     {

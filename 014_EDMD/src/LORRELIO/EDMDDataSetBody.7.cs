@@ -354,7 +354,7 @@ namespace LORRELIO
                     {
                         if (!string.IsNullOrEmpty(changes.AbstractChanges[0].Actor))
                         {
-                            rev.Owner = GetUDTOwner(changes.AbstractChanges[0].Actor);
+                            rev.Owner = (cwUDTDEF.clsRevision.RevisionOwner)(GetUDTOwner(changes.AbstractChanges[0].Actor));
                         }
                     }
                 }
@@ -520,11 +520,11 @@ namespace LORRELIO
                                             
                                             if ("IDX_TRANSACTION_TYPE_MODIFY" == strTransType.ToUpper())
                                             {
-                                                extru.SingleInstance.Changed = clsInstance.InstanceChanged.MODIFIED;
+                                                extru.SingleInstance.Changed = clsInstance.InstanceChanged.Modified;
                                             }
                                             else if ("IDX_TRANSACTION_TYPE_DELETE" == strTransType.ToUpper())
                                             {
-                                                extru.SingleInstance.Changed = clsInstance.InstanceChanged.DELETED;
+                                                extru.SingleInstance.Changed = clsInstance.InstanceChanged.Deleted;
                                             }
                                             else if ("IDX_TRANSACTION_TYPE_ADD" == strTransType.ToUpper())
                                             {
@@ -732,7 +732,7 @@ namespace LORRELIO
                     // A deleted instance is matched by RefDes (or by ID for mechanical parts)
                     // against the name of a deleted component in a transaction. The hole or
                     // outline deletions in that transaction are then linked to it.
-                    if (item.Changed == clsInstance.InstanceChanged.DELETED)
+                    if (item.Changed == clsInstance.InstanceChanged.Deleted)
                     {
                         ParentID = item.RefDes;
 

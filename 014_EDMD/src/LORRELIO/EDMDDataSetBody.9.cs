@@ -28,13 +28,13 @@ namespace LORRELIO
                     return "ROUTEOUTLINE";
                 case clsBaseComponent.ComponentType.BOARDOUTLINECUTOUTOBSTRUCT:
                     return "ROUTE OBSTRUCT";
-                case clsBaseComponent.ComponentType.COMPONENT:
+                case clsBaseComponent.ComponentType.Component:
                     return "ELECTRIC COMPONENT";
                 case clsBaseComponent.ComponentType.FILLEDAREA:
                     return "FILLED AREA";
                 case clsBaseComponent.ComponentType.HOLECOMPONENT:
                     return "HOLE OBSTRUCT";
-                case clsBaseComponent.ComponentType.MECHANICALCOMPONENT:
+                case clsBaseComponent.ComponentType.MechanicalComponent:
                     return "MECHANICAL COMPONENT";
                 case clsBaseComponent.ComponentType.OBSTRUCT:
                     return "Reusable Padstack";
@@ -64,7 +64,7 @@ namespace LORRELIO
                     return "UNKNOWN";
                 case clsBaseComponent.ComponentType.VIAOBSTRUCT:
                     return "ROUTE OBSTRUCT";
-                case clsBaseComponent.ComponentType.PLACEMENTGROUPAREA:
+                case clsBaseComponent.ComponentType.PlacementGroupArea:
                     return "Placement Group Area";
                 default:
                     // Any type not listed yields an empty string rather than an exception, so
@@ -738,7 +738,7 @@ namespace LORRELIO
                     newChange.Change[0].NewItem.Revision = 0;
                     newChange.Change[0].NewItem.Sequence = 1;
 
-                    if (isChangeFile == true && ext.SingleInstance.Changed == clsInstance.InstanceChanged.DELETED)
+                    if (isChangeFile == true && ext.SingleInstance.Changed == clsInstance.InstanceChanged.Deleted)
                     {
                         newChange.Change[0].DeletedInstanceName = new EDMDName(scope, boardAsyName);
                     }
@@ -790,7 +790,7 @@ namespace LORRELIO
                         newChange.Change[0].id = transactionID;
                         EDMD.Common.AddItem(ref newChange.Change[0].UserProperty, new EDMDUserSimpleProperty10(false, false, new EDMDName(scope, "IDX_TRANSACTION_ID"), transactionID), "", false);
                         EDMD.Common.AddItem(ref newChange.Change[0].UserProperty, new EDMDUserSimpleProperty10(false, false, new EDMDName(scope, "IDX_TRANSACTION_TYPE"), "IDX_TRANSACTION_TYPE_CHANGE"), "", false);
-                        if (isChangeFile == false && ext.SingleInstance.Changed == clsInstance.InstanceChanged.DELETED)
+                        if (isChangeFile == false && ext.SingleInstance.Changed == clsInstance.InstanceChanged.Deleted)
                         {
                             EDMD.Common.AddItem(ref newChange.Change[0].UserProperty, new EDMDUserSimpleProperty10(false, false, new EDMDName(scope, "IDX_TRANSACTION_SUBTYPE1"), "IDX_TRANSACTION_TYPE_DELETE"), "", false);
                         }
@@ -828,7 +828,7 @@ namespace LORRELIO
                         newChange.Change[0].SetProperties(transactionID, "ECADSYSTEM", "SolidWorks", "", "", EDMDChange.EDMDTransactionTypeEnum.IDX_OBJECT_BOARD,
                             EDMDChange.EDMDTransactionStateEnum.Baseline, histRec, clsBaseComponent.ComponentType.UNKNOWN, false);
                     }
-                    else if (isChangeFile == true && geometry.Changed == clsInstance.InstanceChanged.DELETED)//For Deleted Board Item (fix EDMD-948)
+                    else if (isChangeFile == true && geometry.Changed == clsInstance.InstanceChanged.Deleted)//For Deleted Board Item (fix EDMD-948)
                     {
                         newChange.Change[0].id = "";
                         newChange.Change[0].SetProperties("", "ECADSYSTEM", "SolidWorks", "", "", EDMDChange.EDMDTransactionTypeEnum.IDX_OBJECT_BOARD,

@@ -3,7 +3,6 @@ using System.Collections;
 using System.Linq;
 using System.Windows.Forms;
 using System.Runtime.CompilerServices;
-using Xceed.Zip;
 using static LORRELIO.EDMDMain;
 using cwUDTDEF;
 using cwOPTDEF;

@@ -78,7 +78,7 @@ namespace LORRELIO
                     // The stratum links are added only for a pierce with a real depth and a
                     // defined lower z. Otherwise Stratum stays null and the feature refers to no
                     // stratum.
-                    if (udthole_ext.zMin != udthole_ext.zMax && udthole_ext.zMinDef != cwUDTDEF.clsExtrusion.enmZdefinition.none)
+                    if (udthole_ext.zMin != udthole_ext.zMax && udthole_ext.zMinDef != cwUDTDEF.clsExtrusion.enmZdefinition.NONE)
                     {
                         // A layer number with no matching stratum is skipped silently. That can
                         // leave a single reference or none.

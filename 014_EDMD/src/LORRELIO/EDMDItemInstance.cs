@@ -2,8 +2,6 @@ using System;
 using System.Windows.Forms;
 using System.Windows.Forms.VisualStyles;
 using System.Xml.Serialization;
-using Xceed.FileSystem;
-using Xceed.Zip;
 using static System.Net.Mime.MediaTypeNames;
 using cwUDTDEF;
 using cwOPTDEF;

@@ -54,10 +54,10 @@ namespace LORRELIO
         {
             // Takes the first instance of the item that uses this stratum's id as its shape. If
             // the item has no instance, the indexing at [0] fails.
-            EDMDItem item = EDMDStratum.GetItemByShapeId(this.id, items);
+            EDMDItem item = GetItemByShapeId(this.id, items);
             if (item != null)
             {
-                this.ItemInstanceObj = EDMDStratum.GetItemInstancesByItemName(item.id, items)[0];
+                this.ItemInstanceObj = GetItemInstancesByItemName(item.id, items)[0];
             }
         }
 
@@ -101,7 +101,7 @@ namespace LORRELIO
         /// </summary>
         public void SetLowerBound(double lBound)
         {
-            EDMDUserProperty prop = EDMDStratum.GetPropertyByName("LOWERBOUND", this.UserProperty);
+            EDMDUserProperty prop = GetPropertyByName("LOWERBOUND", this.UserProperty);
             if (prop == null)
             {
                 EDMDName propName = new EDMDName("ECADSYSTEM", "LOWERBOUND");
@@ -116,7 +116,7 @@ namespace LORRELIO
 
         public void SetUpperBound(double uBound)
         {
-            EDMDUserProperty prop = EDMDStratum.GetPropertyByName("UPPERBOUND", this.UserProperty);
+            EDMDUserProperty prop = GetPropertyByName("UPPERBOUND", this.UserProperty);
             if (prop == null)
             {
                 EDMDName propName = new EDMDName("ECADSYSTEM", "UPPERBOUND");
@@ -135,7 +135,7 @@ namespace LORRELIO
         /// </summary>
         public double GetLowerBound()
         {
-            EDMDUserProperty prop = EDMDStratum.GetPropertyByName("LOWERBOUND", this.UserProperty);
+            EDMDUserProperty prop = GetPropertyByName("LOWERBOUND", this.UserProperty);
             if (prop != null)
             {
                 return double.Parse(prop.GetValue()) ;
@@ -151,7 +151,7 @@ namespace LORRELIO
         /// </summary>
         public double GetUpperBound()
         {
-            EDMDUserProperty prop = EDMDStratum.GetPropertyByName("UPPERBOUND", this.UserProperty);
+            EDMDUserProperty prop = GetPropertyByName("UPPERBOUND", this.UserProperty);
             if (prop != null)
             {
                 return double.Parse(prop.GetValue());
@@ -249,11 +249,11 @@ namespace LORRELIO
             clsLayer udtLayer = new clsLayer();
             if (this.IsDielectric())
             {
-                udtLayer.type = clsLayer.layerType.dielectric;
+                udtLayer.type = clsLayer.layerType.Dielectric;
             }
             else
             {
-                udtLayer.type = clsLayer.layerType.conductor;
+                udtLayer.type = clsLayer.layerType.Conductor;
             }
             // The height is the span between the upper and lower bounds, converted to metric. When
             // both bounds fall back to 0.0, the height is 0.

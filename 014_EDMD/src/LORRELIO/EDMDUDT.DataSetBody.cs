@@ -397,7 +397,7 @@ namespace LORRELIO {
                                     cutOut.Instances[0].ID = singleInst.InstanceName.ObjectName;
                                     cutOut.Instances[0].EDMDAssemblyID = GetItemByInstance(singleInst, Items()).Identifier.Number;
                                     cutOut.Instances[0].Owner = GetUDTOwner(singleInst.InstanceName.SystemScope);
-                                    cutOut.HoleOwner=cutOut.Instances[0].Owner ;
+                                    cutOut.HoleOwner=(cwUDTDEF.clsHole.enmHoleOwner)(cutOut.Instances[0].Owner );
                                     
                                     // Without a previous revision every MCAD hole counts as
                                     // unchanged; otherwise it is deleted or added, and an added
@@ -478,12 +478,16 @@ namespace LORRELIO {
             // hole alone is not enough when there is no previous revision.
             if (prevRevs != null && prevRevs.nRevisions > 0 && prevRevs.Revisions[prevRevs.nRevisions - 1].objECAD.Boards[0].nNonPlatedHoles > 0 | deletedHolepresent)
             {
-                AddDeletedHoleFromECADChangeFile(ref prevRevs, ref brd.NonPlatedHoles, ref brd.nNonPlatedHoles, false, msgType);
+                int holeCount = brd.nNonPlatedHoles;
+                AddDeletedHoleFromECADChangeFile(ref prevRevs, ref brd.NonPlatedHoles, ref holeCount, false, msgType);
+                brd.nNonPlatedHoles = holeCount;
             }
             // Same precedence as the non-plated case above: the deleted-hole flag only widens the
             // hole-count test, it never bypasses the previous-revision checks.
             if (prevRevs != null && prevRevs.nRevisions > 0 && prevRevs.Revisions[prevRevs.nRevisions - 1].objECAD.Boards[0].nPlatedHoles > 0 | deletedHolepresent) {
-                AddDeletedHoleFromECADChangeFile(ref prevRevs, ref brd.PlatedHoles, ref brd.nPlatedHoles, true,msgType);
+                int holeCount = brd.nPlatedHoles;
+                AddDeletedHoleFromECADChangeFile(ref prevRevs, ref brd.PlatedHoles, ref holeCount, true,msgType);
+                brd.nPlatedHoles = holeCount;
             }
             if (prevRevs != null && prevRevs.nRevisions > 0 && prevRevs.Revisions[prevRevs.nRevisions - 1].objECAD.Boards[0].Shape.nExtrusions > 0) {
                 AddDeletedExtrusionFromECADChangeFile(brd, ref prevRevs,msgType);

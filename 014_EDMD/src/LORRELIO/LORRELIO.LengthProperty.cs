@@ -18,10 +18,10 @@ namespace LORRELIO {
         public EDMDLengthProperty(double value, EDMDBase.UnitsEnum units) {
             this.Value = value.ToString();
 
-            // A unit is written only for the EDMD6 version. For other versions Unit is null, and
+            // A unit is written only for version 3.0. For other versions Unit is null, and
             // readers fall back to the units passed into conversion, as ToLineSegment does when
             // X.Unit is null.
-            if((EDMDMain.Version == EDMDMain.Versions.EDMD6))
+            if((EDMDMain.Version == Namespaces.EDMDSchemaVersion.v30))
             {
                 this.Unit = EDMDBase.UnitsToSmallString(units);
             }

@@ -53,6 +53,12 @@ namespace LORRELIO {
     /// and both serialization attributes see the same shared state.
     /// </summary>
     public class Namespaces {
+        // Names of the namespace properties below, for the EDMDType/EDMDElement attributes.
+        public const string NS_EXTERNAL = "external";
+        public const string NS_FOUNDATION = "foundation";
+        public const string NS_PDM = "pdm";
+        public const string NS_PROP = "prop";
+
 
         public enum EDMDSchemaVersion
         {
@@ -61,7 +67,18 @@ namespace LORRELIO {
             [StringValue("2.0")]
             v20,
             [StringValue("3.0")]
-            v30
+            v30,
+            // Other spellings used by the files.
+            [StringValue("3.0")]
+            V3_0 = v30,
+            [StringValue("1.2")]
+            V32 = v12,
+            [StringValue("1.2")]
+            IDX_3_0 = v12,
+            [StringValue("1.2")]
+            SC_2 = v12,
+            [StringValue("1.2")]
+            VERSION_4 = v12
         }
 
 

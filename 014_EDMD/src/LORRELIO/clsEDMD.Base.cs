@@ -30,7 +30,10 @@ namespace LORRELIO
 		{
 			Degs = 0,
 			Rads = 1,
-			TenthsDegs = 3
+			TenthsDegs = 3,
+			// Other spellings used by the files.
+			Degrees = Degs,
+			euDegrees = Degs
 		}
 
 		public EDMDBase()

@@ -1,0 +1,216 @@
+using System;
+using System.IO;
+using System.IO.Compression;
+using System.Linq;
+using cwUDTDEF;
+using Xunit;
+
+namespace EDMD.Tests
+{
+    public class IdxFileTests : IDisposable
+    {
+        private readonly string folder = Path.Combine(Path.GetTempPath(), "EDMDTests_" + Guid.NewGuid().ToString("N"));
+
+        public IdxFileTests()
+        {
+            Directory.CreateDirectory(folder);
+            cwOPTDEF.clsOptions.Instance.UseNewIDX3Project = true;
+        }
+
+        public void Dispose()
+        {
+            try { Directory.Delete(folder, true); } catch (IOException) { }
+        }
+
+        private static readonly double[][] Outline = { new[] { 0.0, 0.0 }, new[] { 100.0, 0.0 }, new[] { 100.0, 80.0 }, new[] { 0.0, 80.0 } };
+
+        private static void AddRectangle(clsExtrusion ext, double[][] corners)
+        {
+            for (int i = 0; i < corners.Length; i++)
+            {
+                clsLineSegment seg = ext.AddLineSegment();
+                seg.x1 = corners[i][0];
+                seg.y1 = corners[i][1];
+                seg.x2 = corners[(i + 1) % corners.Length][0];
+                seg.y2 = corners[(i + 1) % corners.Length][1];
+            }
+        }
+
+        /// <summary>
+        /// A 100 x 80 mm board, 1.6 mm thick, with one 2 x 1 mm part R1 at (10, 20) turned 90 degrees. The board
+        /// and part types are given in the spelling the dialect's writer looks for.
+        /// </summary>
+        private static clsECADRevisions Board(clsBaseComponent.ComponentType boardType, clsBaseComponent.ComponentType partType)
+        {
+            clsECADRevisions revs = new clsECADRevisions();
+            revs.BoardName = "BRD1";
+            clsLayer core = revs.objECAD.AddLayer();
+            core.type = clsLayer.layerType.Dielectric;
+            core.lowerBound = 0;
+            core.upperBound = 1.6;
+
+            clsBoard board = revs.objECAD.AddBoard();
+            board.Name = "BRD1";
+            board.Type = boardType;
+            board.AddInstance();
+            clsExtrusion outline = board.Shape.AddExtrusion();
+            outline.zMax = 1.6;
+            AddRectangle(outline, Outline);
+
+            clsComponent part = board.AddComponent();
+            part.Name = "R0603";
+            part.PartNumber = "RES-10K";
+            part.Type = partType;
+            part.Height = 0.5;
+            clsExtrusion body = part.Shape.AddExtrusion();
+            body.zMax = 0.5;
+            body.ExtrudeType = clsExtrusion.enmExtrudeType.PROFILE;
+            AddRectangle(body, new[] { new[] { -1.0, -0.5 }, new[] { 1.0, -0.5 }, new[] { 1.0, 0.5 }, new[] { -1.0, 0.5 } });
+            clsInstance r1 = part.AddInstance();
+            r1.RefDes = "R1";
+            r1.Xpos = 10;
+            r1.Ypos = 20;
+            r1.Rotation = 90;
+            return revs;
+        }
+
+        private static void AssertOutline(clsBoard board)
+        {
+            Assert.Equal(1, board.Shape.nExtrusions);
+            clsLineSegment[] segs = board.Shape.Extrusions[0].LineSegments;
+            Assert.Equal(Outline.Select(p => p[0]), segs.Select(s => s.x1));
+            Assert.Equal(Outline.Select(p => p[1]), segs.Select(s => s.y1));
+        }
+
+        private static clsBoard LoadedBoard(clsECADRevisions revs)
+        {
+            Assert.NotNull(revs);
+            return revs.latest.objECAD.Boards.Single();
+        }
+
+        private string Save2x(string name)
+        {
+            string file = Path.Combine(folder, name);
+            EDMDMain idx = EDMDMain.FromUDT("BRD1", Board(clsBaseComponent.ComponentType.Area, clsBaseComponent.ComponentType.Part), -1,
+                EDMDBase.UnitsEnum.Metric, EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM", Namespaces.EDMDSchemaVersion.v20, ".", false);
+            Assert.True(idx.Save(file, true, false, Namespaces.EDMDSchemaVersion.v20, ".", true));
+            return file;
+        }
+
+        private static clsECADRevisions Load2x(string file)
+        {
+            clsImportError[] errors = null;
+            clsECADRevisions current = null;
+            EDMDMain loaded = EDMDMain.Load(file, ".", ref errors, null);
+            Assert.NotNull(loaded);
+            Assert.Equal(EDMDMain.MessageTypes.Baseline, loaded.MessageType);
+            return EDMDMain.ToUDTAll(file, ".", ref errors, loaded, false, ref current);
+        }
+
+        [Fact]
+        public void Baseline2xLoadsBackTheSameBoard()
+        {
+            clsBoard board = LoadedBoard(Load2x(Save2x("BRD1.idx")));
+
+            Assert.Equal("BRD1", board.Name);
+            AssertOutline(board);
+            clsComponent part = board.Components.Single();
+            Assert.Equal("R0603", part.Name);
+            Assert.Equal("RES-10K", part.PartNumber);
+            clsInstance r1 = part.Instances.Single();
+            Assert.Equal("R1", r1.RefDes);
+            Assert.Equal(10, r1.Xpos, 6);
+            Assert.Equal(20, r1.Ypos, 6);
+            Assert.Equal(90, r1.Rotation, 6);
+        }
+
+        [Fact]
+        public void Baseline3xDialectsLoadBackTheBoardOutline()
+        {
+            clsImportError[] errors = null;
+            clsECADRevisions current = null;
+            string file3x = Path.Combine(folder, "BRD1_3x.idx");
+            Assert.True(EDMD3X.EDMDMain.FromUDT("BRD1", Board(clsBaseComponent.ComponentType.Board_Fill, clsBaseComponent.ComponentType.Component), -1,
+                EDMD3X.EDMDBase.UnitsEnum.Metric, EDMD3X.EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM", EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", false)
+                .Save(file3x, true, false, EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", true));
+            EDMD3X.EDMDMain loaded3x = EDMD3X.EDMDMain.Load(file3x, ".", ref errors, null);
+            AssertOutline(LoadedBoard(EDMD3X.EDMDMain.ToUDTAll(file3x, ".", ref errors, loaded3x, false, ref current)));
+
+            string fileNew = Path.Combine(Directory.CreateDirectory(Path.Combine(folder, "newest")).FullName, "BRD1.idx");
+            Assert.True(LORRELIO.EDMDMain.FromUDT("BRD1", Board(clsBaseComponent.ComponentType.enBoard, clsBaseComponent.ComponentType.enComponent), -1,
+                LORRELIO.EDMDBase.UnitsEnum.Metric, LORRELIO.EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM", LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", false)
+                .Save(fileNew, true, false, LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", true));
+            errors = null;
+            current = null;
+            string lastChange = "";
+            LORRELIO.EDMDMain loadedNew = LORRELIO.EDMDMain.Load(fileNew, ".", ref errors, null);
+            clsBoard board = LoadedBoard(LORRELIO.EDMDMain.ToUDTAll(fileNew, ".", ref errors, loadedNew, false, ref current, ref lastChange, true));
+            AssertOutline(board);
+            Assert.Equal(1.6, board.Shape.Extrusions[0].zMax, 6);
+        }
+
+        [Fact]
+        public void ChangeFileIsAppliedOnTheBaseline()
+        {
+            clsECADRevisions revs = Board(clsBaseComponent.ComponentType.Area, clsBaseComponent.ComponentType.Part);
+            string baseline = Path.Combine(folder, "BRD1.idx");
+            Assert.True(EDMDMain.FromUDT("BRD1", revs, 0, EDMDBase.UnitsEnum.Metric, EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM",
+                Namespaces.EDMDSchemaVersion.v20, ".", false).Save(baseline, true, false, Namespaces.EDMDSchemaVersion.v20, ".", true));
+            // The next revision moves R1; its board id names a later version.
+            clsRevision next = revs.latest.CopyOf(true);
+            revs.AddExistingRevision(next);
+            next.objECAD.Boards[0].ID = "SW::BRD1::" + DateTime.Now.AddMinutes(1).ToString("MM/dd/yy HH:mm:ss");
+            clsInstance r1 = next.objECAD.Boards[0].Components[0].Instances[0];
+            r1.Xpos = 30;
+            r1.Ypos = 40;
+            r1.Changed = clsInstance.InstanceChanged.MOVED;
+            EDMDMain change = EDMDMain.FromUDT("BRD1", revs, 1, EDMDBase.UnitsEnum.Metric, EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM",
+                Namespaces.EDMDSchemaVersion.v20, ".", false);
+            Assert.NotNull(change.changes);
+            Assert.True(change.Save(Path.Combine(folder, "BRD1_change.idx"), false, false, Namespaces.EDMDSchemaVersion.v20, ".", true));
+
+            clsECADRevisions back = Load2x(baseline);
+
+            Assert.Equal(2, back.Revisions.Length);
+            clsInstance before = back.Revisions[0].objECAD.Boards[0].Components.Single().Instances.Single();
+            clsInstance after = back.Revisions[1].objECAD.Boards[0].Components.Single().Instances.Single();
+            Assert.Equal(new[] { 10.0, 20.0 }, new[] { before.Xpos, before.Ypos });
+            Assert.Equal(new[] { 30.0, 40.0 }, new[] { after.Xpos, after.Ypos });
+        }
+
+        [Fact]
+        public void IdzBaselineIsOneZippedIdxAndLoadsBack()
+        {
+            string file = Save2x("BRD1.idz");
+
+            Assert.True(EDMDMain.IsIDZFile(file));
+            using (ZipArchive zip = ZipFile.OpenRead(file))
+            {
+                Assert.Equal("BRD1.idx", zip.Entries.Single().FullName);
+            }
+            clsBoard board = LoadedBoard(Load2x(file));
+            AssertOutline(board);
+            Assert.Equal("R1", board.Components.Single().Instances.Single().RefDes);
+        }
+
+        [Fact]
+        public void VersionAndCreatorAreReadFromTheFile()
+        {
+            string file2x = Save2x("BRD1.idx");
+            string file3x = Path.Combine(folder, "BRD1.xml");
+            LORRELIO.EDMDMain.FromUDT("BRD1", Board(clsBaseComponent.ComponentType.enBoard, clsBaseComponent.ComponentType.enComponent), -1,
+                LORRELIO.EDMDBase.UnitsEnum.Metric, LORRELIO.EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM", LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", false)
+                .Save(file3x, true, false, LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", true);
+            string other = Path.Combine(folder, "other.idx");
+            File.WriteAllText(other, File.ReadAllText(file2x).Replace("<foundation:CreatorSystem>SOLIDWORKS<", "<foundation:CreatorSystem>ALLEGRO<"));
+
+            Assert.True(EDMDMain.IsEDMDFile(file2x));
+            Assert.True(EDMDMain.IsEDMDFile(file3x));
+            Assert.False(EDMDMain.IsEDMDFile(Path.Combine(folder, "BRD1.txt")));
+            Assert.Equal(Namespaces.EDMDSchemaVersion.v20, SendInformation.GetEDMDVersion(file2x));
+            Assert.Equal(Namespaces.EDMDSchemaVersion.EDMD30, SendInformation.GetEDMDVersion(file3x));
+            Assert.Equal(cwLanguage.clsLanguage.langStr(630), LORRELIO.EDMDMain.DetermineCreatorFromIDXFile(file2x));
+            Assert.Equal(cwLanguage.clsLanguage.langStr(1030), LORRELIO.EDMDMain.DetermineCreatorFromIDXFile(other));
+        }
+    }
+}
