@@ -16,12 +16,12 @@ Public Class clsBaseComponent
         eBDFAnnotation = Note
         GEO_ANNOTATION = Note
         enm_Annotation = Note
-        Area = BOARD
         Assembly = 4
         ctAssembly = Assembly
         Bend = 5
         CWBLOCK = 6
         BOARD = 7
+        Area = BOARD
         ctBoard = BOARD
         enBoard = BOARD
         swCptBoard = BOARD
@@ -155,7 +155,6 @@ Public Class clsBaseComponent
         FILLED_AREA = ctFilledArea
         COPPER_FILLED_AREA = ctFilledArea
         enm_FilledArea = ctFilledArea
-        FENCE_COMPONENTS_AREA = 99
         eFill = 100
         FoldLine = 101
         Frame = 102
@@ -182,7 +181,6 @@ Public Class clsBaseComponent
         enKeepin = Keepin
         eKeep_In = Keepin
         KEEPIN_AREA_PLACE = 116
-        KEEPIN_AREA_ROUTE = 117
         KPI_COMPONENTS = 118
         KeepInOut = 119
         Keepout = 120
@@ -195,10 +193,6 @@ Public Class clsBaseComponent
         KEEPOUT_ALLNOVIAS = 122
         KEEPOUT_ALLTYPES = 123
         KEEPOUT_AREA = 124
-        KEEPOUT_AREA_ROUTE = 125
-        KEEPOUT_AREA_TEST_POINT = 126
-        KEEPOUT_AREA_TRACE = 127
-        KEEPOUT_AREA_VIA = 128
         KEEPOUT_BOARD_INTERFACE = 129
         KEEPOUT_BOARD_INTERFACE_KEEPIN = 130
         KEEPOUT_BOARD_INTERFACE_KEEPOUT = 131
@@ -322,8 +316,9 @@ Public Class clsBaseComponent
         ComponentType_PCBregion = 218
         PIN = 219
         Placed_Hole = 220
-        PLACEMENT_AREA = 221
         PlacementGroupArea = 222
+        PLACEMENT_AREA = PlacementGroupArea
+        FENCE_COMPONENTS_AREA = PlacementGroupArea
         CompGroup = PlacementGroupArea
         AreaGroup = PlacementGroupArea
         PlaceGroup = PlacementGroupArea
@@ -378,6 +373,7 @@ Public Class clsBaseComponent
         eRouteInsert = 246
         tdtRouteInsertionKeepOut = 247
         RouteKeepIn = 248
+        KEEPIN_AREA_ROUTE = RouteKeepIn
         RoutingVoid = RouteKeepIn
         componentTypeRouteKeepIn = RouteKeepIn
         eRouteKeepIn = RouteKeepIn
@@ -386,6 +382,7 @@ Public Class clsBaseComponent
         GEO_ROUTEKEEPIN = RouteKeepIn
         ROUTE_KEEPIN = RouteKeepIn
         RouteKeepOut = 249
+        KEEPOUT_AREA_ROUTE = RouteKeepOut
         Route_KO = RouteKeepOut
         enRouteKeepout = RouteKeepOut
         iTypeRouteKeepOut = RouteKeepOut
@@ -446,6 +443,7 @@ Public Class clsBaseComponent
         TEST_PIN = 282
         TestPinKeepout = 283
         TestPointKeepOut = 284
+        KEEPOUT_AREA_TEST_POINT = TestPointKeepOut
         TestpointObstacle = TestPointKeepOut
         TestPKeepOut = TestPointKeepOut
         TESTPOINTOBSTRUCT = TestPointKeepOut
@@ -478,6 +476,7 @@ Public Class clsBaseComponent
         ComponentType_TraceDetail = 296
         TrackForm = 297
         TraceKeepOut = 298
+        KEEPOUT_AREA_TRACE = TraceKeepOut
         TraceObstacle = TraceKeepOut
         Track_KO = TraceKeepOut
         TRACEOBSTRUCT = TraceKeepOut
@@ -504,6 +503,7 @@ Public Class clsBaseComponent
         eViaHole = 307
         ViaHoleKeepOut = 308
         ViaKeepOut = 309
+        KEEPOUT_AREA_VIA = ViaKeepOut
         Via_KO = ViaKeepOut
         VIAOBSTRUCT = ViaKeepOut
         iTypeViaKeepOut = ViaKeepOut

@@ -396,6 +396,7 @@ Public Class clsBoard
     Public Function AddHole(ByVal Plated As Boolean) As clsHole
         Dim objHole As New clsHole
         objHole.Plated = Plated
+        objHole.AddInstance()
         If Plated Then
             objHole.Type = ComponentType.PlatedThroughHole
             Append(PlatedHoles, objHole)

@@ -37,7 +37,7 @@ namespace EDMD.Tests
         }
 
         /// <summary>
-        /// A 100 x 80 mm board, 1.6 mm thick, with one 2 x 1 mm part R1 at (10, 20) turned 90 degrees. The board
+        /// A 100 x 80 mm board, 1.6 mm thick, with one 2 x 1 mm part R1 at (10, 20) turned 90 degrees on the bottom. The board
         /// and part types are given in the spelling the dialect's writer looks for.
         /// </summary>
         private static clsECADRevisions Board(clsBaseComponent.ComponentType boardType, clsBaseComponent.ComponentType partType)
@@ -71,6 +71,7 @@ namespace EDMD.Tests
             r1.Xpos = 10;
             r1.Ypos = 20;
             r1.Rotation = 90;
+            r1.OnTop = false;
             return revs;
         }
 
@@ -82,16 +83,51 @@ namespace EDMD.Tests
             Assert.Equal(Outline.Select(p => p[1]), segs.Select(s => s.y1));
         }
 
+        private static void AssertPart(clsBoard board)
+        {
+            clsComponent part = board.Components.Single();
+            Assert.Equal("R0603", part.Name);
+            Assert.Equal("RES-10K", part.PartNumber);
+            clsInstance r1 = part.Instances.Single();
+            Assert.Equal("R1", r1.RefDes);
+            Assert.Equal(10, r1.Xpos, 6);
+            Assert.Equal(20, r1.Ypos, 6);
+            Assert.Equal(90, r1.Rotation, 6);
+            Assert.False(r1.OnTop);
+        }
+
         private static clsBoard LoadedBoard(clsECADRevisions revs)
         {
             Assert.NotNull(revs);
             return revs.latest.objECAD.Boards.Single();
         }
 
-        private string Save2x(string name)
+        private static readonly double[][] KeepoutCorners = { new[] { 60.0, 10.0 }, new[] { 90.0, 10.0 }, new[] { 90.0, 30.0 }, new[] { 60.0, 30.0 } };
+
+        private static void AddKeepout(clsBoard board, clsBaseComponent.ComponentType type)
+        {
+            clsKeepout keepout = board.AddKeepout(type);
+            keepout.Name = "KO1";
+            clsExtrusion area = keepout.Shape.AddExtrusion();
+            area.zMax = 2;
+            AddRectangle(area, KeepoutCorners);
+            keepout.AddInstance();
+        }
+
+        private static void AssertKeepout(clsKeepout[] keepouts)
+        {
+            clsLineSegment[] segs = keepouts.Single().Shape.Extrusions[0].LineSegments;
+            Assert.Equal(KeepoutCorners.Select(p => p[0]), segs.Select(s => s.x1));
+            Assert.Equal(KeepoutCorners.Select(p => p[1]), segs.Select(s => s.y1));
+        }
+
+        private string Save2x(string name, bool withViaKeepout = false)
         {
             string file = Path.Combine(folder, name);
-            EDMDMain idx = EDMDMain.FromUDT("BRD1", Board(clsBaseComponent.ComponentType.Area, clsBaseComponent.ComponentType.Part), -1,
+            clsECADRevisions revs = Board(clsBaseComponent.ComponentType.Area, clsBaseComponent.ComponentType.Part);
+            if (withViaKeepout)
+                AddKeepout(revs.objECAD.Boards[0], clsBaseComponent.ComponentType.ViaKeepOut);
+            EDMDMain idx = EDMDMain.FromUDT("BRD1", revs, -1,
                 EDMDBase.UnitsEnum.Metric, EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM", Namespaces.EDMDSchemaVersion.v20, ".", false);
             Assert.True(idx.Save(file, true, false, Namespaces.EDMDSchemaVersion.v20, ".", true));
             return file;
@@ -110,31 +146,30 @@ namespace EDMD.Tests
         [Fact]
         public void Baseline2xLoadsBackTheSameBoard()
         {
-            clsBoard board = LoadedBoard(Load2x(Save2x("BRD1.idx")));
+            clsBoard board = LoadedBoard(Load2x(Save2x("BRD1.idx", true)));
 
             Assert.Equal("BRD1", board.Name);
             AssertOutline(board);
-            clsComponent part = board.Components.Single();
-            Assert.Equal("R0603", part.Name);
-            Assert.Equal("RES-10K", part.PartNumber);
-            clsInstance r1 = part.Instances.Single();
-            Assert.Equal("R1", r1.RefDes);
-            Assert.Equal(10, r1.Xpos, 6);
-            Assert.Equal(20, r1.Ypos, 6);
-            Assert.Equal(90, r1.Rotation, 6);
+            AssertPart(board);
+            AssertKeepout(board.ViaKeepOuts);
         }
 
         [Fact]
-        public void Baseline3xDialectsLoadBackTheBoardOutline()
+        public void Baseline3xDialectsLoadBackTheBoardItsPartAndKeepout()
         {
             clsImportError[] errors = null;
             clsECADRevisions current = null;
             string file3x = Path.Combine(folder, "BRD1_3x.idx");
-            Assert.True(EDMD3X.EDMDMain.FromUDT("BRD1", Board(clsBaseComponent.ComponentType.Board_Fill, clsBaseComponent.ComponentType.Component), -1,
+            clsECADRevisions revs3x = Board(clsBaseComponent.ComponentType.Board_Fill, clsBaseComponent.ComponentType.Component);
+            AddKeepout(revs3x.objECAD.Boards[0], clsBaseComponent.ComponentType.TraceKeepOut);
+            Assert.True(EDMD3X.EDMDMain.FromUDT("BRD1", revs3x, -1,
                 EDMD3X.EDMDBase.UnitsEnum.Metric, EDMD3X.EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM", EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", false)
                 .Save(file3x, true, false, EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", true));
             EDMD3X.EDMDMain loaded3x = EDMD3X.EDMDMain.Load(file3x, ".", ref errors, null);
-            AssertOutline(LoadedBoard(EDMD3X.EDMDMain.ToUDTAll(file3x, ".", ref errors, loaded3x, false, ref current)));
+            clsBoard board3x = LoadedBoard(EDMD3X.EDMDMain.ToUDTAll(file3x, ".", ref errors, loaded3x, false, ref current));
+            AssertOutline(board3x);
+            AssertPart(board3x);
+            AssertKeepout(board3x.TraceKeepOuts);
 
             string fileNew = Path.Combine(Directory.CreateDirectory(Path.Combine(folder, "newest")).FullName, "BRD1.idx");
             Assert.True(LORRELIO.EDMDMain.FromUDT("BRD1", Board(clsBaseComponent.ComponentType.enBoard, clsBaseComponent.ComponentType.enComponent), -1,
@@ -147,6 +182,7 @@ namespace EDMD.Tests
             clsBoard board = LoadedBoard(LORRELIO.EDMDMain.ToUDTAll(fileNew, ".", ref errors, loadedNew, false, ref current, ref lastChange, true));
             AssertOutline(board);
             Assert.Equal(1.6, board.Shape.Extrusions[0].zMax, 6);
+            AssertPart(board);
         }
 
         [Fact]

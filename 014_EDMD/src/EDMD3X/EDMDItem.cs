@@ -16,8 +16,8 @@ namespace EDMD3X
         public EDMDIdentifier Identifier;        
         [EDMDElement("pdm")]
         public EDMDName PackageName;
-        [EDMDElement("pdm")]
-        public EDMDItemInstance ItemInstance;
+        [XmlIgnore]
+        public EDMDItemInstance ItemInstance { get { return nItemInstances.Count == 0 ? null : nItemInstances[0]; } set { nItemInstances.Clear(); if (value != null) nItemInstances.Add(value); } }
         [EDMDElement("pdm")]
         public string Shape;
         [EDMDElement("pdm")]
@@ -28,7 +28,7 @@ namespace EDMD3X
         public string AssembleToName;
         [EDMDElement("Accept", "pdm")]
         public EDMDAccept Accept;
-        [EDMDElement("pdm")]
+        [EDMDElement("ItemInstance", "pdm")]
         public List<EDMDItemInstance> nItemInstances = new List<EDMDItemInstance>();
 		/// <summary>
 		/// Does nothing for version1 schemas; otherwise PARTNUM is updated in place or added once,

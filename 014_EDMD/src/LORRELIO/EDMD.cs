@@ -501,7 +501,7 @@ namespace LORRELIO
         [EDMDElement(Namespaces.NS_PDM)]
         public string ItemType;
 
-        [EDMDElement(Namespaces.NS_PDM)]
+        [EDMDElement("ItemInstance", Namespaces.NS_PDM)]
         public List<EDMDItemInstance> nItemInstances = new List<EDMDItemInstance>();
 
         [EDMDElement(Namespaces.NS_PDM)]
@@ -510,8 +510,8 @@ namespace LORRELIO
         [EDMDElement(Namespaces.NS_PDM)]
         public EDMDName PackageName;
 
-        [EDMDElement(Namespaces.NS_PDM)]
-        public EDMDItemInstance ItemInstance;
+        [XmlIgnore]
+        public EDMDItemInstance ItemInstance { get { return nItemInstances.Count == 0 ? null : nItemInstances[0]; } set { nItemInstances.Clear(); if (value != null) nItemInstances.Add(value); } }
 
         [EDMDElement(Namespaces.NS_PDM)]
         public string Shape;
