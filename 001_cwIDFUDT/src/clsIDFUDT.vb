@@ -395,6 +395,7 @@ Public Class clsIDFUDT
                                             NewVar.objECAD.Layers(0).type = clsLayer.layerType.letBoard
                                             NewVar.objECAD.Layers(0).name = clsLanguage.langStr(1501) & " 1"
                                             NewVar.objECAD.Layers(0).height = StrToDbl(ArrStrings(0)) * Scale
+                                            objBoard.Height = NewVar.objECAD.Layers(0).height
 
                                             objBoardExtrusion.zMinDef = clsExtrusion.enmZdefinition.cwBack
                                             objBoardExtrusion.zMaxDef = clsExtrusion.enmZdefinition.cwTop
@@ -667,6 +668,7 @@ Public Class clsIDFUDT
                                                     KoZOffset = objKeepoutExtrusion.zMaxOffset
 
                                             End Select
+                                            objKeepout.Height = Math.Abs(objKeepoutExtrusion.zMaxOffset)
 
                                         Case 2
 
@@ -919,7 +921,7 @@ Public Class clsIDFUDT
                                     If UBound(ArrStrings) > 4 Then
                                         Select Case ArrStrings(5)
                                             Case "MTG"
-                                                objHole.HoleType = clsHole.enmHoleType.enmHole
+                                                objHole.HoleType = clsHole.enmHoleType.Mounting
                                             Case "PIN"
                                                 objHole.HoleType = clsHole.enmHoleType.enmPinHole
                                             Case "TOOL"
@@ -937,7 +939,7 @@ Public Class clsIDFUDT
                                             Case "MCAD"
                                                 objHole.HoleOwner = clsHole.enmHoleOwner.enmMCAD
                                             Case "ECAD"
-                                                objHole.HoleOwner = clsHole.enmHoleOwner.enmMCAD
+                                                objHole.HoleOwner = clsHole.enmHoleOwner.ECAD
                                             Case Else
                                                 objHole.HoleOwner = clsHole.enmHoleOwner.enmUnkown
                                         End Select
@@ -1211,6 +1213,7 @@ NextLine:
                                             ' Example: a height of 50 in THOU units gives zMax
                                             ' 1.27 mm.
                                             objComponentExtrusion.zMax = StrToDbl(ArrStrings(3)) * ScaleFactor
+                                            objComponent.Height = objComponentExtrusion.zMax
                                         End If
                                     Case 2
                                         XInitial = StrToDbl(ArrStrings(1)) * ScaleFactor

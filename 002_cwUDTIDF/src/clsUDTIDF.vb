@@ -58,9 +58,9 @@ Public Class clsUDTIDF
         Else
             s = objRevisions.BoardName
         End If
-        ' Both mil options and any non-metric option are declared as THOU. This matches the mil
-        ' conversion in RoundValue.
-        If cwOPTDEF.clsOptions.Instance.ExportUnits = cwOPTDEF.options.EnumExportUnits.idf_Metric Then s = s & " MM" Else s = s & " THOU"
+        ' Both mil options are declared as THOU and the other options as MM. This matches the mil
+        ' conversion in RoundValue, which leaves the other options' millimetres as they are.
+        If cwOPTDEF.clsOptions.Instance.ExportUnits = cwOPTDEF.options.EnumExportUnits.idf_MilsTenthMil Or cwOPTDEF.clsOptions.Instance.ExportUnits = cwOPTDEF.options.EnumExportUnits.idf_MilsHundredthMil Then s = s & " THOU" Else s = s & " MM"
         objBoardFileWriter.WriteLine(s)
         s = ""
         objBoardFileWriter.WriteLine(".END_HEADER")
@@ -397,11 +397,11 @@ Public Class clsUDTIDF
                             Else
                                 Hole = objRevisions.objECAD.Boards(0).NonPlatedHoles(i)
                             End If
-                            ' A hole is written only when its first extrusion is a single arc
-                            ' segment, which is a full circle. Other hole shapes are skipped
+                            ' A hole is written only when its first extrusion is a single
+                            ' segment that is a full circle. Other hole shapes are skipped
                             ' without notice. The position comes from the hole's Xpos and Ypos,
-                            ' not from the arc's centre.
-                            If Hole.Shape.Extrusions(0).nLineSegments = 1 And Hole.Shape.Extrusions(0).LineSegments(0).segType = cwUDTDEF.clsLineSegment.enumsegType.Arc And Not Hole.IsFilteredOut Then
+                            ' not from the circle's centre.
+                            If Hole.Shape.Extrusions(0).nLineSegments = 1 And Hole.Shape.Extrusions(0).LineSegments(0).segType = cwUDTDEF.clsLineSegment.enumsegType.Circle And Not Hole.IsFilteredOut Then
                                 s = RoundValue(Hole.Shape.Extrusions(0).LineSegments(0).Diameter, True, True) & " "
                                 s = s & RoundValue(Hole.Xpos, True, True) & " "
                                 s = s & RoundValue(Hole.Ypos, True, True) & " "
@@ -538,7 +538,7 @@ Public Class clsUDTIDF
                         s = s & "BOTTOM "
                     End If
                     Select Case objRevisions.objECAD.Boards(0).Components(i).Instances(j).Placement
-                        Case cwUDTDEF.clsInstance.InstancePlacement.placed
+                        Case cwUDTDEF.clsInstance.InstancePlacement.Placed, cwUDTDEF.clsInstance.InstancePlacement.Fixed
                             s = s & "PLACED"
                         Case Else
                             s = s & "UNPLACED"
@@ -587,9 +587,9 @@ Public Class clsUDTIDF
         If objRevisions.objECAD.Boards(0).nComponents > 0 Then
             For i = 0 To objRevisions.objECAD.Boards(0).nComponents - 1
                 If objRevisions.objECAD.Boards(0).Components(i).IsFilteredOut = True Then Continue For
-                ' Part instances go to ELECTRICAL blocks and everything else to MECHANICAL. The
+                ' Electrical components go to ELECTRICAL blocks and everything else to MECHANICAL. The
                 ' closing tag below must use the same test.
-                If objRevisions.objECAD.Boards(0).Components(i).Type = cwUDTDEF.clsBaseComponent.ComponentType.PartInstance Then
+                If objRevisions.objECAD.Boards(0).Components(i).Type = cwUDTDEF.clsBaseComponent.ComponentType.ElectricComponent Then
                     objBoardFileWriter.WriteLine(".ELECTRICAL")
                 Else
                     objBoardFileWriter.WriteLine(".MECHANICAL")
@@ -613,7 +613,7 @@ Public Class clsUDTIDF
                 Else
                     s = s & " " & objRevisions.objECAD.Boards(0).Components(i).PartNumber
                 End If
-                If cwOPTDEF.clsOptions.Instance.ExportUnits = cwOPTDEF.options.EnumExportUnits.idf_Metric Then s = s & " MM " Else s = s & " THOU "
+                If cwOPTDEF.clsOptions.Instance.ExportUnits = cwOPTDEF.options.EnumExportUnits.idf_MilsTenthMil Or cwOPTDEF.clsOptions.Instance.ExportUnits = cwOPTDEF.options.EnumExportUnits.idf_MilsHundredthMil Then s = s & " THOU " Else s = s & " MM "
                 s = s & RoundValue(objRevisions.objECAD.Boards(0).Components(i).Height, True, True)
                 objBoardFileWriter.WriteLine(s)
                 s = ""
@@ -622,7 +622,7 @@ Public Class clsUDTIDF
                 Call WriteShape(objRevisions.objECAD.Boards(0).Components(i).Shape, 0, True)
 
                 ' Add the IDF3 Properties...
-                If IDFVersion = 3 And objRevisions.objECAD.Boards(0).Components(i).Type = cwUDTDEF.clsBaseComponent.ComponentType.PartInstance Then
+                If IDFVersion = 3 And objRevisions.objECAD.Boards(0).Components(i).Type = cwUDTDEF.clsBaseComponent.ComponentType.ElectricComponent Then
                     For j = 0 To objRevisions.objECAD.Boards(0).Components(i).nProperties - 1
                         ' Property names and values are quoted when they contain blanks,
                         ' regardless of BlankFilename.
@@ -640,7 +640,7 @@ Public Class clsUDTIDF
                         objBoardFileWriter.WriteLine(s)
                     Next
                 End If
-                If objRevisions.objECAD.Boards(0).Components(i).Type = cwUDTDEF.clsBaseComponent.ComponentType.PartInstance Then
+                If objRevisions.objECAD.Boards(0).Components(i).Type = cwUDTDEF.clsBaseComponent.ComponentType.ElectricComponent Then
                     objBoardFileWriter.WriteLine(".END_ELECTRICAL")
                 Else
                     objBoardFileWriter.WriteLine(".END_MECHANICAL")
@@ -669,8 +669,8 @@ Public Class clsUDTIDF
             ' ExtrudeNo 0 writes every unfiltered extrusion. Any other value writes only extrusion
             ' ExtrudeNo-1, whether or not it is filtered. Callers pass j+1 for a 0-based j.
             If i = ExtrudeNo - 1 Or (ExtrudeNo = 0 And Not ShapeIn.Extrusions(i).IsFilteredOut) Then
-                If ShapeIn.Extrusions(i).nLineSegments = 1 And ShapeIn.Extrusions(i).LineSegments(0).segType = cwUDTDEF.clsLineSegment.enumsegType.Arc Then
-                    ' 360 degree arc...
+                If ShapeIn.Extrusions(i).nLineSegments = 1 And ShapeIn.Extrusions(i).LineSegments(0).segType = cwUDTDEF.clsLineSegment.enumsegType.Circle Then
+                    ' 360 degree circle...
                     If ZeroLoopLabel Then
                         tmpStr = "0"
                     Else
