@@ -383,7 +383,7 @@ Partial Public Class clsSWFunc
                                     DrawLine(hx1, hy1, hx2, hy2, useConstrainedGeometry, sketch, out_sName)
                                     nLines = nLines + 1
 
-                                Case 2
+                                Case cwUDTDEF.clsLineSegment.enumsegType.Arc
                                     If oExtrusion.LineSegments(nSegment).IncludeAngle < 0 Then
                                         ArcCentre(hx1, hy1, hx2, hy2, Math.Abs(oExtrusion.LineSegments(nSegment).IncludeAngle), -1, cx, cy)
                                         DrawArc(hx1, hy1, hx2, hy2, cx, cy, True, useConstrainedGeometry, sketch, out_sName)
@@ -395,7 +395,7 @@ Partial Public Class clsSWFunc
 
                                     nArcs = nArcs + 1
 
-                                Case 1
+                                Case cwUDTDEF.clsLineSegment.enumsegType.Circle
                                     ' A circle with zero or negative diameter is not drawn, but it
                                     ' still marks the sketch as having geometry.
                                     If oExtrusion.LineSegments(nSegment).Diameter > 0 Then
@@ -594,7 +594,7 @@ Partial Public Class clsSWFunc
                                     oExtrusion.LineSegments(nSegment).Name = out_sName
                                     sketch = Nothing
 
-                                Case 2
+                                Case cwUDTDEF.clsLineSegment.enumsegType.Arc
                                     sketch = New Object
                                     If (oExtrusion.LineSegments(nSegment).IncludeAngle < 0) Then
                                         ArcCentre(hx1, hy1, hx2, hy2, Math.Abs(oExtrusion.LineSegments(nSegment).IncludeAngle), -1, cx, cy)
@@ -606,7 +606,7 @@ Partial Public Class clsSWFunc
                                     oExtrusion.LineSegments(nSegment).SetSketchId(sketch)
                                     oExtrusion.LineSegments(nSegment).Name = out_sName
                                     sketch = Nothing
-                                Case 1
+                                Case cwUDTDEF.clsLineSegment.enumsegType.Circle
                                     If (oExtrusion.LineSegments(nSegment).Diameter > 0) Then
                                         DrawCircle2(hx1, hy1, oExtrusion.LineSegments(nSegment).Diameter, useConstrainedGeometry, sketch)
                                         ' The offset is worked back from hx1 by inverting the

@@ -125,7 +125,7 @@ Partial Public Class clsSWFunc
                         Dim latestDir As String = ""
                         ' This picks the subfolder with the newest write time. On equal times, the
                         ' first one listed is kept.
-                        For Each dir In dirs
+                        For Each dir As String In dirs
                             If latestDir.Length = 0 Then
                                 latestDir = dir
                             Else

@@ -143,7 +143,7 @@ Partial Public Class clsSWFunc
                 If Not component.IsFilteredOut Then
                     Try
                         ' Errors in one component are shown and the loop goes on with the next.
-                        blnOK = ModelGeometry(component, ComponentInstanceType.Normal, orientationIn, baseComponentsIn(idx).Name, rVal, gVal, bVal, tVal, component.Xpos, component.Ypos, 0, False, "", "", False)
+                        blnOK = ModelGeometry(component, 0, orientationIn, baseComponentsIn(idx).Name, rVal, gVal, bVal, tVal, component.Xpos, component.Ypos, 0, False, "", "", False)
                     Catch ex As Exception
                         MsgBox(ex.ToString)
                     End Try

@@ -38,7 +38,6 @@ Partial Public Class clsSWFunc
     ' Connected CAD application
 
     ' Hooks into windows operating system
-    Protected objHook As New WinHooks.LocalWindowsHook(WinHooks.HookType.WH_KEYBOARD)
 
     ' Handles internal logic event handlers
 
@@ -159,7 +158,6 @@ Partial Public Class clsSWFunc
     Public IndexerList As New List(Of RefDesIndexer)
 #End Region
 
-    Public objExpWizard As New ctlExportWizard()
 
     Dim TaskPaneAdded As Boolean = False
 
@@ -181,9 +179,9 @@ Partial Public Class clsSWFunc
 #Region " Board Outline Creation "
 #End Region
 
-    Dim useTracesDecal As Boolean = False
+    Public useTracesDecal As Boolean = False
 
-    Dim storeDecalsInModel As Boolean = False
+    Public storeDecalsInModel As Boolean = False
 
     Dim bringCompInstanceHeight As Boolean = False
 

@@ -119,7 +119,7 @@ Partial Public Class clsSWFunc
                                 AddComponentsGeometryToObjECAD = True
                             End If
 
-                        Case clsBaseComponent.ComponentType.ctPart, clsBaseComponent.ComponentType.ctAssembly
+                        Case clsBaseComponent.ComponentType.ctPart, clsBaseComponent.ComponentType.ctAssembly, clsBaseComponent.ComponentType.Component
                             If Not BoardOnly Then
                                 ' A failed Z offset drops only this geometry. The remaining ones
                                 ' are still added.
@@ -201,7 +201,7 @@ Partial Public Class clsSWFunc
                     For j As Integer = 0 To objGeometry.Shape.nExtrusions - 1
                         Dim nLSegments As Integer = 0
                         nLSegments = objGeometry.Shape.Extrusions(j).nLineSegments
-                        Dim lSegments() As clsBaseSegment = objGeometry.Shape.Extrusions(j).LineSegments
+                        Dim lSegments() As clsLineSegment = objGeometry.Shape.Extrusions(j).LineSegments
 
                         If nLSegments = 1 Then
                             objGeometry.Shape.Extrusions(j).LineSegments(0).exportedName = langStr(1571) & " " & nCount
@@ -224,7 +224,7 @@ Partial Public Class clsSWFunc
                 If objGeometry.Type = clsBaseComponent.ComponentType.ctHole_PTH Then
                     For j As Integer = 0 To objGeometry.Shape.nExtrusions - 1
 
-                        Dim lSegments() As clsBaseSegment = objGeometry.Shape.Extrusions(j).LineSegments
+                        Dim lSegments() As clsLineSegment = objGeometry.Shape.Extrusions(j).LineSegments
                         Dim nLSegments As Integer = 0
                         nLSegments = objGeometry.Shape.Extrusions(j).nLineSegments
 

@@ -181,6 +181,8 @@ Partial Public Class clsSWFunc
 						Case "ProfileFeature", "Extrusion", "Cut", "Boss", "SMBaseFlange", "SketchHole"
 							If FeatureTypeFromName(objFeature.Name) <> 0 And BoardOnly = False Then
 								FeatureType = FeatureTypeFromName(objFeature.Name)
+								' Each feature starts its own outline.
+								cLineSegment = Nothing : lArraySize = 0
 								If objFeature.GetTypeName = "Extrusion" Or objFeature.GetTypeName = "Cut" Or objFeature.GetTypeName = "SketchHole" Or objFeature.GetTypeName = "Boss" Then
 									objParentFeat = objFeature.GetParents(0)
 									sKetch = objParentFeat.GetSpecificFeature2
@@ -251,7 +253,7 @@ Partial Public Class clsSWFunc
 
 									' A Cut that has block segments also gets its sketch segments
 									' appended after them. Otherwise the sketch segments are
-									' appended to whatever cLineSegment already holds.
+									' appended to the block segments, if any.
 									If Not cLineSegment Is Nothing And objFeature.GetTypeName = "Cut" Then
 										SliceLineSegment = GetLineSegmentsFromSketch(sKetch, objCurrentComponent, IsAssy)
 										If Not SliceLineSegment Is Nothing Then
@@ -495,6 +497,8 @@ Partial Public Class clsSWFunc
 							' the last one decides UserDefinedOffset and the offsets.
 							If objFeature.Name.ToUpper = cwOPTDEF.clsOptions.Instance.UCSName And Lightweight = False Then
 								cpValue = objFeature.GetDefinition
+								' In an assembly the transform is read in the assembly, where the component places it.
+								If IsAssy Then cpValue.AccessSelections(objSWModel, objCurrentComponent)
 								If ProcessUserDefinedCoordSys(objCurrentComponent, cpValue, CptOrientation, xOffset, yOffset, zValue, RotOffset, UpsideDown) = True Then
 									UserDefinedOffset = 1
 								Else

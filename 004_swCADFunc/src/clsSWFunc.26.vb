@@ -347,8 +347,8 @@ Partial Public Class clsSWFunc
                 objLineSegment.x2 = bottomPt.X
                 objLineSegment.y2 = bottomPt.Y
 
-                objLineSegment.CenterX = centerPt.X
-                objLineSegment.CenterY = centerPt.Y
+                objLineSegment.ArcCenterX = centerPt.X
+                objLineSegment.ArcCenterY = centerPt.Y
                 If IsArc = True Then
                     objLineSegment.segType = cwUDTDEF.clsLineSegment.enumsegType.segARC
                     objLineSegment.Diameter = radiuis * 2

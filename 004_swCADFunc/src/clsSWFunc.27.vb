@@ -278,11 +278,11 @@ Partial Public Class clsSWFunc
                     cenPt = New System.Drawing.PointF(Math.Round(CenterX, 2), Math.Round(CenterY, 2))
                     ActualDist = PointDistance(arcPt1, cenPt)
                     objSketchLineSegments(lineSegIndex).Diameter = ActualDist * 2
-                    objSketchLineSegments(lineSegIndex).CenterX = cenPt.X
-                    objSketchLineSegments(lineSegIndex).CenterY = cenPt.Y
+                    objSketchLineSegments(lineSegIndex).ArcCenterX = cenPt.X
+                    objSketchLineSegments(lineSegIndex).ArcCenterY = cenPt.Y
                 Else
-                    cenPt.X = objSketchLineSegments(lineSegIndex).CenterX
-                    cenPt.Y = objSketchLineSegments(lineSegIndex).CenterY
+                    cenPt.X = objSketchLineSegments(lineSegIndex).ArcCenterX
+                    cenPt.Y = objSketchLineSegments(lineSegIndex).ArcCenterY
                     ActualDist = objSketchLineSegments(lineSegIndex).Diameter / 2
                 End If
 
@@ -296,8 +296,8 @@ Partial Public Class clsSWFunc
                 FilletFeatureLineSeg.y1 = startPt.Y
                 FilletFeatureLineSeg.x2 = endPt.X
                 FilletFeatureLineSeg.y2 = endPt.Y
-                FilletFeatureLineSeg.CenterX = centerPt.X
-                FilletFeatureLineSeg.CenterY = centerPt.Y
+                FilletFeatureLineSeg.ArcCenterX = centerPt.X
+                FilletFeatureLineSeg.ArcCenterY = centerPt.Y
 
                 'This code compares which of the arc's points are equal to the line's endpoint and assigns that point to the
                 'fillet feature area end point. This code cannot accept true for the EndPointOnArc and StartPtOnArc conditions in the IF statement below.
@@ -358,8 +358,8 @@ Partial Public Class clsSWFunc
                 FilletFeatureLineSeg.y1 = startPt.Y
                 FilletFeatureLineSeg.x2 = endPt.X
                 FilletFeatureLineSeg.y2 = endPt.Y
-                FilletFeatureLineSeg.CenterX = centerPt.X
-                FilletFeatureLineSeg.CenterY = centerPt.Y
+                FilletFeatureLineSeg.ArcCenterX = centerPt.X
+                FilletFeatureLineSeg.ArcCenterY = centerPt.Y
                 'Get the line that contains one of either the start or end point of the pline 2 that
                 'intersects with the fillet area and assign it to be connected to the fillet.
                 If EndPointOnLine Then
@@ -447,9 +447,9 @@ Partial Public Class clsSWFunc
 
             ' CalcIncludeAngle is called with True first. When that result is more than 180
             ' degrees, the result of the False call is used instead.
-            dIncAngle = FilletFeatureLineSeg.CalcIncludeAngle(FilletFeatureLineSeg.CenterX, FilletFeatureLineSeg.CenterY, True)
+            dIncAngle = FilletFeatureLineSeg.CalcIncludeAngle(FilletFeatureLineSeg.ArcCenterX, FilletFeatureLineSeg.ArcCenterY, True)
             If dIncAngle > 180 Then
-                dIncAngle = FilletFeatureLineSeg.CalcIncludeAngle(FilletFeatureLineSeg.CenterX, FilletFeatureLineSeg.CenterY, False)
+                dIncAngle = FilletFeatureLineSeg.CalcIncludeAngle(FilletFeatureLineSeg.ArcCenterX, FilletFeatureLineSeg.ArcCenterY, False)
             End If
             FilletFeatureLineSeg.IncludeAngle = dIncAngle
 

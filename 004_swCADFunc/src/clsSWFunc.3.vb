@@ -357,7 +357,7 @@ Partial Public Class clsSWFunc
 
                     'Copy so we can manipulate ES without changing Seg values (perhaps irresponsible)
                     ES = seg.Copy
-                    If ES.segType = 2 And ES.IncludeAngle < 0 Then
+                    If ES.segType = cwUDTDEF.clsLineSegment.enumsegType.Arc And ES.IncludeAngle < 0 Then
                         ES.IncludeAngle = 360 + ES.IncludeAngle
                     End If
                     'ignore zero length segments if not a circle (diameter=0)
@@ -395,7 +395,7 @@ Partial Public Class clsSWFunc
 
                             'TrimLines 
                             curveArray(i) = curveArray(i).CreateTrimmedCurve2(startPt(0), startPt(1), startPt(2), endPt(0), endPt(1), endPt(2))
-                        Case Is = 2 'arc, circle
+                        Case Is = cwUDTDEF.clsLineSegment.enumsegType.Arc 'arc, circle
                             '//Define Arc2
                             ES.GetCentre(CtrX, CtrY)
 
@@ -481,7 +481,7 @@ Partial Public Class clsSWFunc
 
                             'TrimLines 
                             curveArray(i) = curveArray(i).CreateTrimmedCurve2(startPt(0), startPt(1), startPt(2), endPt(0), endPt(1), endPt(2))
-                        Case Is = 2 'arc, circle
+                        Case Is = cwUDTDEF.clsLineSegment.enumsegType.Arc 'arc, circle
                             '//Define Arc2
                             seg.GetCentre(CtrX, CtrY)
 
@@ -605,7 +605,7 @@ Partial Public Class clsSWFunc
 
             ' Top puts the board on the plane Z = zOffset, with the normal along +Z scaled by
             ' height.
-            Case cwUDTDEF.clsOptions.enmOrientation.Top
+            Case cwUDTDEF.clsComponent.enmOrientation.Top
                 startPt(0) = x1 / 1000
                 startPt(1) = Y1 / 1000
                 startPt(2) = zOffset / 1000
@@ -625,13 +625,13 @@ Partial Public Class clsSWFunc
                 x_axis(1) = 0
                 x_axis(2) = 0
 
-                If lineSegment.segType = 2 Then 'ARC SEGMENTS HAVE THE CENTER DEFINED so calculate
+                If lineSegment.segType = cwUDTDEF.clsLineSegment.enumsegType.Arc Then 'ARC SEGMENTS HAVE THE CENTER DEFINED so calculate
                     lineSegment.GetCentre(ctrPt(0), ctrPt(1))
                     ctrPt(2) = zOffset / 1000
 
                     ctrPt(0) = (ctrPt(0) + xPos) / 1000
                     ctrPt(1) = (ctrPt(1) + ypos) / 1000
-                ElseIf lineSegment.segType = 1 Then 'Circle so endpt and ctr Pt = startPt
+                ElseIf lineSegment.segType = cwUDTDEF.clsLineSegment.enumsegType.Circle Then 'Circle so endpt and ctr Pt = startPt
                     'findPt to right of startpt by diameter in x 
                     ctrPt = startPt
                     ' The circle's start and end point is one radius along +X from the centre.
@@ -648,7 +648,7 @@ Partial Public Class clsSWFunc
 
             ' Front lifts the board by zOffset along Y and turns board Y into -Z. The normal is
             ' along +Y.
-            Case cwUDTDEF.clsOptions.enmOrientation.Front
+            Case cwUDTDEF.clsComponent.enmOrientation.Front
                 startPt(0) = x1 / 1000
                 startPt(1) = zOffset / 1000
                 startPt(2) = -Y1 / 1000
@@ -670,13 +670,13 @@ Partial Public Class clsSWFunc
 
                 'ARC only has one point given in this lineSeg but with the direction of the arc so that needs to be 
                 'figured out.
-                If lineSegment.segType = 2 Then 'ARC SEGMENTS HAVE THE CENTER DEFINED so calculate
+                If lineSegment.segType = cwUDTDEF.clsLineSegment.enumsegType.Arc Then 'ARC SEGMENTS HAVE THE CENTER DEFINED so calculate
                     lineSegment.GetCentre(ctrPt(0), ctrPt(2))
                     ctrPt(1) = zOffset / 1000
 
                     ctrPt(0) = (ctrPt(0) + xPos) / 1000
                     ctrPt(2) = (-ctrPt(2) - ypos) / 1000
-                ElseIf lineSegment.segType = 1 Then 'Circle so endpt and ctr Pt = startpt
+                ElseIf lineSegment.segType = cwUDTDEF.clsLineSegment.enumsegType.Circle Then 'Circle so endpt and ctr Pt = startpt
                     'findPt to right of startpt by diameter in x 
                     ctrPt = startPt
                     endPt(0) = ctrPt(0) + lineSegment.Diameter / 2000
@@ -690,7 +690,7 @@ Partial Public Class clsSWFunc
 
             ' Side puts the plane at X = zOffset and turns board X into -Z. The normal is along
             ' +X.
-            Case cwUDTDEF.clsOptions.enmOrientation.Side
+            Case cwUDTDEF.clsComponent.enmOrientation.Side
                 startPt(0) = zOffset / 1000 '20040510 changed from 0
                 startPt(1) = Y1 / 1000
                 startPt(2) = -x1 / 1000
@@ -712,14 +712,14 @@ Partial Public Class clsSWFunc
 
                 'ARC only has one point given in this lineSeg but with the direction of the arc so that needs to be 
                 'figured out.
-                If lineSegment.segType = 2 Then 'ARC SEGMENTS HAVE THE CENTER DEFINED so calculate
+                If lineSegment.segType = cwUDTDEF.clsLineSegment.enumsegType.Arc Then 'ARC SEGMENTS HAVE THE CENTER DEFINED so calculate
                     lineSegment.GetCentre(ctrPt(1), ctrPt(2))
                     ctrPt(0) = zOffset / 1000
 
                     ctrPt(1) = (ctrPt(1) + xPos) / 1000
                     ctrPt(2) = (-ctrPt(2) - ypos) / 1000
 
-                ElseIf lineSegment.segType = 1 Then
+                ElseIf lineSegment.segType = cwUDTDEF.clsLineSegment.enumsegType.Circle Then
                     'Circle so endpt and ctr Pt = startpt
                     'findPt to right of startpt by diameter in x 
                     ctrPt = startPt
@@ -748,11 +748,11 @@ Partial Public Class clsSWFunc
         retVal(2) = centrePt(2)
 
         Select Case orientation
-            Case cwUDTDEF.clsOptions.enmOrientation.Top
+            Case cwUDTDEF.clsComponent.enmOrientation.Top
                 retVal(0) += radius
-            Case cwUDTDEF.clsOptions.enmOrientation.Front
+            Case cwUDTDEF.clsComponent.enmOrientation.Front
                 retVal(0) += radius
-            Case cwUDTDEF.clsOptions.enmOrientation.Side
+            Case cwUDTDEF.clsComponent.enmOrientation.Side
                 retVal(1) += radius
         End Select
 

@@ -243,21 +243,21 @@ Partial Public Class clsSWFunc
         ' Two model points are used: the origin and a unit direction. For an orientation not
         ' listed, both stay at the origin.
         Select Case nCompOrientation
-            Case cwUDTDEF.clsOrientation.enumOrientation.bastZAxis
+            Case cwUDTDEF.clsComponent.enmOrientation.Top
                 xPos = 0
                 yPos = 0
                 zPos = 0
                 xTemp = 0
                 yTemp = 1
                 zTemp = 0
-            Case cwUDTDEF.clsOrientation.enumOrientation.bastXAxis
+            Case cwUDTDEF.clsComponent.enmOrientation.Side
                 xPos = 0
                 yPos = 0
                 zPos = 0
                 xTemp = 0
                 yTemp = 0
                 zTemp = -1
-            Case cwUDTDEF.clsOrientation.enumOrientation.bastYAxis
+            Case cwUDTDEF.clsComponent.enmOrientation.Front
                 xPos = 0
                 yPos = 0
                 zPos = 0

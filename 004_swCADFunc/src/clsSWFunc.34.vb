@@ -24,8 +24,12 @@ Partial Public Class clsSWFunc
             featureType = clsBaseComponent.ComponentType.Board
         ElseIf FeatureName.ToUpper.Contains(clsOptions.Instance.GetCADFeatureName(clsBaseComponent.ComponentType.Component).ToUpper) Then
             featureType = clsBaseComponent.ComponentType.Component
+        ElseIf FeatureName.ToUpper.Contains(clsOptions.Instance.GetCADFeatureName(clsBaseComponent.ComponentType.ctHole_NPTH).ToUpper) Then
+            featureType = clsBaseComponent.ComponentType.ctHole_NPTH
+        ElseIf FeatureName.ToUpper.Contains(clsOptions.Instance.GetCADFeatureName(clsBaseComponent.ComponentType.ctHole_PTH).ToUpper) Then
+            featureType = clsBaseComponent.ComponentType.ctHole_PTH
         ElseIf FeatureName.ToUpper.Contains(clsOptions.Instance.GetCADFeatureName(clsBaseComponent.ComponentType.Hole).ToUpper) Then
-            featureType = clsBaseComponent.ComponentType.Hole
+            featureType = clsBaseComponent.ComponentType.ctHole_NPTH
         ElseIf FeatureName.ToUpper.Contains(clsOptions.Instance.GetCADFeatureName(clsBaseComponent.ComponentType.Cutout).ToUpper) Then
             featureType = clsBaseComponent.ComponentType.Cutout
         ElseIf FeatureName.ToUpper.Contains(clsOptions.Instance.GetCADFeatureName(clsBaseComponent.ComponentType.Keepin).ToUpper) Then
@@ -392,11 +396,12 @@ Partial Public Class clsSWFunc
             clsOptions.Instance.ComponentTableName = "Components"
         End If
     End Sub
-    Public Sub GetSW3DExperienceState()
+    Public Function GetSW3DExperienceState() As Integer
         If Not IsNothing(objSWApp) Then
             clsOptions.Instance.SW3DExperienceState = objSWApp.Get3DExperienceState()
         End If
-    End Sub
+        Return clsOptions.Instance.SW3DExperienceState
+    End Function
     ''' <summary>
     ''' Only the connector flag is refreshed here. Nothing changes when objSWApp is Nothing.
     ''' </summary>

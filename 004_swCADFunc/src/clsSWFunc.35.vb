@@ -318,7 +318,7 @@ Partial Public Class clsSWFunc
 
 #Region "Private subs/functions"
 
-    Private Function StripSuffix(ByVal StringIn As String, ByVal Delimeter As String, ByRef Suffix As String) As String
+    Private Function StripSuffix(ByVal StringIn As String, ByVal Delimeter As String, Optional ByRef Suffix As String = "") As String
         ' InStrRev finds the last delimiter and its 1-based position indexes Substring. With a
         ' one-character delimiter the suffix starts just after it. Example: "Hole_12" with "_"
         ' gives "Hole" and "12".
@@ -340,7 +340,7 @@ Partial Public Class clsSWFunc
         Dim NameDelimiter As String
 
         ' With SecondaryName 0 the whole feature name serves as both name and number.
-        If Instance.SecondaryName = 0 Then
+        If cwOPTDEF.clsOptions.Instance.SecondaryName = 0 Then
             ComponentName = FeatureNameIn
             ComponentNumber = FeatureNameIn
             Exit Sub
@@ -348,7 +348,7 @@ Partial Public Class clsSWFunc
 
         ' This function gets the Name and Number from the Feature name
 
-        Select Case Instance.NameDelimiter
+        Select Case cwOPTDEF.clsOptions.Instance.NameDelimiter
             Case 1 : NameDelimiter = "-"
             Case 2 : NameDelimiter = " "
             Case Else : NameDelimiter = "_"
@@ -356,7 +356,7 @@ Partial Public Class clsSWFunc
 
         outComponentName = StripSuffix(FeatureNameIn, NameDelimiter, outComponentNumber)
 
-        Select Case Instance.PrimaryName
+        Select Case cwOPTDEF.clsOptions.Instance.PrimaryName
             Case 0
                 ComponentName = outComponentName
                 ComponentNumber = outComponentNumber

@@ -392,9 +392,9 @@ Partial Public Class clsSWFunc
         Try
 
             normal = GetNormalFromOrientation(orientation)    'Get normal
-            If orientation = clsBoardStructure.enmLayerOrientation.TOP Then
+            If orientation = cwOPTDEF.clsOptions.enmOrientation.TOP Then
                 index = 5
-            ElseIf orientation = clsBoardStructure.enmLayerOrientation.SIDE Then
+            ElseIf orientation = cwOPTDEF.clsOptions.enmOrientation.SIDE Then
                 index = 4
             Else
                 index = 3
@@ -464,9 +464,9 @@ Partial Public Class clsSWFunc
 
         zMin = 0
         zMax = 0
-        If orientation = clsBoardStructure.enmLayerOrientation.TOP Then
+        If orientation = cwOPTDEF.clsOptions.enmOrientation.TOP Then
             index = 5
-        ElseIf orientation = clsBoardStructure.enmLayerOrientation.SIDE Then
+        ElseIf orientation = cwOPTDEF.clsOptions.enmOrientation.SIDE Then
             index = 4
         Else
             index = 3

@@ -12,9 +12,18 @@ Partial Public Class clsSWFunc
 
     ''' <summary>
     ''' GetClientRect fills lpRect with the client area in client coordinates, so Left and Top are
-    ''' always 0 and Right and Bottom give the width and height. It returns False on failure.
+    ''' always 0 and Right and Bottom give the width and height. It returns False on failure. The
+    ''' window is one of this program's, found by its handle.
     ''' </summary>
-    Private Declare Function GetClientRect Lib "user32.dll" (ByVal hWnd As IntPtr, ByRef lpRect As RECT) As Boolean
+    Private Shared Function GetClientRect(ByVal hWnd As IntPtr, ByRef lpRect As RECT) As Boolean
+        Dim objWindow As Control = Control.FromHandle(hWnd)
+        If objWindow Is Nothing Then Return False
+        lpRect.Left = 0
+        lpRect.Top = 0
+        lpRect.Right = objWindow.ClientSize.Width
+        lpRect.Bottom = objWindow.ClientSize.Height
+        Return True
+    End Function
 
 #Region " Private and Public Member Variables "
 
@@ -37,7 +46,7 @@ Partial Public Class clsSWFunc
     Private WithEvents objSWBoardModel As SolidWorks.Interop.sldworks.ModelDoc2
 
     Private WithEvents objSWAssy As AssemblyDoc
-    Private WithEvents objHook As WinHooks.LocalWindowsHook
+    Private WithEvents objHook As New WinHooks.LocalWindowsHook(WinHooks.HookType.WH_KEYBOARD)
     Private objSWInternal As SWDSInternalLib.SldWorksDSInternal
     Private WithEvents AssyEventHandler As AssemblyEventHandler
     Private WithEvents PartDocEventHandler As PartEventHandler
@@ -81,7 +90,7 @@ Partial Public Class clsSWFunc
     'Added for Tab Page
     Private swTaskPane As TaskpaneView
     Private swTaskPaneUDTTree As TaskpaneView
-    Private WithEvents objExpWizard As ctlExportWizard
+    Private WithEvents objExpWizard As New ctlExportWizard()
     Private objBoardComponent As Component2
     Private BoardZMax As Double
     Private BoardZMin As Double

@@ -270,7 +270,7 @@ Partial Public Class clsSWFunc
                 TraverseAssembly(oRevision.objECAD, swRootComp, True, True)
                 'Check the board
                 If objBoardComponent Is Nothing Then
-                    SetCurrentAssyAlignment(enmAssembliesAlignment.NotAligned)
+                    SetCurrentAssyAlignment(cwUDTDEF.clsECADRevisions.enmAlignment.notDefined)
                     Return False
                 Else
                     Return True
@@ -280,7 +280,7 @@ Partial Public Class clsSWFunc
             End If
 
         Catch
-            SetCurrentAssyAlignment(enmAssembliesAlignment.NotAligned)
+            SetCurrentAssyAlignment(cwUDTDEF.clsECADRevisions.enmAlignment.notDefined)
             Return False
         End Try
 

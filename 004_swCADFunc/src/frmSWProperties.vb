@@ -39,10 +39,16 @@ Public Class frmSWProperties
     Private Const GWL_HWNDPARENT As Integer = -8  ' WinAPI function constant
     ''' <summary>
     ''' Declared with Integer for both the window handle and the new value, so handles are truncated
-    ''' to 32 bits through ToInt32.
+    ''' to 32 bits through ToInt32. Only the owner (GWL_HWNDPARENT) of a form of this program is set,
+    ''' to the form whose handle is given, or to none; the old owner's handle is returned.
     ''' </summary>
-    Public Declare Function SetWindowLong Lib "user32" Alias "SetWindowLong" _
-                 (ByVal hWnd As Integer, ByVal nIndex As Integer, ByVal dwNewLong As Integer) As Integer
+    Public Shared Function SetWindowLong(ByVal hWnd As Integer, ByVal nIndex As Integer, ByVal dwNewLong As Integer) As Integer
+        Dim objForm As Form = TryCast(Control.FromHandle(New IntPtr(hWnd)), Form)
+        If objForm Is Nothing Or nIndex <> GWL_HWNDPARENT Then Return 0
+        Dim objOldOwner As Form = objForm.Owner
+        objForm.Owner = TryCast(Control.FromHandle(New IntPtr(dwNewLong)), Form)
+        Return If(objOldOwner Is Nothing, 0, objOldOwner.Handle.ToInt32)
+    End Function
 
 #End Region
 
@@ -78,6 +84,19 @@ Public Class frmSWProperties
 
 
 #Region "Show Properties of Selected Item"
+
+    ''' <summary>
+    ''' Shows the first selected item of the revisions, or the file information when nothing is
+    ''' selected.
+    ''' </summary>
+    Public Sub ShowProperties(ByRef objRevisions As clsECADRevisions)
+        If objRevisions.nSelectedItems > 0 Then
+            Dim objItem As clsSelectedItem = objRevisions.selectedItems(0)
+            ShowProperties(objRevisions, objItem.nodeType, objItem.cptID, objItem.instID)
+        Else
+            ShowProperties(objRevisions, "ID", 0, 0)
+        End If
+    End Sub
 
     ''' <summary>
     ''' NodeIn is a two-letter tree code. A CptNoIn of 0 means the group node, and otherwise CptNoIn

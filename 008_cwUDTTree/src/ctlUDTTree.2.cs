@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
+using TreeViewImages = cwUDTTree.ctlUDTTree.enmImages;
 
 namespace cwUDTTree
 {

@@ -313,7 +313,7 @@ namespace cwUDTTree
                                                 childnode.SelectedImageIndex = (int)ctlUDTTree.enmImages.InstanceNew;
                                                 break;
                                             }
-                                        case clsInstance.InstanceChanged.CHANGED:
+                                        case clsInstance.InstanceChanged.Changed:
                                             {
                                                 childnode.ImageIndex = (int)ctlUDTTree.enmImages.Instance;
                                                 childnode.SelectedImageIndex = (int)ctlUDTTree.enmImages.Instance;
@@ -520,7 +520,7 @@ namespace cwUDTTree
                                                     childnode.SelectedImageIndex = (int)ctlUDTTree.enmImages.ExtrusionMoved;
                                                     break;
                                                 }
-                                            case clsInstance.InstanceChanged.CHANGED:
+                                            case clsInstance.InstanceChanged.Changed:
                                                 {
                                                     childnode.ImageIndex = (int)ctlUDTTree.enmImages.ExtrusionChanged;
                                                     childnode.SelectedImageIndex = (int)ctlUDTTree.enmImages.ExtrusionChanged;
@@ -803,7 +803,7 @@ namespace cwUDTTree
                                                 childNode.SelectedImageIndex = (int)ctlUDTTree.enmImages.KeepOutMoved;
                                                 break;
                                             }
-                                        case clsInstance.InstanceChanged.CHANGED:
+                                        case clsInstance.InstanceChanged.Changed:
                                             {
                                                 childNode.ImageIndex = (int)ctlUDTTree.enmImages.KeepOutChanged;
                                                 childNode.SelectedImageIndex = (int)ctlUDTTree.enmImages.KeepOutChanged;

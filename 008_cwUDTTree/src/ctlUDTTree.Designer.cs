@@ -6,7 +6,6 @@ using System.Runtime.InteropServices;
 
 namespace cwUDTTree
 {
-    [Guid("5d68b2a1-1dce-40ce-bc87-3fb95bb094e1")]
     public partial class ctlUDTTree : UserControl
     {
         private void InitializeComponent()

@@ -12,7 +12,7 @@ using DevComponents.DotNetBar;
 namespace cwUDTTree
 {
 	[ComVisible(false)]
-	public class frmFind : Office2007Form
+	public partial class frmFind : Office2007Form
 	{
 		public ArrayList tvNodeNames = new ArrayList();
 
@@ -197,6 +197,10 @@ namespace cwUDTTree
 			try
 			{
 				searchString = cbFindWhat.Text;
+				if (refListView != null)
+				{
+					return;
+				}
 				int num = 0;
 				CaseSensitive = chkCase.Checked;
 				// Searches start from the root of the selected node's tree, or from TopNode, the
@@ -328,6 +332,11 @@ namespace cwUDTTree
 		{
 			try
 			{
+				if (refListView != null)
+				{
+					FindInList();
+					return;
+				}
 				topMostParentNode = ((refTreeView.SelectedNode == null) ? refTreeView.TopNode : GetParentNode(refTreeView.SelectedNode));
 				TreeNode treeNode = null;
 				CaseSensitive = chkCase.Checked;

@@ -95,8 +95,9 @@ namespace SolidWorks.Interop.sldworks
             untitled[type] = ++n;
             var doc = Create(type, stem + n);
             doc.Dirty = false;
-            DocumentLoadNotify2?.Invoke(doc.Title, "");
+            // A new document is the active one when its load is told.
             SetActive(doc);
+            DocumentLoadNotify2?.Invoke(doc.Title, "");
             return doc;
         }
 
@@ -157,9 +158,9 @@ namespace SolidWorks.Interop.sldworks
             doc.PathName = Path.GetFullPath(path);
             doc.ReadOnly = new FileInfo(path).IsReadOnly;
             doc.Dirty = false;
+            if (activate) SetActive(doc);
             DocumentLoadNotify2?.Invoke(doc.Title, doc.PathName);
             FileOpenPostNotify?.Invoke(doc.PathName);
-            if (activate) SetActive(doc);
             return doc;
         }
 

@@ -1,6 +1,6 @@
 // Stand-in for the CAD host's main interop assembly: a document saved as a plain text file that lists it, and read back.
 // One record a line, fields separated by tabs: TYPE, TITLE, HISTORY, UNITS, MATERIAL, PLMID, CONFIG, PROP,
-// COMPONENT, FEATURE (then its SKETCH/SEG/POINT/EXTRUDE/CSYS/ATTR/HOLE/COLOR/BODY/FACE/EDGE lines), NOTE.
+// COMPONENT, FEATURE (then its SKETCH/SEG/POINT/EXTRUDE/CSYS/PLANE/ATTR/HOLE/COLOR/BODY/FACE/EDGE lines), NOTE.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -87,6 +87,7 @@ namespace SolidWorks.Interop.sldworks
                 if (f.Definition is IExtrudeFeatureData2 e)
                     lines.Add(Line("EXTRUDE", e.Forward ? 1 : 0, e.Depth, e.Offset, e.Thin ? 1 : 0, e.ThinWall, e.Cut ? 1 : 0));
                 if (f.Definition is CoordinateSystemFeatureData cs) lines.Add(Line("CSYS", Nums(cs.Data)));
+                if (f.Definition is double[] plane) lines.Add(Line("PLANE", Nums(plane)));
                 if (f.Definition is WizardHoleFeatureData2 h)
                     lines.Add(Line(new object[] { "HOLE", h.Type, h.Diameter }.Concat(h.Points.Select(p => (object)Nums(new[] { p.X, p.Y, p.Z }))).ToArray()));
                 if (f.Specific is Attribute a)
@@ -204,6 +205,7 @@ namespace SolidWorks.Interop.sldworks
                         feat.Definition = new IExtrudeFeatureData2 { Forward = r[1] == "1", Depth = P(r[2]), Offset = P(r[3]), Thin = r[4] == "1", ThinWall = P(r[5]), Cut = r[6] == "1" };
                         break;
                     case "CSYS": feat.Definition = new CoordinateSystemFeatureData { Data = ParseNums(r[1]) }; break;
+                    case "PLANE": feat.Definition = ParseNums(r[1]); break;
                     case "HOLE":
                     {
                         var h = new WizardHoleFeatureData2 { Type = int.Parse(r[1], Inv), Diameter = P(r[2]) };

@@ -173,6 +173,8 @@ namespace SolidWorks.Interop.sldworks
         public ModelViewManager ModelViewManager { get { return new ModelViewManager(this); } }
         public object ActiveView { get { return View; } }
         public bool Visible { get; set; } = true;
+        /// <summary>Where the feature tree's panes are split, as a fraction of its height.</summary>
+        public double FeatureManagerSplitterPosition { get; set; }
 
         public string GetTitle() { return Title; }
         public string GetPathName() { return PathName; }
@@ -298,11 +300,12 @@ namespace SolidWorks.Interop.sldworks
         /// <summary>Removes the selected features, sketch segments and notes.</summary>
         public bool EditDelete() { return Extension.DeleteSelection2(0); }
 
-        /// <summary>Sets the colour/material values of the selected (or named) feature.</summary>
+        /// <summary>Sets the colour/material values of the selected feature (else the named one) and gives it the name when no other feature has it.</summary>
         public bool SelectedFeatureProperties(int color, double ambient, double diffuse, double specular, double shininess, double transparency, double emission, bool suppressed, bool noChange, string name)
         {
-            var f = FindFeature(name) ?? Selection.Items.Select(i => i.Object).OfType<Feature>().FirstOrDefault();
+            var f = Selection.Items.Select(i => i.Object).OfType<Feature>().FirstOrDefault() ?? FindFeature(name);
             if (f == null) return false;
+            if (!string.IsNullOrEmpty(name) && FindFeature(name) == null) f.Name = name;
             f.Color = new[] { color, ambient, diffuse, specular, shininess, transparency, emission };
             if (!noChange) f.Suppressed = suppressed;
             Dirty = true;

@@ -128,6 +128,7 @@ namespace SolidWorks.Interop.sldworks
         internal string SegmentName;
         internal bool Construction;
 
+        public bool ConstructionGeometry { get { return Construction; } set { Construction = value; } }
         public object GetID() { return new[] { Sketch == null ? 0 : Sketch.Id, Id }; }
         public string GetName() { return SegmentName; }
         public object GetCurve() { return Curve; }
@@ -208,12 +209,21 @@ namespace SolidWorks.Interop.sldworks
         public object GetSketchPoints() { return Points.Cast<object>().ToArray(); }
     }
 
+    /// <summary>A coordinate system; while its selections are accessed through a component, its transform is given in the assembly.</summary>
     public class CoordinateSystemFeatureData
     {
         internal double[] Data = MathHelp.Identity();
-        public object Transform { get { return new MathTransform(Data); } }
-        public bool AccessSelections(object topDoc, object component) { return true; }
-        public void ReleaseSelectionAccess() { }
+        private Component2 context;
+        public object Transform
+        {
+            get
+            {
+                var t = new MathTransform(Data);
+                return context == null ? t : t.Multiply(context.Transform2);
+            }
+        }
+        public bool AccessSelections(object topDoc, object component) { context = component as Component2; return true; }
+        public void ReleaseSelectionAccess() { context = null; }
     }
 
     /// <summary>A pattern: one transform per copy, some copies skipped.</summary>

@@ -484,11 +484,11 @@ namespace SolidWorks.Interop.sldworks
             return Body.Extrude(curves, n, MathHelp.Mul(n, direction == 2 ? -thickness : thickness));
         }
 
-        /// <summary>For each body, the edges of the face that looks most along the view axis.</summary>
+        /// <summary>For each body, the edges of the face that looks most along the view axis; each curve's id is the number of its body.</summary>
         public int GetBodyOutline(object bodies, object viewAxis, double tolerance, ref object outlineCurves, ref object outlineEntities, ref object outlineIds)
         {
             var axis = viewAxis is MathVector mv ? mv.Data : MathHelp.ToArray(viewAxis, 3);
-            var curves = new List<object>(); var entities = new List<object>(); var ids = new List<object>();
+            var curves = new List<object>(); var entities = new List<object>(); var ids = new List<double>();
             if (bodies is Array a)
             {
                 int id = 0;

@@ -243,9 +243,11 @@ namespace SolidWorks.Interop.sldworks
             sketchFeat.OwnerFeature = f;
             f.Subs.Add(sketchFeat);
             f.Parents.Add(sketchFeat);
-            doc.Selection.Clear();
             doc.RebuildFeature(f);
-            return f.Body == null ? null : f;
+            if (f.Body == null) { doc.Selection.Clear(); return null; }
+            // The new feature is left selected.
+            doc.Selection.Add(f, false, f.SelectionType());
+            return f;
         }
 
         internal static void Build(ModelDoc2 doc, Feature f)
@@ -273,7 +275,7 @@ namespace SolidWorks.Interop.sldworks
             bool dchk1, bool dchk2, bool ddir1, bool ddir2, double dang1, double dang2, bool offsetReverse1, bool offsetReverse2,
             bool translateSurface1, bool translateSurface2, bool merge, bool useFeatScope, bool useAutoSelect, int t0, double startOffset, bool flipStartOffset)
         {
-            return Extrude("Boss-Extrude", "Extrusion", dir, d1, t0, startOffset, false, 0, false, false);
+            return Extrude("Boss-Extrude", "Extrusion", !dir, d1, t0, startOffset, false, 0, false, false);
         }
 
         public object FeatureExtrusionThin2(bool sd, bool flip, bool dir, int t1, int t2, double d1, double d2,
@@ -281,7 +283,7 @@ namespace SolidWorks.Interop.sldworks
             bool translateSurface1, bool translateSurface2, bool merge, double thk1, double thk2, double endThk, int revThinDir,
             int capEnds, bool addBends, double bendRad, bool useFeatScope, bool useAutoSelect, int t0, double startOffset, bool flipStartOffset)
         {
-            return Extrude("Boss-Extrude-Thin", "Extrusion", dir, d1, t0, startOffset, true, thk1, false, false);
+            return Extrude("Boss-Extrude-Thin", "Extrusion", !dir, d1, t0, startOffset, true, thk1, false, false);
         }
 
         public object FeatureCut3(bool sd, bool flip, bool dir, int t1, int t2, double d1, double d2,
@@ -289,7 +291,7 @@ namespace SolidWorks.Interop.sldworks
             bool translateSurface1, bool translateSurface2, bool normalCut, bool useFeatScope, bool useAutoSelect,
             bool assemblyFeatureScope, bool autoSelectComponents, bool propagateFeatureToParts, int t0, double startOffset, bool flipStartOffset)
         {
-            return Extrude("Cut-Extrude", "Cut", !flip ^ dir, d1, t0, startOffset, false, 0, true, false);
+            return Extrude("Cut-Extrude", "Cut", dir, d1, t0, startOffset, false, 0, true, false);
         }
 
         public object FeatureCut(bool sd, bool flip, bool dir, int t1, int t2, double d1, double d2,
@@ -351,6 +353,20 @@ namespace SolidWorks.Interop.sldworks
             }
             doc.RebuildBodies();
             return true;
+        }
+
+        /// <summary>A plane at a distance along the normal of the selected plane; its definition is its sketch axes and origin.</summary>
+        public object InsertRefPlane(int firstConstraint, double firstValue, int secondConstraint, double secondValue, int thirdConstraint, double thirdValue)
+        {
+            var basePlane = doc.Selection.Items.Select(i => i.Object).OfType<Feature>().FirstOrDefault();
+            if (basePlane == null || firstConstraint != (int)swRefPlaneReferenceConstraints_e.swRefPlaneReferenceConstraint_Distance) return null;
+            var axes = SketchManager.PlaneOf(basePlane);
+            for (int i = 0; i < 3; i++) axes[9 + i] += axes[6 + i] * firstValue;
+            var f = doc.AddFeature(doc.NextName("Plane"), "RefPlane");
+            f.Definition = axes;
+            f.Parents.Add(basePlane);
+            doc.Selection.Clear();
+            return f;
         }
 
         public object GetFeatures(bool topOnly)
@@ -438,7 +454,7 @@ namespace SolidWorks.Interop.sldworks
         }
 
         /// <summary>Sketch x, y and normal for the three default planes (model axes): front XY, top XZ, right YZ; a coordinate system's own axes.</summary>
-        private static double[] PlaneOf(Feature plane)
+        internal static double[] PlaneOf(Feature plane)
         {
             if (plane == null) return MathHelp.Identity();
             if (plane.Definition is CoordinateSystemFeatureData cs) return (double[])cs.Data.Clone();

@@ -63,10 +63,10 @@ namespace SolidWorks.Interop.swconst
 
     public enum swComponentSuppressionState_e
     {
-        swComponentFullyResolved = 0,
+        swComponentSuppressed = 0,
         swComponentLightweight = 1,
-        swComponentResolved = 2,
-        swComponentSuppressed = 3,
+        swComponentFullyResolved = 2,
+        swComponentResolved = 3,
     }
 
     public enum swConfigurationOptions2_e
@@ -219,6 +219,11 @@ namespace SolidWorks.Interop.swconst
     {
         swPropertyManagerOptions_CancelButton = 1,
         swPropertyManagerOptions_OkayButton = 2,
+    }
+
+    public enum swRefPlaneReferenceConstraints_e
+    {
+        swRefPlaneReferenceConstraint_Distance = 8,
     }
 
     public enum swSaveAsOptions_e

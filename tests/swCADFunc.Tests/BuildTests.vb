@@ -1,0 +1,100 @@
+Imports cwUDTDEF
+Imports SolidWorks.Interop.sldworks
+
+Public Class BuildTests
+    Implements IDisposable
+
+    Private ReadOnly Bench As New Bench
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Bench.Dispose()
+    End Sub
+
+    ''' <summary>The translation of a placement in mm and its turn about Z in degrees.</summary>
+    Private Shared Function Placement(ByVal objComponent As Component2) As Double()
+        Dim t() As Double = CType(objComponent.Transform2.ArrayData, Double())
+        Return {Math.Round(t(9) * 1000, 3), Math.Round(t(10) * 1000, 3), Math.Round(Math.Atan2(t(1), t(0)) * 180 / Math.PI, 3)}
+    End Function
+
+    <Fact>
+    Public Sub BuildsTheBoardPartThePackagePartsAndTheAssembly()
+        Dim objAssembly As AssemblyDoc = Bench.Build(Bench.NewModel())
+        Dim objPlaced As Dictionary(Of String, Component2) = Bench.Placed(objAssembly)
+
+        ' The board and one component per placement.
+        Assert.Equal({"", "C1", "R1", "R2"}, objPlaced.Keys.OrderBy(Function(k) k))
+
+        ' The board part: the outline extruded through the board's thickness, the hole cut out.
+        Dim objBoardPart As PartDoc = CType(objPlaced("").GetModelDoc2(), PartDoc)
+        Dim Box() As Double = CType(objBoardPart.GetPartBox(True), Double())
+        Assert.Equal({100, 60, Bench.Thickness}, {Math.Round((Box(3) - Box(0)) * 1000, 6), Math.Round((Box(4) - Box(1)) * 1000, 6), Math.Round((Box(5) - Box(2)) * 1000, 6)})
+        Dim Volume As Double = CType(CType(objBoardPart.GetBodies2(0, True), Object())(0), Body2).GetMassProperties(1)(3)
+        Assert.Equal((100 * 60 - Math.PI * 1.6 * 1.6) * Bench.Thickness, Volume * 1000000000.0, 0)
+
+        ' One part per package, shared by its placements.
+        Assert.Equal(objPlaced("R1").GetPathName(), objPlaced("R2").GetPathName())
+        Assert.NotEqual(objPlaced("R1").GetPathName(), objPlaced("C1").GetPathName())
+        Assert.True(File.Exists(objPlaced("C1").GetPathName()))
+
+        ' Each placement at its position and rotation.
+        Assert.Equal({30, 20, 0}, Placement(objPlaced("R1")))
+        Assert.Equal({50, 40, 90}, Placement(objPlaced("R2")))
+        Assert.Equal({70, 30, 0}, Placement(objPlaced("C1")))
+    End Sub
+
+    <Fact>
+    Public Sub ExportsTheAssemblyBackToTheModelItWasBuiltFrom()
+        ' Placements that are not turned: the export takes a turned part's position from its
+        ' origin coordinate system, already turned, and turns it once more.
+        Bench.Build(Bench.NewModel(R2Rotation:=0))
+
+        Dim Success As Boolean
+        Dim objExported As clsECADRevisions = Bench.CAD.ExportAssembly(Success, False)
+        Assert.True(Success)
+        Dim objBoard As clsBoard = objExported.objECAD.Boards(0)
+
+        ' The outline and the thickness of the board.
+        Assert.Equal(Bench.Thickness, objBoard.BoardZMax - objBoard.BoardZMin, 6)
+        Dim objOutline As clsExtrusion = objBoard.Shape.Extrusions.Single()
+        Assert.Equal({"0,0-100,0", "100,0-100,60", "100,60-0,60", "0,60-0,0"},
+                     objOutline.LineSegments.Select(Function(l) $"{l.x1},{l.y1}-{l.x2},{l.y2}"))
+
+        ' The hole, as a circle of its diameter at its position.
+        Dim objHole As clsHole = objBoard.NonPlatedHoles.Single()
+        Assert.Equal({10, 10, 3.2}, {objHole.Xpos, objHole.Ypos, Math.Round(objHole.Shape.Extrusions(0).LineSegments(0).Diameter, 6)})
+        Assert.Equal(0, objBoard.nPlatedHoles)
+
+        ' The packages with their placements, found by their part properties.
+        Assert.Equal({"CAP0805", "RES0603"}, objBoard.Components.Select(Function(c) c.Name).OrderBy(Function(n) n))
+        Dim Placements As Dictionary(Of String, clsInstance) = objBoard.Components.SelectMany(Function(c) c.Instances).ToDictionary(Function(i) i.RefDes)
+        Assert.Equal({"C1", "R1", "R2"}, Placements.Keys.OrderBy(Function(k) k))
+        Assert.Equal({30, 20, 0}, {Placements("R1").Xpos, Placements("R1").Ypos, Placements("R1").Rotation})
+        Assert.Equal({50, 40, 0}, {Placements("R2").Xpos, Placements("R2").Ypos, Placements("R2").Rotation})
+        Assert.Equal({70, 30, 0}, {Placements("C1").Xpos, Placements("C1").Ypos, Placements("C1").Rotation})
+        Assert.True(Placements.Values.All(Function(i) i.OnTop))
+        Assert.Equal("RES0603", Placements("R2").PartNumber)
+    End Sub
+
+    <Fact>
+    Public Sub UpdateMovesAnInstanceAndDeletesOneByReferenceDesignator()
+        Dim objModel As clsECADRevisions = Bench.NewModel()
+        Dim objAssembly As AssemblyDoc = Bench.Build(objModel)
+        Dim objResistor As clsComponent = objModel.objECAD.Boards(0).Components(0)
+
+        objResistor.Instances(0).Xpos = 35
+        objResistor.Instances(0).Ypos = 45
+        Assert.True(Bench.CAD.UpdateComponentPosition2(objResistor, 0, True, ""))
+        Assert.True(Bench.CAD.DeleteComponentByRefDes("C1"))
+
+        Dim objPlaced As Dictionary(Of String, Component2) = Bench.Placed(objAssembly)
+        Assert.Equal({"", "R1", "R2"}, objPlaced.Keys.OrderBy(Function(k) k))
+        Assert.Equal({35, 45, 0}, Placement(objPlaced("R1")))
+        Assert.Equal({50, 40, 90}, Placement(objPlaced("R2")))
+
+        ' A reference designator that is not in the assembly is neither moved nor deleted.
+        objResistor.Instances(0).RefDes = "R9"
+        Assert.False(Bench.CAD.UpdateComponentPosition2(objResistor, 0, True, ""))
+        Assert.False(Bench.CAD.DeleteComponentByRefDes("R9"))
+    End Sub
+
+End Class
