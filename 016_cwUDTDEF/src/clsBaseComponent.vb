@@ -126,7 +126,6 @@ Public Class clsBaseComponent
         COMPONENT_TRACE = 80
         COMPONENT_TRACE_KEEPOUT = 81
         COMPONENT_VIA_KEEPOUT = 82
-        conductiveCutout = 83
         ctConductiveLayer = 84
         Copper = 85
         eBDFCopper = Copper
@@ -335,9 +334,6 @@ Public Class clsBaseComponent
         cwPlacementGroupKeepout = 223
         PlaceOut = 224
         eBDFPlated = 225
-        PlatedCutOut = 226
-        CWPlatedCutOut = PlatedCutOut
-        ctCutoutPlated = PlatedCutOut
         PourIn = 227
         PourOut = 228
         PRIMITIVECOMPONENT = 229
@@ -353,6 +349,10 @@ Public Class clsBaseComponent
         GEO_PLATEDHOLE = PlatedThroughHole
         PLATED_HOLE = PlatedThroughHole
         PLATTED_HOLE = PlatedThroughHole
+        PlatedCutOut = PlatedThroughHole
+        CWPlatedCutOut = PlatedThroughHole
+        ctCutoutPlated = PlatedThroughHole
+        conductiveCutout = PlatedThroughHole
         cwRBComponent = BOARD
         RefPadstack = 232
         RefVariant = 233

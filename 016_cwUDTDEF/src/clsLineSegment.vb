@@ -31,9 +31,9 @@ Public Class clsLineSegment
         eSegTypeCircle = Circle
         stCirle = Circle
         cwCurveRing = Circle
+        senBall = Circle
         Dot = 3
         segPoint = Dot
-        senBall = Dot
         Hole = 4
         CentreArc = 5
         LSEG_CENTRE = CentreArc

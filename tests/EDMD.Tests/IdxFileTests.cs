@@ -121,6 +121,38 @@ namespace EDMD.Tests
             Assert.Equal(KeepoutCorners.Select(p => p[1]), segs.Select(s => s.y1));
         }
 
+        /// <summary>A plated hole of 3 mm at (20, 30) and a non-plated hole of 4 mm at (70, 50), each one circle.</summary>
+        private static readonly double[][] DrilledHoles = { new[] { 20.0, 30.0, 3.0 }, new[] { 70.0, 50.0, 4.0 } };
+
+        private static void AddDrilledHoles(clsBoard board)
+        {
+            for (int i = 0; i < DrilledHoles.Length; i++)
+            {
+                clsHole hole = board.AddHole(i == 0);
+                hole.Name = "H" + i;
+                clsExtrusion ext = hole.Shape.AddExtrusion();
+                ext.ExtrudeType = clsExtrusion.enmExtrudeType.Cut;
+                ext.zMax = 1.6;
+                clsLineSegment circle = ext.AddLineSegment(clsLineSegment.enumsegType.Circle);
+                circle.Diameter = DrilledHoles[i][2];
+                hole.Instances[0].Xpos = DrilledHoles[i][0];
+                hole.Instances[0].Ypos = DrilledHoles[i][1];
+            }
+        }
+
+        private static void AssertDrilledHoles(clsBoard board)
+        {
+            clsHole[] holes = { board.PlatedHoles.Single(), board.NonPlatedHoles.Single() };
+            for (int i = 0; i < holes.Length; i++)
+            {
+                clsLineSegment circle = holes[i].Shape.Extrusions[0].LineSegments.Single();
+                Assert.Equal(clsLineSegment.enumsegType.Circle, circle.segType);
+                Assert.Equal(DrilledHoles[i][2], circle.Diameter, 6);
+                Assert.Equal(DrilledHoles[i][0], holes[i].Instances[0].Xpos + circle.x1, 6);
+                Assert.Equal(DrilledHoles[i][1], holes[i].Instances[0].Ypos + circle.y1, 6);
+            }
+        }
+
         private string Save2x(string name, bool withViaKeepout = false)
         {
             string file = Path.Combine(folder, name);
@@ -172,7 +204,9 @@ namespace EDMD.Tests
             AssertKeepout(board3x.TraceKeepOuts);
 
             string fileNew = Path.Combine(Directory.CreateDirectory(Path.Combine(folder, "newest")).FullName, "BRD1.idx");
-            Assert.True(LORRELIO.EDMDMain.FromUDT("BRD1", Board(clsBaseComponent.ComponentType.enBoard, clsBaseComponent.ComponentType.enComponent), -1,
+            clsECADRevisions revsNew = Board(clsBaseComponent.ComponentType.enBoard, clsBaseComponent.ComponentType.enComponent);
+            AddDrilledHoles(revsNew.objECAD.Boards[0]);
+            Assert.True(LORRELIO.EDMDMain.FromUDT("BRD1", revsNew, -1,
                 LORRELIO.EDMDBase.UnitsEnum.Metric, LORRELIO.EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM", LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", false)
                 .Save(fileNew, true, false, LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", true));
             errors = null;
@@ -183,6 +217,47 @@ namespace EDMD.Tests
             AssertOutline(board);
             Assert.Equal(1.6, board.Shape.Extrusions[0].zMax, 6);
             AssertPart(board);
+            AssertDrilledHoles(board);
+        }
+
+        private clsECADRevisions RoundTrip2x(clsECADRevisions revs, string name)
+        {
+            string file = Path.Combine(folder, name);
+            Assert.True(EDMDMain.FromUDT("BRD1", revs, -1, EDMDBase.UnitsEnum.Metric, EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM",
+                Namespaces.EDMDSchemaVersion.v20, ".", false).Save(file, true, false, Namespaces.EDMDSchemaVersion.v20, ".", true));
+            return Load2x(file);
+        }
+
+        private clsECADRevisions RoundTrip3x(clsECADRevisions revs, string name)
+        {
+            clsImportError[] errors = null;
+            clsECADRevisions current = null;
+            string file = Path.Combine(folder, name);
+            Assert.True(EDMD3X.EDMDMain.FromUDT("BRD1", revs, -1, EDMD3X.EDMDBase.UnitsEnum.Metric, EDMD3X.EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM",
+                EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", false).Save(file, true, false, EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", true));
+            EDMD3X.EDMDMain loaded = EDMD3X.EDMDMain.Load(file, ".", ref errors, null);
+            return EDMD3X.EDMDMain.ToUDTAll(file, ".", ref errors, loaded, false, ref current);
+        }
+
+        /// <summary>A board loaded back is written and loaded once more, so the holes also pass through the writers as the readers typed them.</summary>
+        [Fact]
+        public void DrilledHolesComeBackFrom2x()
+        {
+            clsECADRevisions revs = Board(clsBaseComponent.ComponentType.Area, clsBaseComponent.ComponentType.Part);
+            AddDrilledHoles(revs.objECAD.Boards[0]);
+            clsECADRevisions back = RoundTrip2x(revs, "H1.idx");
+            AssertDrilledHoles(LoadedBoard(back));
+            AssertDrilledHoles(LoadedBoard(RoundTrip2x(back, "H2.idx")));
+        }
+
+        [Fact]
+        public void DrilledHolesComeBackFrom3x()
+        {
+            clsECADRevisions revs = Board(clsBaseComponent.ComponentType.Board_Fill, clsBaseComponent.ComponentType.Component);
+            AddDrilledHoles(revs.objECAD.Boards[0]);
+            clsECADRevisions back = RoundTrip3x(revs, "H1.idx");
+            AssertDrilledHoles(LoadedBoard(back));
+            AssertDrilledHoles(LoadedBoard(RoundTrip3x(back, "H2.idx")));
         }
 
         [Fact]

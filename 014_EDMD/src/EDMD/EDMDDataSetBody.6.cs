@@ -197,6 +197,9 @@ namespace EDMD
                                 definitionId = AddHole(geometry, shape.id);
                                 definitionType = "HOLE";
                                 break;
+                            case clsBaseComponent.ComponentType.PlatedThroughHole:
+                            case clsBaseComponent.ComponentType.NonPlatedHole:
+                            case clsBaseComponent.ComponentType.CutOut:
                             case clsBaseComponent.ComponentType.RouteHole:
                                 definitionId = AddHole(geometry, shape.id);
                                 definitionType = "HOLE";

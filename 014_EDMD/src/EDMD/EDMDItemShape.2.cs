@@ -254,9 +254,9 @@ namespace EDMD
                 }
             }
 
-            // Only THRUVIA holes become plated cutouts. Every other component type is exported as
-            // a plain Cutout.
-            if (udthole.Type == clsBaseComponent.ComponentType.THRUVIA)
+            // Only THRUVIA and plated through holes become plated cutouts. Every other component
+            // type is exported as a plain Cutout.
+            if (udthole.Type == clsBaseComponent.ComponentType.THRUVIA || udthole.Type == clsBaseComponent.ComponentType.PlatedThroughHole)
             {
                 feature.InterStratumFeatureType = StringEnum.GetStringValue(EDMDInterStratumFeatureTypeEnum.PlatedCutout);
             }

@@ -280,6 +280,7 @@ namespace EDMD3X
                                 designId = AddHole_New(geometry, shape.id, pthStratum.id);
                                 designType = "HOLE";
                                 break;
+                            case cwUDTDEF.clsBaseComponent.ComponentType.CutOut:
                             case cwUDTDEF.clsBaseComponent.ComponentType.NonPlateThroughHole:
                                 var npthStratum = new EDMDStratum("NPTHSTM", shape.id, "DesignLayerStratum", "PrimarySurface");
                                 EDMD.Common.AddItem<EDMDStratum>(ref Stratum5, npthStratum, "NPTHSTM", true);

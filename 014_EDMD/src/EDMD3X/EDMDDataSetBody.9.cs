@@ -228,6 +228,7 @@ namespace EDMD3X
                                 idMat = AddComponent(geometry, se.id);
                                 idMatIN = "COMPONENT";
                                 break;
+                            case clsBaseComponent.ComponentType.CutOut:
                             case clsBaseComponent.ComponentType.HOLE_NPTH:
                                 idMat = AddHole(geometry, se.id);
                                 idMatIN = "HOLE";

@@ -97,9 +97,9 @@ namespace EDMD3X
                 }
             }
 
-            // A component of Via type becomes a plated cutout; every other component becomes a
-            // plain cutout.
-            if (udthole.Type == clsBaseComponent.ComponentType.Via)
+            // A component of Via or plated through hole type becomes a plated cutout; every other
+            // component becomes a plain cutout.
+            if (udthole.Type == clsBaseComponent.ComponentType.Via || udthole.Type == clsBaseComponent.ComponentType.PlatedThroughHole)
             {
                 feature.InterStratumFeatureType = StringEnum.GetStringValue(EDMDInterStratumFeatureTypeEnum.PlatedCutout);
             } else {

@@ -254,6 +254,9 @@ namespace LORRELIO
                             case cwUDTDEF.clsBaseComponent.ComponentType.cwPadStack:
                             case cwUDTDEF.clsBaseComponent.ComponentType.cwPadStackHybrid:
                             case cwUDTDEF.clsBaseComponent.ComponentType.cwSlot:
+                            case cwUDTDEF.clsBaseComponent.ComponentType.PlatedThroughHole:
+                            case cwUDTDEF.clsBaseComponent.ComponentType.NonPlatedHole:
+                            case cwUDTDEF.clsBaseComponent.ComponentType.CutOut:
                                 {
                                     id = AddHole(geometry, shape.id);
                                     itemType = "HOLE";

@@ -301,6 +301,7 @@ namespace LORRELIO
                                 itemId = AddHole_New(geometry, objShapeElement.id, objStratumPth.id);
                                 itemType = "HOLE";
                                 break;
+                            case clsBaseComponent.ComponentType.CutOut:
                             case clsBaseComponent.ComponentType.enNonPlatedThroughHole:
                                 EDMDStratum objStratumNpth = new EDMDStratum("NPTHSTM", objShapeElement.id,
                                     "DesignLayerStratum", "PrimarySurface");
