@@ -111,6 +111,8 @@ Partial Public Class clsSWFunc
             SetZHeightAndLayer(objECAD, objGeometryIn, objInstance, zMax, zMin, IsAssy)
 
             If ApplyOffset = True Then
+                ' The origin coordinate system, read in the assembly, already holds the whole turn.
+                objGeometryIn.Shape.Rotation = 0.0
                 ApplyUserDefinedOffsetXY(objGeometryIn.Shape, xOffset, yOffset, RotOffset, UpsideDown)
             End If
             ' The instance copies position and rotation before the component shape is zeroed

@@ -5,8 +5,8 @@ Imports SolidWorks.Interop.sldworks
 ''' <summary>
 ''' The host stand-in with the CAD functions connected to it, a temporary folder for the parts, and
 ''' a small board made by the test: a 100 x 60 mm outline 1.6 mm thick with one 3.2 mm hole at
-''' (10, 10), a resistor package placed twice (R1 at (30, 20), R2 at (50, 40), turned 90 degrees
-''' unless told otherwise) and a capacitor package placed once (C1 at (70, 30)), all on top.
+''' (10, 10), a resistor package placed twice (R1 at (30, 20), R2 at (50, 40) turned 90 degrees)
+''' and a capacitor package placed once (C1 at (70, 30)), all on top.
 ''' </summary>
 Public Class Bench
     Implements IDisposable
@@ -45,7 +45,7 @@ Public Class Bench
         End Try
     End Sub
 
-    Public Function NewModel(Optional ByVal R2Rotation As Double = 90) As clsECADRevisions
+    Public Function NewModel() As clsECADRevisions
         Dim objRevisions As New clsECADRevisions
         objRevisions.BoardName = "Bench"
         Dim objBoard As clsBoard = objRevisions.objECAD.AddBoard()
@@ -76,7 +76,7 @@ Public Class Bench
         Dim objRing As clsLineSegment = objDrill.AddLineSegment(clsLineSegment.enumsegType.Circle)
         objRing.Diameter = 3.2
 
-        AddPackage(objBoard, "RES0603", 2, 1, 0.8, {"R1", "R2"}, {30, 50}, {20, 40}, {0, R2Rotation})
+        AddPackage(objBoard, "RES0603", 2, 1, 0.8, {"R1", "R2"}, {30, 50}, {20, 40}, {0, 90})
         AddPackage(objBoard, "CAP0805", 3, 2, 1.2, {"C1"}, {70}, {30}, {0})
         Return objRevisions
     End Function

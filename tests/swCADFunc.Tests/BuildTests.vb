@@ -44,9 +44,7 @@ Public Class BuildTests
 
     <Fact>
     Public Sub ExportsTheAssemblyBackToTheModelItWasBuiltFrom()
-        ' Placements that are not turned: the export takes a turned part's position from its
-        ' origin coordinate system, already turned, and turns it once more.
-        Bench.Build(Bench.NewModel(R2Rotation:=0))
+        Bench.Build(Bench.NewModel())
 
         Dim Success As Boolean
         Dim objExported As clsECADRevisions = Bench.CAD.ExportAssembly(Success, False)
@@ -69,10 +67,14 @@ Public Class BuildTests
         Dim Placements As Dictionary(Of String, clsInstance) = objBoard.Components.SelectMany(Function(c) c.Instances).ToDictionary(Function(i) i.RefDes)
         Assert.Equal({"C1", "R1", "R2"}, Placements.Keys.OrderBy(Function(k) k))
         Assert.Equal({30, 20, 0}, {Placements("R1").Xpos, Placements("R1").Ypos, Placements("R1").Rotation})
-        Assert.Equal({50, 40, 0}, {Placements("R2").Xpos, Placements("R2").Ypos, Placements("R2").Rotation})
+        Assert.Equal({50, 40, 90}, {Placements("R2").Xpos, Placements("R2").Ypos, Placements("R2").Rotation})
         Assert.Equal({70, 30, 0}, {Placements("C1").Xpos, Placements("C1").Ypos, Placements("C1").Rotation})
         Assert.True(Placements.Values.All(Function(i) i.OnTop))
         Assert.Equal("RES0603", Placements("R2").PartNumber)
+        ' The package outline comes back unturned about its origin, also from the turned placement.
+        Dim objResistor As clsExtrusion = objBoard.Components.Single(Function(c) c.Name = "RES0603").Shape.Extrusions(0)
+        Assert.Equal({-1, -0.5, 1, 0.5}, {objResistor.LineSegments.Min(Function(l) Math.Round(l.x1, 6)), objResistor.LineSegments.Min(Function(l) Math.Round(l.y1, 6)),
+                                         objResistor.LineSegments.Max(Function(l) Math.Round(l.x1, 6)), objResistor.LineSegments.Max(Function(l) Math.Round(l.y1, 6))})
     End Sub
 
     <Fact>
