@@ -5,8 +5,8 @@ Partial Class frmCWMain
     Private WithEvents btnShowKeepouts As CircuitWorks.CMButton
     Private WithEvents btnShowNotes As CircuitWorks.CMButton
     Private WithEvents rbPreview As CircuitWorks.CMRibbonBar
-    Private WithEvents btnOpen As DevComponents.DotNetBar.CaptionButton
-    Private WithEvents btnSave As DevComponents.DotNetBar.CaptionButton
+    Private WithEvents btnOpen As CaptionButton
+    Private WithEvents btnSave As CaptionButton
     Private WithEvents ItemContainer12 As DevComponents.DotNetBar.ItemContainer
     Private WithEvents btnZoomExtents As CircuitWorks.CMButton
     Private WithEvents btnZoomWindow As CircuitWorks.CMButton
@@ -38,10 +38,10 @@ Partial Class frmCWMain
     Private WithEvents ItemContainer16 As DevComponents.DotNetBar.ItemContainer
     Private WithEvents btnImportFilters As CircuitWorks.CMButton
     Private WithEvents btnExportFilters As CircuitWorks.CMButton
-    Private WithEvents btnHelp As DevComponents.DotNetBar.CaptionButton
-    Private WithEvents btnMinimize As DevComponents.DotNetBar.CaptionButton
-    Private WithEvents btnMaximize As DevComponents.DotNetBar.CaptionButton
-    Private WithEvents btnClose As DevComponents.DotNetBar.CaptionButton
+    Private WithEvents btnHelp As CaptionButton
+    Private WithEvents btnMinimize As CaptionButton
+    Private WithEvents btnMaximize As CaptionButton
+    Private WithEvents btnClose As CaptionButton
     Private WithEvents rbWindows As CircuitWorks.CMRibbonBar
     Private WithEvents ItemContainer17 As DevComponents.DotNetBar.ItemContainer
     Private WithEvents btnHorizontal As CircuitWorks.CMButton

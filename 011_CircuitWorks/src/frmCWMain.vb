@@ -1,7 +1,7 @@
 Partial Class frmCWMain
     Inherits DevComponents.DotNetBar.Office2007RibbonForm
 
-    Friend WithEvents QatCustomizeItem1 As DevComponents.DotNetBar.QatDropDown
+    Friend WithEvents QatCustomizeItem1 As QatDropDown
     ''' <summary>
     ''' With WithEvents, assigning a new control to a field moves its Handles-clause handlers to the
     ''' new instance.
