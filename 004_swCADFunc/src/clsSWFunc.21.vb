@@ -409,8 +409,8 @@ Partial Public Class clsSWFunc
 															componentBase.Shape.Ypos = yCentroid
 															extr.slotX = xCentroid
 															extr.slotY = yCentroid
-															' The stored rotation is mirrored about 180, so a 30
-															' degree edge gives 150.
+															' AbsAngle is mirrored about 180, so this gives the
+															' edge's own angle: a 30 degree edge gives 30.
 															componentBase.Shape.Rotation = 180 - componentBase.Shape.Rotation
 															extr.slotRotation = componentBase.Shape.Rotation
 
@@ -497,8 +497,6 @@ Partial Public Class clsSWFunc
 							' the last one decides UserDefinedOffset and the offsets.
 							If objFeature.Name.ToUpper = cwOPTDEF.clsOptions.Instance.UCSName And Lightweight = False Then
 								cpValue = objFeature.GetDefinition
-								' In an assembly the transform is read in the assembly, where the component places it.
-								If IsAssy Then cpValue.AccessSelections(objSWModel, objCurrentComponent)
 								If ProcessUserDefinedCoordSys(objCurrentComponent, cpValue, CptOrientation, xOffset, yOffset, zValue, RotOffset, UpsideDown) = True Then
 									UserDefinedOffset = 1
 								Else

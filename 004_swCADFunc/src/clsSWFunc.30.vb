@@ -98,6 +98,7 @@ Partial Public Class clsSWFunc
             pntArray(2) = ZVal
             pntArrayData = pntArray
             MathPoint2 = swMath.CreatePoint(pntArrayData)
+            MathPoint2 = MathPoint2.MultiplyTransform(MathTrans2)
             ' A Byte parameter defaulting to Nothing is 0, so 0 means keep the assembly alignment.
             ' The override applies only in the assembly branch; the part branch always uses
             ' AssyAlignment.
@@ -119,7 +120,6 @@ Partial Public Class clsSWFunc
                     y = MathPoint2.ArrayData(1) * 1000
                     z = MathPoint2.ArrayData(0) * 1000
             End Select
-            MathPoint2 = MathPoint2.MultiplyTransform(MathTrans2)
         Else
             Select Case AssyAlignment
                 Case 1, 4

@@ -110,9 +110,16 @@ Partial Public Class clsSWFunc
             'Set the instance z,layer, xpos,ypos and rotation from the "objGeometryIn"
             SetZHeightAndLayer(objECAD, objGeometryIn, objInstance, zMax, zMin, IsAssy)
 
-            If ApplyOffset = True Then
-                ' The origin coordinate system, read in the assembly, already holds the whole turn.
+            If IsAssy = True Then
+                ' The outline is read in the assembly: it is taken back about the component's origin
+                ' and turn, where the instance stands, before its origin coordinate system is applied.
+                Dim Turn As Double = objGeometryIn.Shape.Rotation
+                ModeltoGlobalCoords2(objCurrentComponent, xPos, yPos, 0.0, True)
                 objGeometryIn.Shape.Rotation = 0.0
+                ApplyUserDefinedOffsetXY(objGeometryIn.Shape, xPos, yPos, Turn, False)
+                objGeometryIn.Shape.Rotation = Turn
+            End If
+            If ApplyOffset = True Then
                 ApplyUserDefinedOffsetXY(objGeometryIn.Shape, xOffset, yOffset, RotOffset, UpsideDown)
             End If
             ' The instance copies position and rotation before the component shape is zeroed

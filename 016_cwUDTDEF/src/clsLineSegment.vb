@@ -183,9 +183,11 @@ Public Class clsLineSegment
         Next
     End Sub
 
-    ''' <summary>Angle in degrees (0 to 360) of the direction from the first to the second point.</summary>
+    ''' <summary>Angle in degrees (0 to 360) from the negative X axis, turning clockwise, to the direction from the
+    ''' first to the second point, i.e. 180 less that direction's angle: a component's turn and a slot's angle are
+    ''' read back from it.</summary>
     Public Function AbsAngle() As Double
-        Dim a As Double = Math.Atan2(y2 - y1, x2 - x1) * 180 / Math.PI
+        Dim a As Double = Math.Atan2(y2 - y1, x1 - x2) * 180 / Math.PI
         If a < 0 Then a += 360
         Return a
     End Function

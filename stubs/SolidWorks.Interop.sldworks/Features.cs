@@ -209,21 +209,12 @@ namespace SolidWorks.Interop.sldworks
         public object GetSketchPoints() { return Points.Cast<object>().ToArray(); }
     }
 
-    /// <summary>A coordinate system; while its selections are accessed through a component, its transform is given in the assembly.</summary>
+    /// <summary>A coordinate system; its transform is given in its part's own space, also when the part is placed in an assembly.</summary>
     public class CoordinateSystemFeatureData
     {
         internal double[] Data = MathHelp.Identity();
-        private Component2 context;
-        public object Transform
-        {
-            get
-            {
-                var t = new MathTransform(Data);
-                return context == null ? t : t.Multiply(context.Transform2);
-            }
-        }
-        public bool AccessSelections(object topDoc, object component) { context = component as Component2; return true; }
-        public void ReleaseSelectionAccess() { context = null; }
+        public object Transform { get { return new MathTransform(Data); } }
+        public void ReleaseSelectionAccess() { }
     }
 
     /// <summary>A pattern: one transform per copy, some copies skipped.</summary>

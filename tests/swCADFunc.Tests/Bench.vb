@@ -5,8 +5,8 @@ Imports SolidWorks.Interop.sldworks
 ''' <summary>
 ''' The host stand-in with the CAD functions connected to it, a temporary folder for the parts, and
 ''' a small board made by the test: a 100 x 60 mm outline 1.6 mm thick with one 3.2 mm hole at
-''' (10, 10), a resistor package placed twice (R1 at (30, 20), R2 at (50, 40) turned 90 degrees)
-''' and a capacitor package placed once (C1 at (70, 30)), all on top.
+''' (10, 10), a resistor package placed twice on top (R1 at (30, 20), R2 at (50, 40) turned 270
+''' degrees) and a capacitor package placed once on the bottom (C1 at (70, 30)).
 ''' </summary>
 Public Class Bench
     Implements IDisposable
@@ -76,13 +76,14 @@ Public Class Bench
         Dim objRing As clsLineSegment = objDrill.AddLineSegment(clsLineSegment.enumsegType.Circle)
         objRing.Diameter = 3.2
 
-        AddPackage(objBoard, "RES0603", 2, 1, 0.8, {"R1", "R2"}, {30, 50}, {20, 40}, {0, 90})
-        AddPackage(objBoard, "CAP0805", 3, 2, 1.2, {"C1"}, {70}, {30}, {0})
+        AddPackage(objBoard, "RES0603", 2, 1, 0.8, {"R1", "R2"}, {30, 50}, {20, 40}, {0, 270})
+        AddPackage(objBoard, "CAP0805", 3, 2, 1.2, {"C1"}, {70}, {30}, {0}, False)
         Return objRevisions
     End Function
 
     Private Sub AddPackage(ByVal objBoard As clsBoard, ByVal Name As String, ByVal Length As Double, ByVal Width As Double, ByVal Height As Double,
-                           ByVal RefDes() As String, ByVal X() As Double, ByVal Y() As Double, ByVal Rotation() As Double)
+                           ByVal RefDes() As String, ByVal X() As Double, ByVal Y() As Double, ByVal Rotation() As Double,
+                           Optional ByVal OnTop As Boolean = True)
         Dim objPackage As clsComponent = objBoard.AddComponent()
         objPackage.Name = Name
         objPackage.PartNumber = Name
@@ -104,9 +105,9 @@ Public Class Bench
             objPlaced.RefDes = RefDes(i)
             objPlaced.Xpos = X(i)
             objPlaced.Ypos = Y(i)
-            objPlaced.Zpos = Thickness
+            objPlaced.Zpos = If(OnTop, Thickness, 0)
             objPlaced.Rotation = Rotation(i)
-            objPlaced.OnTop = True
+            objPlaced.OnTop = OnTop
         Next
     End Sub
 

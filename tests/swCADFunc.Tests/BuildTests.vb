@@ -10,10 +10,10 @@ Public Class BuildTests
         Bench.Dispose()
     End Sub
 
-    ''' <summary>The translation of a placement in mm and its turn about Z in degrees.</summary>
+    ''' <summary>The translation of a placement in mm and its turn about Z in degrees (0 to 360).</summary>
     Private Shared Function Placement(ByVal objComponent As Component2) As Double()
         Dim t() As Double = CType(objComponent.Transform2.ArrayData, Double())
-        Return {Math.Round(t(9) * 1000, 3), Math.Round(t(10) * 1000, 3), Math.Round(Math.Atan2(t(1), t(0)) * 180 / Math.PI, 3)}
+        Return {Math.Round(t(9) * 1000, 3), Math.Round(t(10) * 1000, 3), Math.Round((Math.Atan2(t(1), t(0)) * 180 / Math.PI + 360) Mod 360, 3)}
     End Function
 
     <Fact>
@@ -38,7 +38,7 @@ Public Class BuildTests
 
         ' Each placement at its position and rotation.
         Assert.Equal({30, 20, 0}, Placement(objPlaced("R1")))
-        Assert.Equal({50, 40, 90}, Placement(objPlaced("R2")))
+        Assert.Equal({50, 40, 270}, Placement(objPlaced("R2")))
         Assert.Equal({70, 30, 0}, Placement(objPlaced("C1")))
     End Sub
 
@@ -67,14 +67,20 @@ Public Class BuildTests
         Dim Placements As Dictionary(Of String, clsInstance) = objBoard.Components.SelectMany(Function(c) c.Instances).ToDictionary(Function(i) i.RefDes)
         Assert.Equal({"C1", "R1", "R2"}, Placements.Keys.OrderBy(Function(k) k))
         Assert.Equal({30, 20, 0}, {Placements("R1").Xpos, Placements("R1").Ypos, Placements("R1").Rotation})
-        Assert.Equal({50, 40, 90}, {Placements("R2").Xpos, Placements("R2").Ypos, Placements("R2").Rotation})
+        Assert.Equal({50, 40, 270}, {Placements("R2").Xpos, Placements("R2").Ypos, Placements("R2").Rotation})
         Assert.Equal({70, 30, 0}, {Placements("C1").Xpos, Placements("C1").Ypos, Placements("C1").Rotation})
-        Assert.True(Placements.Values.All(Function(i) i.OnTop))
+        Assert.Equal({True, True, False}, {Placements("R1").OnTop, Placements("R2").OnTop, Placements("C1").OnTop})
         Assert.Equal("RES0603", Placements("R2").PartNumber)
-        ' The package outline comes back unturned about its origin, also from the turned placement.
+        ' Each package outline comes back unturned about its origin, also from the turned and the bottom
+        ' placement, with the package's height.
         Dim objResistor As clsExtrusion = objBoard.Components.Single(Function(c) c.Name = "RES0603").Shape.Extrusions(0)
-        Assert.Equal({-1, -0.5, 1, 0.5}, {objResistor.LineSegments.Min(Function(l) Math.Round(l.x1, 6)), objResistor.LineSegments.Min(Function(l) Math.Round(l.y1, 6)),
-                                         objResistor.LineSegments.Max(Function(l) Math.Round(l.x1, 6)), objResistor.LineSegments.Max(Function(l) Math.Round(l.y1, 6))})
+        Assert.Equal({-1, -0.5, 1, 0.5, 0, 0.8}, {objResistor.LineSegments.Min(Function(l) Math.Round(l.x1, 6)), objResistor.LineSegments.Min(Function(l) Math.Round(l.y1, 6)),
+                                                 objResistor.LineSegments.Max(Function(l) Math.Round(l.x1, 6)), objResistor.LineSegments.Max(Function(l) Math.Round(l.y1, 6)),
+                                                 objResistor.zMin, objResistor.zMax})
+        Dim objCapacitor As clsExtrusion = objBoard.Components.Single(Function(c) c.Name = "CAP0805").Shape.Extrusions(0)
+        Assert.Equal({-1.5, -1, 1.5, 1, 0, 1.2}, {objCapacitor.LineSegments.Min(Function(l) Math.Round(l.x1, 6)), objCapacitor.LineSegments.Min(Function(l) Math.Round(l.y1, 6)),
+                                                 objCapacitor.LineSegments.Max(Function(l) Math.Round(l.x1, 6)), objCapacitor.LineSegments.Max(Function(l) Math.Round(l.y1, 6)),
+                                                 objCapacitor.zMin, objCapacitor.zMax})
     End Sub
 
     <Fact>
@@ -91,7 +97,7 @@ Public Class BuildTests
         Dim objPlaced As Dictionary(Of String, Component2) = Bench.Placed(objAssembly)
         Assert.Equal({"", "R1", "R2"}, objPlaced.Keys.OrderBy(Function(k) k))
         Assert.Equal({35, 45, 0}, Placement(objPlaced("R1")))
-        Assert.Equal({50, 40, 90}, Placement(objPlaced("R2")))
+        Assert.Equal({50, 40, 270}, Placement(objPlaced("R2")))
 
         ' A reference designator that is not in the assembly is neither moved nor deleted.
         objResistor.Instances(0).RefDes = "R9"
