@@ -260,6 +260,65 @@ namespace EDMD.Tests
             AssertDrilledHoles(LoadedBoard(RoundTrip3x(back, "H2.idx")));
         }
 
+        private static clsECADRevisions WithKeepouts(clsECADRevisions revs, clsBaseComponent.ComponentType[] kinds)
+        {
+            foreach (clsBaseComponent.ComponentType kind in kinds)
+                AddKeepout(revs.objECAD.Boards[0], kind);
+            return revs;
+        }
+
+        private clsECADRevisions RoundTripNewest(clsECADRevisions revs, string name)
+        {
+            clsImportError[] errors = null;
+            clsECADRevisions current = null;
+            string lastChange = "";
+            string file = Path.Combine(Directory.CreateDirectory(Path.Combine(folder, name)).FullName, "BRD1.idx");
+            Assert.True(LORRELIO.EDMDMain.FromUDT("BRD1", revs, -1, LORRELIO.EDMDBase.UnitsEnum.Metric, LORRELIO.EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM",
+                LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", false).Save(file, true, false, LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", true));
+            LORRELIO.EDMDMain loaded = LORRELIO.EDMDMain.Load(file, ".", ref errors, null);
+            return LORRELIO.EDMDMain.ToUDTAll(file, ".", ref errors, loaded, false, ref current, ref lastChange, true);
+        }
+
+        /// <summary>
+        /// One keep-out of each kind a dialect carries comes back in its own list. Not carried: in 2.x component
+        /// keep-ins and keep-outs (read back as plain ones) and silkscreen keep-outs; in 3.x keep-ins, test point
+        /// and silkscreen keep-outs; in the newest dialect (both writers) keep-ins, route and silkscreen keep-outs;
+        /// in none hole or solder mask keep-outs.
+        /// </summary>
+        [Fact]
+        public void EachKeepoutKindComesBackInItsOwnList()
+        {
+            var lists = new System.Collections.Generic.Dictionary<clsBaseComponent.ComponentType, Func<clsBoard, clsKeepout[]>>
+            {
+                { clsBaseComponent.ComponentType.RouteKeepIn, b => b.RouteKeepIns },
+                { clsBaseComponent.ComponentType.RouteKeepOut, b => b.RouteKeepOuts },
+                { clsBaseComponent.ComponentType.CompKeepOut, b => b.CompKeepOuts },
+                { clsBaseComponent.ComponentType.ViaKeepOut, b => b.ViaKeepOuts },
+                { clsBaseComponent.ComponentType.TraceKeepOut, b => b.TraceKeepOuts },
+                { clsBaseComponent.ComponentType.TestPointKeepOut, b => b.TestPKeepOuts },
+            };
+            clsBaseComponent.ComponentType[] kinds2x = { clsBaseComponent.ComponentType.RouteKeepIn, clsBaseComponent.ComponentType.RouteKeepOut,
+                clsBaseComponent.ComponentType.ViaKeepOut, clsBaseComponent.ComponentType.TraceKeepOut, clsBaseComponent.ComponentType.TestPointKeepOut };
+            clsBaseComponent.ComponentType[] kinds3x = { clsBaseComponent.ComponentType.RouteKeepOut, clsBaseComponent.ComponentType.CompKeepOut,
+                clsBaseComponent.ComponentType.ViaKeepOut, clsBaseComponent.ComponentType.TraceKeepOut };
+            clsBaseComponent.ComponentType[] kindsNew = { clsBaseComponent.ComponentType.CompKeepOut, clsBaseComponent.ComponentType.ViaKeepOut,
+                clsBaseComponent.ComponentType.TraceKeepOut, clsBaseComponent.ComponentType.TestPointKeepOut };
+
+            clsBoard board2x = LoadedBoard(RoundTrip2x(WithKeepouts(Board(clsBaseComponent.ComponentType.Area, clsBaseComponent.ComponentType.Part), kinds2x), "KO2x.idx"));
+            clsBoard board3x = LoadedBoard(RoundTrip3x(WithKeepouts(Board(clsBaseComponent.ComponentType.Board_Fill, clsBaseComponent.ComponentType.Component), kinds3x), "KO3x.idx"));
+            clsBoard boardNew = LoadedBoard(RoundTripNewest(WithKeepouts(Board(clsBaseComponent.ComponentType.enBoard, clsBaseComponent.ComponentType.enComponent), kindsNew), "newWriter"));
+            cwOPTDEF.clsOptions.Instance.UseNewIDX3Project = false;
+            clsBoard boardOld = LoadedBoard(RoundTripNewest(WithKeepouts(Board(clsBaseComponent.ComponentType.enBoard, clsBaseComponent.ComponentType.enComponent), kindsNew), "oldWriter"));
+            cwOPTDEF.clsOptions.Instance.UseNewIDX3Project = true;
+
+            foreach (var dialect in new[] { Tuple.Create(board2x, kinds2x), Tuple.Create(board3x, kinds3x), Tuple.Create(boardNew, kindsNew), Tuple.Create(boardOld, kindsNew) })
+            {
+                foreach (clsBaseComponent.ComponentType kind in dialect.Item2)
+                    AssertKeepout(lists[kind](dialect.Item1));
+                Assert.Equal(dialect.Item2.Length, dialect.Item1.nKeepouts);
+            }
+        }
+
         [Fact]
         public void ChangeFileIsAppliedOnTheBaseline()
         {

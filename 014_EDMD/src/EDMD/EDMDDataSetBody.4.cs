@@ -576,12 +576,14 @@ namespace EDMD
 					return "Via";
 				case clsBaseComponent.ComponentType.TRACE_KEEPOUT:
 					return "Trace";
+				case clsBaseComponent.ComponentType.RouteKeepIn:
 				case clsBaseComponent.ComponentType.ROUTE:
 					return "Route";
 				case clsBaseComponent.ComponentType.ROUTE_KEEPOUT:
 					return "Route";
 				case clsBaseComponent.ComponentType.SILK_SCREEN:
 					return "Silk";
+				case clsBaseComponent.ComponentType.TestPointKeepOut:
 				case clsBaseComponent.ComponentType.TEST_POINT:
 					return "TestPoint";
 				case clsBaseComponent.ComponentType.HOLE_OBSTRUCT:

@@ -236,7 +236,7 @@ namespace EDMD
                                 definitionId = AddKeepOut(geometry, shape.id);
                                 definitionType = "KEEPOUT";
                                 break;
-                            case clsBaseComponent.ComponentType.TRACE:
+                            case clsBaseComponent.ComponentType.TraceKeepOut:
                                 definitionId = AddKeepOut(geometry, shape.id);
                                 definitionType = "KEEPOUT";
                                 break;

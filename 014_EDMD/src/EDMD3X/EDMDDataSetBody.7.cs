@@ -262,7 +262,7 @@ namespace EDMD3X
                     returnString = "ComponentPlacement";
                     break;
 
-                case clsComponent.ComponentType.Via:
+                case clsComponent.ComponentType.ViaKeepOut:
                     returnString = "Via";
                     break;
 
@@ -274,6 +274,7 @@ namespace EDMD3X
                     returnString = "Route";
                     break;
 
+                case clsComponent.ComponentType.Route_KO:
                 case clsComponent.ComponentType.ROUTE_OBSTRUCT:
                     returnString = "Route";
                     break;

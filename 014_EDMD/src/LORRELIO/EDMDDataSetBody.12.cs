@@ -274,6 +274,10 @@ namespace LORRELIO
                                 }
 	                            break;
 
+                            case cwUDTDEF.clsBaseComponent.ComponentType.enPlacementKeepout:
+                            case cwUDTDEF.clsBaseComponent.ComponentType.enViaKeepout:
+                            case cwUDTDEF.clsBaseComponent.ComponentType.enTraceKeepout:
+                            case cwUDTDEF.clsBaseComponent.ComponentType.enTestPointKeepout:
                             case cwUDTDEF.clsBaseComponent.ComponentType.cwBookKeepOut:
                             case cwUDTDEF.clsBaseComponent.ComponentType.cwBodyKeepOut:
                             case cwUDTDEF.clsBaseComponent.ComponentType.cwSurfaceKeepOut:

@@ -330,6 +330,10 @@ namespace LORRELIO
                                 itemId = AddKeepIn(geometry, objShapeElement.id);
                                 itemType = "KEEPOUT";
                                 break;
+                            case clsBaseComponent.ComponentType.enPlacementKeepout:
+                            case clsBaseComponent.ComponentType.enViaKeepout:
+                            case clsBaseComponent.ComponentType.enTraceKeepout:
+                            case clsBaseComponent.ComponentType.enTestPointKeepout:
                             case clsBaseComponent.ComponentType.enKeepout:
                                 itemId = AddKeepOut(geometry, objShapeElement.id);
                                 itemType = "KEEPOUT";
