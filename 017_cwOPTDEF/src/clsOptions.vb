@@ -28,8 +28,8 @@ Partial Public Class clsOptions
     Public Enum enmOrientation
         NotSpecified = 0
         Top = 1
-        Side = 2
-        Front = 3
+        Front = 2
+        Side = 3
     End Enum
 
     ''' <summary>How EDMD files are exchanged (EDMDCommunication).</summary>
