@@ -250,14 +250,14 @@ Partial Public Class clsSWFunc
                 xTemp = 0
                 yTemp = 1
                 zTemp = 0
-            Case cwUDTDEF.clsComponent.enmOrientation.Side
+            Case cwUDTDEF.clsComponent.enmOrientation.Front
                 xPos = 0
                 yPos = 0
                 zPos = 0
                 xTemp = 0
                 yTemp = 0
                 zTemp = -1
-            Case cwUDTDEF.clsComponent.enmOrientation.Front
+            Case cwUDTDEF.clsComponent.enmOrientation.Side
                 xPos = 0
                 yPos = 0
                 zPos = 0
