@@ -11,8 +11,6 @@ namespace cwPropertiesCtl
     /// </summary>
     public class ctlBoard : ctlPropertiesBase
     {
-        /// <summary>Raised after edits were written into the latest revision, so the board is redrawn.</summary>
-        public event RecalculatedEventHandler Recalculated;
         /// <summary>A message for the status bar: Type 1 is a warning, 2 an error.</summary>
         public event SendMessageEventHandler SendMessage;
 
@@ -92,7 +90,7 @@ namespace cwPropertiesCtl
             ClearDirty();
             SendMessage?.Invoke("", 0);
             if (Recalculate && RevisionType == 0)
-                Recalculated?.Invoke();
+                RaiseRecalculated();
         }
 
         protected override void ApplyChanges()

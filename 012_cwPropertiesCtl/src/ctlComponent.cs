@@ -50,8 +50,6 @@ namespace cwPropertiesCtl
         public event GetElectronicPhysicalComponentEventHandler GetElectronicPhysicalComponent;
         /// <summary>Raised when the user changed a custom property value of a library component.</summary>
         public event SetNewCustomPropertValueInDatabaseEventHandler SetNewCustomPropertValueInDatabase;
-        /// <summary>Raised after edits were written into the component, so the board is redrawn.</summary>
-        public event RecalculatedEventHandler Recalculated;
         /// <summary>Raised when the user changes a field.</summary>
         public event FieldChangedEventHandler FieldChanged;
 
@@ -443,7 +441,7 @@ namespace cwPropertiesCtl
             if (objComponent == null)
                 return;
             UpdateComponentObject();
-            Recalculated?.Invoke();
+            RaiseRecalculated();
         }
 
         /// <summary>Writes the user's edits, if any, into the component shown.</summary>

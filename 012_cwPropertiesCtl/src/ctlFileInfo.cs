@@ -9,9 +9,6 @@ namespace cwPropertiesCtl
     /// </summary>
     public class ctlFileInfo : ctlPropertiesBase
     {
-        /// <summary>Raised after edits were written into the latest revision, so the tree is refreshed.</summary>
-        public event RecalculatedEventHandler Recalculated;
-
         private clsECADRevisions objRevisions;
         internal readonly TextBox txtFile, txtLibrary, txtFormat, txtUnits, txtBoardName, txtTitle, txtVersion,
             txtApplication, txtVendor, txtCreated, txtRevisions;
@@ -60,13 +57,14 @@ namespace cwPropertiesCtl
         /// </summary>
         public void SaveUDT(clsECADRevisions RevisionsIn, int RevisionType = 0)
         {
-            if (objRevisions == null || !IsDirty || RevisionsIn != objRevisions)
-                return;
+            SaveShown(objRevisions, RevisionsIn, RevisionType);
+        }
+
+        protected override void Write()
+        {
             objRevisions.BoardName = txtBoardName.Text;
             objRevisions.Title = txtTitle.Text;
             ClearDirty();
-            if (RevisionType == 0)
-                Recalculated?.Invoke();
         }
 
         private static string UnitName(clsECADRevisions.IDFUnits Units)

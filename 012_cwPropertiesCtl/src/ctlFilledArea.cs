@@ -9,9 +9,6 @@ namespace cwPropertiesCtl
     /// </summary>
     public class ctlFilledArea : ctlPropertiesBase
     {
-        /// <summary>Raised after edits were written into the latest revision, so the board is redrawn.</summary>
-        public event RecalculatedEventHandler Recalculated;
-
         private clsFilledArea objArea;
         internal readonly TextBox txtName, txtID, txtLayer, txtArea, txtHeight, txtSide;
 
@@ -51,22 +48,15 @@ namespace cwPropertiesCtl
         public void SaveUDT(clsRevision TargetIn, int Index, int RevisionType = 0)
         {
             clsBoard board = FirstBoard(TargetIn);
-            if (objArea == null || !IsDirty || ItemAt(board == null ? null : board.FilledAreas, Index) != objArea)
-                return;
-            Write();
-            if (RevisionType == 0)
-                Recalculated?.Invoke();
+            SaveShown(objArea, ItemAt(board == null ? null : board.FilledAreas, Index), RevisionType);
         }
 
         protected override void ApplyChanges()
         {
-            if (objArea == null || !IsDirty)
-                return;
-            Write();
-            Recalculated?.Invoke();
+            SaveShown(objArea, objArea);
         }
 
-        private void Write()
+        protected override void Write()
         {
             objArea.Name = txtName.Text;
             objArea.Height = ReadNum(txtHeight, objArea.Height);

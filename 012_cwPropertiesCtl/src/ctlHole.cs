@@ -11,8 +11,6 @@ namespace cwPropertiesCtl
     /// </summary>
     public class ctlHole : ctlPropertiesBase
     {
-        /// <summary>Raised after edits were written into the hole, so the board is redrawn.</summary>
-        public event RecalculatedEventHandler Recalculated;
         /// <summary>Raised when a save changed the hole's name, so the tree shows the new one.</summary>
         public event UpdateHoleNameEventHandler UpdateHoleName;
 
@@ -62,8 +60,16 @@ namespace cwPropertiesCtl
         /// <summary>Writes the edits into the hole shown.</summary>
         public void SaveUDT()
         {
-            if (objHole == null || !IsDirty)
-                return;
+            SaveShown(objHole, objHole);
+        }
+
+        protected override void ApplyChanges()
+        {
+            SaveUDT();
+        }
+
+        protected override void Write()
+        {
             string oldName = objHole.customName ?? "";
             objHole.customName = txtName.Text;
             double diameter = ReadNum(txtDiameter, ShapeDiameter(objHole.Shape));
@@ -77,12 +83,6 @@ namespace cwPropertiesCtl
             ClearDirty();
             if (oldName != objHole.customName)
                 UpdateHoleName?.Invoke();
-            Recalculated?.Invoke();
-        }
-
-        protected override void ApplyChanges()
-        {
-            SaveUDT();
         }
     }
 }

@@ -12,8 +12,11 @@ namespace cwPropertiesCtl
     /// </summary>
     public class ctlInstance : ctlPropertiesBase
     {
-        /// <summary>Raised after edits were written, with True when the reference designator changed.</summary>
-        public event InstanceRecalculatedEventHandler Recalculated;
+        /// <summary>
+        /// Raised after edits were written, with True when the reference designator changed; stands in
+        /// for the panels' Recalculated, which this panel does not raise.
+        /// </summary>
+        public new event InstanceRecalculatedEventHandler Recalculated;
         /// <summary>Raised on a load that asks for it, so the board window drops its selected instances.</summary>
         public event ClearSelectedInstancesEventHandler ClearSelectedInstances;
         /// <summary>Raised when the user changes a field.</summary>
@@ -86,7 +89,7 @@ namespace cwPropertiesCtl
         {
             if (objInstance == null)
                 return;
-            bool refDesChanged = Write();
+            bool refDesChanged = WriteFields();
             if (Recalculate)
                 Recalculated?.Invoke(refDesChanged);
         }
@@ -96,7 +99,7 @@ namespace cwPropertiesCtl
         {
             if (objInstance == null || !IsDirty)
                 return;
-            Recalculated?.Invoke(Write());
+            Recalculated?.Invoke(WriteFields());
         }
 
         protected override void ApplyChanges()
@@ -110,7 +113,7 @@ namespace cwPropertiesCtl
         }
 
         /// <summary>Writes the fields; True when the reference designator changed.</summary>
-        private bool Write()
+        private bool WriteFields()
         {
             bool refDesChanged = objInstance.RefDes != txtRefDes.Text;
             objInstance.RefDes = txtRefDes.Text;

@@ -9,9 +9,6 @@ namespace cwPropertiesCtl
     /// </summary>
     public class ctlLayer : ctlPropertiesBase
     {
-        /// <summary>Raised after edits were written into the latest revision, so the tree is refreshed.</summary>
-        public event RecalculatedEventHandler Recalculated;
-
         private clsLayer objLayer;
         internal readonly TextBox txtName, txtNumber, txtType, txtHeight, txtLower, txtUpper, txtConductive;
         internal readonly CheckBox chkVisible;
@@ -61,22 +58,15 @@ namespace cwPropertiesCtl
         /// </summary>
         public void SaveUDT(clsRevision TargetIn, int Index, int RevisionType = 0)
         {
-            if (objLayer == null || !IsDirty || LayerAt(TargetIn, Index) != objLayer)
-                return;
-            Write();
-            if (RevisionType == 0)
-                Recalculated?.Invoke();
+            SaveShown(objLayer, LayerAt(TargetIn, Index), RevisionType);
         }
 
         protected override void ApplyChanges()
         {
-            if (objLayer == null || !IsDirty)
-                return;
-            Write();
-            Recalculated?.Invoke();
+            SaveShown(objLayer, objLayer);
         }
 
-        private void Write()
+        protected override void Write()
         {
             objLayer.name = txtName.Text;
             objLayer.height = ReadNum(txtHeight, objLayer.height);

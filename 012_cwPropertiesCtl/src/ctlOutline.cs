@@ -10,9 +10,6 @@ namespace cwPropertiesCtl
     /// </summary>
     public class ctlOutline : ctlPropertiesBase
     {
-        /// <summary>Raised after edits were written into the latest revision, so the board is redrawn.</summary>
-        public event RecalculatedEventHandler Recalculated;
-
         private clsKeepout objKeepout;
         internal readonly TextBox txtName, txtID, txtKind, txtHeight, txtOwner, txtArea;
         internal readonly ComboBox cboLayers, cboSide;
@@ -83,22 +80,15 @@ namespace cwPropertiesCtl
         public void SaveUDT(clsRevision TargetIn, clsPropertiesCB.eCADCompType TypeIn, int Index, int RevisionType = 0)
         {
             clsBoard board = FirstBoard(TargetIn);
-            if (objKeepout == null || !IsDirty || board == null || ItemAt(board.EntitiesOfNode(TypeIn.ToString()), Index) != objKeepout)
-                return;
-            Write();
-            if (RevisionType == 0)
-                Recalculated?.Invoke();
+            SaveShown(objKeepout, board == null ? null : ItemAt(board.EntitiesOfNode(TypeIn.ToString()), Index), RevisionType);
         }
 
         protected override void ApplyChanges()
         {
-            if (objKeepout == null || !IsDirty)
-                return;
-            Write();
-            Recalculated?.Invoke();
+            SaveShown(objKeepout, objKeepout);
         }
 
-        private void Write()
+        protected override void Write()
         {
             objKeepout.Name = txtName.Text;
             if (cboLayers.SelectedIndex >= 0)

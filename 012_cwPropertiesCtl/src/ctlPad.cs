@@ -8,9 +8,6 @@ namespace cwPropertiesCtl
     /// </summary>
     public class ctlPad : ctlPropertiesBase
     {
-        /// <summary>Raised after edits were written into the latest revision, so the board is redrawn.</summary>
-        public event RecalculatedEventHandler Recalculated;
-
         private clsPad objPad;
         internal readonly TextBox txtName, txtID, txtPin, txtLayer, txtX, txtY, txtRotation;
         internal readonly ComboBox cboSide;
@@ -55,22 +52,15 @@ namespace cwPropertiesCtl
         public void SaveUDT(clsRevision TargetIn, int Index, int RevisionType = 0)
         {
             clsBoard board = FirstBoard(TargetIn);
-            if (objPad == null || !IsDirty || ItemAt(board == null ? null : board.Pads, Index) != objPad)
-                return;
-            Write();
-            if (RevisionType == 0)
-                Recalculated?.Invoke();
+            SaveShown(objPad, ItemAt(board == null ? null : board.Pads, Index), RevisionType);
         }
 
         protected override void ApplyChanges()
         {
-            if (objPad == null || !IsDirty)
-                return;
-            Write();
-            Recalculated?.Invoke();
+            SaveShown(objPad, objPad);
         }
 
-        private void Write()
+        protected override void Write()
         {
             objPad.Name = txtName.Text;
             objPad.Xpos = ReadNum(txtX, objPad.Xpos);

@@ -25,6 +25,8 @@ namespace cwPropertiesCtl
     {
         /// <summary>Raised by the Close button.</summary>
         public event CloseControlEventHandler CloseControl;
+        /// <summary>Raised after edits were written into the latest revision, so the board or the tree is redrawn.</summary>
+        public event RecalculatedEventHandler Recalculated;
 
         protected readonly Panel pnlCaption;
         protected readonly PictureBox picCaption;
@@ -185,6 +187,30 @@ namespace cwPropertiesCtl
         /// <summary>Called by the Apply button: writes the fields back into the item shown.</summary>
         protected virtual void ApplyChanges()
         {
+        }
+
+        /// <summary>Writes the fields into the item shown and marks the panel clean.</summary>
+        protected virtual void Write()
+        {
+        }
+
+        /// <summary>
+        /// Writes the edits when an item is shown, the user changed a field and Found, the item a save
+        /// names, is the one Shown; then raises Recalculated when RevisionType is 0 (a save into the
+        /// latest revision; 1 stands for an earlier one).
+        /// </summary>
+        protected void SaveShown(object Shown, object Found, int RevisionType = 0)
+        {
+            if (Shown == null || !IsDirty || Found != Shown)
+                return;
+            Write();
+            if (RevisionType == 0)
+                RaiseRecalculated();
+        }
+
+        protected void RaiseRecalculated()
+        {
+            Recalculated?.Invoke();
         }
 
         /// <summary>Starts filling the fields: changes made now are not the user's.</summary>

@@ -9,9 +9,6 @@ namespace cwPropertiesCtl
     /// </summary>
     public class ctlText : ctlPropertiesBase
     {
-        /// <summary>Raised after edits were written into the latest revision, so the board is redrawn.</summary>
-        public event RecalculatedEventHandler Recalculated;
-
         private clsNote objNote;
         internal readonly TextBox txtText, txtFont, txtHeight, txtLength, txtX, txtY, txtRotation;
         internal readonly ComboBox cboSide;
@@ -56,22 +53,15 @@ namespace cwPropertiesCtl
         public void SaveUDT(clsRevision TargetIn, int Index, int RevisionType = 0)
         {
             clsBoard board = FirstBoard(TargetIn);
-            if (objNote == null || !IsDirty || ItemAt(board == null ? null : board.Notes, Index) != objNote)
-                return;
-            Write();
-            if (RevisionType == 0)
-                Recalculated?.Invoke();
+            SaveShown(objNote, ItemAt(board == null ? null : board.Notes, Index), RevisionType);
         }
 
         protected override void ApplyChanges()
         {
-            if (objNote == null || !IsDirty)
-                return;
-            Write();
-            Recalculated?.Invoke();
+            SaveShown(objNote, objNote);
         }
 
-        private void Write()
+        protected override void Write()
         {
             objNote.Text = txtText.Text;
             objNote.Font = txtFont.Text;

@@ -9,9 +9,6 @@ namespace cwPropertiesCtl
     /// </summary>
     public class ctlTrace : ctlPropertiesBase
     {
-        /// <summary>Raised after edits were written into the latest revision, so the board is redrawn.</summary>
-        public event RecalculatedEventHandler Recalculated;
-
         private clsTrace objTrace;
         internal readonly TextBox txtName, txtID, txtLayer, txtWidth, txtLength, txtSegments, txtHeight;
 
@@ -53,22 +50,15 @@ namespace cwPropertiesCtl
         public void SaveUDT(clsRevision TargetIn, int Index, int RevisionType = 0)
         {
             clsBoard board = FirstBoard(TargetIn);
-            if (objTrace == null || !IsDirty || ItemAt(board == null ? null : board.Traces, Index) != objTrace)
-                return;
-            Write();
-            if (RevisionType == 0)
-                Recalculated?.Invoke();
+            SaveShown(objTrace, ItemAt(board == null ? null : board.Traces, Index), RevisionType);
         }
 
         protected override void ApplyChanges()
         {
-            if (objTrace == null || !IsDirty)
-                return;
-            Write();
-            Recalculated?.Invoke();
+            SaveShown(objTrace, objTrace);
         }
 
-        private void Write()
+        protected override void Write()
         {
             objTrace.Name = txtName.Text;
             double width = ReadNum(txtWidth, LineWidth(objTrace.Shape));

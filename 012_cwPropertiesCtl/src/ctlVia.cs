@@ -9,9 +9,6 @@ namespace cwPropertiesCtl
     /// </summary>
     public class ctlVia : ctlPropertiesBase
     {
-        /// <summary>Raised after edits were written into the latest revision, so the board is redrawn.</summary>
-        public event RecalculatedEventHandler Recalculated;
-
         private clsVia objVia;
         internal readonly TextBox txtName, txtID, txtX, txtY, txtDiameter, txtFromLayer, txtToLayer, txtHeight;
 
@@ -65,22 +62,15 @@ namespace cwPropertiesCtl
         public void SaveUDT(clsRevision TargetIn, int Index, int RevisionType = 0)
         {
             clsBoard board = FirstBoard(TargetIn);
-            if (objVia == null || !IsDirty || ItemAt(board == null ? null : board.Vias, Index) != objVia)
-                return;
-            Write();
-            if (RevisionType == 0)
-                Recalculated?.Invoke();
+            SaveShown(objVia, ItemAt(board == null ? null : board.Vias, Index), RevisionType);
         }
 
         protected override void ApplyChanges()
         {
-            if (objVia == null || !IsDirty)
-                return;
-            Write();
-            Recalculated?.Invoke();
+            SaveShown(objVia, objVia);
         }
 
-        private void Write()
+        protected override void Write()
         {
             objVia.Name = txtName.Text;
             objVia.Xpos = ReadNum(txtX, objVia.Xpos);

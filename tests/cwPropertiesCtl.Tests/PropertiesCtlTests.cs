@@ -117,6 +117,60 @@ public class PropertiesCtlTests
     }
 
     [Fact]
+    public void PadPanelRedrawsOnlyAfterASaveIntoTheLatestRevision()
+    {
+        clsBoard board;
+        clsRevision revision = NewRevision(out board);
+        board.AddPad();
+        clsPad pad = board.AddPad();
+
+        using (ctlPad panel = new ctlPad())
+        {
+            int recalculated = 0;
+            panel.Recalculated += () => recalculated++;
+            Assert.True(panel.LoadUDT(revision, 1));
+
+            panel.txtName.Text = "P1";
+            panel.SaveUDT(revision, 0);
+            Assert.NotEqual("P1", pad.Name);
+            Assert.True(panel.IsDirty);
+
+            panel.SaveUDT(revision, 1, 1);
+            Assert.Equal("P1", pad.Name);
+            Assert.False(panel.IsDirty);
+            Assert.Equal(0, recalculated);
+
+            panel.txtName.Text = "P2";
+            panel.SaveUDT(revision, 1);
+            Assert.Equal("P2", pad.Name);
+            Assert.Equal(1, recalculated);
+            panel.SaveUDT(revision, 1);
+            Assert.Equal(1, recalculated);
+        }
+    }
+
+    [Fact]
+    public void InstancePanelTellsWhetherTheReferenceDesignatorChanged()
+    {
+        clsBoard board;
+        clsRevision revision = NewRevision(out board);
+        clsInstance instance = board.AddComponent().AddInstance();
+        instance.RefDes = "R1";
+
+        using (ctlInstance panel = new ctlInstance())
+        {
+            bool? refDesChanged = null;
+            panel.Recalculated += changed => refDesChanged = changed;
+            Assert.True(panel.LoadObjECAD(revision, 0, 0, false, false));
+
+            panel.txtRefDes.Text = "R2";
+            panel.SaveObjECAD();
+            Assert.Equal("R2", instance.RefDes);
+            Assert.True(refDesChanged);
+        }
+    }
+
+    [Fact]
     public void GroupPanelListsAGroupAndRaisesSelectComponent()
     {
         clsBoard board;
