@@ -42,7 +42,7 @@ Partial Public Class clsSWFunc
     ''' </summary>
     ''' <returns>the Revisions object</returns>
     ''' <remarks></remarks>
-    Public Function ExportAssembly(ByRef Success As Boolean, ByVal Lightweight As Boolean, Optional ByRef IsBoardPresent As Boolean = True) As clsECADRevisions
+    Public Function ExportAssembly(ByRef Success As Boolean, Optional ByVal Lightweight As Boolean = False, Optional ByRef IsBoardPresent As Boolean = True) As clsECADRevisions
 
         Dim oRevisions As New clsECADRevisions
         oRevisions.Revisions(0).Owner = clsRevision.RevisionOwner.cwX

@@ -1,5 +1,6 @@
 Imports cwDPIHelper
 Imports cwUDTDEF
+Imports cwUDTDEF.clsECADRevisions
 Imports swCADFunc
 Imports cwOptions
 

@@ -23,7 +23,7 @@ Partial Public Class frmCWMain
         Dim lvr As ListViewItem
 
         'Check if keepout was moved
-        If (tmpKeepout.Instances(0).Changed And clsComponentInstance.eCompChanged.ccLocation) Then
+        If (tmpKeepout.Instances(0).Changed And clsInstance.InstanceChanged.MOVED) Then
             lvr = New ListViewItem
 
             lvr.Text = tmpKeepout.Name
@@ -80,7 +80,7 @@ Partial Public Class frmCWMain
         End If
 
 
-        If (tmpKeepout.Instances(0).Changed And clsComponentInstance.eCompChanged.ccAdded) Then
+        If (tmpKeepout.Instances(0).Changed And clsInstance.InstanceChanged.ADDED) Then
             lvr = New ListViewItem
 
             lvr.Text = tmpKeepout.Name
@@ -99,7 +99,7 @@ Partial Public Class frmCWMain
             lvResults.Items.Add(lvr)
         End If
 
-        If (tmpKeepout.Instances(0).Changed And clsComponentInstance.eCompChanged.ccDeleted) Then
+        If (tmpKeepout.Instances(0).Changed And clsInstance.InstanceChanged.Deleted) Then
             lvr = New ListViewItem
             lvr.Text = tmpKeepout.Name
             If Obj1View Then
@@ -115,7 +115,7 @@ Partial Public Class frmCWMain
         End If
 
         'Check to see if height was changed
-        If (tmpKeepout.Instances(0).Changed And clsComponentInstance.eCompChanged.ccHeightChanged) Then
+        If (tmpKeepout.Instances(0).Changed And clsInstance.InstanceChanged.HeightChanged) Then
             'Height Changed
             lvr = New ListViewItem
 
@@ -181,7 +181,7 @@ Partial Public Class frmCWMain
     ''' value kept in tvProgress.Tag is read later: 1 enables opening an item by double-click, and
     ''' the Delete key passes it to DeleteSelectedItem to choose which list to reload.
     ''' </summary>
-    Private Sub ShowFeedbackWindow(ByVal WindowUse As Byte, ByVal ShowWindow As Boolean, ByVal ShowProgBar As Boolean, ByVal ClearWindow As Boolean)
+    Private Sub ShowFeedbackWindow(ByVal WindowUse As Byte, Optional ByVal ShowWindow As Boolean = True, Optional ByVal ShowProgBar As Boolean = True, Optional ByVal ClearWindow As Boolean = False)
         'This function is used to show or hide the Child Progress window.
 
         If ShowWindow Then
@@ -231,7 +231,7 @@ Partial Public Class frmCWMain
     End Sub
 
 
-    Private Sub ShowFeedback(ByVal MessageIn As String, ByVal ImageNo As Integer)
+    Private Sub ShowFeedback(ByVal MessageIn As String, Optional ByVal ImageNo As Integer = 0)
         'Show message in feedback window
 
         Dim objNode As DevComponents.AdvTree.Node
@@ -743,16 +743,16 @@ Partial Public Class frmCWMain
 
 #End Region
 
-    Private Sub barProgress_AutoHideChanged(sender As Object, e As System.EventArgs)
+    Private Sub barProgress_AutoHideChanged(sender As Object, e As System.EventArgs) Handles barProgress.AutoHideChanged
         ' Repaints the child form when the auto-hiding progress bar covers or uncovers it.
         If Not objChildForm Is Nothing Then objChildForm.Refresh()
     End Sub
 
-    Private Sub barProgress_AutoHideDisplay(sender As Object, e As DevComponents.DotNetBar.AutoHideDisplayEventArgs)
+    Private Sub barProgress_AutoHideDisplay(sender As Object, e As DevComponents.DotNetBar.AutoHideDisplayEventArgs) Handles barProgress.AutoHideDisplay
         If Not objChildForm Is Nothing Then objChildForm.Refresh()
     End Sub
 
-    Private Sub barProgress_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub barProgress_Click(sender As System.Object, e As System.EventArgs) Handles barProgress.Click
         'Ask user if they want to cancel the build board.
         'If yes blast delete all the rows in the tblRegister, tblRevisions and tblComponentInstances in the database for tblBoards.intBoardID
         If Not objRevisions.objECAD.Boards(0) Is Nothing AndAlso objRevisions.BuildStage > 0 Then

@@ -13,7 +13,7 @@ Partial Public Class frmCWMain
 
 #Region "Docking Methods"
 
-    Private Sub barProgress_Closing(sender As Object, e As DevComponents.DotNetBar.BarClosingEventArgs)
+    Private Sub barProgress_Closing(sender As Object, e As DevComponents.DotNetBar.BarClosingEventArgs) Handles barProgress.Closing
         ' With no board loaded the pane always closes, even while a comparison is running.
         If objRevisions.objECAD.Boards(0) Is Nothing Then
             ClearProgress()
@@ -64,7 +64,7 @@ Partial Public Class frmCWMain
         End If
     End Sub
 
-    Private Sub barCompare_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub barCompare_Click(sender As System.Object, e As System.EventArgs) Handles barCompare.Click
         ' Any stage other than 0 asks before resetting to the initialised stage. The default
         ' button is No.
         If CInt(objRevisions.BuildStage) <> 0 Then

@@ -527,7 +527,7 @@ Partial Public Class frmCWMain
             System.Reflection.Assembly.GetExecutingAssembly)
 
         objMainFormHoleslist = New clsHolesList
-        objOverwriteForm = New frmOverwrite
+        objOverwriteForm = New frmOverwriteBoard("")
         isMainWindowOpen = False
         tempPath = Path.GetTempPath()
         timerFileName = tempPath & "CW_timer.txt"

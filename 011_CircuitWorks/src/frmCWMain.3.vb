@@ -35,7 +35,6 @@ Partial Public Class frmCWMain
     Private WithEvents objOptions As cwOptions.frmOptions
     Private WithEvents obj3DExperiencePanel As swCADFunc.Uc3DEXPPanel
     Private WithEvents btnLogo As DevComponents.DotNetBar.ButtonItem
-    Private Property btnPush As CircuitWorks.CMButton
 
 #Region "API"
 

@@ -33,7 +33,7 @@ Partial Public Class frmCWMain
     'The main form holes list used to compare the holes on the assembly when it's updated
     Private objMainFormHoleslist As New cwUDTDEF.clsHolesList
     'Overwrite form
-    Private objOverwriteForm As New frmOverwrite
+    Private objOverwriteForm As New frmOverwriteBoard("")
     Private objEcadUpdateNotification As frmECADUpdateNotification
     Private isMainWindowOpen As Boolean = False
 

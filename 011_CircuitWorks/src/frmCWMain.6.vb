@@ -36,7 +36,7 @@ Partial Public Class frmCWMain
 		TooltipIn.FooterText = langStr(664)
 	End Sub
 
-	Private Sub RibbonMain_BeforeCustomizeMenuPopup(ByVal sender As Object, ByVal e As DevComponents.DotNetBar.RibbonCustomizeEventArgs)
+	Private Sub RibbonMain_BeforeCustomizeMenuPopup(ByVal sender As Object, ByVal e As DevComponents.DotNetBar.RibbonCustomizeEventArgs) Handles RibbonMain.BeforeCustomizeMenuPopup
 		' Keeps the customize popup so it can be reached after this event returns.
 		QuickAccessPopUp = e.PopupMenu
 	End Sub

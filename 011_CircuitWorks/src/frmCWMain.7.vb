@@ -36,8 +36,6 @@ Imports System.Xml
 Partial Public Class frmCWMain
     Inherits Office2007RibbonForm
 
-    Public Property IsAPICall As Boolean
-
     ''' <summary>
     ''' True for the idx, edmdXML and inputFiles source formats.
     ''' </summary>

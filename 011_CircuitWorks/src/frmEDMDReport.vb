@@ -351,7 +351,7 @@ Public Class frmEDMDReport
                             If Not IsNothing(board) Then
                                 ' A board-level change is shown as one row per extrusion of the
                                 ' board, in place of the instance itself.
-                                For Each boardExt As cwUDTDEF.clsExtrusion In board.Shape.Extrusions()
+                                For Each boardExt As cwUDTDEF.clsExtrusion In board.Shape.Extrusions
                                     AddBoardExtrusionChangeNode(revNode, boardExt)
                                 Next
                             Else

@@ -1,5 +1,14 @@
 Imports cwOPTDEF.clsOptions
 
+''' <summary>The choice for a file that exists; below Use_Existing the file is built again.</summary>
+Public Enum enumOverwrite
+    Not_Asked = 0
+    Overwrite = 1
+    Overwrite_All = 2
+    Use_Existing = 3
+    Cancel_Operation = 4
+End Enum
+
 Public Class frmOverwriteBoard
 
     ''' <summary>
@@ -11,6 +20,13 @@ Public Class frmOverwriteBoard
     ''' 0 for Cancel or closing the window any other way, 1 for Overwrite, 2 for Use Existing.
     ''' </summary>
     Public formReturnVal As Byte = 0
+    ''' <summary>The last choice made (enumOverwrite); callers also set it when no prompt is shown.</summary>
+    Public OverwriteStatus As Integer = enumOverwrite.Not_Asked
+
+    ''' <summary>Names the existing file the prompt is about.</summary>
+    Public Sub SetCaption(ByVal fileName As String)
+        Me.lblCaption.Text = cwLanguage.clsLanguage.langStr(1660, fileName)
+    End Sub
 
     Public Sub New(ByVal fileName As String)
 
@@ -35,6 +51,7 @@ Public Class frmOverwriteBoard
             Instance.Save()
         End If
         formReturnVal = 1
+        OverwriteStatus = enumOverwrite.Overwrite
         Me.Close()
 
     End Sub
@@ -46,6 +63,7 @@ Public Class frmOverwriteBoard
             Instance.Save()
         End If
         formReturnVal = 2
+        OverwriteStatus = enumOverwrite.Use_Existing
         Me.Close()
 
     End Sub
@@ -57,6 +75,7 @@ Public Class frmOverwriteBoard
         Instance.LastOverwriteStatusForBoard = eOverwriteStatus.eCancelToOverwrite
         Instance.Save()
         formReturnVal = 0
+        OverwriteStatus = enumOverwrite.Cancel_Operation
         Me.Close()
 
     End Sub

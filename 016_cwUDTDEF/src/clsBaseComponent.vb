@@ -607,10 +607,13 @@ Public Class clsBaseComponent
         End Set
     End Property
 
-    Public ReadOnly Property nProperties() As Integer
+    Public Property nProperties() As Integer
         Get
             Return Properties.Length
         End Get
+        Set(ByVal value As Integer)
+            ReDim Preserve Properties(Math.Max(value, 0) - 1)
+        End Set
     End Property
 
     ''' <summary>Adds a new placement of this entity and returns it.</summary>

@@ -123,6 +123,11 @@ Public Class clsCWDPIHelper
         Return ToImage(GetResource(resourceManager, baseName))
     End Function
 
+    ''' <summary>The same, where the caller says whether the image stands in a menu (16x16).</summary>
+    Public Function GetImageResource(ByRef resourceManager As ResourceManager, ByVal baseName As String, ByVal actAsMenu As Boolean) As Image
+        Return GetImageResource(resourceManager, baseName, If(actAsMenu, enumImageType.actAsMnu16x16, enumImageType.Normal))
+    End Function
+
     ''' <summary>
     ''' The same, for the resources of a form or control.
     ''' </summary>

@@ -1,0 +1,14 @@
+''' <summary>
+''' The program's start: connects the program to the CAD host, then runs the main window, which
+''' reads the command line (a file to open, /VIEW or /STANDALONE).
+''' </summary>
+Module Program
+
+    <STAThread()>
+    Sub Main()
+        Application.EnableVisualStyles()
+        swCADFunc.clsSWFunc.CreateInstance(CreateObject(cwOPTDEF.clsOptions.OEMProgId))
+        Application.Run(New frmCWMain())
+    End Sub
+
+End Module
