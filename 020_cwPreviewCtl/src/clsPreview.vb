@@ -62,6 +62,8 @@ Public Class clsPreview
 
     Public Sub New()
         DoubleBuffered = True
+        ' The board window sets a transparent back colour; the picture is then drawn on the window colour.
+        SetStyle(ControlStyles.SupportsTransparentBackColor, True)
     End Sub
 
 #Region "Show"
