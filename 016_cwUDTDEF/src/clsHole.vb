@@ -44,6 +44,20 @@ Public Class clsHole
     Public AssociatedPart As String = ""
     Public AssociatedInstance As clsInstance = Nothing
 
+    ''' <summary>Diameter of the hole's first circle, 0 when it has none (filter rules compare it).</summary>
+    Public ReadOnly Property Diameter() As Double
+        Get
+            If Shape Is Nothing Then Return 0
+            For Each objExtrusion As clsExtrusion In Shape.Extrusions
+                If objExtrusion Is Nothing Then Continue For
+                For Each objSegment As clsLineSegment In objExtrusion.LineSegments
+                    If objSegment IsNot Nothing AndAlso objSegment.IsCircle Then Return objSegment.Diameter
+                Next
+            Next
+            Return 0
+        End Get
+    End Property
+
     Public Sub SetSketchId(ByVal IdIn As String)
         SWSketchId = IdIn
     End Sub
