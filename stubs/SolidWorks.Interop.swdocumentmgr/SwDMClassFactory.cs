@@ -23,7 +23,41 @@ namespace SolidWorks.Interop.swdocumentmgr
 
     public class SwDMDocument
     {
+        private readonly System.Collections.Generic.Dictionary<string, string> mProperties = new System.Collections.Generic.Dictionary<string, string>();
         public SwDMConfigurationMgr ConfigurationManager { get { return null; } }
+        /// <summary>The file's own custom property; "" when it has none of that name.</summary>
+        public string GetCustomProperty(string name, out SwDmCustomInfoType type)
+        {
+            type = SwDmCustomInfoType.swDmCustomInfoText;
+            string value;
+            return mProperties.TryGetValue(name, out value) ? value : "";
+        }
+        public bool AddCustomProperty(string name, SwDmCustomInfoType type, string value)
+        {
+            if (mProperties.ContainsKey(name)) return false;
+            mProperties[name] = value;
+            return true;
+        }
+        public bool SetCustomProperty(string name, string value)
+        {
+            if (!mProperties.ContainsKey(name)) return false;
+            mProperties[name] = value;
+            return true;
+        }
+        public SwDmDocumentSaveError Save() { return SwDmDocumentSaveError.swDmDocumentSaveErrorNone; }
+        public void CloseDoc() { }
+    }
+
+    public enum SwDmCustomInfoType
+    {
+        swDmCustomInfoUnknown = 0,
+        swDmCustomInfoText = 2,
+    }
+
+    public enum SwDmDocumentSaveError
+    {
+        swDmDocumentSaveErrorNone = 0,
+        swDmDocumentSaveErrorFail = 1,
     }
 
     public class SwDMConfigurationMgr
