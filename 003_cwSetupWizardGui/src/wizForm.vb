@@ -191,7 +191,8 @@ Public Class wizForm
         End If
 
         Dim target As String = comp.CADPath
-        If destPath <> "" AndAlso sourceExists Then target = Path.Combine(destPath, Path.GetFileName(comp.CADPath))
+        ' The name after the last separator of either kind: the wizard builds paths with "\".
+        If destPath <> "" AndAlso sourceExists Then target = Path.Combine(destPath, comp.CADPath.Substring(comp.CADPath.LastIndexOfAny({"\"c, "/"c}) + 1))
         Dim copyFile As Boolean = Not String.Equals(Path.GetFullPath(target), Path.GetFullPath(comp.CADPath), StringComparison.OrdinalIgnoreCase)
 
         Dim id As Integer = 0
