@@ -223,7 +223,7 @@ Partial Public Class clsSWFunc
 
     End Function
 
-    Public Function SaveOfflineDesktopComponentToPlatform(ByRef objComponent As cwUDTDEF.clsBaseComponent, ByVal IsBoard As Boolean, Optional ByVal intermediateClose As Boolean = False) As Boolean
+    Public Function SaveOfflineDesktopComponentToPlatform(ByRef objComponent As cwUDTDEF.clsBaseComponent, Optional ByVal IsBoard As Boolean = False, Optional ByVal intermediateClose As Boolean = False) As Boolean
         Dim objOpenDcomponent As Boolean = False
         Dim objPLMID As String = ""
         Dim cachePath As String = ""

@@ -381,7 +381,7 @@ Partial Public Class clsSWFunc
     ''' uses Components. Branch 2 does not reset IsSwXDotWorks and branch 1 does not reset
     ''' Is3DEXPConnector, so a flag set by an earlier call stays set.
     ''' </summary>
-    Public Sub GetComponentTableName()
+    Public Function GetComponentTableName() As String
         Dim appType As swApplicationType_e
         appType = objSWApp.ApplicationType
         If appType = 2 Then
@@ -395,7 +395,8 @@ Partial Public Class clsSWFunc
             clsOptions.Instance.Is3DEXPConnector = False
             clsOptions.Instance.ComponentTableName = "Components"
         End If
-    End Sub
+        Return clsOptions.Instance.ComponentTableName
+    End Function
     Public Function GetSW3DExperienceState() As Integer
         If Not IsNothing(objSWApp) Then
             clsOptions.Instance.SW3DExperienceState = objSWApp.Get3DExperienceState()

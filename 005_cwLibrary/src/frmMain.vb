@@ -146,7 +146,7 @@ Partial Public Class frmMain
 #Region "Events"
 
     'Event that occurs when library name changes
-    Private Event LibraryInfoChanged As LibraryInfoChangedEventHandler
+    Public Event LibraryInfoChanged As LibraryInfoChangedEventHandler
 
 #End Region
 

@@ -221,7 +221,7 @@ Partial Class frmCWMain
         Me.barStatus = New DevComponents.DotNetBar.Bar()
         Me.lblFeedback = New DevComponents.DotNetBar.LabelItem()
         Me.lblStatus = New DevComponents.DotNetBar.LabelItem()
-        Me.ProgressBar = New CircuitWorks.Office2000ProgressBar()
+        Me.ProgressBar = New cwLibrary.Office2000ProgressBar()
         Me.lblCount = New DevComponents.DotNetBar.LabelItem()
         Me.DotNetBarManager1 = New DevComponents.DotNetBar.DotNetBarManager(Me.components)
         Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
