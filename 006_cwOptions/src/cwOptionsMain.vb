@@ -48,6 +48,18 @@ Partial Public Class frmOptions
 
     End Sub
 
+    Private Sub txtComponentWarning_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles txtComponentWarning.KeyPress
+
+        If (e.KeyChar >= "!" And e.KeyChar <= "/") Or (e.KeyChar >= ":" And e.KeyChar <= "~") Then e.Handled = True
+
+    End Sub
+
+    Private Sub txtHoleWarning_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles txtHoleWarning.KeyPress
+
+        If (e.KeyChar >= "!" And e.KeyChar <= "/") Or (e.KeyChar >= ":" And e.KeyChar <= "~") Then e.Handled = True
+
+    End Sub
+
     Private Sub chkShowOffsets_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkShowOffsets.CheckedChanged
         ' The notice appears only when the option is turned on, not when it is turned off.
         If chkShowOffsets.Checked = True Then

@@ -61,7 +61,7 @@ Partial Public Class frmOptions
         cwOPTDEF.clsOptions.Instance.Copy()
 
         ' These are read after the load and the undo copy, so they come from the file just loaded.
-        CurrentLanguage = cwOPTDEF.clsOptions.Instance.CurrentLanguage
+        cwLanguage.clsLanguage.CurrentLanguage = cwOPTDEF.clsOptions.Instance.CurrentLanguage
         CADSystemName = cwOPTDEF.clsOptions.Instance.CADSystemName
 
 

@@ -127,6 +127,7 @@ Partial Public Class frmOptions
 
     Private Sub btnShowWizard_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShowWizard.Click
 
+#If SETUP_WIZARD Then ' the setup wizard (003_cwSetupWizardGui) is not in the build yet
         Dim myWizard As New cwSetupWizardGui.wizForm
         myWizard.ShowDialog()
 
@@ -136,6 +137,7 @@ Partial Public Class frmOptions
             SetAdminlocationTextOnModelsPage()
             LoadFormData()
         End If
+#End If
         EnableControls(cwOPTDEF.clsOptions.Instance.IsAdminUser)
     End Sub
 
@@ -207,7 +209,7 @@ Partial Public Class frmOptions
         End Try
     End Function
 
-    Private Sub chkSaveProperties_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub chkSaveProperties_CheckedChanged(sender As Object, e As EventArgs) Handles chkSaveProperties.CheckedChanged
         PropertiesDisplay(chkSaveProperties.Checked)
     End Sub
 

@@ -114,6 +114,7 @@ End Enum
 Public Enum SearchCriterion
     nameBased = 0
     titleBased = 1
+    eEcadComponent = titleBased
 End Enum
 
 ''' <summary>Sort order of the component tree.</summary>

@@ -85,7 +85,41 @@ namespace DevComponents.DotNetBar
         public bool Checked { get; set; }
         public string Tooltip { get; set; }
         public string LicenseKey { get; set; }
+        public bool CallBasePaintBackground { get; set; }
 
+        /// <summary>The entries of the button's drop-down menu.</summary>
+        public SubItemsCollection SubItems { get; }
+        public int SubItemsExpandWidth { get; set; } = 14;
+
+        public ButtonX() { SubItems = new SubItemsCollection(this); }
+
+        private ContextMenuStrip m_Menu;
+
+        /// <summary>True while the drop-down menu of the sub items shows below the button.</summary>
+        public bool Expanded
+        {
+            get { return m_Menu != null && m_Menu.Visible; }
+            set
+            {
+                if (!value) { m_Menu?.Close(); return; }
+                if (Expanded || SubItems.Count == 0) return;
+                var list = new List<ToolStripItem>();
+                foreach (BaseItem i in SubItems) i.CreateViews(list);
+                m_Menu = new ContextMenuStrip();
+                m_Menu.Items.AddRange(list.ToArray());
+                var menu = m_Menu;
+                menu.Closed += (s, e) => menu.BeginInvoke(new MethodInvoker(() => { foreach (ToolStripItem v in list) ItemStrip.DisposeView(v); menu.Dispose(); }));
+                menu.Show(this, new Point(0, Height));
+            }
+        }
+
+        protected ColorScheme GetColorScheme() { return new ColorScheme { BarCaptionText = ForeColor }; }
+    }
+
+    /// <summary>The colours a control paints with.</summary>
+    public class ColorScheme
+    {
+        public Color BarCaptionText { get; set; }
     }
 
 
