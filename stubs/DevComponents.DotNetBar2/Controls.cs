@@ -502,6 +502,7 @@ namespace DevComponents.DotNetBar.Controls
 
         public Slider()
         {
+            SetStyle(ControlStyles.SupportsTransparentBackColor, true);
             Controls.Add(m_Track);
             Controls.Add(m_Label);
             BackgroundStyle = new ElementStyle();
