@@ -59,6 +59,19 @@ Public Class frmDelete : Inherits Office2007Form
 
     End Function
 
+    ''' <summary>The values of DeleteStatus after a button is pressed.</summary>
+    Public Enum DeleteCodes As Byte
+        No = 1
+        Yes = 2
+    End Enum
+
+    ''' <summary>The question for one component, named with its CAD file.</summary>
+    Public Function SetCaption(ByVal NameIn As String, ByVal FileIn As String) As Boolean
+        If Not SetCaption(1) Then Return False
+        lblDelete.Text &= vbCrLf & NameIn & " (" & FileIn & ")"
+        Return True
+    End Function
+
     Public Property DeleteStatus() As Byte
         Get
             Return lDeleteStatus

@@ -288,7 +288,7 @@ End Class
 ''' <summary>
 ''' Implements the manual sorting of items by columns.
 ''' </summary>
-Class ListViewCompare
+Public Class ListViewCompare
     Implements IComparer
 
     Private m_ColumnNumber As Integer

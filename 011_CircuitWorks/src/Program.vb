@@ -1,3 +1,5 @@
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("CircuitWorks.Tests")>
+
 ''' <summary>
 ''' The program's start: connects the program to the CAD host, then runs the main window, which
 ''' reads the command line (a file to open, /VIEW or /STANDALONE).
