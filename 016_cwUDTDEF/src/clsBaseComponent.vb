@@ -13,7 +13,7 @@ Public Class clsBaseComponent
         enm_Unknown = UNKNOWN
         Note = 2
         ANNOTATION = Note
-        eBDFAnnotation = Note
+        eBDFAnnotation = Text
         GEO_ANNOTATION = Note
         enm_Annotation = Note
         Assembly = 4
@@ -80,7 +80,7 @@ Public Class clsBaseComponent
         enComponent = Component
         eComponent = Component
         CWCOMPONENT = Component
-        eBDFComponent = Component
+        eBDFComponent = Component_2D
         GEO_COMPONENT = Component
         Component_2D = 52
         COMPONENT_3D = 53
@@ -128,7 +128,7 @@ Public Class clsBaseComponent
         COMPONENT_VIA_KEEPOUT = 82
         ctConductiveLayer = 84
         Copper = 85
-        eBDFCopper = Copper
+        eBDFCopper = ctFilledArea
         ecaCopper = Copper
         cwCopperKeepIn = 86
         COPPERKEEPOUT = 87
@@ -185,7 +185,7 @@ Public Class clsBaseComponent
         Keepout = 120
         componentTypeKeepOut = Keepout
         enKeepout = Keepout
-        eBDFKeepout = Keepout
+        eBDFKeepout = Outline_Line
         tdtKeepOut = Keepout
         eKeep_Out = Keepout
         KEEPOUT_ALLNOCOMP = 121
@@ -245,7 +245,7 @@ Public Class clsBaseComponent
         ctMiscLayer = 175
         [Module] = 176
         MountingHole = 177
-        eBDFNonPlated = 178
+        eBDFNonPlated = NonPlatedHole
         NonPlatedHole = 179
         NonPlateThroughHole = NonPlatedHole
         Hole_NonPlated = NonPlatedHole
@@ -333,7 +333,7 @@ Public Class clsBaseComponent
         enm_PlacementGroupArea = PlacementGroupArea
         cwPlacementGroupKeepout = 223
         PlaceOut = 224
-        eBDFPlated = 225
+        eBDFPlated = PlatedThroughHole
         PourIn = 227
         PourOut = 228
         PRIMITIVECOMPONENT = 229

@@ -1,11 +1,12 @@
 Imports cwOPTDEF
 Imports cwUDTDEF
 Imports CircuitWorks
+Imports DevComponents.DotNetBar
 
 ''' <summary>
 ''' The main window as the start creates it (connected to the CAD host stand-in), with a small IDF
-''' board written by the test: R1 (2.5 x 1.3 mm, 1 mm high) and J1 (5 x 2.5 mm, 8 mm high) on a
-''' 100 x 50 mm board.
+''' board written by the test: R1 (2.5 x 1.3 mm, 1 mm high) at (20, 20) and J1 (5 x 2.5 mm, 8 mm
+''' high) at (70, 30) on a 100 x 50 mm board.
 ''' </summary>
 Public Class MainWindowTests
     Implements IDisposable
@@ -46,14 +47,118 @@ Public Class MainWindowTests
         Return Main.MdiChildren.OfType(Of frmCWChild)().Single()
     End Function
 
+    Private Shared Function Descendants(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Descendants(x)))
+    End Function
+
+    ''' <summary>Pixels of the board window's preview drawn neither in the back colour (its corner)
+    ''' nor in the board's colour (its middle, where nothing is placed): the components.</summary>
+    Private Function ComponentPixels() As Integer
+        Dim p As Control = Child().ctlPreview
+        Using bmp As New Bitmap(p.Width, p.Height)
+            p.DrawToBitmap(bmp, New Rectangle(0, 0, p.Width, p.Height))
+            Dim back As Integer = bmp.GetPixel(0, 0).ToArgb(), board As Integer = bmp.GetPixel(p.Width \ 2, p.Height \ 2).ToArgb()
+            Dim n As Integer = 0
+            For x As Integer = 0 To bmp.Width - 1
+                For y As Integer = 0 To bmp.Height - 1
+                    Dim c As Integer = bmp.GetPixel(x, y).ToArgb()
+                    If c <> back AndAlso c <> board Then n += 1
+                Next
+            Next
+            Return n
+        End Using
+    End Function
+
+    ''' <summary>Runs the action, closing each dialog it shows (OK when it has one); returns their captions.</summary>
+    Private Function CloseDialogs(ByVal Action As Action) As List(Of String)
+        Dim captions As New List(Of String)
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                       captions.Add(f.Text)
+                                       f.DialogResult = DialogResult.OK
+                                   Next
+                               End Sub
+            t.Start()
+            Action()
+        End Using
+        Return captions
+    End Function
+
     <Fact>
     Public Sub OpensAnIdfPairIntoABoardWindowWithTreeAndPreview()
         Assert.True(Main.OpenECADFile(WriteBoard("pair")))
         Dim c As frmCWChild = Child()
-        Assert.Equal(2, c.GetobjRevisions().objECAD.Boards(0).nComponents)
-        Dim bmp As New Bitmap(Main.Width, Main.Height)
-        Main.DrawToBitmap(bmp, New Rectangle(0, 0, Main.Width, Main.Height))
-        bmp.Save("/tmp/mw_main.png")
+        Assert.Equal("pair.emn", c.Text)
+        Dim nodes As IEnumerable(Of String) = Descendants(c.ctlUDTTree).OfType(Of TreeView)().SelectMany(Function(t) AllNodes(t.Nodes)).Select(Function(n) n.Text)
+        Assert.Contains(nodes, Function(n) n.Contains("R1"))
+        Assert.Contains(nodes, Function(n) n.Contains("J1"))
+        Assert.True(ComponentPixels() > 0)
+    End Sub
+
+    Private Shared Function AllItems(ByVal Items As SubItemsCollection) As IEnumerable(Of BaseItem)
+        Return Items.Cast(Of BaseItem)().SelectMany(Function(i) {i}.Concat(AllItems(i.SubItems)))
+    End Function
+
+    Private Shared Function AllNodes(ByVal Nodes As TreeNodeCollection) As IEnumerable(Of TreeNode)
+        Return Nodes.Cast(Of TreeNode)().SelectMany(Function(n) {n}.Concat(AllNodes(n.Nodes)))
+    End Function
+
+    <Fact>
+    Public Sub SavesTheBoardAsCwxAndOpensItAgain()
+        Main.OpenECADFile(WriteBoard("saved"))
+        Dim revs As clsECADRevisions = Child().GetobjRevisions()
+        Dim cwx As String = Path.Combine(Folder, "saved.cwx")
+        revs.ECADFilePath = cwx
+        revs.SourceFormat = clsECADRevisions.eSourceFormat.Cwx
+        Assert.True(Child().SaveECADFile(False))
+        Assert.True(Main.OpenECADFile(cwx))
+        Dim reopened As frmCWChild = Main.MdiChildren.OfType(Of frmCWChild)().Last()
+        Assert.Equal("saved.cwx", reopened.Text)
+        Dim b As clsBoard = reopened.GetobjRevisions().objECAD.Boards(0)
+        Assert.Equal({"J1", "R1"}, b.Components.SelectMany(Function(x) x.Instances).Select(Function(x) x.RefDes).OrderBy(Function(x) x))
+        Assert.Equal(8, b.Components.Single(Function(x) x.Instances(0).RefDes = "J1").Height, 3)
+    End Sub
+
+    <Fact>
+    Public Sub RecentFilesListTheLastOpenedFirst()
+        Dim first As String = WriteBoard("first"), second As String = WriteBoard("second")
+        Main.OpenECADFile(first)
+        Main.OpenECADFile(second)
+        Main.OpenECADFile(second)
+        Assert.Equal(second, Global.CircuitWorks.My.MySettings.Default.MRU1Path)
+        Assert.Equal("second.emn", Global.CircuitWorks.My.MySettings.Default.MRU1Name)
+        Assert.Equal(first, Global.CircuitWorks.My.MySettings.Default.MRU2Path)
+    End Sub
+
+    <Fact>
+    Public Sub AFilterRuleHidesTheMatchingComponentInThePreview()
+        Main.OpenECADFile(WriteBoard("filtered"))
+        Dim before As Integer = ComponentPixels()
+        Dim btn As BaseItem = Descendants(Main.RibbonMain).OfType(Of RibbonBar)().SelectMany(Function(b) AllItems(b.Items)).Single(Function(i) i.Name = "btnComponents")
+        btn.RaiseClick()
+        Dim panel As Control = Main.ctlAdvComponentFilter
+        Assert.True(panel.Visible)
+        Dim boxes As List(Of ComboBox) = Descendants(panel).OfType(Of ComboBox)().ToList()
+        boxes(1).Text = "Height"
+        boxes(2).SelectedItem = "GreaterThan"
+        Descendants(panel).OfType(Of TextBox)().First().Text = "5"
+        Descendants(panel).OfType(Of Button)().First().PerformClick()
+        Dim j1 As clsComponent = Child().GetobjRevisions().objECAD.Boards(0).Components.Single(Function(x) x.Instances(0).RefDes = "J1")
+        Assert.True(j1.IsFilteredOut())
+        Dim after As Integer = ComponentPixels()
+        Assert.InRange(after, 1, before \ 2)
+    End Sub
+
+    <Fact>
+    Public Sub AnEmptyFileIsRefusedWithAMessageAndOpensNoWindow()
+        Dim empty As String = Path.Combine(Folder, "empty.emn")
+        File.WriteAllText(empty, "")
+        Dim opened As Boolean = True
+        Dim captions As List(Of String) = CloseDialogs(Sub() opened = Main.OpenECADFile(empty))
+        Assert.False(opened)
+        Assert.Single(captions)
+        Assert.Empty(Main.MdiChildren)
     End Sub
 
 End Class
