@@ -1,3 +1,5 @@
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("cwLibrary.Tests")>
+
 ''' <summary>
 ''' Values shared by the library's forms.
 ''' </summary>

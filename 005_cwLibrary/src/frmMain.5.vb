@@ -296,8 +296,9 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub ctlComponent_OKButton() Handles ctlComponent.OKButton
-        ' An already set objEditedComponent is reused. The control is read only when none is held.
-        If objEditedComponent Is Nothing Then
+        ' An already set objEditedComponent is reused, except in add mode. The control's component
+        ' is taken when none is held or a new one is added.
+        If objEditedComponent Is Nothing OrElse AddMode Then
             objEditedComponent = ctlComponent.GetComponent
         End If
         ' The database update still runs after a -1 result. ShowDetails only refreshes the panel

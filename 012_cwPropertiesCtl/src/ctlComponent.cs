@@ -172,11 +172,10 @@ namespace cwPropertiesCtl
             EnableControl(EnableEdit);
         }
 
-        /// <summary>Empties the fields, e.g. for a new component; OK then writes them into the component held.</summary>
+        /// <summary>Empties the fields for a new component; OK then writes them into that new component.</summary>
         public void ClearControl()
         {
-            if (objComponent == null)
-                objComponent = new clsComponent();
+            objComponent = new clsComponent();
             bCleared = true;
             strDocID = null;
             BeginLoad();
