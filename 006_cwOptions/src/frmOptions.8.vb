@@ -127,7 +127,6 @@ Partial Public Class frmOptions
 
     Private Sub btnShowWizard_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShowWizard.Click
 
-#If SETUP_WIZARD Then ' the setup wizard (003_cwSetupWizardGui) is not in the build yet
         Dim myWizard As New cwSetupWizardGui.wizForm
         myWizard.ShowDialog()
 
@@ -137,7 +136,6 @@ Partial Public Class frmOptions
             SetAdminlocationTextOnModelsPage()
             LoadFormData()
         End If
-#End If
         EnableControls(cwOPTDEF.clsOptions.Instance.IsAdminUser)
     End Sub
 
