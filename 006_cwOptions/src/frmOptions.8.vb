@@ -207,7 +207,7 @@ Partial Public Class frmOptions
         End Try
     End Function
 
-    Private Sub chkSaveProperties_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub chkSaveProperties_CheckedChanged(sender As Object, e As EventArgs) Handles chkSaveProperties.CheckedChanged
         PropertiesDisplay(chkSaveProperties.Checked)
     End Sub
 
