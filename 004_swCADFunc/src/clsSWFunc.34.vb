@@ -379,7 +379,7 @@ Partial Public Class clsSWFunc
     ''' <summary>
     ''' Application types 2 and 1 both use the quoted table name '3DXCOMPONENTS', and anything else
     ''' uses Components. Branch 2 does not reset IsSwXDotWorks and branch 1 does not reset
-    ''' Is3DEXPConnector, so a flag set by an earlier call stays set.
+    ''' Is3DEXPConnector, so a flag set by an earlier call stays set. Returns the table name set.
     ''' </summary>
     Public Function GetComponentTableName() As String
         Dim appType As swApplicationType_e

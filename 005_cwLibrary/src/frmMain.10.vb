@@ -243,7 +243,8 @@ Public Class xListView
     ''' </summary>
     Public Property HScrollPos() As Integer
         Get
-            ' The bar is read through user32, which only Windows has: elsewhere (Mono on Linux) no offset is known.
+            ' The bar is read through user32, which only Windows has: elsewhere (Mono on Linux) no
+            ' offset is known.
             If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return 0
             Return GetScrollPos(Me.Handle, SB_HORZ)
         End Get
