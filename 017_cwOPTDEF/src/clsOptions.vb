@@ -244,7 +244,7 @@ Partial Public Class clsOptions
     Public Property EDMDCheckChangeInSW As Boolean = False
     Public Property EDMDShowCurrentFilesOnly As Boolean = False
     Public Property UseNewIDX3Project As Boolean = True
-    Public Property NewIDX3ECADPARTNER As String = ""
+    Public Property NewIDX3ECADPARTNER As String
 
     ' Collaboration spaces
     Public Property searchCriterion As Integer = cwOPTDEF.SearchCriterion.nameBased
