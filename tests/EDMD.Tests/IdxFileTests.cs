@@ -319,6 +319,46 @@ namespace EDMD.Tests
             }
         }
 
+        /// <summary>The board with its two holes and three parts in three packages: R1 (from Board), C1 at (50, 40), U1 at (80, 60).</summary>
+        private static clsECADRevisions ThreePartBoard(clsBaseComponent.ComponentType boardType, clsBaseComponent.ComponentType partType)
+        {
+            clsECADRevisions revs = Board(boardType, partType);
+            AddDrilledHoles(revs.objECAD.Boards[0]);
+            foreach (string refDes in new[] { "C1", "U1" })
+            {
+                clsComponent part = revs.objECAD.Boards[0].AddComponent();
+                part.Name = part.PartNumber = "PKG_" + refDes;
+                part.Type = partType;
+                part.Height = 1;
+                clsExtrusion body = part.Shape.AddExtrusion();
+                body.zMax = 1;
+                AddRectangle(body, new[] { new[] { -2.0, -1.0 }, new[] { 2.0, -1.0 }, new[] { 2.0, 1.0 }, new[] { -2.0, 1.0 } });
+                clsInstance inst = part.AddInstance();
+                inst.RefDes = refDes;
+                inst.Xpos = refDes == "C1" ? 50 : 80;
+                inst.Ypos = refDes == "C1" ? 40 : 60;
+            }
+            return revs;
+        }
+
+        /// <summary>As the main window saves 1.2 and 2.0 (one writer, the version told apart) and reads them back.</summary>
+        [Fact]
+        public void EachPartOfA12Or20FileComesBackOncePlacedOnTheBoardsThickness()
+        {
+            foreach (Namespaces.EDMDSchemaVersion version in new[] { Namespaces.EDMDSchemaVersion.v12, Namespaces.EDMDSchemaVersion.v20 })
+            {
+                string file = Path.Combine(folder, "BRD" + version + ".idx");
+                Assert.True(EDMDMain.FromUDT("BRD1", ThreePartBoard(clsBaseComponent.ComponentType.Area, clsBaseComponent.ComponentType.Part), -1,
+                    EDMDBase.UnitsEnum.Metric, EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM", version, ".", false).Save(file, true, false, version, ".", true));
+                clsBoard board = LoadedBoard(Load2x(file));
+                clsInstance[] placed = board.Components.Select(c => c.Instances.Single()).OrderBy(i => i.Xpos).ToArray();
+                Assert.Equal(new[] { "R1", "C1", "U1" }, placed.Select(i => i.RefDes));
+                Assert.Equal(new[] { 10.0, 50.0, 80.0 }, placed.Select(i => i.Xpos));
+                Assert.Equal(1.6, board.Shape.Extrusions[0].zMax - board.Shape.Extrusions[0].zMin, 6);
+                AssertDrilledHoles(board);
+            }
+        }
+
         [Fact]
         public void ChangeFileIsAppliedOnTheBaseline()
         {

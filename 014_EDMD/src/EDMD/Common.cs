@@ -30,10 +30,11 @@ namespace EDMD {
         }
 
         /// <summary>
-        /// Adds item last and sets its id to idname (when not empty); returns the new length.
+        /// Adds item last and sets its id to idname (when not empty) followed by its index, so each
+        /// id stays unique in the file; returns the new length.
         /// </summary>
         public static int AddItem<T>(ref T[] objects, T item, string idname) {
-            return AddItem<T>(ref objects, item, idname, false);
+            return AddItem<T>(ref objects, item, idname, true);
         }
 
         public static int AddItem<T>(ref T[] objects, T item, string idname, bool appendIdWithIdx) {

@@ -467,6 +467,8 @@ namespace EDMD
 
                                         udtextrusion.zMaxLayer = udtlayer.number;
                                         udtextrusion.zMinLayer = udtlayer.number;
+                                        udtextrusion.zMin = EDMDBase.ConvertUnits(stratum.GetLowerBound(), mUnits, UnitsEnum.Metric);
+                                        udtextrusion.zMax = EDMDBase.ConvertUnits(stratum.GetUpperBound(), mUnits, UnitsEnum.Metric);
                                     
                                         udtextrusion.Name = clsOptions.Instance.GetCADFeatureName(ref bctp) 
                                             + " " + udtlayer.name;
