@@ -69,7 +69,8 @@ Public Class clsEdmdUDT
 
         ''' <summary>
         ''' Reads the entries whose extension is extension (e.g. "idx") into memory streams, oldest first.
-        ''' fileDates and fileNames receive each entry's time and name in the same order. With
+        ''' fileDates and fileNames receive each entry's time and path (the entry's name in the archive's
+        ''' folder, where the readers look for its sibling files) in the same order. With
         ''' includeFolders False only entries at the top of the archive count. Nothing when no entry fits.
         ''' </summary>
         Public Shared Function ExtractZipToStreams(ByVal zipFileName As String, ByVal extension As String, ByVal includeFolders As Boolean,
@@ -100,7 +101,7 @@ Public Class clsEdmdUDT
                     ms.Position = 0
                     streams(i) = ms
                     fileDates(i) = found(i).LastWriteTime.LocalDateTime
-                    fileNames(i) = found(i).FullName
+                    fileNames(i) = Path.Combine(Path.GetDirectoryName(zipFileName), found(i).FullName)
                 Next
                 Return streams
             End Using

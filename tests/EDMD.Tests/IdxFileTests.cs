@@ -332,6 +332,7 @@ namespace EDMD.Tests
                 part.Height = 1;
                 clsExtrusion body = part.Shape.AddExtrusion();
                 body.zMax = 1;
+                body.ExtrudeType = clsExtrusion.enmExtrudeType.PROFILE;
                 AddRectangle(body, new[] { new[] { -2.0, -1.0 }, new[] { 2.0, -1.0 }, new[] { 2.0, 1.0 }, new[] { -2.0, 1.0 } });
                 clsInstance inst = part.AddInstance();
                 inst.RefDes = refDes;
@@ -357,6 +358,24 @@ namespace EDMD.Tests
                 Assert.Equal(1.6, board.Shape.Extrusions[0].zMax - board.Shape.Extrusions[0].zMin, 6);
                 AssertDrilledHoles(board);
             }
+        }
+
+        /// <summary>A 3.0 save goes to the newest dialect's writer by default; the main window opens it after its version check.</summary>
+        [Fact]
+        public void A30IdzIsReopenedAfterTheVersionCheck()
+        {
+            string file = Path.Combine(folder, "BRD1.idz");
+            Assert.True(LORRELIO.EDMDMain.FromUDT("BRD1", ThreePartBoard(clsBaseComponent.ComponentType.enBoard, clsBaseComponent.ComponentType.enComponent), -1,
+                LORRELIO.EDMDBase.UnitsEnum.Metric, LORRELIO.EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM", LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", false, "", false)
+                .Save(file, true, false, LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", true));
+
+            Assert.Equal(Namespaces.EDMDSchemaVersion.EDMD30, SendInformation.GetEDMDVersion(file));
+            clsImportError[] errors = null;
+            clsECADRevisions current = null;
+            string lastChange = "";
+            LORRELIO.EDMDMain loaded = LORRELIO.EDMDMain.Load(file, ".", ref errors, null);
+            clsBoard board = LoadedBoard(LORRELIO.EDMDMain.ToUDTAll(file, ".", ref errors, loaded, false, ref current, ref lastChange, true));
+            Assert.Equal(new[] { "C1", "R1", "U1" }, board.Components.Select(c => c.Instances.Single().RefDes).OrderBy(r => r));
         }
 
         [Fact]

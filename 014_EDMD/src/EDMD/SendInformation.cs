@@ -454,6 +454,14 @@ namespace EDMD
         /// 
         public static Namespaces.EDMDSchemaVersion GetEDMDVersion(string fileNameIn)
         {
+            // An archive (.idz) is judged by its first .idx, as Load reads it.
+            if (fileNameIn.ToUpper().EndsWith("IDZ"))
+            {
+                DateTime[] dates = null;
+                string[] names = null;
+                Stream[] streams = Zip.ExtractZipToStreams(fileNameIn, "idx", true, ref dates, ref names);
+                return GetEDMDVersion(streams == null ? null : streams[0]);
+            }
             // The reader is opened here and closed inside the helper, because closeStream is true.
             return (GetEDMDVersion(new StreamReader(fileNameIn), true));
         }
