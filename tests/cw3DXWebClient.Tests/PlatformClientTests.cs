@@ -46,14 +46,19 @@ namespace cw3DXWebClient.Tests
             return path;
         }
 
+        /// <summary>A zipped baseline (.idz): bytes that are no text.</summary>
+        private static readonly byte[] Idz = { 0x50, 0x4B, 0x03, 0x04, 0x14, 0x00, 0xFF, 0x80, 0x00, 0xC3, 0x28, 0x0D, 0x0A, 0x9F };
+
         /// <summary>
-        /// The designer pushes a baseline to the electronic designer, who pulls it.
+        /// The designer pushes a zipped baseline to the electronic designer, who pulls it.
         /// </summary>
         private IPlatformClient PushAndPull(out string pulled)
         {
             var mcad = SignIn("mcad", "ticket-m");
             mcad.CollaboratorID = mcad.SearchCollaboratorName("ECA").Single().Key;
-            mcad.CreateTaskAndUploadDeliverableFile(WriteIdx("board.idx", "<EDMDDataSet>baseline</EDMDDataSet>"), Assembly, DocumentAttribute.MAIN, TaskSynopsis.COMMIT);
+            string idz = Path.Combine(_folder, "board.idz");
+            File.WriteAllBytes(idz, Idz);
+            mcad.CreateTaskAndUploadDeliverableFile(idz, Assembly, DocumentAttribute.MAIN, TaskSynopsis.COMMIT);
 
             var ecad = SignIn("ecad", "ticket-e");
             Assert.True(ecad.IsTaskAvailableToPull(Assembly));
@@ -75,12 +80,12 @@ namespace cw3DXWebClient.Tests
         }
 
         [Fact]
-        public void TaskWithUploadedIdxIsDownloadedByAssignee()
+        public void TaskWithUploadedIdzIsDownloadedByAssigneeByteForByte()
         {
             PushAndPull(out string pulled);
 
-            Assert.Equal("board.idx", Path.GetFileName(pulled));
-            Assert.Equal("<EDMDDataSet>baseline</EDMDDataSet>", File.ReadAllText(pulled));
+            Assert.Equal("board.idz", Path.GetFileName(pulled));
+            Assert.Equal(Idz, File.ReadAllBytes(pulled));
         }
 
         [Fact]

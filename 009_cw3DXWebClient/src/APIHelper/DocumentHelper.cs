@@ -114,10 +114,8 @@ namespace _cw3DXWebClient.APIHelper
                 stream.Write(reqBody, 0, reqBodyLen);
 
                 // BUILD THE FILE TO BE UPLOADED
-                string fileContent = File.ReadAllText(filePath);
-                byte[] fileContentBytes = System.Text.Encoding.UTF8.GetBytes(fileContent);
-                int fileContentLen = System.Text.Encoding.UTF8.GetByteCount(fileContent);
-                stream.Write(fileContentBytes, 0, fileContentLen);
+                byte[] fileContentBytes = File.ReadAllBytes(filePath);
+                stream.Write(fileContentBytes, 0, fileContentBytes.Length);
 
                 string revReqString = "\r\n--" + Boundary + "--\r\n";
                 byte[] revReqBody = System.Text.Encoding.UTF8.GetBytes(revReqString);
