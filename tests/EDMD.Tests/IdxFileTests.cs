@@ -408,6 +408,31 @@ namespace EDMD.Tests
         }
 
         [Fact]
+        public void A3xChangeFileCarriesAMovedPart()
+        {
+            clsECADRevisions revs = Board(clsBaseComponent.ComponentType.Board_Fill, clsBaseComponent.ComponentType.Component);
+            string baseline = Path.Combine(folder, "BRD1.idx");
+            Assert.True(EDMD3X.EDMDMain.FromUDT("BRD1", revs, 0, EDMD3X.EDMDBase.UnitsEnum.Metric, EDMD3X.EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM",
+                EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", false, "New").Save(baseline, true, false, EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", true));
+            clsRevision next = revs.latest.CopyOf(true);
+            revs.AddExistingRevision(next);
+            next.objECAD.Boards[0].ID = "SW::BRD1::" + DateTime.Now.AddMinutes(1).ToString("MM/dd/yy HH:mm:ss");
+            clsInstance r1 = next.objECAD.Boards[0].Components[0].Instances[0];
+            r1.Xpos = 30;
+            r1.Ypos = 40;
+            r1.Changed = clsInstance.InstanceChanged.MOVED;
+            Assert.True(EDMD3X.EDMDMain.FromUDT("BRD1", revs, 1, EDMD3X.EDMDBase.UnitsEnum.Metric, EDMD3X.EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM",
+                EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", false, "Change").Save(Path.Combine(folder, "BRD1_change.idx"), false, false, EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", true));
+
+            clsImportError[] errors = null;
+            clsECADRevisions current = null;
+            clsECADRevisions back = EDMD3X.EDMDMain.ToUDTAll(baseline, ".", ref errors, EDMD3X.EDMDMain.Load(baseline, ".", ref errors, null), false, ref current);
+            Assert.Equal(2, back.Revisions.Length);
+            clsInstance after = back.Revisions[1].objECAD.Boards[0].Components.Single().Instances.Single();
+            Assert.Equal(new[] { 30.0, 40.0 }, new[] { after.Xpos, after.Ypos });
+        }
+
+        [Fact]
         public void IdzBaselineIsOneZippedIdxAndLoadsBack()
         {
             string file = Save2x("BRD1.idz");

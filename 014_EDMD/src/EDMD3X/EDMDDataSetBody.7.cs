@@ -602,15 +602,15 @@ namespace EDMD3X
 
             // Added and moved instances both get full geometry and placement. Deleted instances
             // get only a stub. Any other state writes no items, but the change is still recorded.
-            if (geometry.Changed == clsInstance.InstanceChanged.insAdded || geometry.Changed == clsInstance.InstanceChanged.insMoved)
+            if (objArgInst.Changed == clsInstance.InstanceChanged.insAdded || objArgInst.Changed == clsInstance.InstanceChanged.insMoved)
             
             {
                 double layerLowerBound, layerUpperBound;
                 layerLowerBound = layerUpperBound = 0;
                 int i;
 
-                // Uses the bounds of the first extrusion that spans both sides. The bounds stay 0
-                // when none matches.
+                // Uses the bounds of the first extrusion that spans both sides. When none matches,
+                // the bounds stay 0 and the first extrusion gives the shape.
                 for (i = 0; i < geometry.Shape.nExtrusions; i++)
                 {
                     if (geometry.Shape.Extrusions[i].ExtrudeType == clsExtrusion.enmExtrudeType.exBothOf)
@@ -621,7 +621,7 @@ namespace EDMD3X
                     }
                 }
 
-                EDMDShapeElement componentShape = UDTExtrusionToShape(geometry.Shape.Extrusions[i], units, angUnits, xPos, yPos, prefix,
+                EDMDShapeElement componentShape = UDTExtrusionToShape(geometry.Shape.Extrusions[i < geometry.Shape.nExtrusions ? i : 0], units, angUnits, xPos, yPos, prefix,
                     useCompositeCurves, true, GetInstanceType(geometry), out keepoutFront, layerLowerBound, layerUpperBound);
                 componentId = AddComponent(geometry, componentShape.id);
                 
@@ -715,7 +715,7 @@ namespace EDMD3X
             }
 
             // - This tag denotes that the MCAD object is deleted
-            else if (geometry.Changed == clsInstance.InstanceChanged.insDeleted)
+            else if (objArgInst.Changed == clsInstance.InstanceChanged.insDeleted)
             {
                 // For a deletion, the shape points to an empty external source rather than to real
                 // geometry.
@@ -835,7 +835,7 @@ namespace EDMD3X
 
                 // Only deletions name the removed instance. Added and moved instances are told
                 // apart only by the items written above.
-                if (geometry.Changed == clsInstance.InstanceChanged.insDeleted)
+                if (objArgInst.Changed == clsInstance.InstanceChanged.insDeleted)
                 {
                     change.Change[0].DeletedInstanceName = new EDMDName("MCADSYSTEM", fullAssyId);
                 }
