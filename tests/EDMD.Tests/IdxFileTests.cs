@@ -378,14 +378,9 @@ namespace EDMD.Tests
             Assert.Equal(new[] { "C1", "R1", "U1" }, board.Components.Select(c => c.Instances.Single().RefDes).OrderBy(r => r));
         }
 
-        [Fact]
-        public void ChangeFileIsAppliedOnTheBaseline()
+        /// <summary>The next revision moves R1 as the compare marks it; its board id names a later version.</summary>
+        private static void MoveR1InNextRevision(clsECADRevisions revs)
         {
-            clsECADRevisions revs = Board(clsBaseComponent.ComponentType.Area, clsBaseComponent.ComponentType.Part);
-            string baseline = Path.Combine(folder, "BRD1.idx");
-            Assert.True(EDMDMain.FromUDT("BRD1", revs, 0, EDMDBase.UnitsEnum.Metric, EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM",
-                Namespaces.EDMDSchemaVersion.v20, ".", false).Save(baseline, true, false, Namespaces.EDMDSchemaVersion.v20, ".", true));
-            // The next revision moves R1; its board id names a later version.
             clsRevision next = revs.latest.CopyOf(true);
             revs.AddExistingRevision(next);
             next.objECAD.Boards[0].ID = "SW::BRD1::" + DateTime.Now.AddMinutes(1).ToString("MM/dd/yy HH:mm:ss");
@@ -393,6 +388,16 @@ namespace EDMD.Tests
             r1.Xpos = 30;
             r1.Ypos = 40;
             r1.Changed = clsInstance.InstanceChanged.MOVED;
+        }
+
+        [Fact]
+        public void ChangeFileIsAppliedOnTheBaseline()
+        {
+            clsECADRevisions revs = Board(clsBaseComponent.ComponentType.Area, clsBaseComponent.ComponentType.Part);
+            string baseline = Path.Combine(folder, "BRD1.idx");
+            Assert.True(EDMDMain.FromUDT("BRD1", revs, 0, EDMDBase.UnitsEnum.Metric, EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM",
+                Namespaces.EDMDSchemaVersion.v20, ".", false).Save(baseline, true, false, Namespaces.EDMDSchemaVersion.v20, ".", true));
+            MoveR1InNextRevision(revs);
             EDMDMain change = EDMDMain.FromUDT("BRD1", revs, 1, EDMDBase.UnitsEnum.Metric, EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM",
                 Namespaces.EDMDSchemaVersion.v20, ".", false);
             Assert.NotNull(change.changes);
@@ -414,13 +419,7 @@ namespace EDMD.Tests
             string baseline = Path.Combine(folder, "BRD1.idx");
             Assert.True(EDMD3X.EDMDMain.FromUDT("BRD1", revs, 0, EDMD3X.EDMDBase.UnitsEnum.Metric, EDMD3X.EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM",
                 EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", false, "New").Save(baseline, true, false, EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", true));
-            clsRevision next = revs.latest.CopyOf(true);
-            revs.AddExistingRevision(next);
-            next.objECAD.Boards[0].ID = "SW::BRD1::" + DateTime.Now.AddMinutes(1).ToString("MM/dd/yy HH:mm:ss");
-            clsInstance r1 = next.objECAD.Boards[0].Components[0].Instances[0];
-            r1.Xpos = 30;
-            r1.Ypos = 40;
-            r1.Changed = clsInstance.InstanceChanged.MOVED;
+            MoveR1InNextRevision(revs);
             Assert.True(EDMD3X.EDMDMain.FromUDT("BRD1", revs, 1, EDMD3X.EDMDBase.UnitsEnum.Metric, EDMD3X.EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM",
                 EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", false, "Change").Save(Path.Combine(folder, "BRD1_change.idx"), false, false, EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", true));
 
