@@ -401,6 +401,7 @@ Public Class clsIDFUDT
                                             objBoardExtrusion.zMaxDef = clsExtrusion.enmZdefinition.cwTop
                                             objBoardExtrusion.zMinLayer = 0
                                             objBoardExtrusion.zMaxLayer = 0
+                                            objBoardExtrusion.zMax = objBoard.Height
                                             objBoardExtrusion.Name = "Board_Outline"
 
                                         ' The first point only sets the running start point; no
@@ -905,6 +906,7 @@ Public Class clsIDFUDT
 
                                     Dim objHoleExtrusion As clsExtrusion = objHole.Shape.AddExtrusion
                                     objHoleExtrusion.ExtrudeType = clsExtrusion.enmExtrudeType.cwCutout
+                                    objHoleExtrusion.zMax = objBoard.Height
                                     objLineSegment = objHoleExtrusion.AddLineSegment
                                     objLineSegment.segType = clsLineSegment.enumsegType.cwCurveRing
                                     ' Field 0 is the diameter, not the radius; e.g. 0.125 in INCH

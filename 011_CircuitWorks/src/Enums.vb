@@ -6,7 +6,7 @@ Imports cwUDTDEF
 ''' </summary>
 Public Enum eCWComponentTypes
     CW_BOARD = clsBaseComponent.ComponentType.BOARD
-    CW_FOOTPRINT = clsBaseComponent.ComponentType.Component
+    CW_FOOTPRINT = clsBaseComponent.ComponentType.ElectricComponent
     CW_GENERIC = clsBaseComponent.ComponentType.MechanicalComponent
     CW_2DOUTLINE = clsBaseComponent.ComponentType.Component_2D
     CW_KEEPOUT_BOARD = clsBaseComponent.ComponentType.KeepoutBoard

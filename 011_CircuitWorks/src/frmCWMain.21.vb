@@ -304,7 +304,8 @@ Partial Public Class frmCWMain
     ''' Puts the form as the owner of the SW window
     ''' </summary>
     Private Sub FormOnTop(ByVal OnTop As Boolean)
-        If Me.Visible Then
+        ' The owner is set through user32, which only Windows has: elsewhere (Mono on Linux) nothing is changed.
+        If Me.Visible And Environment.OSVersion.Platform = PlatformID.Win32NT Then
             If OnTop Then
                 ' GWL_HWNDPARENT sets the owner window, so the form stays above the CAD window;
                 ' passing 0 clears the owner, and nothing is changed while the form is hidden.

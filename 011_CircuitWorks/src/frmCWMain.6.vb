@@ -105,6 +105,8 @@ Partial Public Class frmCWMain
 		' Shown fires after the form is first displayed, so Visible is already True during this
 		' refresh. isMainWindowOpen becomes True only after the refresh returns.
 		RefreshMainForm()
+		' The buttons are set here for the first time: at start-up the form was still hidden.
+		SetToolbars(objRevisions)
 		isMainWindowOpen = True
 	End Sub
 

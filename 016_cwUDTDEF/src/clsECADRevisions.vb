@@ -97,7 +97,7 @@ Public Class clsECADRevisions
         InitializatioinStarted = 1
         Reviewing = 2
         Changed = 3
-        BuildStarted = 4
+        BuildStarted = InitializatioinStarted
         Modelling = 5
         bsModelSketchReady = 6
         ModelEnterpriseBoard = 7
@@ -116,7 +116,7 @@ Public Class clsECADRevisions
         BUILDSTAGE_INITIALISED = None
         BUILDSTAGE_COMPARING = Reviewing
         InProgress = BuildStarted
-        BuildModels0 = Modelling
+        BuildModels0 = InitializatioinStarted
         eCompleted = Complete
         CancelBuild = CANCELING
         break_Operation = CANCELING

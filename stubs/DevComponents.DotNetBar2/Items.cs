@@ -428,7 +428,7 @@ namespace DevComponents.DotNetBar
 
         public int Value { get { return m_Value; } set { m_Value = Math.Max(m_Minimum, Math.Min(m_Maximum, value)); RefreshViews(); } }
         public int Minimum { get { return m_Minimum; } set { m_Minimum = value; RefreshViews(); } }
-        public int Maximum { get { return m_Maximum; } set { m_Maximum = value; RefreshViews(); } }
+        public int Maximum { get { return m_Maximum; } set { m_Maximum = value; m_Value = Math.Min(m_Value, value); RefreshViews(); } }
         public int Width { get { return m_Width; } set { m_Width = value; RefreshViews(); } }
         public int Height { get { return m_Height; } set { m_Height = value; RefreshViews(); } }
         public ElementStyle BackStyle { get; } = new ElementStyle();

@@ -1,0 +1,164 @@
+Imports cwOPTDEF
+Imports cwUDTDEF
+Imports CircuitWorks
+Imports SolidWorks.Interop.sldworks
+
+''' <summary>
+''' The main window's jobs that work through the CAD host stand-in, on an IDF board written by the
+''' test: a 100 x 50 mm board 1.6 mm thick with a 3 mm hole at (10, 10), R1 at (20, 20) and R2 at
+''' (40, 20) turned 90 degrees on top, J1 at (70, 30) on the bottom.
+''' </summary>
+Public Class HostJobsTests
+    Implements IDisposable
+
+    Private Shared ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "cw-host-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly Main As frmCWMain
+
+    Shared Sub New()
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Folder)
+        Environment.SetEnvironmentVariable("APPDATA", Folder)
+        Directory.CreateDirectory(Folder)
+    End Sub
+
+    Public Sub New()
+        swCADFunc.clsSWFunc.CreateInstance(Host)
+        ' The parts go to the test's folder.
+        Dim Parts As String = Folder & Path.DirectorySeparatorChar
+        clsLocalOptions.Instance.BoardPath = Parts
+        clsLocalOptions.Instance.OutlinePath = Parts
+        clsLocalOptions.Instance.ComponentPath = Parts
+        clsLocalOptions.Instance.AssyModelsPath = Parts
+        Main = New frmCWMain()
+        Main.Show()
+        Application.DoEvents()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Main.Dispose()
+        Host.CloseAllDocuments(True)
+    End Sub
+
+    Private Shared ReadOnly Host As SldWorks = CType(CreateObject(clsOptions.OEMProgId), SldWorks)
+
+    ''' <summary>Writes the IDF pair; Placements replaces the placement lines.</summary>
+    Private Shared Function WriteBoard(ByVal Name As String, Optional ByVal R1 As String = "20 20 0 0 TOP PLACED", Optional ByVal WithR2 As Boolean = True) As String
+        File.WriteAllText(Path.Combine(Folder, Name & ".emp"), String.Join(vbLf,
+            ".HEADER", "LIBRARY_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", ".END_HEADER",
+            ".ELECTRICAL", "RES R-10K MM 1", "0 -1 -0.5 0", "0 1 -0.5 0", "0 1 0.5 0", "0 -1 0.5 0", "0 -1 -0.5 0", ".END_ELECTRICAL",
+            ".MECHANICAL", "CONN J-2 MM 8", "0 -2 -1 0", "0 2 -1 0", "0 2 1 0", "0 -2 1 0", "0 -2 -1 0", ".END_MECHANICAL"))
+        Dim Placed As New List(Of String) From {"RES R-10K R1", R1}
+        If WithR2 Then Placed.AddRange({"RES R-10K R2", "40 20 0 90 TOP PLACED"})
+        Placed.AddRange({"CONN J-2 J1", "70 30 0 0 BOTTOM PLACED"})
+        File.WriteAllText(Path.Combine(Folder, Name & ".emn"), String.Join(vbLf,
+            {".HEADER", "BOARD_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", Name & " MM", ".END_HEADER",
+            ".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 100 0 0", "0 100 50 0", "0 0 50 0", "0 0 0 0", ".END_BOARD_OUTLINE",
+            ".DRILLED_HOLES", "3 10 10 NPTH BOARD OTHER UNOWNED", ".END_DRILLED_HOLES",
+            ".PLACEMENT"}.Concat(Placed).Concat({".END_PLACEMENT"})))
+        Return Path.Combine(Folder, Name & ".emn")
+    End Function
+
+    ''' <summary>Runs the action, answering each dialog it shows with Yes or OK; returns their captions.</summary>
+    Private Function CloseDialogs(ByVal Action As Action) As List(Of String)
+        Dim captions As New List(Of String)
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                       captions.Add(f.Text)
+                                       Dim Yes As Button = Descendants(f).OfType(Of Button)().FirstOrDefault(Function(b) {"Yes", "OK"}.Contains(b.Text.Replace("&", "")))
+                                       If Yes Is Nothing Then f.DialogResult = DialogResult.OK Else Yes.PerformClick()
+                                   Next
+                               End Sub
+            t.Start()
+            Action()
+        End Using
+        Return captions
+    End Function
+
+    Private Shared Function Descendants(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Descendants(x)))
+    End Function
+
+    Private Shared Function AllItems(ByVal Items As DevComponents.DotNetBar.SubItemsCollection) As IEnumerable(Of DevComponents.DotNetBar.BaseItem)
+        Return Items.Cast(Of DevComponents.DotNetBar.BaseItem)().SelectMany(Function(i) {i}.Concat(AllItems(i.SubItems)))
+    End Function
+
+    ''' <summary>Clicks the ribbon button of that name, closing the dialogs it shows; returns their captions.</summary>
+    Private Function Click(ByVal Name As String) As List(Of String)
+        Return CloseDialogs(Sub() Item(Name).RaiseClick())
+    End Function
+
+    Private Function Item(ByVal Name As String) As DevComponents.DotNetBar.BaseItem
+        Return Descendants(Main.RibbonMain).OfType(Of DevComponents.DotNetBar.RibbonBar)().SelectMany(Function(b) AllItems(b.Items)).Single(Function(i) i.Name = Name)
+    End Function
+
+    ''' <summary>The records of a saved document's listing, by their first field.</summary>
+    Private Shared Function Records(ByVal FilePath As String, ByVal Kind As String) As List(Of String())
+        Return File.ReadAllLines(FilePath).Select(Function(l) l.Split(ControlChars.Tab)).Where(Function(r) r(0) = Kind).ToList()
+    End Function
+
+    ''' <summary>The assembly's placed components saved in its listing: reference, then x, y (mm) and turn (degrees).</summary>
+    Private Shared Function SavedPlacements(ByVal Assembly As String) As Dictionary(Of String, Double())
+        Return Records(Assembly, "COMPONENT").ToDictionary(Function(r) r(4), Function(r)
+                                                                                  Dim t() As Double = r(7).Split(","c).Select(Function(x) Double.Parse(x, Globalization.CultureInfo.InvariantCulture)).ToArray()
+                                                                                  Return {Math.Round(t(9) * 1000, 3), Math.Round(t(10) * 1000, 3), Math.Round((Math.Atan2(t(1), t(0)) * 180 / Math.PI + 360) Mod 360, 3)}
+                                                                              End Function)
+    End Function
+
+    ''' <summary>Saves the host's active assembly into the test folder (as the user does after a build); returns its path.</summary>
+    Private Shared Function SaveAssembly(ByVal Name As String) As String
+        Dim Assembly As String = Path.Combine(Folder, Name & clsOptions.Instance.CADAssyExt)
+        Assert.True(CType(Host.ActiveDoc, AssemblyDoc).SaveAs4(Assembly, 0, 0, 0, 0))
+        Return Assembly
+    End Function
+
+    <Fact>
+    Public Sub BuildModelMakesTheAssemblyOfTheOpenedBoard()
+        Assert.True(Main.OpenECADFile(WriteBoard("built")))
+        Click("btnToCAD")
+        Dim Assembly As String = SaveAssembly("built")
+        Dim Placed As Dictionary(Of String, Double()) = SavedPlacements(Assembly)
+        Assert.Equal({"", "J1", "R1", "R2"}, Placed.Keys.OrderBy(Function(k) k))
+        Assert.Equal({20, 20, 0}, Placed("R1"))
+        Assert.Equal({40, 20, 90}, Placed("R2"))
+        Assert.Equal({70, 30, 0}, Placed("J1"))
+        ' The board part: the 100 x 50 mm outline extruded 1.6 mm, the 3 mm hole cut at (10, 10).
+        Dim BoardPart As String = Records(Assembly, "COMPONENT").Single(Function(r) r(4) = "")(1)
+        Assert.Equal({"1 0.0016 0", "1 0.0016 1"}, Records(BoardPart, "EXTRUDE").Select(Function(r) $"{r(1)} {r(2)} {r(6)}"))
+        Dim Segments As List(Of String()) = Records(BoardPart, "SEG")
+        Assert.Equal({"L;0,0,0;1,0,0", "L;0.1,0,0;0,1,0", "L;0.1,0.05,0;-1,0,0", "L;0,0.05,0;0,-1,0", "C;0.01,0.01,0;0,0,1;0.0015"},
+                     Segments.Select(Function(r) String.Join(";", r(5).Split(";"c).Take(If(r(1) = "A", 4, 3)))))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateMovesTheInstanceThatMovedInTheBoardFile()
+        Main.OpenECADFile(WriteBoard("moved"))
+        Click("btnToCAD")
+        Main.OpenECADFile(WriteBoard("moved", "25 22 0 0 TOP PLACED"))
+        Click("btnToCAD")
+        Dim Placed As Dictionary(Of String, Double()) = SavedPlacements(SaveAssembly("moved"))
+        Assert.Equal({25, 22, 0}, Placed("R1"))
+        Assert.Equal({40, 20, 90}, Placed("R2"))
+    End Sub
+
+    <Fact>
+    Public Sub ImportModelReadsTheAssemblyBackIntoANewBoardWindow()
+        Main.OpenECADFile(WriteBoard("imported"))
+        Click("btnToCAD")
+        Click("btnFromCAD")
+        Assert.Equal(2, Main.MdiChildren.Length)
+        Dim Boards As List(Of clsBoard) = Main.MdiChildren.OfType(Of frmCWChild)().Select(Function(c) c.GetobjRevisions().objECAD.Boards(0)).ToList()
+        ' The same placements, thickness and hole as the board it was built from.
+        Dim Placements = Function(b As clsBoard) b.Components.SelectMany(Function(c) c.Instances.Select(Function(i) $"{i.RefDes} {c.Name} {i.Xpos} {i.Ypos} {i.Rotation} {i.OnTop}")).OrderBy(Function(x) x)
+        Assert.Equal(Placements(Boards(0)), Placements(Boards(1)))
+        Assert.Equal(1.6, Boards(1).BoardZMax - Boards(1).BoardZMin, 6)
+        Assert.Equal({10.0, 10.0, 3.0}, {Boards(1).NonPlatedHoles(0).Xpos, Boards(1).NonPlatedHoles(0).Ypos, Math.Round(Boards(1).NonPlatedHoles(0).Shape.Extrusions(0).LineSegments(0).Diameter, 6)})
+    End Sub
+
+    <Fact>
+    Public Sub BuildWithNoBoardOpenDoesNothingAndSaysSo()
+        Assert.False(Item("btnToCAD").Enabled)
+        Assert.Equal(0, Main.Build(False, ""))
+        Assert.Null(Host.GetFirstDocument())
+    End Sub
+
+End Class
