@@ -131,7 +131,10 @@ Partial Public Class clsSWFunc
                             ReDim Preserve dblPoint(PtID)
 
                             'Create the 4x4 transformation matrix
-                            Dim transform() As Double = Component.Instances(j).GetTransform(EnableRebuild, cwOPTDEF.clsOptions.Instance.IsUndersideRotationClockwise(SystemName), IsIDXFile)
+                            ' As in UpdateComponentPosition, a top-side instance without a height of its own sits on the board.
+                            Dim objPlaced As clsInstance = Component.Instances(j)
+                            If objPlaced.OnTop And objPlaced.Zpos = 0 And Component.Type <> clsBaseComponent.ComponentType.Board Then objPlaced = objPlaced.CopyOf : objPlaced.Zpos = ComponentsIn.Where(Function(c) c.Type = clsBaseComponent.ComponentType.Board).Select(Function(c) c.Height).FirstOrDefault()
+                            Dim transform() As Double = objPlaced.GetTransform(EnableRebuild, cwOPTDEF.clsOptions.Instance.IsUndersideRotationClockwise(SystemName), IsIDXFile)
 
                             If m_blnHasCWXFeature Then
                                 Dim instanceTransform As MathTransform = swMathUtil.CreateTransform(transform)

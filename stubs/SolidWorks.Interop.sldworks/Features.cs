@@ -9,7 +9,13 @@ namespace SolidWorks.Interop.sldworks
     /// <summary>One feature of a document: its type name, parameters (definition), sub-features and the body it made.</summary>
     public class Feature : Entity
     {
-        public string Name { get; set; }
+        private string name;
+        // As in the host, a name another feature of the document holds is refused.
+        public string Name
+        {
+            get { return name; }
+            set { var other = Owner?.FindFeature(value); if (other == null || other == this) name = value; }
+        }
         internal string TypeName;
         internal object Definition;
         internal object Specific;
@@ -24,7 +30,7 @@ namespace SolidWorks.Interop.sldworks
 
         internal Feature(ModelDoc2 owner, string name, string typeName)
         {
-            Owner = owner; Name = name; TypeName = typeName;
+            Owner = owner; this.name = name; TypeName = typeName;
         }
 
         public string GetTypeName() { return TypeName; }

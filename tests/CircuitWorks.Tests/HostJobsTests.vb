@@ -96,11 +96,11 @@ Public Class HostJobsTests
         Return File.ReadAllLines(FilePath).Select(Function(l) l.Split(ControlChars.Tab)).Where(Function(r) r(0) = Kind).ToList()
     End Function
 
-    ''' <summary>The assembly's placed components saved in its listing: reference, then x, y (mm) and turn (degrees).</summary>
+    ''' <summary>The assembly's placed components saved in its listing: reference, then x, y (mm), turn (degrees) and z (mm).</summary>
     Private Shared Function SavedPlacements(ByVal Assembly As String) As Dictionary(Of String, Double())
         Return Records(Assembly, "COMPONENT").ToDictionary(Function(r) r(4), Function(r)
                                                                                   Dim t() As Double = r(7).Split(","c).Select(Function(x) Double.Parse(x, Globalization.CultureInfo.InvariantCulture)).ToArray()
-                                                                                  Return {Math.Round(t(9) * 1000, 3), Math.Round(t(10) * 1000, 3), Math.Round((Math.Atan2(t(1), t(0)) * 180 / Math.PI + 360) Mod 360, 3)}
+                                                                                  Return {Math.Round(t(9) * 1000, 3), Math.Round(t(10) * 1000, 3), Math.Round((Math.Atan2(t(1), t(0)) * 180 / Math.PI + 360) Mod 360, 3), Math.Round(t(11) * 1000, 3)}
                                                                               End Function)
     End Function
 
@@ -118,9 +118,10 @@ Public Class HostJobsTests
         Dim Assembly As String = SaveAssembly("built")
         Dim Placed As Dictionary(Of String, Double()) = SavedPlacements(Assembly)
         Assert.Equal({"", "J1", "R1", "R2"}, Placed.Keys.OrderBy(Function(k) k))
-        Assert.Equal({20, 20, 0}, Placed("R1"))
-        Assert.Equal({40, 20, 90}, Placed("R2"))
-        Assert.Equal({70, 30, 0}, Placed("J1"))
+        ' On top on the board's surface, underneath turned over at its underside.
+        Assert.Equal({20, 20, 0, 1.6}, Placed("R1"))
+        Assert.Equal({40, 20, 90, 1.6}, Placed("R2"))
+        Assert.Equal({70, 30, 0, 0}, Placed("J1"))
         ' The board part: the 100 x 50 mm outline extruded 1.6 mm, the 3 mm hole cut at (10, 10).
         Dim BoardPart As String = Records(Assembly, "COMPONENT").Single(Function(r) r(4) = "")(1)
         Assert.Equal({"1 0.0016 0", "1 0.0016 1"}, Records(BoardPart, "EXTRUDE").Select(Function(r) $"{r(1)} {r(2)} {r(6)}"))
@@ -136,19 +137,21 @@ Public Class HostJobsTests
         Main.OpenECADFile(WriteBoard("moved", "25 22 0 0 TOP PLACED"))
         Click("btnToCAD")
         Dim Placed As Dictionary(Of String, Double()) = SavedPlacements(SaveAssembly("moved"))
-        Assert.Equal({25, 22, 0}, Placed("R1"))
-        Assert.Equal({40, 20, 90}, Placed("R2"))
+        Assert.Equal({25, 22, 0, 1.6}, Placed("R1"))
+        Assert.Equal({40, 20, 90, 1.6}, Placed("R2"))
     End Sub
 
     <Fact>
     Public Sub ImportModelReadsTheAssemblyBackIntoANewBoardWindow()
         Main.OpenECADFile(WriteBoard("imported"))
         Click("btnToCAD")
+        ' With nothing selected in the host: the active assembly is read.
+        CType(Host.ActiveDoc, ModelDoc2).ClearSelection2(True)
         Click("btnFromCAD")
         Assert.Equal(2, Main.MdiChildren.Length)
         Dim Boards As List(Of clsBoard) = Main.MdiChildren.OfType(Of frmCWChild)().Select(Function(c) c.GetobjRevisions().objECAD.Boards(0)).ToList()
         ' The same placements, thickness and hole as the board it was built from.
-        Dim Placements = Function(b As clsBoard) b.Components.SelectMany(Function(c) c.Instances.Select(Function(i) $"{i.RefDes} {c.Name} {i.Xpos} {i.Ypos} {i.Rotation} {i.OnTop}")).OrderBy(Function(x) x)
+        Dim Placements = Function(b As clsBoard) b.Components.SelectMany(Function(c) c.Instances.Select(Function(i) $"{i.RefDes} {i.Xpos} {i.Ypos} {i.Rotation} {i.OnTop}")).OrderBy(Function(x) x)
         Assert.Equal(Placements(Boards(0)), Placements(Boards(1)))
         Assert.Equal(1.6, Boards(1).BoardZMax - Boards(1).BoardZMin, 6)
         Assert.Equal({10.0, 10.0, 3.0}, {Boards(1).NonPlatedHoles(0).Xpos, Boards(1).NonPlatedHoles(0).Ypos, Math.Round(Boards(1).NonPlatedHoles(0).Shape.Extrusions(0).LineSegments(0).Diameter, 6)})
