@@ -337,6 +337,8 @@ cw_ErrorHandler:
             ' same shape.
             objBoard.Shape.Zpos = 0
             objBoard.Shape.OnTop = True
+            ' The board's thickness, as the readers give it: that of the board layer.
+            objBoard.Height = objECAD.Layers(0).height
         Else
             objBoard = objECAD.Boards(0)
             Dim objInstance As cwUDTDEF.clsInstance = objBoard.Instances(0)

@@ -64,6 +64,9 @@ Public Class clsCWCompare
         If Math.Abs(boardA.Height - boardR.Height) > Tolerance Then boardChange = boardChange Or CW_CH_HEIGHT
         If Not SameShape(boardA.Shape, boardR.Shape) Then boardChange = boardChange Or CW_CH_SHAPE
         boardR.Instances(0).Changed = boardChange
+        ' The result keeps the board's instance and its holes, keep-outs and outlines only where they
+        ' changed: the updates of the model take each of them as a change to apply.
+        If boardChange = clsInstance.InstanceChanged.NoChange Then boardR.Instances = New clsInstance() {}
 
         If CompareComponents Then CompareInstances(boardA, boardR, IgnoreFiltered)
         If CompareHoles Then
@@ -166,8 +169,8 @@ Public Class clsCWCompare
     End Sub
 
     ''' <summary>Marks the entities of a list of the result against those of A, matched by type and
-    ''' name: added, moved (other position or side) or unchanged; the entities only in A are
-    ''' appended marked deleted. Returns the new list.</summary>
+    ''' name: added or moved (other position or side); the entities only in A are appended marked
+    ''' deleted. Returns the new list, without the unchanged entities.</summary>
     Private Shared Function CompareEntities(Of T As clsBaseComponent)(ByVal ListA As T(), ByVal ListR As T(), ByVal IgnoreFiltered As Boolean) As T()
         Dim result As New List(Of T)(If(ListR, New T() {}))
         Dim used As New HashSet(Of T)
@@ -204,7 +207,7 @@ Public Class clsCWCompare
                 result.Add(objDeleted)
             Next
         End If
-        Return result.ToArray()
+        Return result.Where(Function(x) x Is Nothing OrElse x.Changed <> clsInstance.InstanceChanged.NoChange).ToArray()
     End Function
 
     ''' <summary>Merges one difference of the compare window (row "CO,component,instance") into a
