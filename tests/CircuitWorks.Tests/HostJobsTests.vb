@@ -158,6 +158,22 @@ Public Class HostJobsTests
     End Sub
 
     <Fact>
+    Public Sub CompareListsAMovedAndARemovedInstanceAndAppliesOneToTheFirstBoard()
+        Main.OpenECADFile(WriteBoard("before"))
+        Main.OpenECADFile(WriteBoard("after", "25 22 0 0 TOP PLACED", False))
+        Click("btnCompare")
+        Dim Rows As List(Of ListViewItem) = Main.lvResults.Items.Cast(Of ListViewItem)().Where(Function(r) r.SubItems(1).Text <> "").ToList()
+        Assert.Equal({"R1", "R2"}, Rows.Select(Function(r) r.Text).OrderBy(Function(t) t))
+        ' The move is merged into the first board; the removal stays listed.
+        Rows.Single(Function(r) r.Text = "R1").Selected = True
+        CloseDialogs(Sub() Main.mnuUpdate1.PerformClick())
+        Dim First As clsBoard = Main.MdiChildren.OfType(Of frmCWChild)().First().GetobjRevisions().objECAD.Boards(0)
+        Assert.Equal({25.0, 22.0}, {First.GetInstanceByRefDes("R1").Xpos, First.GetInstanceByRefDes("R1").Ypos})
+        Assert.NotNull(First.GetInstanceByRefDes("R2"))
+        Assert.Equal({"R2"}, Main.lvResults.Items.Cast(Of ListViewItem)().Where(Function(r) r.SubItems(1).Text <> "").Select(Function(r) r.Text))
+    End Sub
+
+    <Fact>
     Public Sub BuildWithNoBoardOpenDoesNothingAndSaysSo()
         Assert.False(Item("btnToCAD").Enabled)
         Assert.Equal(0, Main.Build(False, ""))
