@@ -107,11 +107,11 @@ Partial Public Class frmCWMain
                     ' PrimaryAnno and SecondaryAnno must hold numbers. A failed conversion or call
                     ' is swallowed, and the last value of bSuccess is returned.
                     nRetVal = objCADInterface.AddAssyAnnotations(CInt(PrimaryAnno), CInt(SecondaryAnno), Delimiter, False, True, msg)
-                    ' A non-zero return from AddAssyAnnotations means success.
-                    bSuccess = (nRetVal <> 0)
+                    ' AddAssyAnnotations returns 0 on success, 1 for a wrong alignment and 2 on failure.
+                    bSuccess = (nRetVal = 0)
                 Else
                     nRetVal = objCADInterface.AddAssyAnnotations(CInt(PrimaryAnno), CInt(SecondaryAnno), Delimiter, False, False, msg)
-                    bSuccess = (nRetVal <> 0)
+                    bSuccess = (nRetVal = 0)
                 End If
             End If
         Catch ex As Exception

@@ -534,7 +534,7 @@ Partial Public Class frmCWMain
         cadPathList = New List(Of String)
         nWindows = 0
         HelpID = 50
-        Me.isAPI = False
+        Me.isAPI = isAPI
         isPreviewTabClickedFirstTime = True
         isEDMDTabClickedFirstTime = True
         isConnectedIDXWorkflow = False

@@ -174,6 +174,30 @@ Public Class HostJobsTests
     End Sub
 
     <Fact>
+    Public Sub TheAddInOpensABoardBuildsItSavesTheAssemblyAndAnnotatesIt()
+        Using Api As New frmCWMain(False, True)
+            Assert.True(Api.OpenECADFileFromAPI(WriteBoard("api")))
+            Dim Assembly As String = Path.Combine(Folder, "api-built" & clsOptions.Instance.CADAssyExt)
+            Assert.True(Api.BuildFromAPI(True, Assembly))
+            Assert.Null(Host.GetOpenDocumentByName(Assembly))
+            Dim Placed As Dictionary(Of String, Double()) = SavedPlacements(Assembly)
+            Assert.Equal({"", "J1", "R1", "R2"}, Placed.Keys.OrderBy(Function(k) k))
+            Assert.Equal({40, 20, 90, 1.6}, Placed("R2"))
+
+            ' A note on each named part of the top side (R1, R2); a cancelled scan adds none.
+            Host.OpenDoc6(Assembly, 2, 0, "", 0, 0)
+            Dim Notes = Function() Records(SaveAssembly("api-notes"), "NOTE").Count
+            Api.CancelAnnotations()
+            Api.AddAnnotations("1", "0", 0, True)
+            Assert.Equal(0, Notes())
+            Assert.True(Api.AddAnnotations("1", "0", 0, True))
+            Assert.Equal(2, Notes())
+            Assert.True(Api.DeleteAnnotations())
+            Assert.Equal(0, Notes())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BuildWithNoBoardOpenDoesNothingAndSaysSo()
         Assert.False(Item("btnToCAD").Enabled)
         Assert.Equal(0, Main.Build(False, ""))
