@@ -198,6 +198,23 @@ Public Class HostJobsTests
     End Sub
 
     <Fact>
+    Public Sub BuildInCadFromTheTreeBuildsThePartOfTheSelectedComponent()
+        Main.OpenECADFile(WriteBoard("one"))
+        Dim Tree As TreeView = Descendants(Main.MdiChildren.OfType(Of frmCWChild)().Single().ctlUDTTree).OfType(Of TreeView)().First(Function(t) t.Visible)
+        Tree.SelectedNode = AllNodes(Tree.Nodes).First(Function(n) n.Text.Contains("R1"))
+        Dim Menu As ToolStripItem = Tree.ContextMenuStrip.Items("mnuBuildinCAD")
+        CloseDialogs(Sub() Menu.PerformClick())
+        ' The resistor's part, 1 mm high, and nothing else.
+        Dim Part As String = Directory.GetFiles(Folder, "*one_RES.SLDPRT").Single()
+        Assert.Equal({"1 0.001 0"}, Records(Part, "EXTRUDE").Select(Function(r) $"{r(1)} {r(2)} {r(6)}"))
+        Assert.Empty(Directory.GetFiles(Folder, "*one_CONN.SLDPRT"))
+    End Sub
+
+    Private Shared Function AllNodes(ByVal Nodes As TreeNodeCollection) As IEnumerable(Of TreeNode)
+        Return Nodes.Cast(Of TreeNode)().SelectMany(Function(n) {n}.Concat(AllNodes(n.Nodes)))
+    End Function
+
+    <Fact>
     Public Sub BuildWithNoBoardOpenDoesNothingAndSaysSo()
         Assert.False(Item("btnToCAD").Enabled)
         Assert.Equal(0, Main.Build(False, ""))
