@@ -1465,7 +1465,8 @@ NextLine:
         NameOnly = ""
         If InputString <> "" Then
             NameOnly = InputString
-            Dim x As Integer = InStrRev(InputString, "\")
+            ' The folder ends at the last separator: "\" on Windows, "/" also elsewhere (Mono on Linux).
+            Dim x As Integer = Math.Max(InStrRev(InputString, "\"), InStrRev(InputString, Path.DirectorySeparatorChar))
             If Not x = 0 Then NameOnly = Microsoft.VisualBasic.Right(InputString, Len(InputString) - x)
         End If
 

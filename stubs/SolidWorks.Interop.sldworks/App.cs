@@ -280,7 +280,8 @@ namespace SolidWorks.Interop.sldworks
             return def;
         }
 
-        /// <summary>Runs a host command. 7001 opens help (this host has no help viewer: "False"); 60020 finds the attribute feature of a definition.</summary>
+        /// <summary>Runs a host command. 7001 opens help (this host has no help viewer: "False"); 60020 finds the attribute feature of a definition;
+        /// 70121 imports the board file named in the arguments as a new part (this host reads no board files: the part, titled after the file, stays empty).</summary>
         public object Command(int command, object args)
         {
             switch (command)
@@ -290,6 +291,12 @@ namespace SolidWorks.Interop.sldworks
                 case 60020:
                     var def = args as AttributeDef;
                     return active?.AllFeatures().FirstOrDefault(f => f.Specific is Attribute a && a.Definition == def);
+                case 70121:
+                    var file = (args as object[])?.FirstOrDefault() as string;
+                    if (file == null || !File.Exists(file)) return 0;
+                    var part = Create((int)swDocumentTypes_e.swDocPART, Path.GetFileNameWithoutExtension(file));
+                    SetActive(part);
+                    return 1;
                 default:
                     return null;
             }

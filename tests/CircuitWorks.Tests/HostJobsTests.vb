@@ -215,6 +215,16 @@ Public Class HostJobsTests
     End Function
 
     <Fact>
+    Public Sub ImportAsPartHandsTemporaryIdfFilesToTheHostAndRemovesThem()
+        Main.OpenECADFile(WriteBoard("aspart"))
+        Click("btnToBMPart")
+        Dim Part As ModelDoc2 = CType(Host.ActiveDoc, ModelDoc2)
+        Assert.Equal(1, Part.GetType())  ' a part, of the temporary board file
+        Assert.Equal("aspart_temp$", Part.GetTitle())
+        Assert.Empty(Directory.GetFiles(Folder, "*temp$*"))
+    End Sub
+
+    <Fact>
     Public Sub BuildWithNoBoardOpenDoesNothingAndSaysSo()
         Assert.False(Item("btnToCAD").Enabled)
         Assert.Equal(0, Main.Build(False, ""))
