@@ -98,7 +98,7 @@ Public Class clsECADRevisions
         Reviewing = 2
         Changed = 3
         BuildStarted = InitializatioinStarted
-        Modelling = 5
+        Modelling = Changed
         bsModelSketchReady = 6
         ModelEnterpriseBoard = 7
         CreateCADAssy = 8

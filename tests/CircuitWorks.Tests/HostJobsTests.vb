@@ -158,6 +158,27 @@ Public Class HostJobsTests
     End Sub
 
     <Fact>
+    Public Sub EscapeDuringTheBuildCancelsItBeforeTheComponentParts()
+        Main.OpenECADFile(WriteBoard("cancelled"))
+        Dim Revisions As clsECADRevisions = Main.MdiChildren.OfType(Of frmCWChild)().Single().GetobjRevisions()
+        Dim Pressed As Boolean = False
+        Using Esc As New Timer With {.Interval = 1}
+            ' Esc is pressed while the board part is modelled (and the question it asks answered Yes).
+            AddHandler Esc.Tick, Sub()
+                                     If Pressed OrElse Revisions.BuildStage = clsECADRevisions.eBuildStage.None OrElse Host.ActiveDoc Is Nothing Then Return
+                                     Pressed = True
+                                     GetType(Form).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, {New KeyEventArgs(Keys.Escape)})
+                                 End Sub
+            Esc.Start()
+            Click("btnToCAD")
+        End Using
+        Assert.True(Pressed)
+        Assert.Empty(Directory.GetFiles(Folder, "*cancelled_RES.SLDPRT"))
+        ' No assembly is made.
+        Assert.True(Host.ActiveDoc Is Nothing OrElse CType(Host.ActiveDoc, ModelDoc2).GetType() <> 2)
+    End Sub
+
+    <Fact>
     Public Sub CompareListsAMovedAndARemovedInstanceAndAppliesOneToTheFirstBoard()
         Main.OpenECADFile(WriteBoard("before"))
         Main.OpenECADFile(WriteBoard("after", "25 22 0 0 TOP PLACED", False))
