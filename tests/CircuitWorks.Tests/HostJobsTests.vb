@@ -113,7 +113,9 @@ Public Class HostJobsTests
 
     <Fact>
     Public Sub BuildModelMakesTheAssemblyOfTheOpenedBoard()
-        Assert.True(Main.OpenECADFile(WriteBoard("built")))
+        Dim Board As String = WriteBoard("built")
+        File.AppendAllText(Board, vbLf & String.Join(vbLf, ".NOTES", "50 45 2 20 ""REV A""", ".END_NOTES"))
+        Assert.True(Main.OpenECADFile(Board))
         Click("btnToCAD")
         Dim Assembly As String = SaveAssembly("built")
         Dim Placed As Dictionary(Of String, Double()) = SavedPlacements(Assembly)
@@ -122,6 +124,7 @@ Public Class HostJobsTests
         Assert.Equal({20, 20, 0, 1.6}, Placed("R1"))
         Assert.Equal({40, 20, 90, 1.6}, Placed("R2"))
         Assert.Equal({70, 30, 0, 0}, Placed("J1"))
+        Assert.Equal({"REV A"}, Records(Assembly, "NOTE").Select(Function(r) r(1)))
         ' The board part: the 100 x 50 mm outline extruded 1.6 mm, the 3 mm hole cut at (10, 10).
         Dim BoardPart As String = Records(Assembly, "COMPONENT").Single(Function(r) r(4) = "")(1)
         Assert.Equal({"1 0.0016 0", "1 0.0016 1"}, Records(BoardPart, "EXTRUDE").Select(Function(r) $"{r(1)} {r(2)} {r(6)}"))
