@@ -40,7 +40,7 @@ Public Class HostJobsTests
 
     Private Shared ReadOnly Host As SldWorks = CType(CreateObject(clsOptions.OEMProgId), SldWorks)
 
-    ''' <summary>Writes the IDF pair; Placements replaces the placement lines.</summary>
+    ''' <summary>Writes the IDF pair; R1 gives R1's placement line, and R2 is left out unless WithR2.</summary>
     Private Shared Function WriteBoard(ByVal Name As String, Optional ByVal R1 As String = "20 20 0 0 TOP PLACED", Optional ByVal WithR2 As Boolean = True) As String
         File.WriteAllText(Path.Combine(Folder, Name & ".emp"), String.Join(vbLf,
             ".HEADER", "LIBRARY_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", ".END_HEADER",
