@@ -182,7 +182,7 @@ Public Class clsSerializer
             Else
                 lst = CType(Activator.CreateInstance(t), IList)
                 For i As Integer = 0 To children.Count - 1
-                    lst.Add(Nothing)
+                    lst.Add(If(itemType.IsValueType, Activator.CreateInstance(itemType), Nothing))
                 Next
             End If
             objects(Element.GetAttribute("id")) = lst

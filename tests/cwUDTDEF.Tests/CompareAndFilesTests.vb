@@ -60,6 +60,8 @@ Public Class CompareAndFilesTests
         objRevisions.SourceFormat = clsECADRevisions.eSourceFormat.IDF3
         objRevisions.objECAD.Boards(0).AddKeepout(clsBaseComponent.ComponentType.RouteKeepOut).Name = "KO1"
         objRevisions.objECAD.Boards(0).Shape.AddExtrusion().AddLineSegment().x2 = 10.0
+        objRevisions.objECAD.Boards(0).GetInstanceByRefDes("R1").AddAssociatedHole(3)
+        objRevisions.objECAD.Boards(0).Components(0).ConfigValues.Add(0.5)
         objRevisions.AddRevision().SetRevisionStatus(clsRevision.RevisionStatus.Pending)
         Dim file1 As String = TempFile(".cwx")
         Dim file2 As String = TempFile(".cwx")
@@ -79,6 +81,8 @@ Public Class CompareAndFilesTests
             Dim objInstance As clsInstance = objBoard.GetInstanceByRefDes("R1")
             Assert.Equal(2.25, objInstance.Ypos)
             Assert.Same(objBoard.Components(0), objInstance.parentComponent)
+            Assert.Equal({3}, objInstance.AssociatedHoles)
+            Assert.Equal({0.5}, objBoard.Components(0).ConfigValues)
             Assert.Equal("KO1", objBoard.RouteKeepOuts(0).Name)
             Assert.Equal(10.0, objBoard.Shape.Extrusions(0).LineSegments(0).x2)
             ' Written again, the model read gives the same file.
