@@ -84,7 +84,7 @@ Public Class clsBaseComponent
         GEO_COMPONENT = Component
         Component_2D = 52
         COMPONENT_3D = 53
-        COMPONENT_BOARD = 54
+        COMPONENT_BOARD = BOARD
         COMPONENT_CAVITYPCB = 55
         COMPONENT_COMP_KEEPIN = 56
         COMPONENT_COMP_KEEPOUT = 57
@@ -143,7 +143,7 @@ Public Class clsBaseComponent
         DiscreteComponent = 94
         DRILL = 95
         ECADComponent = 96
-        ElectricComponent = 97
+        ElectricComponent = Component
         ElectricalCadComponentType = ElectricComponent
         ELECTRIC_COMPONENT = ElectricComponent
         enm_ElectricComponent = ElectricComponent

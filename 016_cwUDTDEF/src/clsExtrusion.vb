@@ -38,7 +38,7 @@ Public Class clsExtrusion
         Conductive = 4
         Conductor = Conductive
         eFilledArea = Conductive
-        OUTLINE = 5
+        OUTLINE = Extrude
         PROFILE = OUTLINE
         extBoardOutline = OUTLINE
         iExtrudeTypeExterior = OUTLINE

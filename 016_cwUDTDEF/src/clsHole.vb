@@ -44,6 +44,31 @@ Public Class clsHole
     Public AssociatedPart As String = ""
     Public AssociatedInstance As clsInstance = Nothing
 
+    ''' <summary>The hole's centre, kept as the position of its first instance (where the IDX files place it).</summary>
+    Public Shadows Property Xpos As Double
+        Get
+            Return If(Centre() Is Nothing, MyBase.Xpos, Centre().Xpos)
+        End Get
+        Set(ByVal value As Double)
+            MyBase.Xpos = value
+            If Centre() IsNot Nothing Then Centre().Xpos = value
+        End Set
+    End Property
+
+    Public Shadows Property Ypos As Double
+        Get
+            Return If(Centre() Is Nothing, MyBase.Ypos, Centre().Ypos)
+        End Get
+        Set(ByVal value As Double)
+            MyBase.Ypos = value
+            If Centre() IsNot Nothing Then Centre().Ypos = value
+        End Set
+    End Property
+
+    Private Function Centre() As clsInstance
+        Return If(Instances Is Nothing OrElse Instances.Length = 0, Nothing, Instances(0))
+    End Function
+
     Public Sub SetSketchId(ByVal IdIn As String)
         SWSketchId = IdIn
     End Sub

@@ -24,7 +24,7 @@ Public Class Bench
         ' The names the built features get, which the export reads back.
         Dim Names As New Dictionary(Of clsBaseComponent.ComponentType, String) From {
             {clsBaseComponent.ComponentType.Board, "Board"}, {clsBaseComponent.ComponentType.Component, "Component"},
-            {clsBaseComponent.ComponentType.ElectricComponent, "Component"}, {clsBaseComponent.ComponentType.Hole, "Hole"},
+            {clsBaseComponent.ComponentType.Hole, "Hole"},
             {clsBaseComponent.ComponentType.ctHole_NPTH, "NPTH"}, {clsBaseComponent.ComponentType.ctHole_PTH, "PTH"}}
         For Each Named As KeyValuePair(Of clsBaseComponent.ComponentType, String) In Names
             clsOptions.Instance.Features.Insert(0, New clsFeature With {.FeatureType = Named.Key, .FeatureName = Named.Value})
