@@ -44,11 +44,16 @@ namespace SolidWorks.Interop.sldworks
 
         public bool Visible { get; set; }
         public bool UserControl { get; set; }
-        public int ApplicationType { get { return 0; } }
+        /// <summary>2, the host connected to the web platform, when the platform stand-in's port is set
+        /// (CW_PLATFORM_PORT, as the routing manager reads it); 0, the desktop host, otherwise.</summary>
+        public int ApplicationType { get { return PlatformConnected ? 2 : 0; } }
+
+        private static bool PlatformConnected { get { return !string.IsNullOrEmpty(Environment.GetEnvironmentVariable("CW_PLATFORM_PORT")); } }
 
         public string RevisionNumber() { return Revision; }
         public string GetCurrentLanguage() { return "english"; }
-        public int Get3DExperienceState() { return 0; }
+        /// <summary>1, signed in to the platform, when connected to it.</summary>
+        public int Get3DExperienceState() { return PlatformConnected ? 1 : 0; }
 
         public int GetImageSize(ref int partWidth, ref int assemblyWidth, ref int drawingWidth)
         {

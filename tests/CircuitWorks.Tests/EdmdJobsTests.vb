@@ -1,0 +1,158 @@
+Imports cwOPTDEF
+Imports cwUDTDEF
+Imports CircuitWorks
+
+''' <summary>
+''' The main window's EDMD collaboration jobs on a small IDF board (R1 at (20, 20), J1 at (70, 30)) saved by
+''' the program as an IDX baseline; the shared folder is one of the test's own.
+''' </summary>
+Public Class EdmdJobsTests
+    Implements IDisposable
+
+    Private Shared ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "cw-edmd-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly Shared_ As String = Path.Combine(Folder, "shared-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly Main As frmCWMain
+
+    Shared Sub New()
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Folder)
+        Environment.SetEnvironmentVariable("APPDATA", Folder)
+        Directory.CreateDirectory(Folder)
+        swCADFunc.clsSWFunc.CreateInstance(CreateObject(clsOptions.OEMProgId))
+    End Sub
+
+    Public Sub New()
+        Directory.CreateDirectory(Shared_)
+        clsOptions.Instance.EDMDSharedFolder = Shared_
+        clsOptions.Instance.UseEDMD = True
+        Main = New frmCWMain()
+        Main.Show()
+        Application.DoEvents()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Main.Dispose()
+    End Sub
+
+    Private Function Child() As frmCWChild
+        Return Main.MdiChildren.OfType(Of frmCWChild)().Last()
+    End Function
+
+    ''' <summary>Opens the board, saves it as an IDX 2.0 baseline in the shared folder and opens that.</summary>
+    Private Function OpenBaseline(ByVal Name As String) As clsECADRevisions
+        File.WriteAllText(Path.Combine(Folder, Name & ".emp"), String.Join(vbLf,
+            ".HEADER", "LIBRARY_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", ".END_HEADER",
+            ".ELECTRICAL", "RES R-10K MM 1", "0 0 0 0", "0 2.5 0 0", "0 2.5 1.3 0", "0 0 1.3 0", "0 0 0 0", ".END_ELECTRICAL",
+            ".MECHANICAL", "CONN J-2 MM 8", "0 0 0 0", "0 5 0 0", "0 5 2.5 0", "0 0 2.5 0", "0 0 0 0", ".END_MECHANICAL"))
+        File.WriteAllText(Path.Combine(Folder, Name & ".emn"), String.Join(vbLf,
+            ".HEADER", "BOARD_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", Name & " MM", ".END_HEADER",
+            ".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 100 0 0", "0 100 50 0", "0 0 50 0", "0 0 0 0", ".END_BOARD_OUTLINE",
+            ".PLACEMENT", "RES R-10K R1", "20 20 0 0 TOP PLACED", "CONN J-2 J1", "70 30 0 0 TOP PLACED", ".END_PLACEMENT"))
+        Assert.True(Main.OpenECADFile(Path.Combine(Folder, Name & ".emn")))
+        Dim idx As String = Path.Combine(Shared_, Name & ".idx")
+        Child().GetobjRevisions().ECADFilePath = idx
+        ' The 2.0 writer's spellings of a board and a part.
+        Dim b As clsBoard = Child().GetobjRevisions().objECAD.Boards(0)
+        b.Type = clsBaseComponent.ComponentType.Area
+        For Each c As clsComponent In b.Components
+            c.Type = clsBaseComponent.ComponentType.Part
+        Next
+        Child().GetobjRevisions().SourceFormat = clsECADRevisions.eSourceFormat.EDMD_2_0
+        Assert.True(Child().SaveECADFile(False))
+        Assert.True(Main.OpenECADFile(idx))
+        Return Child().GetobjRevisions()
+    End Function
+
+    ''' <summary>A new revision in which J1 is moved to (X, 30).</summary>
+    Private Shared Sub MoveJ1(ByVal Revs As clsECADRevisions, ByVal X As Double)
+        Dim rev As clsRevision = Revs.Revisions(Revs.nRevisions - 1).CopyOf()
+        rev.RevisionID = 0
+        rev.synchronised = False
+        Dim j1 As clsInstance = rev.objECAD.Boards(0).Components.SelectMany(Function(c) c.Instances).Single(Function(i) i.RefDes = "J1")
+        j1.Xpos = X
+        j1.Changed = clsInstance.InstanceChanged.Moved
+        Revs.AddExistingRevision(rev)
+    End Sub
+
+    ''' <summary>Runs the action, answering each dialog it shows with OK; returns their captions.</summary>
+    Private Shared Function CloseDialogs(ByVal Action As Action, Optional ByVal SaveAs As String = Nothing) As List(Of String)
+        Dim captions As New List(Of String)
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                                              For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                       captions.Add(f.Text)
+                                       Dim names As List(Of Control) = Descendants(f).Where(Function(x) TypeOf x Is ComboBox AndAlso x.Text.EndsWith(".csv")).ToList()
+                                       If SaveAs IsNot Nothing AndAlso names.Count = 1 Then
+                                           ' A file dialog: the path is typed and its Save button pressed.
+                                           names(0).Text = SaveAs
+                                           Descendants(f).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+                                           Continue For
+                                       End If
+                                       f.DialogResult = DialogResult.OK
+                                   Next
+                               End Sub
+            t.Start()
+            Action()
+        End Using
+        Return captions
+    End Function
+
+    Private Shared Function Descendants(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Descendants(x)))
+    End Function
+
+    Private Function SharedFiles() As String()
+        Return Directory.GetFiles(Shared_, "*.idx", SearchOption.AllDirectories)
+    End Function
+
+    <Fact>
+    Public Sub SyncWritesTheMovedComponentToAChangeFileInTheSharedFolder()
+        Dim revs As clsECADRevisions = OpenBaseline("moved")
+        MoveJ1(revs, 60)
+        CloseDialogs(Sub() Main.SyncToECAD(False))
+        Dim text As String = File.ReadAllText(Path.Combine(Shared_, revs.Revisions(1).EDMDChangeFile))
+        Dim j1 As Integer = text.IndexOf("<foundation:Name>J1</foundation:Name>")
+        Assert.True(j1 > 0)
+        Assert.Contains("<property:Value>60</property:Value>", text.Substring(j1, 400))
+        Assert.True(revs.Revisions.All(Function(r) r.synchronised))
+    End Sub
+
+    <Fact>
+    Public Sub SyncWithNoChangeWritesNothing()
+        OpenBaseline("same")
+        Dim before As String() = SharedFiles()
+        Dim captions As List(Of String) = CloseDialogs(Sub() Main.SyncToECAD(False))
+        Assert.Empty(captions)
+        Assert.Equal(before, SharedFiles())
+    End Sub
+
+    <Fact>
+    Public Sub ANewIdxFileInTheSharedFolderReachesTheReloadPrompt()
+        OpenBaseline("dropped")
+        ' The same board as the electrical side would send it.
+        Dim text As String = System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(Path.Combine(Shared_, "dropped.idx")),
+                                                                   "<foundation:CreatorSystem>[^<]*<", "<foundation:CreatorSystem>ECAD<")
+        Dim captions As List(Of String) = CloseDialogs(Sub()
+                                                           File.WriteAllText(Path.Combine(Shared_, "ECAD_change1.idx"), text)
+                                                           Dim t As DateTime = DateTime.Now
+                                                           While DateTime.Now < t.AddSeconds(10) AndAlso Not Application.OpenForms.Cast(Of Form)().Any(Function(x) x.Modal)
+                                                               Application.DoEvents()
+                                                           End While
+                                                       End Sub)
+        Assert.Single(captions)
+    End Sub
+
+    <Fact>
+    Public Sub TheChangeReportSavedAsCsvListsTheChanges()
+        Dim revs As clsECADRevisions = OpenBaseline("report")
+        MoveJ1(revs, 60)
+        Dim csv As String = Path.Combine(Folder, "report.csv")
+        Directory.SetCurrentDirectory(Folder)
+        Using r As New frmEDMDReport(revs)
+            r.Show()
+            CloseDialogs(Sub() DirectCast(r.Controls.Find("btnSaveAsCSV", True)(0), Button).PerformClick(), csv)
+        End Using
+        Dim lines As String() = File.ReadAllLines(csv)
+        Assert.Contains(lines, Function(l) l.Contains("""J1"""))
+    End Sub
+
+End Class
