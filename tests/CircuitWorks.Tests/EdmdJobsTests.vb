@@ -30,6 +30,8 @@ Public Class EdmdJobsTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' Closing removes the window's handlers of the shared folder's events.
+        CloseDialogs(Sub() Main.Close())
         Main.Dispose()
     End Sub
 
@@ -128,6 +130,10 @@ Public Class EdmdJobsTests
     <Fact>
     Public Sub ANewIdxFileInTheSharedFolderReachesTheReloadPrompt()
         OpenBaseline("dropped")
+        ' Only this window hears the shared folder: windows of other tests that were disposed unclosed still hold handlers.
+        Dim ev As Reflection.FieldInfo = Type.GetType("cwEDMDUDT.Messaging, EDMD").GetField("MessageCreated", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
+        Dim handlers As [Delegate] = DirectCast(ev.GetValue(Nothing), [Delegate])
+        ev.SetValue(Nothing, [Delegate].Combine(handlers.GetInvocationList().Where(Function(h) h.Target Is Main).ToArray()))
         ' The same board as the electrical side would send it.
         Dim text As String = System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(Path.Combine(Shared_, "dropped.idx")),
                                                                    "<foundation:CreatorSystem>[^<]*<", "<foundation:CreatorSystem>ECAD<")
