@@ -12,18 +12,20 @@ Public Class EdmdJobsTests
     Private Shared ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "cw-edmd-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly Shared_ As String = Path.Combine(Folder, "shared-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly Main As frmCWMain
+    Private Shared ReadOnly App As Object
 
     Shared Sub New()
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Folder)
         Environment.SetEnvironmentVariable("APPDATA", Folder)
         Directory.CreateDirectory(Folder)
-        swCADFunc.clsSWFunc.CreateInstance(CreateObject(clsOptions.OEMProgId))
+        App = CreateObject(clsOptions.OEMProgId)
     End Sub
 
     Public Sub New()
         Directory.CreateDirectory(Shared_)
         clsOptions.Instance.EDMDSharedFolder = Shared_
         clsOptions.Instance.UseEDMD = True
+        swCADFunc.clsSWFunc.CreateInstance(App)
         Main = New frmCWMain()
         Main.Show()
         Application.DoEvents()
@@ -83,6 +85,13 @@ Public Class EdmdJobsTests
                                                               For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
                                        captions.Add(f.Text)
                                        Dim names As List(Of Control) = Descendants(f).Where(Function(x) TypeOf x Is ComboBox AndAlso x.Text.EndsWith(".csv")).ToList()
+                                       If TypeOf f Is EDMDPushPull Then
+                                           ' The collaborator is looked up by the start of the name.
+                                           f.Controls.Find("txtUserName", True)(0).Text = "ECA"
+                                           DirectCast(f.Controls.Find("btnSearchUser", True)(0), Button).PerformClick()
+                                           DirectCast(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
+                                           Continue For
+                                       End If
                                        If SaveAs IsNot Nothing AndAlso names.Count = 1 Then
                                            ' A file dialog: the path is typed and its Save button pressed.
                                            names(0).Text = SaveAs
@@ -159,6 +168,40 @@ Public Class EdmdJobsTests
         End Using
         Dim lines As String() = File.ReadAllLines(csv)
         Assert.Contains(lines, Function(l) l.Contains("""J1"""))
+    End Sub
+
+    <Fact>
+    Public Sub ThePushedBaselineIsPulledByTheCollaboratorFromThePlatform()
+        Dim users As New Dictionary(Of String, String) From {{"mcad", "ticket-m"}, {"ecad", "ticket-e"}}
+        Using server As New PlatformServer.PlatformServer(PlatformServer.PlatformServer.FreePort(), users)
+            server.Start()
+            Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", server.Port.ToString())
+            Try
+                ' The board's assembly, open in the host, is on the platform.
+                Dim asm As String = Path.Combine(Folder, "board.sldasm")
+                File.WriteAllText(asm, "# CAD document" & vbLf & "TYPE" & vbTab & "2" & vbLf & "PLMID" & vbTab & "ASM-0001" & vbLf)
+                App.OpenDoc6(asm, 2, 0, "", 0, 0)
+                OpenBaseline("pushed")
+                Dim pushed As String = Path.Combine(Shared_, "pushed.idx")
+                SignIn("mcad", "ticket-m")
+                CloseDialogs(Sub() Main.TriggerBtnPushClick())
+                Dim received As String = Path.Combine(Folder, "received-" & Guid.NewGuid().ToString("N"))
+                Directory.CreateDirectory(received)
+                clsOptions.Instance.EDMDSharedFolder = received
+                SignIn("ecad", "ticket-e")
+                CloseDialogs(Sub() Main.TriggerBtnPullClick())
+                Assert.Equal(File.ReadAllText(pushed), File.ReadAllText(Path.Combine(received, "pushed.idx")))
+            Finally
+                Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", Nothing)
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>The host's platform session becomes this user's; the window signs in again.</summary>
+    Private Sub SignIn(ByVal User As String, ByVal Ticket As String)
+        Environment.SetEnvironmentVariable("CW_PLATFORM_USER", User)
+        Environment.SetEnvironmentVariable("CW_PLATFORM_TICKET", Ticket)
+        CloseDialogs(Sub() Main.TriggerBtnRefreshConnectionClick())
     End Sub
 
 End Class
