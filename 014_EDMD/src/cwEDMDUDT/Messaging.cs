@@ -152,7 +152,7 @@ namespace cwEDMDUDT
             msg.Description = description ?? "";
             msg.Owner = owner ?? "";
             msg.User = Environment.UserName;
-            msg.Timestamp = (File.Exists(fileName) ? File.GetLastWriteTime(fileName) : DateTime.Now).ToString("yyyy-MM-dd HH:mm:ss");
+            msg.Timestamp = (File.Exists(fileName) ? File.GetLastWriteTime(fileName) : DateTime.Now).Ticks.ToString();
             msg.IsRead = isRead ? 1 : 0;
             msg.IsSynchronised = 0;
             msg.MailBox = mailBox;
