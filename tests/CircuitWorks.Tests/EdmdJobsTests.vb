@@ -29,12 +29,19 @@ Public Class EdmdJobsTests
         Main = New frmCWMain()
         Main.Show()
         Application.DoEvents()
+        ' Only this window hears the shared folder: windows of other tests that were disposed unclosed still hold handlers.
+        Dim ev As Reflection.FieldInfo = Messaging.GetField("MessageCreated", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
+        Dim handlers As [Delegate] = DirectCast(ev.GetValue(Nothing), [Delegate])
+        ev.SetValue(Nothing, [Delegate].Combine(handlers.GetInvocationList().Where(Function(h) h.Target Is Main).ToArray()))
     End Sub
+
+    Private Shared ReadOnly Messaging As Type = Type.GetType("cwEDMDUDT.Messaging, EDMD")
 
     Public Sub Dispose() Implements IDisposable.Dispose
         ' Closing removes the window's handlers of the shared folder's events.
         CloseDialogs(Sub() Main.Close())
         Main.Dispose()
+        Messaging.GetMethod("Stop").Invoke(Nothing, Nothing)
     End Sub
 
     Private Function Child() As frmCWChild
@@ -139,10 +146,6 @@ Public Class EdmdJobsTests
     <Fact>
     Public Sub ANewIdxFileInTheSharedFolderReachesTheReloadPrompt()
         OpenBaseline("dropped")
-        ' Only this window hears the shared folder: windows of other tests that were disposed unclosed still hold handlers.
-        Dim ev As Reflection.FieldInfo = Type.GetType("cwEDMDUDT.Messaging, EDMD").GetField("MessageCreated", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
-        Dim handlers As [Delegate] = DirectCast(ev.GetValue(Nothing), [Delegate])
-        ev.SetValue(Nothing, [Delegate].Combine(handlers.GetInvocationList().Where(Function(h) h.Target Is Main).ToArray()))
         ' The same board as the electrical side would send it.
         Dim text As String = System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(Path.Combine(Shared_, "dropped.idx")),
                                                                    "<foundation:CreatorSystem>[^<]*<", "<foundation:CreatorSystem>ECAD<")
