@@ -36,7 +36,7 @@ Public Class clsExtrusion
         ET_HOLE = Hole
         etHole = Hole
         Conductive = 4
-        Conductor = Conductive
+        Conductor = Extrude
         eFilledArea = Conductive
         OUTLINE = Extrude
         PROFILE = OUTLINE

@@ -410,8 +410,7 @@ namespace EDMD.Tests
                 clsImportError[] errors = null;
                 return new cwIDFUDT.clsIDFUDT().IDFFiletoUDT(emn, emp, ref errorsFound, ref errors);
             };
-            // The 3.x writer of the one partner takes a part's heights from a conductor extrusion only, which no reader makes.
-            foreach (var dialect in new[] { Tuple.Create(RoundTripNewest(read(), "INew"), 0.5), Tuple.Create(RoundTrip3x(read(), "I3.idx"), 0.0), Tuple.Create(RoundTrip2x(read(), "I2.idx"), 0.5) })
+            foreach (var dialect in new[] { Tuple.Create(RoundTripNewest(read(), "INew"), 0.5), Tuple.Create(RoundTrip3x(read(), "I3.idx"), 0.5), Tuple.Create(RoundTrip2x(read(), "I2.idx"), 0.5) })
             {
                 clsBoard board = LoadedBoard(dialect.Item1);
                 Assert.Equal(clsBaseComponent.ComponentType.BOARD, board.Type);
