@@ -100,7 +100,7 @@ Public Class SwAddin
             ' from the upper-cased path. For example, "...\X\CIRCUITWORKSFULL" gives "...\X\"
             ' plus OEMRegFileName.
             clsOptions.ReadOEMFile(Path.GetDirectoryName(assembly_path).ToUpper.Replace("CIRCUITWORKSFULL", "") & clsOptions.OEMRegFileName, Nothing)
-            swAtts = Attribute.GetCustomAttributes(GetType(SwAddin), GetType(SwAddinAttribute))
+            swAtts = System.Attribute.GetCustomAttributes(GetType(SwAddin), GetType(SwAddinAttribute))
 
 
             If swAtts.Length > 0 Then
