@@ -795,7 +795,8 @@ Public Class SwAddin
         Try
 
             'Parse file
-            Dim lastSlash As Integer = filePath.LastIndexOf(slashChar)
+            ' Files found in a folder carry this system's separator.
+            Dim lastSlash As Integer = filePath.LastIndexOfAny({slashChar, Path.DirectorySeparatorChar})
             Dim ecadText As String = filePath.Substring(1 + lastSlash)
             Dim lastDot As Integer = ecadText.LastIndexOf(dotChar)
             Dim ecadExt As String = ecadText.Substring(1 + lastDot)

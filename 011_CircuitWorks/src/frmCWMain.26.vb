@@ -263,7 +263,7 @@ Exit_Function:
                             My.Computer.FileSystem.CreateDirectory(clsOptions.Instance.BoardPath)
                         End If
                         'ComponentTypes Keepouts explicitly listed
-                    Case ComponentType.SMT, ComponentType.Through
+                    Case ComponentType.SMT, ComponentType.Through, ComponentType.ElectricComponent, ComponentType.MechanicalComponent
                         bRet = ModelComponent(ModelIn)
                         If bRet And Dir(clsLocalOptions.Instance.ComponentPath, vbDirectory) = "" Then
                             My.Computer.FileSystem.CreateDirectory(clsLocalOptions.Instance.ComponentPath)

@@ -75,6 +75,7 @@ namespace SolidWorks.Interop.sldworks
         {
             if (active == doc) return;
             active = doc;
+            if (doc != null) doc.InWindow = true;
             ActiveDocChangeNotify?.Invoke();
         }
 
@@ -238,7 +239,7 @@ namespace SolidWorks.Interop.sldworks
             if (doc == null) return;
             Documents.Remove(doc);
             doc.RaiseDestroy();
-            if (active == doc) SetActive(Documents.LastOrDefault());
+            if (active == doc) SetActive(Documents.LastOrDefault(d => d.InWindow));
         }
 
         public void QuitDoc(string name) { CloseDoc(name); }

@@ -4,6 +4,9 @@ using System.Collections.Generic;
 using System.Linq;
 using SolidWorks.Interop.swconst;
 
+// The add-in's tests read the commands, pop-up items and pages that the add-in registers.
+[assembly: System.Runtime.CompilerServices.InternalsVisibleTo("cwSWAddIn.Tests")]
+
 namespace SolidWorks.Interop.sldworks
 {
     public class ICommandManager

@@ -41,6 +41,8 @@ namespace SolidWorks.Interop.sldworks
         internal readonly int DocType;
         internal string Title;
         internal string PathName = "";
+        /// <summary>Shown in a window of its own (else only loaded as a component of an assembly).</summary>
+        internal bool InWindow;
         internal readonly List<Feature> Features = new List<Feature>();
         internal readonly List<Configuration> Configurations = new List<Configuration>();
         internal Configuration Active;

@@ -1,0 +1,130 @@
+Imports cwOPTDEF
+Imports cwSWAddIn
+Imports SolidWorks.Interop.sldworks
+Imports SolidWorks.Interop.swpublished
+
+''' <summary>
+''' The add-in on the host stand-in, whose licence call always refuses. What lies behind the licence
+''' is called directly. Boards are small IDF pairs written by the test: R1 and R2 of one resistor
+''' package and J1 of a connector on a 100 x 50 mm board.
+''' </summary>
+Public Class AddinTests
+    Implements IDisposable
+
+    Private Shared ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "cw-addin-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly App As New SldWorks
+    Private ReadOnly Addin As New SwAddin
+
+    Shared Sub New()
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Folder)
+        Environment.SetEnvironmentVariable("APPDATA", Folder)
+        Directory.CreateDirectory(Folder)
+        clsOptions.Instance.ShowSetupWizard = False
+        ' Where the host is installed: the main window warns and falls back without it.
+        clsOptions.Instance.CADExecPath = GetType(SldWorks).Assembly.Location
+    End Sub
+
+    Public Sub New()
+        Dim connected As Boolean
+        Assert.Single(CloseDialogs(Sub() connected = Addin.ConnectToSW(App, 7)))
+        Assert.True(connected)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        App.CloseAllDocuments(True)
+    End Sub
+
+    ''' <summary>Runs the action, closing each dialog it shows with OK; returns their captions.</summary>
+    Private Shared Function CloseDialogs(ByVal Action As Action) As List(Of String)
+        Dim captions As New List(Of String)
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                       captions.Add(f.Text)
+                                       f.DialogResult = DialogResult.OK
+                                   Next
+                               End Sub
+            t.Start()
+            Action()
+        End Using
+        Return captions
+    End Function
+
+    Private Shared Function WriteBoard(ByVal Dir As String, ByVal Name As String) As String
+        Directory.CreateDirectory(Dir)
+        File.WriteAllText(Path.Combine(Dir, Name & ".emp"), String.Join(vbLf,
+            ".HEADER", "LIBRARY_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", ".END_HEADER",
+            ".ELECTRICAL", "RES R-10K MM 1", "0 0 0 0", "0 2.5 0 0", "0 2.5 1.3 0", "0 0 1.3 0", "0 0 0 0", ".END_ELECTRICAL",
+            ".MECHANICAL", "CONN J-2 MM 8", "0 0 0 0", "0 5 0 0", "0 5 2.5 0", "0 0 2.5 0", "0 0 0 0", ".END_MECHANICAL"))
+        File.WriteAllText(Path.Combine(Dir, Name & ".emn"), String.Join(vbLf,
+            ".HEADER", "BOARD_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", Name & " MM", ".END_HEADER",
+            ".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 100 0 0", "0 100 50 0", "0 0 50 0", "0 0 0 0", ".END_BOARD_OUTLINE",
+            ".PLACEMENT", "RES R-10K R1", "20 20 0 0 TOP PLACED", "RES R-10K R2", "40 20 0 0 TOP PLACED",
+            "CONN J-2 J1", "70 30 0 0 TOP PLACED", ".END_PLACEMENT"))
+        Return Path.Combine(Dir, Name & ".emn")
+    End Function
+
+    ''' <summary>Builds the boards of the folder through the batch entry point into Out; returns the assemblies saved.</summary>
+    Private Function Build(ByVal Boards As String, ByVal Out As String) As String()
+        Directory.CreateDirectory(Out)
+        Dim o As clsLocalOptions = clsLocalOptions.Instance
+        o.AssyModelsPath = Out & Path.DirectorySeparatorChar
+        o.BoardPath = o.AssyModelsPath
+        o.ComponentPath = o.AssyModelsPath
+        o.OutlinePath = o.AssyModelsPath
+        Assert.True(Addin.ProcessECADFiles(App, Boards, "", True))
+        Return Directory.GetFiles(Out, "*.sldasm").OrderBy(Function(f) f).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub WithTheLicenceRefusedTheAddinStaysLoadedAndRegistersNothing()
+        Assert.Null(Addin.CmdMgr)
+        Assert.Null(App.AddinCallback)
+        Assert.Empty(App.PopupItems)
+        Assert.Empty(App.GetCommandManager(7).Groups)
+    End Sub
+
+    <Fact>
+    Public Sub AddCommandMgrRegistersTheFiveCommandsAndTheComponentInfoPopup()
+        ' What ConnectToSW does when the licence is granted, before it adds the commands.
+        GetType(SwAddin).GetField("iCmdMgr", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Addin, App.GetCommandManager(7))
+        Addin.AddCommandMgr()
+        Dim items = App.GetCommandManager(7).Groups.Single().Items
+        Assert.Equal({"OpenIDFFile_Item", "ExportIDF_Item", "Library_Item", "AnnoteComponents_Item", "Options_Item"}, items.Select(Function(i) i.Callback))
+        Assert.Equal({"ComponentInfo_Item"}, App.PopupItems.Select(Function(p) p.Split("|"c)(1)))
+        ' The host calls each callback and enable method by name on the add-in.
+        For Each name As String In items.SelectMany(Function(i) {i.Callback, i.Enable}).Concat({"ComponentInfo_Item", "Tb4_FuncUpdate"})
+            Assert.NotNull(GetType(SwAddin).GetMethod(name))
+        Next
+        Assert.Equal(2, App.GetCommandManager(7).Tabs.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ProcessECADFilesBuildsOneAssemblyPerBoardOfTheFolder()
+        Dim boards As String = Path.Combine(Folder, "batch")
+        WriteBoard(boards, "alpha")
+        WriteBoard(Path.Combine(boards, "sub"), "beta")
+        Dim saved() As String = Build(boards, Path.Combine(Folder, "batch-out"))
+        Assert.Equal({"alpha.sldasm", "beta.sldasm"}, saved.Select(Function(f) Path.GetFileName(f)))
+        For Each asm As String In saved
+            Dim components = File.ReadAllLines(asm).Where(Function(l) l.StartsWith("COMPONENT")).ToList()
+            Assert.Equal(4, components.Count)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ThePagesAnnotateButtonAddsANotePerInstanceWithTheChosenLabel()
+        Dim asm As String = Build(WriteBoard(Path.Combine(Folder, "anno"), "gamma"), Path.Combine(Folder, "anno-out")).Single()
+        App.OpenDoc(asm, 2)
+        Addin.AddPMP()
+        Addin.AnnoteComponents_Item()
+        Dim handler As PropertyManagerPage2Handler9 = CType(CType(App.ActivePage, PropertyManagerPage2).Handler, PropertyManagerPage2Handler9)
+        handler.OnOptionCheck(4) ' primary label: the reference designator
+        handler.OnButtonPress(13) ' annotate
+        Dim notes As List(Of String) = CType(App.ActiveDoc, ModelDoc2).Notes.Select(Function(n) n.GetText()).ToList()
+        Assert.Equal({"J1", "R1", "R2"}, notes.OrderBy(Function(n) n))
+        handler.OnButtonPress(14) ' delete
+        Assert.Empty(CType(App.ActiveDoc, ModelDoc2).Notes)
+    End Sub
+
+End Class
