@@ -20,7 +20,8 @@ namespace HostExample
             var window = new Form { Text = "CAD host", Width = 800, Height = 600 };
             window.FormClosed += (sender, e) =>
             {
-                addin.DisconnectFromSW();
+                // The host goes on when an add-in's call fails (without a licence the add-in has no command manager to release).
+                try { addin.DisconnectFromSW(); } catch (Exception) { }
                 app.ExitApp();
             };
             Application.Run(window);

@@ -319,14 +319,68 @@ namespace EDMD.Tests
             }
         }
 
-        [Fact]
-        public void ChangeFileIsAppliedOnTheBaseline()
+        /// <summary>The board with its two holes and three parts in three packages: R1 (from Board), C1 at (50, 40), U1 at (80, 60).</summary>
+        private static clsECADRevisions ThreePartBoard(clsBaseComponent.ComponentType boardType, clsBaseComponent.ComponentType partType)
         {
-            clsECADRevisions revs = Board(clsBaseComponent.ComponentType.Area, clsBaseComponent.ComponentType.Part);
-            string baseline = Path.Combine(folder, "BRD1.idx");
-            Assert.True(EDMDMain.FromUDT("BRD1", revs, 0, EDMDBase.UnitsEnum.Metric, EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM",
-                Namespaces.EDMDSchemaVersion.v20, ".", false).Save(baseline, true, false, Namespaces.EDMDSchemaVersion.v20, ".", true));
-            // The next revision moves R1; its board id names a later version.
+            clsECADRevisions revs = Board(boardType, partType);
+            AddDrilledHoles(revs.objECAD.Boards[0]);
+            foreach (string refDes in new[] { "C1", "U1" })
+            {
+                clsComponent part = revs.objECAD.Boards[0].AddComponent();
+                part.Name = part.PartNumber = "PKG_" + refDes;
+                part.Type = partType;
+                part.Height = 1;
+                clsExtrusion body = part.Shape.AddExtrusion();
+                body.zMax = 1;
+                body.ExtrudeType = clsExtrusion.enmExtrudeType.PROFILE;
+                AddRectangle(body, new[] { new[] { -2.0, -1.0 }, new[] { 2.0, -1.0 }, new[] { 2.0, 1.0 }, new[] { -2.0, 1.0 } });
+                clsInstance inst = part.AddInstance();
+                inst.RefDes = refDes;
+                inst.Xpos = refDes == "C1" ? 50 : 80;
+                inst.Ypos = refDes == "C1" ? 40 : 60;
+            }
+            return revs;
+        }
+
+        /// <summary>As the main window saves 1.2 and 2.0 (one writer, the version told apart) and reads them back.</summary>
+        [Fact]
+        public void EachPartOfA12Or20FileComesBackOncePlacedOnTheBoardsThickness()
+        {
+            foreach (Namespaces.EDMDSchemaVersion version in new[] { Namespaces.EDMDSchemaVersion.v12, Namespaces.EDMDSchemaVersion.v20 })
+            {
+                string file = Path.Combine(folder, "BRD" + version + ".idx");
+                Assert.True(EDMDMain.FromUDT("BRD1", ThreePartBoard(clsBaseComponent.ComponentType.Area, clsBaseComponent.ComponentType.Part), -1,
+                    EDMDBase.UnitsEnum.Metric, EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM", version, ".", false).Save(file, true, false, version, ".", true));
+                clsBoard board = LoadedBoard(Load2x(file));
+                clsInstance[] placed = board.Components.Select(c => c.Instances.Single()).OrderBy(i => i.Xpos).ToArray();
+                Assert.Equal(new[] { "R1", "C1", "U1" }, placed.Select(i => i.RefDes));
+                Assert.Equal(new[] { 10.0, 50.0, 80.0 }, placed.Select(i => i.Xpos));
+                Assert.Equal(1.6, board.Shape.Extrusions[0].zMax - board.Shape.Extrusions[0].zMin, 6);
+                AssertDrilledHoles(board);
+            }
+        }
+
+        /// <summary>A 3.0 save goes to the newest dialect's writer by default; the main window opens it after its version check.</summary>
+        [Fact]
+        public void A30IdzIsReopenedAfterTheVersionCheck()
+        {
+            string file = Path.Combine(folder, "BRD1.idz");
+            Assert.True(LORRELIO.EDMDMain.FromUDT("BRD1", ThreePartBoard(clsBaseComponent.ComponentType.enBoard, clsBaseComponent.ComponentType.enComponent), -1,
+                LORRELIO.EDMDBase.UnitsEnum.Metric, LORRELIO.EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM", LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", false, "", false)
+                .Save(file, true, false, LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", true));
+
+            Assert.Equal(Namespaces.EDMDSchemaVersion.EDMD30, SendInformation.GetEDMDVersion(file));
+            clsImportError[] errors = null;
+            clsECADRevisions current = null;
+            string lastChange = "";
+            LORRELIO.EDMDMain loaded = LORRELIO.EDMDMain.Load(file, ".", ref errors, null);
+            clsBoard board = LoadedBoard(LORRELIO.EDMDMain.ToUDTAll(file, ".", ref errors, loaded, false, ref current, ref lastChange, true));
+            Assert.Equal(new[] { "C1", "R1", "U1" }, board.Components.Select(c => c.Instances.Single().RefDes).OrderBy(r => r));
+        }
+
+        /// <summary>The next revision moves R1 as the compare marks it; its board id names a later version.</summary>
+        private static void MoveR1InNextRevision(clsECADRevisions revs)
+        {
             clsRevision next = revs.latest.CopyOf(true);
             revs.AddExistingRevision(next);
             next.objECAD.Boards[0].ID = "SW::BRD1::" + DateTime.Now.AddMinutes(1).ToString("MM/dd/yy HH:mm:ss");
@@ -334,6 +388,16 @@ namespace EDMD.Tests
             r1.Xpos = 30;
             r1.Ypos = 40;
             r1.Changed = clsInstance.InstanceChanged.MOVED;
+        }
+
+        [Fact]
+        public void ChangeFileIsAppliedOnTheBaseline()
+        {
+            clsECADRevisions revs = Board(clsBaseComponent.ComponentType.Area, clsBaseComponent.ComponentType.Part);
+            string baseline = Path.Combine(folder, "BRD1.idx");
+            Assert.True(EDMDMain.FromUDT("BRD1", revs, 0, EDMDBase.UnitsEnum.Metric, EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM",
+                Namespaces.EDMDSchemaVersion.v20, ".", false).Save(baseline, true, false, Namespaces.EDMDSchemaVersion.v20, ".", true));
+            MoveR1InNextRevision(revs);
             EDMDMain change = EDMDMain.FromUDT("BRD1", revs, 1, EDMDBase.UnitsEnum.Metric, EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM",
                 Namespaces.EDMDSchemaVersion.v20, ".", false);
             Assert.NotNull(change.changes);
@@ -345,6 +409,25 @@ namespace EDMD.Tests
             clsInstance before = back.Revisions[0].objECAD.Boards[0].Components.Single().Instances.Single();
             clsInstance after = back.Revisions[1].objECAD.Boards[0].Components.Single().Instances.Single();
             Assert.Equal(new[] { 10.0, 20.0 }, new[] { before.Xpos, before.Ypos });
+            Assert.Equal(new[] { 30.0, 40.0 }, new[] { after.Xpos, after.Ypos });
+        }
+
+        [Fact]
+        public void A3xChangeFileCarriesAMovedPart()
+        {
+            clsECADRevisions revs = Board(clsBaseComponent.ComponentType.Board_Fill, clsBaseComponent.ComponentType.Component);
+            string baseline = Path.Combine(folder, "BRD1.idx");
+            Assert.True(EDMD3X.EDMDMain.FromUDT("BRD1", revs, 0, EDMD3X.EDMDBase.UnitsEnum.Metric, EDMD3X.EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM",
+                EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", false, "New").Save(baseline, true, false, EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", true));
+            MoveR1InNextRevision(revs);
+            Assert.True(EDMD3X.EDMDMain.FromUDT("BRD1", revs, 1, EDMD3X.EDMDBase.UnitsEnum.Metric, EDMD3X.EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM",
+                EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", false, "Change").Save(Path.Combine(folder, "BRD1_change.idx"), false, false, EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", true));
+
+            clsImportError[] errors = null;
+            clsECADRevisions current = null;
+            clsECADRevisions back = EDMD3X.EDMDMain.ToUDTAll(baseline, ".", ref errors, EDMD3X.EDMDMain.Load(baseline, ".", ref errors, null), false, ref current);
+            Assert.Equal(2, back.Revisions.Length);
+            clsInstance after = back.Revisions[1].objECAD.Boards[0].Components.Single().Instances.Single();
             Assert.Equal(new[] { 30.0, 40.0 }, new[] { after.Xpos, after.Ypos });
         }
 
