@@ -120,9 +120,12 @@ Public Class AddinTests
         Addin.AnnoteComponents_Item()
         Dim handler As PropertyManagerPage2Handler9 = CType(CType(App.ActivePage, PropertyManagerPage2).Handler, PropertyManagerPage2Handler9)
         handler.OnOptionCheck(4) ' primary label: the reference designator
+        handler.OnGroupCheck(1, True) ' a secondary label
+        handler.OnOptionCheck(7) ' secondary label: the reference designator again
+        handler.OnComboboxSelectionChanged(12, 1) ' joined by "-"
         handler.OnButtonPress(13) ' annotate
         Dim notes As List(Of String) = CType(App.ActiveDoc, ModelDoc2).Notes.Select(Function(n) n.GetText()).ToList()
-        Assert.Equal({"J1", "R1", "R2"}, notes.OrderBy(Function(n) n))
+        Assert.Equal({"J1-J1", "R1-R1", "R2-R2"}, notes.OrderBy(Function(n) n))
         handler.OnButtonPress(14) ' delete
         Assert.Empty(CType(App.ActiveDoc, ModelDoc2).Notes)
     End Sub
