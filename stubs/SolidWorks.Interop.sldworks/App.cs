@@ -44,9 +44,10 @@ namespace SolidWorks.Interop.sldworks
 
         public bool Visible { get; set; }
         public bool UserControl { get; set; }
-        /// <summary>2, the host connected to the web platform, when the platform stand-in's port is set
-        /// (CW_PLATFORM_PORT, as the routing manager reads it); 0, the desktop host, otherwise.</summary>
-        public int ApplicationType { get { return PlatformConnected ? 2 : 0; } }
+        /// <summary>1, the host connected to the web platform (the options' IsSwXDotWorks; 2 would be the
+        /// desktop host's platform connector), when the platform stand-in's port is set (CW_PLATFORM_PORT,
+        /// as the routing manager reads it); 0, the desktop host, otherwise.</summary>
+        public int ApplicationType { get { return PlatformConnected ? 1 : 0; } }
 
         private static bool PlatformConnected { get { return !string.IsNullOrEmpty(Environment.GetEnvironmentVariable("CW_PLATFORM_PORT")); } }
 
