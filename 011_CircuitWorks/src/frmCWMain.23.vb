@@ -455,9 +455,9 @@ Partial Public Class frmCWMain
 
         Dim searchResult As New List(Of String)
         Dim compFound = False
-        ' The search result is a flat list of nine strings per component: 0 is the name, 1 the
-        ' revision, 5 the PLM id. With 27 strings there are three components, and the third one's
-        ' id sits at 2*9+5 = 23.
+        ' The search result is a flat list of nine strings per component: 0 is the title (the
+        ' part number), 1 the name, 5 the PLM id. With 27 strings there are three components, and
+        ' the third one's id sits at 2*9+5 = 23.
         Dim componentColumns As Integer = 9
 
         Try
@@ -494,8 +494,8 @@ Partial Public Class frmCWMain
                 If objForm.electronicCompsLstView.SelectedItems.Count > 0 Then
                     Dim searchCriteria As ListViewItem = objForm.electronicCompsLstView.SelectedItems(0)
                     For listIndex As Integer = 0 To searchResult.Count / componentColumns - 1
-                        ' The picked row is matched back to the list by both name and revision.
-                        If searchCriteria.SubItems(0).Text.Equals(searchResult(listIndex * componentColumns)) And searchCriteria.SubItems(1).Text.Equals(searchResult(listIndex * componentColumns + 1)) Then
+                        ' The picked row is matched back to the list by both name and part number.
+                        If searchCriteria.SubItems(0).Text.Equals(searchResult(listIndex * componentColumns + 1)) And searchCriteria.SubItems(1).Text.Equals(searchResult(listIndex * componentColumns)) Then
                             plmIDOut = searchResult(listIndex * componentColumns + 5)
                             Exit For
                         End If

@@ -84,8 +84,8 @@ Public Class EdmdJobsTests
         Revs.AddExistingRevision(rev)
     End Sub
 
-    ''' <summary>Runs the action, answering each dialog it shows with OK; returns their captions.</summary>
-    Private Shared Function CloseDialogs(ByVal Action As Action, Optional ByVal SaveAs As String = Nothing) As List(Of String)
+    ''' <summary>Runs the action, answering each dialog it shows with OK (or Answer); returns their captions.</summary>
+    Private Shared Function CloseDialogs(ByVal Action As Action, Optional ByVal SaveAs As String = Nothing, Optional ByVal Answer As DialogResult = DialogResult.OK) As List(Of String)
         Dim captions As New List(Of String)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
@@ -105,7 +105,7 @@ Public Class EdmdJobsTests
                                            Descendants(f).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
                                            Continue For
                                        End If
-                                       f.DialogResult = DialogResult.OK
+                                       f.DialogResult = Answer
                                    Next
                                End Sub
             t.Start()
@@ -194,6 +194,54 @@ Public Class EdmdJobsTests
                 SignIn("ecad", "ticket-e")
                 CloseDialogs(Sub() Main.TriggerBtnPullClick())
                 Assert.Equal(File.ReadAllText(pushed), File.ReadAllText(Path.Combine(received, "pushed.idx")))
+            Finally
+                Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", Nothing)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ABaselinePulledFromThePlatformOpensWhenNoBoardIsOpenAndThePickedComponentIsTheOneFound()
+        Dim users As New Dictionary(Of String, String) From {{"mcad", "ticket-m"}, {"ecad", "ticket-e"}}
+        Using server As New PlatformServer.PlatformServer(PlatformServer.PlatformServer.FreePort(), users)
+            server.Start()
+            Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", server.Port.ToString())
+            Try
+                Dim asm As String = Path.Combine(Folder, "delivered.sldasm")
+                File.WriteAllText(asm, "# CAD document" & vbLf & "TYPE" & vbTab & "2" & vbLf & "PLMID" & vbTab & "ASM-0002" & vbLf)
+                App.OpenDoc6(asm, 2, 0, "", 0, 0)
+                OpenBaseline("delivered")
+                SignIn("mcad", "ticket-m")
+                CloseDialogs(Sub() Main.TriggerBtnPushClick())
+                ' The user closes the active window each time.
+                CloseDialogs(Sub()
+                                 While Main.MdiChildren.Length > 0
+                                     Child().Activate()
+                                     Child().Close()
+                                 End While
+                             End Sub, Nothing, DialogResult.Yes)
+                Dim received As String = Path.Combine(Folder, "received-" & Guid.NewGuid().ToString("N"))
+                Directory.CreateDirectory(received)
+                clsOptions.Instance.EDMDSharedFolder = received
+                Messaging.GetMethod("Reset").Invoke(Nothing, New Object() {received, False})
+                ' Only this window hears a baseline arrive, as in New for the other event.
+                Dim ev As Reflection.FieldInfo = Messaging.GetField("OpenBaseline", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
+                ev.SetValue(Nothing, [Delegate].Combine(DirectCast(ev.GetValue(Nothing), [Delegate]).GetInvocationList().Where(Function(h) h.Target Is Main).ToArray()))
+                SignIn("ecad", "ticket-e")
+                CloseDialogs(Sub()
+                                 Main.TriggerBtnPullClick()
+                                 Dim t As DateTime = DateTime.Now
+                                 While DateTime.Now < t.AddSeconds(10) AndAlso Main.MdiChildren.Length = 0
+                                     Application.DoEvents()
+                                 End While
+                             End Sub)
+                Assert.Equal(Path.Combine(received, "delivered.idx"), Child().GetobjRevisions().ECADFilePath)
+                ' Two electronic components of the part number on the platform: the one picked is the one whose id comes back.
+                Dim client As Object = GetType(frmCWMain).GetField("platformClient", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Main)
+                Dim ids As List(Of String) = Enumerable.ToList(Of String)(client.CreateNewPLMPCBComponents(New List(Of Tuple(Of String, String, String)) From {Tuple.Create("R-10K", "", "1"), Tuple.Create("R-10K", "", "2")}))
+                Dim args As Object() = {"R-10K", "", ""}
+                CloseDialogs(Sub() GetType(frmCWMain).GetMethod("GetElectronicPhysicalComponent", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Main, args))
+                Assert.Equal(ids(0), args(2))
             Finally
                 Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", Nothing)
             End Try
