@@ -13,6 +13,7 @@ Public Class HostJobsTests
 
     Private Shared ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "cw-host-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly Main As frmCWMain
+    Private ReadOnly ComponentParts As String = Directory.CreateDirectory(Path.Combine(Folder, Guid.NewGuid().ToString("N"))).FullName
 
     Shared Sub New()
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Folder)
@@ -26,7 +27,8 @@ Public Class HostJobsTests
         Dim Parts As String = Folder & Path.DirectorySeparatorChar
         clsLocalOptions.Instance.BoardPath = Parts
         clsLocalOptions.Instance.OutlinePath = Parts
-        clsLocalOptions.Instance.ComponentPath = Parts
+        ' Electrical components' parts are named by their part alone: each test has a folder of its own for them.
+        clsLocalOptions.Instance.ComponentPath = ComponentParts & Path.DirectorySeparatorChar
         clsLocalOptions.Instance.AssyModelsPath = Parts
         Main = New frmCWMain()
         Main.Show()
@@ -176,7 +178,7 @@ Public Class HostJobsTests
             Click("btnToCAD")
         End Using
         Assert.True(Pressed)
-        Assert.Empty(Directory.GetFiles(Folder, "*cancelled_RES.SLDPRT"))
+        Assert.Empty(Directory.GetFiles(ComponentParts))
         ' No assembly is made.
         Assert.True(Host.ActiveDoc Is Nothing OrElse CType(Host.ActiveDoc, ModelDoc2).GetType() <> 2)
     End Sub
@@ -229,7 +231,7 @@ Public Class HostJobsTests
         Dim Menu As ToolStripItem = Tree.ContextMenuStrip.Items("mnuBuildinCAD")
         CloseDialogs(Sub() Menu.PerformClick())
         ' The resistor's part, 1 mm high, and nothing else.
-        Dim Part As String = Directory.GetFiles(Folder, "*one_RES.SLDPRT").Single()
+        Dim Part As String = Directory.GetFiles(ComponentParts, "RES.SLDPRT").Single()
         Assert.Equal({"1 0.001 0"}, Records(Part, "EXTRUDE").Select(Function(r) $"{r(1)} {r(2)} {r(6)}"))
         Assert.Empty(Directory.GetFiles(Folder, "*one_CONN.SLDPRT"))
     End Sub
