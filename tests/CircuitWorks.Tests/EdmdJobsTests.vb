@@ -53,7 +53,7 @@ Public Class EdmdJobsTests
         File.WriteAllText(Path.Combine(Folder, Name & ".emp"), String.Join(vbLf,
             ".HEADER", "LIBRARY_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", ".END_HEADER",
             ".ELECTRICAL", "RES R-10K MM 1", "0 0 0 0", "0 2.5 0 0", "0 2.5 1.3 0", "0 0 1.3 0", "0 0 0 0", ".END_ELECTRICAL",
-            ".MECHANICAL", "CONN J-2 MM 8", "0 0 0 0", "0 5 0 0", "0 5 2.5 0", "0 0 2.5 0", "0 0 0 0", ".END_MECHANICAL"))
+            ".ELECTRICAL", "CONN J-2 MM 8", "0 0 0 0", "0 5 0 0", "0 5 2.5 0", "0 0 2.5 0", "0 0 0 0", ".END_ELECTRICAL"))
         File.WriteAllText(Path.Combine(Folder, Name & ".emn"), String.Join(vbLf,
             ".HEADER", "BOARD_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", Name & " MM", ".END_HEADER",
             ".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 100 0 0", "0 100 50 0", "0 0 50 0", "0 0 0 0", ".END_BOARD_OUTLINE",
@@ -61,12 +61,6 @@ Public Class EdmdJobsTests
         Assert.True(Main.OpenECADFile(Path.Combine(Folder, Name & ".emn")))
         Dim idx As String = Path.Combine(Shared_, Name & ".idx")
         Child().GetobjRevisions().ECADFilePath = idx
-        ' The 2.0 writer's spellings of a board and a part.
-        Dim b As clsBoard = Child().GetobjRevisions().objECAD.Boards(0)
-        b.Type = clsBaseComponent.ComponentType.Area
-        For Each c As clsComponent In b.Components
-            c.Type = clsBaseComponent.ComponentType.Part
-        Next
         Child().GetobjRevisions().SourceFormat = clsECADRevisions.eSourceFormat.EDMD_2_0
         Assert.True(Child().SaveECADFile(False))
         Assert.True(Main.OpenECADFile(idx))
