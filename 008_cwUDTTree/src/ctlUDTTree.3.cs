@@ -289,6 +289,7 @@ namespace cwUDTTree
                         switch (objCurrentRevision.GetRevisionStatus(clsOptions.Instance.UseNewIDX3Project))
                         {
                             case clsRevision.RevisionStatus.REVISIONSTATUS_APPROVED:
+                            case clsRevision.RevisionStatus.Synchronised:
                                 if (objCurrentRevision.synchronised)
                                     childnode.Text = clsLanguage.langStr(1313) + " " + (rev - 2).ToString() + " (" + clsLanguage.langStr(1371) + ")";
                                 else
