@@ -167,16 +167,16 @@ Public Class HostJobsTests
         Main.OpenECADFile(WriteBoard("cancelled"))
         Dim Revisions As clsECADRevisions = Main.MdiChildren.OfType(Of frmCWChild)().Single().GetobjRevisions()
         Dim Pressed As Boolean = False
-        Using Esc As New Timer With {.Interval = 1}
-            ' Esc is pressed while the board part is modelled (and the question it asks answered Yes).
-            AddHandler Esc.Tick, Sub()
-                                     If Pressed OrElse Revisions.BuildStage = clsECADRevisions.eBuildStage.None OrElse Host.ActiveDoc Is Nothing Then Return
-                                     Pressed = True
-                                     GetType(Form).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, {New KeyEventArgs(Keys.Escape)})
-                                 End Sub
-            Esc.Start()
-            Click("btnToCAD")
-        End Using
+        ' Esc is pressed as the board part opens in the host (and the question it asks answered Yes).
+        Dim Esc As AppNotifyHandler = Function()
+                                          If Pressed OrElse Revisions.BuildStage = clsECADRevisions.eBuildStage.None Then Return 0
+                                          Pressed = True
+                                          GetType(Form).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, {New KeyEventArgs(Keys.Escape)})
+                                          Return 0
+                                      End Function
+        AddHandler Host.ActiveDocChangeNotify, Esc
+        Click("btnToCAD")
+        RemoveHandler Host.ActiveDocChangeNotify, Esc
         Assert.True(Pressed)
         Assert.Empty(Directory.GetFiles(ComponentParts))
         ' No assembly is made.
