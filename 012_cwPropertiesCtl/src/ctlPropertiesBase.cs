@@ -314,19 +314,7 @@ namespace cwPropertiesCtl
 
         internal static clsLineSegment FirstCircle(clsBaseGeometry Shape)
         {
-            if (Shape == null)
-                return null;
-            foreach (clsExtrusion ext in Shape.Extrusions)
-            {
-                if (ext == null)
-                    continue;
-                foreach (clsLineSegment seg in ext.LineSegments)
-                {
-                    if (seg != null && seg.IsCircle)
-                        return seg;
-                }
-            }
-            return null;
+            return Shape == null ? null : Shape.FirstCircle();
         }
 
         /// <summary>The width of the lines of a shape (a trace's width): that of its first extrusion.</summary>

@@ -145,6 +145,17 @@ Public Class clsBaseGeometry
         Next
     End Sub
 
+    ''' <summary>The first circle of the shape's extrusions (a hole's or a via's size), Nothing when there is none.</summary>
+    Public Function FirstCircle() As clsLineSegment
+        For Each objExtrusion As clsExtrusion In Extrusions
+            If objExtrusion Is Nothing Then Continue For
+            For Each objSegment As clsLineSegment In objExtrusion.LineSegments
+                If objSegment IsNot Nothing AndAlso objSegment.IsCircle Then Return objSegment
+            Next
+        Next
+        Return Nothing
+    End Function
+
     ''' <summary>Adds a new empty extrusion and returns it.</summary>
     Public Function AddExtrusion() As clsExtrusion
         Dim objExtrusion As New clsExtrusion

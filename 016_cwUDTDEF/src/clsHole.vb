@@ -47,14 +47,8 @@ Public Class clsHole
     ''' <summary>Diameter of the hole's first circle, 0 when it has none (filter rules compare it).</summary>
     Public ReadOnly Property Diameter() As Double
         Get
-            If Shape Is Nothing Then Return 0
-            For Each objExtrusion As clsExtrusion In Shape.Extrusions
-                If objExtrusion Is Nothing Then Continue For
-                For Each objSegment As clsLineSegment In objExtrusion.LineSegments
-                    If objSegment IsNot Nothing AndAlso objSegment.IsCircle Then Return objSegment.Diameter
-                Next
-            Next
-            Return 0
+            Dim objCircle As clsLineSegment = If(Shape Is Nothing, Nothing, Shape.FirstCircle())
+            Return If(objCircle Is Nothing, 0, objCircle.Diameter)
         End Get
     End Property
 
