@@ -108,10 +108,6 @@ Public Class EdmdJobsTests
         Return captions
     End Function
 
-    Private Shared Function Descendants(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Descendants(x)))
-    End Function
-
     Private Function SharedFiles() As String()
         Return Directory.GetFiles(Shared_, "*.idx", SearchOption.AllDirectories)
     End Function

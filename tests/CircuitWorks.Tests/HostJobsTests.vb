@@ -76,14 +76,6 @@ Public Class HostJobsTests
         Return captions
     End Function
 
-    Private Shared Function Descendants(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Descendants(x)))
-    End Function
-
-    Private Shared Function AllItems(ByVal Items As DevComponents.DotNetBar.SubItemsCollection) As IEnumerable(Of DevComponents.DotNetBar.BaseItem)
-        Return Items.Cast(Of DevComponents.DotNetBar.BaseItem)().SelectMany(Function(i) {i}.Concat(AllItems(i.SubItems)))
-    End Function
-
     ''' <summary>Clicks the ribbon button of that name, closing the dialogs it shows; returns their captions.</summary>
     Private Function Click(ByVal Name As String) As List(Of String)
         Return CloseDialogs(Sub() Item(Name).RaiseClick())
@@ -235,10 +227,6 @@ Public Class HostJobsTests
         Assert.Equal({"1 0.001 0"}, Records(Part, "EXTRUDE").Select(Function(r) $"{r(1)} {r(2)} {r(6)}"))
         Assert.Empty(Directory.GetFiles(Folder, "*one_CONN.SLDPRT"))
     End Sub
-
-    Private Shared Function AllNodes(ByVal Nodes As TreeNodeCollection) As IEnumerable(Of TreeNode)
-        Return Nodes.Cast(Of TreeNode)().SelectMany(Function(n) {n}.Concat(AllNodes(n.Nodes)))
-    End Function
 
     <Fact>
     Public Sub ImportAsPartHandsTemporaryIdfFilesToTheHostAndRemovesThem()

@@ -47,10 +47,6 @@ Public Class MainWindowTests
         Return Main.MdiChildren.OfType(Of frmCWChild)().Single()
     End Function
 
-    Private Shared Function Descendants(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Descendants(x)))
-    End Function
-
     ''' <summary>Pixels of the board window's preview drawn neither in the back colour (its corner)
     ''' nor in the board's colour (its middle, where nothing is placed): the components.</summary>
     Private Function ComponentPixels() As Integer
@@ -95,14 +91,6 @@ Public Class MainWindowTests
         Assert.Contains(nodes, Function(n) n.Contains("J1"))
         Assert.True(ComponentPixels() > 0)
     End Sub
-
-    Private Shared Function AllItems(ByVal Items As SubItemsCollection) As IEnumerable(Of BaseItem)
-        Return Items.Cast(Of BaseItem)().SelectMany(Function(i) {i}.Concat(AllItems(i.SubItems)))
-    End Function
-
-    Private Shared Function AllNodes(ByVal Nodes As TreeNodeCollection) As IEnumerable(Of TreeNode)
-        Return Nodes.Cast(Of TreeNode)().SelectMany(Function(n) {n}.Concat(AllNodes(n.Nodes)))
-    End Function
 
     <Fact>
     Public Sub SavesTheBoardAsCwxAndOpensItAgain()
