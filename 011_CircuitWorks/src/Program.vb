@@ -10,6 +10,7 @@ Module Program
     Sub Main()
         Application.EnableVisualStyles()
         swCADFunc.clsSWFunc.CreateInstance(CreateObject(cwOPTDEF.clsOptions.OEMProgId))
+        cwOPTDEF.clsOptions.Instance.CurrentLanguage = swCADFunc.clsSWFunc.Instance.CurrentCADLang
         Application.Run(New frmCWMain())
     End Sub
 

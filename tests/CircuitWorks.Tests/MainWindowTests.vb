@@ -139,6 +139,29 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub TheStartShowsTheFilterAndPropertyPanelsInTheHostLanguage()
+        ' A language whose strings don't ship answers every call with the error text, as no language set does.
+        cwLanguage.clsLanguage.CurrentLanguage = "german"
+        Dim texts As New List(Of String)
+        Dim look As EventHandler = Sub()
+                                       Dim started As frmCWMain = Application.OpenForms.OfType(Of frmCWMain)().FirstOrDefault(Function(f) f IsNot Main)
+                                       If started Is Nothing OrElse texts.Count > 0 Then Return
+                                       texts.Add(Descendants(started.ctlViaFilter).OfType(Of Button)().First().Text)
+                                       texts.AddRange(Descendants(started.ctlComponent).OfType(Of Label)().Select(Function(l) l.Text))
+                                       started.Close()
+                                   End Sub
+        AddHandler Application.Idle, look
+        Try
+            Program.Main()
+        Finally
+            RemoveHandler Application.Idle, look
+        End Try
+        Assert.Equal("Add", texts(0))
+        Assert.Contains("Reference designator prefix", texts)
+        Assert.DoesNotContain(texts, Function(t) t.StartsWith("Language Resource Error"))
+    End Sub
+
+    <Fact>
     Public Sub AnEmptyFileIsRefusedWithAMessageAndOpensNoWindow()
         Dim empty As String = Path.Combine(Folder, "empty.emn")
         File.WriteAllText(empty, "")
