@@ -42,6 +42,17 @@ Public Class LanguageTests
     End Sub
 
     <Fact>
+    Public Sub QuestionsAndTreeLabelsSayWhatTheirCallsDo()
+        clsLanguage.CurrentLanguage = "english"
+        clsLanguage.OEMName = ""
+        Assert.Contains("library file", clsLanguage.langStr(15))
+        Assert.Contains("Stop the build", clsLanguage.langStr(240))
+        Assert.Equal("Save the changes to QFN16?", clsLanguage.langStr(362, "QFN16"))
+        Assert.Equal("Component keepouts", clsLanguage.langStr(582))
+        Assert.Equal("Route keepins", clsLanguage.langStr(590))
+    End Sub
+
+    <Fact>
     Public Sub BrandNameIsSwappedOnlyWhenOEMNameIsSet()
         clsLanguage.CurrentLanguage = "english"
         Try
