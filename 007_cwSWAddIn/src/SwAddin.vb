@@ -513,8 +513,10 @@ Public Class SwAddin
                 Else
                     objCircuitWorks = New frmCWMain(False)
                 End If
-            Else
+            ElseIf Not (objCircuitWorks.IsDisposed) Then
                 Return
+            Else
+                objCircuitWorks = New frmCWMain(False, True)
             End If
 
         Else
