@@ -179,7 +179,7 @@ namespace SolidWorks.Interop.sldworks
             return true;
         }
 
-        public object GetActivePropertyManagerPage() { return doc.App.ActivePage; }
+        public string GetActivePropertyManagerPage() { return (doc.App.ActivePage as PropertyManagerPage2)?.Title ?? ""; }
     }
 
     /// <summary>An image placed on faces (a decal is its own render material).</summary>

@@ -113,11 +113,21 @@ Public Class AddinTests
     End Sub
 
     <Fact>
+    Public Sub ASecondBatchInTheSameHostSessionBuildsItsBoardsToo()
+        Dim out As String = Path.Combine(Folder, "twice-out")
+        Build(WriteBoard(Path.Combine(Folder, "first"), "delta"), out)
+        Dim saved() As String = Build(WriteBoard(Path.Combine(Folder, "second"), "epsilon"), out)
+        Assert.Equal({"delta.sldasm", "epsilon.sldasm"}, saved.Select(Function(f) Path.GetFileName(f)))
+    End Sub
+
+    <Fact>
     Public Sub ThePagesAnnotateButtonAddsANotePerInstanceWithTheChosenLabel()
         Dim asm As String = Build(WriteBoard(Path.Combine(Folder, "anno"), "gamma"), Path.Combine(Folder, "anno-out")).Single()
         App.OpenDoc(asm, 2)
         Addin.AddPMP()
+        Assert.Equal(1, Addin.Tb0_FuncUpdate()) ' Open is enabled
         Addin.AnnoteComponents_Item()
+        Assert.Equal(0, Addin.Tb0_FuncUpdate()) ' and disabled while the annotate page is shown
         Dim handler As PropertyManagerPage2Handler9 = CType(CType(App.ActivePage, PropertyManagerPage2).Handler, PropertyManagerPage2Handler9)
         handler.OnOptionCheck(4) ' primary label: the reference designator
         handler.OnGroupCheck(1, True) ' a secondary label
