@@ -633,7 +633,7 @@ Partial Public Class compWizForm
     End Sub
     Private Sub btnAddAll_Click(sender As Object, e As System.EventArgs) Handles btnAddAll.Click
 
-        For Each lvItem As ListViewItem In Me.lvSWFiles.Items()
+        For Each lvItem As ListViewItem In Me.lvSWFiles.Items.Cast(Of ListViewItem).ToList()
 
             ' AddFile does its own duplicate check, so running Add All twice queues nothing
             ' new.

@@ -98,13 +98,13 @@ Partial Public Class compWizForm
                     ' first zip entry creates one folder beside the zip, named with the current
                     ' ticks, and later entries reuse it; extraction runs only while that folder
                     ' does not yet exist.
-                    zipExtractDirectory = Path.GetDirectoryName(pathName) & "\EXTRACT_" & Now.Ticks.ToString
+                    zipExtractDirectory = Path.Combine(Path.GetDirectoryName(pathName), "EXTRACT_" & Now.Ticks.ToString)
                 End If
                 If Not Directory.Exists(zipExtractDirectory) Then
                     Directory.CreateDirectory(zipExtractDirectory)
                     Zip.ExtractZip(pathName, zipExtractDirectory, False, True)
                 End If
-                pathName = zipExtractDirectory & "\" & fileName
+                pathName = zipExtractDirectory & Path.DirectorySeparatorChar & fileName
                 'ensure the file is not Read-Only
                 If File.Exists(pathName) Then
                     ' Extracted files may be read-only, and SetCustomProperties writes into this
@@ -585,13 +585,14 @@ Partial Public Class compWizForm
 
     ''' <summary>
     ''' Extraction folders are deleted only when parts were copied into the library and only if
-    ''' their path contains "\EXTRACT_". Source zips are deleted only when DeleteZip is set,
-    ''' whatever the copy mode. A second failure after clearing read-only flags is not caught.
+    ''' their path holds a separator followed by "EXTRACT_". Source zips are deleted only when
+    ''' DeleteZip is set, whatever the copy mode. A second failure after clearing read-only flags
+    ''' is not caught.
     ''' </summary>
     Public Sub CleanDirectories()
         If Not Me.DirectoriesToClean Is Nothing Then
             For Each path As String In DirectoriesToClean
-                If path.Contains("\EXTRACT_") And rdCopyLibrary.Checked Then
+                If path.Contains(IO.Path.DirectorySeparatorChar & "EXTRACT_") And rdCopyLibrary.Checked Then
                     If Directory.Exists(path) Then
                         Try
                             Directory.Delete(path, True)

@@ -135,6 +135,9 @@ Public Class wizForm
         Dim oldDatabasePath As String = clsLocalOptions.Instance.DatabasePath
         Dim newComponentPath As String = txtComponentPath.Text.Trim
         Dim newDatabasePath As String = txtDatabasePath.Text.Trim
+        ' Stored as the options dialog stores them, ending with the separator.
+        If newComponentPath <> "" AndAlso Not newComponentPath.EndsWith(Path.DirectorySeparatorChar) Then newComponentPath &= Path.DirectorySeparatorChar
+        If newDatabasePath <> "" AndAlso Not newDatabasePath.EndsWith(Path.DirectorySeparatorChar) Then newDatabasePath &= Path.DirectorySeparatorChar
         Dim found As Boolean = False
         Dim components() As cwUDTDEF.clsComponent = Nothing
 

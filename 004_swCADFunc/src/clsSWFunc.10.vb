@@ -53,9 +53,9 @@ Partial Public Class clsSWFunc
                 muda = IO.Path.GetTempPath
 
                 ' When the bitmap is missing, a file with the same name in the temp folder is
-                ' copied over tracesBMP. With no backslash, LastIndexOf returns -1 and the whole
+                ' copied over tracesBMP. With no separator, LastIndexOf returns -1 and the whole
                 ' string is used as the name.
-                Dim firstIndexToSlash = tracesBMP.LastIndexOf("\"c)
+                Dim firstIndexToSlash = tracesBMP.LastIndexOf(IO.Path.DirectorySeparatorChar)
                 Dim muda2 = tracesBMP.Substring(firstIndexToSlash + 1)
                 muda2 = muda + muda2
 

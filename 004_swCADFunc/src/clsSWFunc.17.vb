@@ -213,7 +213,7 @@ Partial Public Class clsSWFunc
                             Dim fullPath As String = objRevisions.latest.objECAD.Boards(0).Components(i).CADPath
                             If fullPath.Length > 0 Then
                                 ' Get Filename
-                                Dim findChar As Char = "\"
+                                Dim findChar As Char = IO.Path.DirectorySeparatorChar
                                 ' Instance names are file name without extension plus "-" plus the
                                 ' one-based instance number. Example: CADPath
                                 ' "C:\lib\R0603.SLDPRT", x = 0 gives "R0603-1". A file name with

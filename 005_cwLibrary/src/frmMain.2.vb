@@ -28,7 +28,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Settings are read from an INI file under the user's roaming application data folder.
     ''' </summary>
-    Dim iniFileObj As New cwUDTDEF.clsCREATEINI(String.Concat(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "\CircuitWorks\cwSettings.ini"))
+    Dim iniFileObj As New cwUDTDEF.clsCREATEINI(String.Concat(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), IO.Path.DirectorySeparatorChar, "CircuitWorks", IO.Path.DirectorySeparatorChar, "cwSettings.ini"))
     ''' <summary>
     ''' -1 means no column header has been right-clicked.
     ''' </summary>

@@ -242,8 +242,8 @@ Partial Public Class frmOptions
                 ' the full path is kept in Tag and in the tooltip.
                 txtSharedfolder.Text = CompactString(strPath, txtSharedfolder.Width, txtSharedfolder.Font, TextFormatFlags.PathEllipsis)
                 ' This must come after the Text assignment. Setting Text raises TextChanged, which
-                ' stores the shortened text plus "\" in Tag, and this line then puts the full path
-                ' back.
+                ' stores the shortened text plus a separator in Tag, and this line then puts the
+                ' full path back.
                 txtSharedfolder.Tag = strPath
                 ToolTip1.SetToolTip(txtSharedfolder, strPath)
 
@@ -255,8 +255,8 @@ Partial Public Class frmOptions
         Dim strPath As String
 
         strPath = txtSharedfolder.Text
-        ' Empty text becomes "\".
-        If strPath.EndsWith("\") <> True Then strPath = strPath & "\"
+        ' Empty text becomes the separator alone.
+        If strPath.EndsWith(IO.Path.DirectorySeparatorChar) <> True Then strPath = strPath & IO.Path.DirectorySeparatorChar
         txtSharedfolder.Tag = strPath
         ToolTip1.SetToolTip(txtSharedfolder, strPath)
 
@@ -266,7 +266,7 @@ Partial Public Class frmOptions
         Dim strPath As String
 
         strPath = txtSharedfolder.Text
-        If strPath.EndsWith("\") <> True Then strPath = strPath & "\"
+        If strPath.EndsWith(IO.Path.DirectorySeparatorChar) <> True Then strPath = strPath & IO.Path.DirectorySeparatorChar
         txtSharedfolder.Tag = strPath
         ToolTip1.SetToolTip(txtSharedfolder, strPath)
     End Sub
@@ -341,10 +341,10 @@ Partial Public Class frmOptions
 
     Private Function AddBackSlash(ByVal str As String) As String
 
-        'add a backslash if not already added
+        'add a separator if not already added
 
-        If str.EndsWith("\") = False Then
-            Return str & "\"
+        If str.EndsWith(IO.Path.DirectorySeparatorChar) = False Then
+            Return str & IO.Path.DirectorySeparatorChar
         Else
             Return str
         End If

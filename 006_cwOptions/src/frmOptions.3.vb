@@ -29,7 +29,7 @@ Partial Public Class frmOptions
     Public Sub New(DatabaseTabOnly As Boolean)
         'First check where the IcadSettings file will actually go. Older versions(CircuitWorks) went to CommonAppData folder. The fix was to put the data in the 
         ' Roaming folder to avoid problems accessing files in Win 7 and up
-        Dim strOptionFile As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\CircuitWorks\ecadoptAdmin.xml"
+        Dim strOptionFile As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & IO.Path.DirectorySeparatorChar & "CircuitWorks" & IO.Path.DirectorySeparatorChar & "ecadoptAdmin.xml"
 
         'We will still check if the file path is coming from our registry
         Dim strCurrentAdminLoc As String = ""

@@ -359,7 +359,7 @@ Partial Public Class frmOptions
     ''' success.
     ''' </summary>
     Private Function UpdateAdminXML(ByVal BrowsedFile As String) As Boolean
-        Dim ApplicationDataFolder As String = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\CircuitWorks\"
+        Dim ApplicationDataFolder As String = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & IO.Path.DirectorySeparatorChar & "CircuitWorks" & IO.Path.DirectorySeparatorChar
         Dim InitialAdminFile As String = ApplicationDataFolder + "ecadoptAdmin.xml"
         Dim returnVal As Boolean = False
 
@@ -401,7 +401,7 @@ Partial Public Class frmOptions
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         Dim ret As Boolean = False
-        Dim ApplicationDataFolder As String = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\CircuitWorks\"
+        Dim ApplicationDataFolder As String = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & IO.Path.DirectorySeparatorChar & "CircuitWorks" & IO.Path.DirectorySeparatorChar
         Dim InitialAdminFile As String = ApplicationDataFolder + "ecadoptAdmin.xml"
         Try
             ret = UpdateObjectWithFormData()
@@ -512,7 +512,7 @@ Partial Public Class frmOptions
             clsLocalOptions.Instance.ResetOptions()
 
             ' set back to current admin file.
-            Dim InitialAdminFile As String = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\CircuitWorks\" + "ecadoptAdmin.xml"
+            Dim InitialAdminFile As String = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & IO.Path.DirectorySeparatorChar & "CircuitWorks" & IO.Path.DirectorySeparatorChar & "ecadoptAdmin.xml"
             clsSWFunc.Instance.SetRegistryKey("AdminFileName", InitialAdminFile)
             LoadFormData()
             ' Thermal grids are refilled with their default properties after the general reload.

@@ -12,6 +12,7 @@ Partial Public Class frmOptions
     Private Sub cboFolderScheme_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboFolderScheme.SelectedIndexChanged
 
         Const cFolderScheme As String = "SOLIDWORKS"
+        Dim cSep As Char = IO.Path.DirectorySeparatorChar
 
         ' The chosen index is stored before SchemeAllowDelete and the paths below are read.
         cwOPTDEF.clsLocalOptions.Instance.CurrentSchemeNo = cboFolderScheme.SelectedIndex
@@ -29,9 +30,9 @@ Partial Public Class frmOptions
             End If
         Else
             ' A path that is Nothing gets the default under CommonApplicationData, such as
-            ' "C:\ProgramData\SOLIDWORKS\CircuitWorks\Database\". Its trailing backslash matches
+            ' "C:\ProgramData\SOLIDWORKS\CircuitWorks\Database\". Its trailing separator matches
             ' what the LostFocus handlers store. The six folders below follow the same rule.
-            cwOPTDEF.clsLocalOptions.Instance.DatabasePath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\" & cFolderScheme & "\CircuitWorks\Database\"
+            cwOPTDEF.clsLocalOptions.Instance.DatabasePath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & cSep & cFolderScheme & cSep & "CircuitWorks" & cSep & "Database" & cSep
         End If
         If cwOPTDEF.clsLocalOptions.Instance.ComponentPath IsNot Nothing Then
             If (cwOPTDEF.clsLocalOptions.Instance.ComponentPath.Contains("SolidWorks")) Then
@@ -40,7 +41,7 @@ Partial Public Class frmOptions
                 cwOPTDEF.clsLocalOptions.Instance.ComponentPath = cwOPTDEF.clsLocalOptions.Instance.ComponentPath.Replace("solidworks", "SOLIDWORKS")
             End If
         Else
-            cwOPTDEF.clsLocalOptions.Instance.ComponentPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\" & cFolderScheme & "\CircuitWorks\Components\"
+            cwOPTDEF.clsLocalOptions.Instance.ComponentPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & cSep & cFolderScheme & cSep & "CircuitWorks" & cSep & "Components" & cSep
         End If
         If cwOPTDEF.clsLocalOptions.Instance.BoardPath IsNot Nothing Then
             If (cwOPTDEF.clsLocalOptions.Instance.BoardPath.Contains("SolidWorks")) Then
@@ -49,7 +50,7 @@ Partial Public Class frmOptions
                 cwOPTDEF.clsLocalOptions.Instance.BoardPath = cwOPTDEF.clsLocalOptions.Instance.BoardPath.Replace("solidworks", "SOLIDWORKS")
             End If
         Else
-            cwOPTDEF.clsLocalOptions.Instance.BoardPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\" & cFolderScheme & "\CircuitWorks\Boards\"
+            cwOPTDEF.clsLocalOptions.Instance.BoardPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & cSep & cFolderScheme & cSep & "CircuitWorks" & cSep & "Boards" & cSep
         End If
         If cwOPTDEF.clsLocalOptions.Instance.OutlinePath IsNot Nothing Then
             If (cwOPTDEF.clsLocalOptions.Instance.OutlinePath.Contains("SolidWorks")) Then
@@ -58,7 +59,7 @@ Partial Public Class frmOptions
                 cwOPTDEF.clsLocalOptions.Instance.OutlinePath = cwOPTDEF.clsLocalOptions.Instance.OutlinePath.Replace("solidworks", "SOLIDWORKS")
             End If
         Else
-            cwOPTDEF.clsLocalOptions.Instance.OutlinePath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\" & cFolderScheme & "\CircuitWorks\Outlines\"
+            cwOPTDEF.clsLocalOptions.Instance.OutlinePath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & cSep & cFolderScheme & cSep & "CircuitWorks" & cSep & "Outlines" & cSep
         End If
         If cwOPTDEF.clsLocalOptions.Instance.DecalsPath IsNot Nothing Then
             If (cwOPTDEF.clsLocalOptions.Instance.DecalsPath.Contains("SolidWorks")) Then
@@ -67,7 +68,7 @@ Partial Public Class frmOptions
                 cwOPTDEF.clsLocalOptions.Instance.DecalsPath = cwOPTDEF.clsLocalOptions.Instance.DecalsPath.Replace("solidworks", "SOLIDWORKS")
             End If
         Else
-            cwOPTDEF.clsLocalOptions.Instance.DecalsPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\" & cFolderScheme & "\CircuitWorks\Decals\"
+            cwOPTDEF.clsLocalOptions.Instance.DecalsPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & cSep & cFolderScheme & cSep & "CircuitWorks" & cSep & "Decals" & cSep
         End If
         If cwOPTDEF.clsLocalOptions.Instance.AssyModelsPath IsNot Nothing Then
             If (cwOPTDEF.clsLocalOptions.Instance.AssyModelsPath.Contains("SolidWorks")) Then
@@ -76,7 +77,7 @@ Partial Public Class frmOptions
                 cwOPTDEF.clsLocalOptions.Instance.AssyModelsPath = cwOPTDEF.clsLocalOptions.Instance.AssyModelsPath.Replace("solidworks", "SOLIDWORKS")
             End If
         Else
-            cwOPTDEF.clsLocalOptions.Instance.AssyModelsPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\" & cFolderScheme & "\CircuitWorks\AssemblyModels\"
+            cwOPTDEF.clsLocalOptions.Instance.AssyModelsPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & cSep & cFolderScheme & cSep & "CircuitWorks" & cSep & "AssemblyModels" & cSep
         End If
         If cwOPTDEF.clsLocalOptions.Instance.FiltersPath IsNot Nothing Then
             If (cwOPTDEF.clsLocalOptions.Instance.FiltersPath.Contains("SolidWorks")) Then
@@ -85,7 +86,7 @@ Partial Public Class frmOptions
                 cwOPTDEF.clsLocalOptions.Instance.FiltersPath = cwOPTDEF.clsLocalOptions.Instance.FiltersPath.Replace("solidworks", "SOLIDWORKS")
             End If
         Else
-            cwOPTDEF.clsLocalOptions.Instance.FiltersPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\" & cFolderScheme & "\CircuitWorks\Filters\"
+            cwOPTDEF.clsLocalOptions.Instance.FiltersPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & cSep & cFolderScheme & cSep & "CircuitWorks" & cSep & "Filters" & cSep
         End If
         ' Text holds only the shortened display form, while Tag and the tooltip keep the full
         ' path. Code that needs the real folder must read Tag, not Text.
@@ -128,7 +129,7 @@ Partial Public Class frmOptions
         ' An empty or missing registry value falls back to the per-user default. That default is
         ' written back so later reads find the same file.
         If String.IsNullOrEmpty(AdminFileName) Then
-            AdminFileName = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\CircuitWorks\ecadoptAdmin.xml"
+            AdminFileName = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & IO.Path.DirectorySeparatorChar & "CircuitWorks" & IO.Path.DirectorySeparatorChar & "ecadoptAdmin.xml"
             Instance.SetRegistryKey("AdminFileName", AdminFileName)
         End If
 
@@ -162,10 +163,10 @@ Partial Public Class frmOptions
     Private Sub txtDatabasePath_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDatabasePath.LostFocus
         Dim path As String = txtDatabasePath.Text
 
-        ' A trailing backslash is added so typed folders end the same way as the defaults.
+        ' A trailing separator is added so typed folders end the same way as the defaults.
         ' Directory.Exists accepts either form.
-        If Not path.EndsWith("\") Then
-            path = path & "\"
+        If Not path.EndsWith(IO.Path.DirectorySeparatorChar) Then
+            path = path & IO.Path.DirectorySeparatorChar
         End If
 
         ' A folder that does not exist is ignored. Tag, the tooltip and the scheme keep their old
@@ -182,8 +183,8 @@ Partial Public Class frmOptions
     Private Sub txtDecalsPath_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDecalsPath.LostFocus
         Dim path As String = txtDecalsPath.Text
 
-        If Not path.EndsWith("\") Then
-            path = path & "\"
+        If Not path.EndsWith(IO.Path.DirectorySeparatorChar) Then
+            path = path & IO.Path.DirectorySeparatorChar
         End If
 
         If IO.Directory.Exists(path) Then
@@ -196,8 +197,8 @@ Partial Public Class frmOptions
     Private Sub txtAssymodels_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtAssymodels.LostFocus
         Dim path As String = txtAssymodels.Text
 
-        If Not path.EndsWith("\") Then
-            path = path & "\"
+        If Not path.EndsWith(IO.Path.DirectorySeparatorChar) Then
+            path = path & IO.Path.DirectorySeparatorChar
         End If
 
         If IO.Directory.Exists(path) Then
@@ -210,8 +211,8 @@ Partial Public Class frmOptions
     Private Sub txtFiltersFolderPath_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFiltersFolderPath.LostFocus
         Dim path As String = txtFiltersFolderPath.Text
 
-        If Not path.EndsWith("\") Then
-            path = path & "\"
+        If Not path.EndsWith(IO.Path.DirectorySeparatorChar) Then
+            path = path & IO.Path.DirectorySeparatorChar
         End If
 
         If IO.Directory.Exists(path) Then
@@ -225,8 +226,8 @@ Partial Public Class frmOptions
 
         Dim path As String = txtComponentPath.Text
 
-        If Not path.EndsWith("\") Then
-            path = path & "\"
+        If Not path.EndsWith(IO.Path.DirectorySeparatorChar) Then
+            path = path & IO.Path.DirectorySeparatorChar
         End If
 
         If IO.Directory.Exists(path) Then
@@ -239,8 +240,8 @@ Partial Public Class frmOptions
     Private Sub txtBoardPath_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtBoardPath.LostFocus
         Dim path As String = txtBoardPath.Text
 
-        If Not path.EndsWith("\") Then
-            path = path & "\"
+        If Not path.EndsWith(IO.Path.DirectorySeparatorChar) Then
+            path = path & IO.Path.DirectorySeparatorChar
         End If
 
         If IO.Directory.Exists(path) Then
@@ -253,8 +254,8 @@ Partial Public Class frmOptions
     Private Sub txtOutlinesPath_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtOutlinesPath.LostFocus
         Dim path As String = txtOutlinesPath.Text
 
-        If Not path.EndsWith("\") Then
-            path = path & "\"
+        If Not path.EndsWith(IO.Path.DirectorySeparatorChar) Then
+            path = path & IO.Path.DirectorySeparatorChar
         End If
 
         If IO.Directory.Exists(path) Then
@@ -268,7 +269,7 @@ Partial Public Class frmOptions
         Dim lastSlashPos As Integer
         Dim path As String
         Dim endLen As Integer
-        Dim defaultPath As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\CircuitWorks\ecadoptAdmin.xml"
+        Dim defaultPath As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & IO.Path.DirectorySeparatorChar & "CircuitWorks" & IO.Path.DirectorySeparatorChar & "ecadoptAdmin.xml"
 
         ' check for ecadoptAdmin.xml file, if not there then display msg.
 

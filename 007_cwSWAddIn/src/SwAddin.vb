@@ -163,8 +163,8 @@ Public Class SwAddin
             newWizform.ShowDialog()
         Else
 
-            Dim userOptionsFile As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\" & "CircuitWorks\" & "ecadopt.xml"
-            Dim adminOptionsFile As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\" & "CircuitWorks\" & "ecadoptAdmin.xml"
+            Dim userOptionsFile As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & Path.DirectorySeparatorChar & "CircuitWorks" & Path.DirectorySeparatorChar & "ecadopt.xml"
+            Dim adminOptionsFile As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & Path.DirectorySeparatorChar & "CircuitWorks" & Path.DirectorySeparatorChar & "ecadoptAdmin.xml"
 
             If System.IO.File.Exists(userOptionsFile) Then
                 MsgBox(newWizform.sSW2018OptionsUpgrade, MsgBoxStyle.Information, newWizform.Text)
@@ -787,7 +787,7 @@ Public Class SwAddin
     ''' not part of the return value.
     ''' </summary>
     Public Function BuildAssembly(ByVal filePath As String) As Boolean
-        Dim slashChar As Char = "\"
+        Dim slashChar As Char = Path.DirectorySeparatorChar
         Dim dotChar As Char = "."
         Dim ecadFileSaved As Boolean = False
         Dim newAsmPath As String
@@ -795,8 +795,7 @@ Public Class SwAddin
         Try
 
             'Parse file
-            ' Files found in a folder carry this system's separator.
-            Dim lastSlash As Integer = filePath.LastIndexOfAny({slashChar, Path.DirectorySeparatorChar})
+            Dim lastSlash As Integer = filePath.LastIndexOf(slashChar)
             Dim ecadText As String = filePath.Substring(1 + lastSlash)
             Dim lastDot As Integer = ecadText.LastIndexOf(dotChar)
             Dim ecadExt As String = ecadText.Substring(1 + lastDot)

@@ -266,7 +266,7 @@ namespace cwCustomControls
 
             dcbi = new CrumbBarItem();
             // With "C:\Data" selected and "a.txt", the new item's tag is C:\Data\a.txt.
-            dcbi.Tag = new FileInfo(this.SelectedFolder() + "\\" + fileName);
+            dcbi.Tag = new FileInfo(this.SelectedFolder() + Path.DirectorySeparatorChar + fileName);
             dcbi.Text = fileName;
             dcbi.Image = objDPIHelper.GetImageResource(ref rm, "folder");
             cbi.SubItems.Add(dcbi);
@@ -297,7 +297,7 @@ namespace cwCustomControls
                 {
                     return;
                 }
-                items = folder.Split('\\');
+                items = folder.Split(Path.DirectorySeparatorChar);
                 // A bare host such as \\srv fails Directory.Exists, but its Uri Host equals the
                 // trimmed LocalPath, so it is still accepted.
                 if (System.IO.Directory.Exists(folder) || i.Host == i.LocalPath.Trim('\\'))
@@ -329,7 +329,7 @@ namespace cwCustomControls
                             if (((DriveInfo)cbi.Tag).Name.ToUpper() == j.Name.ToUpper())
                             {
                                 rel = cbi;
-                                path = j.Name.Trim('\\');
+                                path = j.Name.Trim(Path.DirectorySeparatorChar);
                                 break;
                             }
                         }
@@ -349,7 +349,7 @@ namespace cwCustomControls
                             {
                                 if (!(rel.Tag.GetType() == typeof(DriveInfo) && ((DriveInfo)rel.Tag).Name.Trim('\\').ToUpper() == item.ToUpper()))
                                 {
-                                    path = path + "\\" + fold;
+                                    path = path + Path.DirectorySeparatorChar + fold;
                                     dcbi = new CrumbBarItem();
                                     dcbi.Tag = new DirectoryInfo(path);
                                     dcbi.Text = fold;

@@ -546,12 +546,12 @@ Public Class frmCWChild
             .Filter = "IDF 2.0 File (*.emn/*.emp)|*.emn|" &
                      "IDF 2.0 File (*.brd/*.pro)|*.brd|" &
                      "IDF 2.0 File (*.bdf/*.ldf)|*.bdf|" &
-                     "IDF 2.0 File (*.idb/*.ldl)|*.idb|" &
+                     "IDF 2.0 File (*.idb/*.idl)|*.idb|" &
                      "IDF 2.0 File (*.brd/*.lib)|*.brd|" &
                      "IDF 3.0 File (*.emn/*.emp)|*.emn|" &
                      "IDF 3.0 File (*.brd/*.pro)|*.brd|" &
                      "IDF 3.0 File (*.bdf/*.ldf)|*.bdf|" &
-                     "IDF 3.0 File (*.idb/*.ldl)|*.idb|" &
+                     "IDF 3.0 File (*.idb/*.idl)|*.idb|" &
                      "IDF 3.0 File (*.brd/*.lib)|*.brd|" &
                      "IDF 4.0 File (*.idf)|*.idf|" &
                      ShortAppname & " Data File (*.cwx)|*.cwx|" &
@@ -612,7 +612,7 @@ Public Class frmCWChild
                   BoardfileString = "IDF 2.0"
 
                Case 4
-                  LibraryFile = BoardName & "ldl"
+                  LibraryFile = BoardName & "idl"
                   BoardName = BoardName & "idb"
                   FileType = clsECADRevisions.eSourceFormat.IDF2
                   BoardfileString = "IDF 2.0"
@@ -642,7 +642,7 @@ Public Class frmCWChild
                   BoardfileString = "IDF 3.0"
 
                Case 9
-                  LibraryFile = BoardName & "ldl"
+                  LibraryFile = BoardName & "idl"
                   BoardName = BoardName & "idb"
                   FileType = clsECADRevisions.eSourceFormat.IDF3
                   BoardfileString = "IDF 3.0"
@@ -1303,8 +1303,6 @@ Public Class frmCWChild
             SaveECADObject = ObjSerializer.SerializeAsXML(BoardFile, objRevisions)
 
          Case clsECADRevisions.eSourceFormat.IDF2
-            ' FindLibraryFile lowercases BoardFile through its ByRef parameter, so the board is
-            ' then written under a lowercase path.
             If Libraryfile = "" Then
                FindLibraryFile(BoardFile, Libraryfile, False)
             End If
@@ -1373,10 +1371,10 @@ Public Class frmCWChild
    ''' board file, overwriting any file of that name, then copies the result over the original.
    ''' </summary>
    Public Sub AlterIDXFileToIDX3Format(ByVal boardFile As String)
-      Dim lastIndex As Integer = boardFile.LastIndexOf("\", StringComparison.InvariantCultureIgnoreCase)
-      ' A path without a backslash is left untouched.
+      Dim lastIndex As Integer = boardFile.LastIndexOf(IO.Path.DirectorySeparatorChar)
+      ' A path without a separator is left untouched.
       If Not lastIndex = -1 Then
-         Dim tempFile = boardFile.Substring(0, lastIndex) + "\TempIDX.txt"
+         Dim tempFile = boardFile.Substring(0, lastIndex) & IO.Path.DirectorySeparatorChar & "TempIDX.txt"
          Dim writer As IO.StreamWriter = IO.File.CreateText(tempFile)
          Dim reader As IO.StreamReader = IO.File.OpenText(boardFile)
          Dim str As String
@@ -1496,8 +1494,6 @@ Public Class frmCWChild
    ''' </summary>
    Private Function FindLibraryFile(ByRef FileNameIn As String, ByRef LibraryFile As String, ByVal Find As Boolean) As Boolean
       LibraryFile = ""
-      ' The caller's variable is lowercased too, because it is passed ByRef.
-      FileNameIn = FileNameIn.ToLower
       Dim nLength As Integer = Len(FileNameIn)
       ' Takes the last four characters. "board.emn" has length 9, so Mid starts at 6 and gives
       ' ".emn". Names shorter than four characters give a start of zero or less, which Mid
@@ -1508,10 +1504,10 @@ Public Class frmCWChild
          Case ".emn"
             ' Replace changes every occurrence, so the same text in a folder name is changed as
             ' well.
-            LibraryFile = Replace(FileNameIn, ".emn", ".emp")
+            LibraryFile = Replace(FileNameIn, ".emn", ".emp", , , CompareMethod.Text)
             If Find Then
                If Not My.Computer.FileSystem.FileExists(LibraryFile) Then
-                  LibraryFile = Replace(FileNameIn, ".emn", ".pro")
+                  LibraryFile = Replace(FileNameIn, ".emn", ".pro", , , CompareMethod.Text)
                   If Not My.Computer.FileSystem.FileExists(LibraryFile) Then
                      LibraryFile = ""
                      Return False
@@ -1526,10 +1522,10 @@ Public Class frmCWChild
             End If
 
          Case ".brd"
-            LibraryFile = Replace(FileNameIn, ".brd", ".lib")
+            LibraryFile = Replace(FileNameIn, ".brd", ".lib", , , CompareMethod.Text)
             If Find Then
                If Not My.Computer.FileSystem.FileExists(LibraryFile) Then
-                  LibraryFile = Replace(FileNameIn, ".brd", ".pro")
+                  LibraryFile = Replace(FileNameIn, ".brd", ".pro", , , CompareMethod.Text)
                   If Not My.Computer.FileSystem.FileExists(LibraryFile) Then
                      LibraryFile = ""
                      Return False
@@ -1544,10 +1540,10 @@ Public Class frmCWChild
             End If
 
          Case ".bdf"
-            LibraryFile = Replace(FileNameIn, ".bdf", ".ldf")
+            LibraryFile = Replace(FileNameIn, ".bdf", ".ldf", , , CompareMethod.Text)
             If Find Then
                If Not My.Computer.FileSystem.FileExists(LibraryFile) Then
-                  LibraryFile = Replace(FileNameIn, ".bdf", ".pro")
+                  LibraryFile = Replace(FileNameIn, ".bdf", ".pro", , , CompareMethod.Text)
                   If Not My.Computer.FileSystem.FileExists(LibraryFile) Then
                      LibraryFile = ""
                      Return False
@@ -1562,10 +1558,10 @@ Public Class frmCWChild
             End If
 
          Case ".idb"
-            LibraryFile = Replace(FileNameIn, ".idb", ".idl")
+            LibraryFile = Replace(FileNameIn, ".idb", ".idl", , , CompareMethod.Text)
             If Find Then
                If Not My.Computer.FileSystem.FileExists(LibraryFile) Then
-                  LibraryFile = Replace(FileNameIn, ".idb", ".pro")
+                  LibraryFile = Replace(FileNameIn, ".idb", ".pro", , , CompareMethod.Text)
                   If Not My.Computer.FileSystem.FileExists(LibraryFile) Then
                      LibraryFile = ""
                      Return False
@@ -1582,7 +1578,7 @@ Public Class frmCWChild
          Case ".emp" 'Take care of case if both IDF 3.0 and 2.0 libraries are provided
             LibraryFile = FileNameIn
             If Find Then
-               FileNameIn = Replace(FileNameIn, ".emp", ".emn")
+               FileNameIn = Replace(FileNameIn, ".emp", ".emn", , , CompareMethod.Text)
                If Not My.Computer.FileSystem.FileExists(FileNameIn) Then
                   LibraryFile = ""
                   Return False
@@ -1596,7 +1592,7 @@ Public Class frmCWChild
          Case ".lib"
             LibraryFile = FileNameIn
             If Find Then
-               FileNameIn = Replace(FileNameIn, ".lib", ".brd")
+               FileNameIn = Replace(FileNameIn, ".lib", ".brd", , , CompareMethod.Text)
                If Not My.Computer.FileSystem.FileExists(FileNameIn) Then
                   LibraryFile = ""
                   Return False
@@ -1610,7 +1606,7 @@ Public Class frmCWChild
          Case ".pro"
             LibraryFile = FileNameIn
             If Find Then
-               FileNameIn = Replace(FileNameIn, ".pro", ".brd")
+               FileNameIn = Replace(FileNameIn, ".pro", ".brd", , , CompareMethod.Text)
                If Not My.Computer.FileSystem.FileExists(FileNameIn) Then
                   LibraryFile = ""
                   Return False
@@ -1624,7 +1620,7 @@ Public Class frmCWChild
          Case ".ldf"
             LibraryFile = FileNameIn
             If Find Then
-               FileNameIn = Replace(FileNameIn, ".ldf", ".bdf")
+               FileNameIn = Replace(FileNameIn, ".ldf", ".bdf", , , CompareMethod.Text)
                If Not My.Computer.FileSystem.FileExists(FileNameIn) Then
                   LibraryFile = ""
                   Return False
@@ -1638,7 +1634,7 @@ Public Class frmCWChild
          Case ".idl"
             LibraryFile = FileNameIn
             If Find Then
-               FileNameIn = Replace(FileNameIn, ".idl", ".idb")
+               FileNameIn = Replace(FileNameIn, ".idl", ".idb", , , CompareMethod.Text)
                If Not My.Computer.FileSystem.FileExists(FileNameIn) Then
                   LibraryFile = ""
                   Return False
@@ -1658,7 +1654,7 @@ Public Class frmCWChild
    ''' parent.
    ''' </summary>
    Private Function App_Path() As String
-      Return IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & "\"
+      Return IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & IO.Path.DirectorySeparatorChar
    End Function
 
    Private Sub frmCWChild_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing

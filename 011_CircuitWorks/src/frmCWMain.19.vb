@@ -220,20 +220,19 @@ Partial Public Class frmCWMain
 
     Private Function FindLibraryFile(ByRef FileNameIn As String, ByRef LibraryFile As String, ByVal Find As Boolean) As Boolean
         LibraryFile = ""
-        FileNameIn = FileNameIn.ToLower
         Dim LenOfName As Integer = Len(FileNameIn)
         ' Takes the last four characters as the extension, so "board.emn" (length 9) gives Mid
-        ' from position 6, ".emn". FileNameIn is ByRef and comes back lower-cased.
+        ' from position 6, ".emn".
         Dim FileType As String = Mid(FileNameIn, LenOfName - 3).ToLower
         ' Board extensions map to their library file, trying the paired extension first and ".pro"
         ' second. Library extensions map back to the board file, rewriting FileNameIn to it. With
         ' Find False nothing is checked on disk and any listed extension returns True.
         Select Case FileType
             Case ".emn"
-                LibraryFile = Replace(FileNameIn, ".emn", ".emp")
+                LibraryFile = Replace(FileNameIn, ".emn", ".emp", , , CompareMethod.Text)
                 If Find = True Then
                     If Not My.Computer.FileSystem.FileExists(LibraryFile) Then
-                        LibraryFile = Replace(FileNameIn, ".emn", ".pro")
+                        LibraryFile = Replace(FileNameIn, ".emn", ".pro", , , CompareMethod.Text)
                         If Not My.Computer.FileSystem.FileExists(LibraryFile) Then
                             LibraryFile = ""
                             Return False
@@ -247,10 +246,10 @@ Partial Public Class frmCWMain
                     Return True
                 End If
             Case ".brd"    'PADS Textual Board File
-                LibraryFile = Replace(FileNameIn, ".brd", ".lib")
+                LibraryFile = Replace(FileNameIn, ".brd", ".lib", , , CompareMethod.Text)
                 If Find = True Then
                     If Not My.Computer.FileSystem.FileExists(LibraryFile) Then
-                        LibraryFile = Replace(FileNameIn, ".brd", ".pro")
+                        LibraryFile = Replace(FileNameIn, ".brd", ".pro", , , CompareMethod.Text)
                         If Not My.Computer.FileSystem.FileExists(LibraryFile) Then
                             LibraryFile = ""
                             Return False
@@ -264,10 +263,10 @@ Partial Public Class frmCWMain
                     Return True
                 End If
             Case ".bdf"    'PADS Binary Board File
-                LibraryFile = Replace(FileNameIn, ".bdf", ".ldf")
+                LibraryFile = Replace(FileNameIn, ".bdf", ".ldf", , , CompareMethod.Text)
                 If Find = True Then
                     If Not My.Computer.FileSystem.FileExists(LibraryFile) Then
-                        LibraryFile = Replace(FileNameIn, ".bdf", ".pro")
+                        LibraryFile = Replace(FileNameIn, ".bdf", ".pro", , , CompareMethod.Text)
                         If Not My.Computer.FileSystem.FileExists(LibraryFile) Then
                             LibraryFile = ""
                             Return False
@@ -281,10 +280,10 @@ Partial Public Class frmCWMain
                     Return True
                 End If
             Case ".idb" 'EDDM file
-                LibraryFile = Replace(FileNameIn, ".idb", ".idl")
+                LibraryFile = Replace(FileNameIn, ".idb", ".idl", , , CompareMethod.Text)
                 If Find = True Then
                     If Not My.Computer.FileSystem.FileExists(LibraryFile) Then
-                        LibraryFile = Replace(FileNameIn, ".idb", ".pro")
+                        LibraryFile = Replace(FileNameIn, ".idb", ".pro", , , CompareMethod.Text)
                         If Not My.Computer.FileSystem.FileExists(LibraryFile) Then
                             LibraryFile = ""
                             Return False
@@ -300,7 +299,7 @@ Partial Public Class frmCWMain
             Case ".emp"
                 LibraryFile = FileNameIn
                 If Find = True Then
-                    FileNameIn = Replace(FileNameIn, ".emp", ".emn")
+                    FileNameIn = Replace(FileNameIn, ".emp", ".emn", , , CompareMethod.Text)
                     If My.Computer.FileSystem.FileExists(FileNameIn) Then
                         Return True
                     Else
@@ -313,7 +312,7 @@ Partial Public Class frmCWMain
             Case ".lib" 'PADS Textual Library File
                 LibraryFile = FileNameIn
                 If Find = True Then
-                    FileNameIn = Replace(FileNameIn, ".lib", ".brd")
+                    FileNameIn = Replace(FileNameIn, ".lib", ".brd", , , CompareMethod.Text)
                     If My.Computer.FileSystem.FileExists(FileNameIn) Then
                         Return True
                     Else
@@ -326,7 +325,7 @@ Partial Public Class frmCWMain
             Case ".pro" 'PADS XDX File
                 LibraryFile = FileNameIn
                 If Find = True Then
-                    FileNameIn = Replace(FileNameIn, ".pro", ".brd")
+                    FileNameIn = Replace(FileNameIn, ".pro", ".brd", , , CompareMethod.Text)
                     If My.Computer.FileSystem.FileExists(FileNameIn) Then
                         Return True
                     Else
@@ -339,7 +338,7 @@ Partial Public Class frmCWMain
             Case ".ldf" 'PADS Binary Library File
                 LibraryFile = FileNameIn
                 If Find = True Then
-                    FileNameIn = Replace(FileNameIn, ".ldf", ".bdf")
+                    FileNameIn = Replace(FileNameIn, ".ldf", ".bdf", , , CompareMethod.Text)
                     If My.Computer.FileSystem.FileExists(FileNameIn) Then
                         Return True
                     Else
@@ -352,7 +351,7 @@ Partial Public Class frmCWMain
             Case ".idl" 'EDDM LibraryFile
                 LibraryFile = FileNameIn
                 If Find = True Then
-                    FileNameIn = Replace(FileNameIn, ".idl", ".idb")
+                    FileNameIn = Replace(FileNameIn, ".idl", ".idb", , , CompareMethod.Text)
                     If My.Computer.FileSystem.FileExists(FileNameIn) Then
                         Return True
                     Else
@@ -456,7 +455,7 @@ Partial Public Class frmCWMain
                 clsOptions.Instance.LastFolder = App_Path()
             End If
             vbSave.Filter = ShortAppname & " Filter File (*.cwf)|*.cwf"
-            ' LastFolder ends in a backslash, so GetDirectoryName returns the folder itself, e.g.
+            ' LastFolder ends in a separator, so GetDirectoryName returns the folder itself, e.g.
             ' "C:\Data\" gives "C:\Data".
             vbSave.InitialDirectory = Path.GetDirectoryName((clsOptions.Instance.LastFolder))
             selectedFileName = objRevisions.BoardName
@@ -520,8 +519,8 @@ Partial Public Class frmCWMain
     Private Function App_Path() As String
 
         Dim str As String = System.Reflection.Assembly.GetExecutingAssembly().Location
-        ' Always ends in a backslash, so callers can append folder names directly.
-        str = System.IO.Path.GetDirectoryName(str) & "\"
+        ' Always ends in a separator, so callers can append folder names directly.
+        str = System.IO.Path.GetDirectoryName(str) & System.IO.Path.DirectorySeparatorChar
         Return str
 
     End Function

@@ -999,13 +999,13 @@ Partial Public Class frmCWMain
                     ldffn = fn & "ldf"
                     fn &= "bdf"
                 Case ".idb"
-                    ldffn = fn & "ldl"
+                    ldffn = fn & "idl"
                     fn &= "idb"
             End Select
 
             'In addtion to the final file name, must pass an ldf file name
-            fn = folderPath & "\\" & fn
-            ldffn = folderPath & "\\" & ldffn
+            fn = folderPath & Path.DirectorySeparatorChar & fn
+            ldffn = folderPath & Path.DirectorySeparatorChar & ldffn
 
             If Not IsNothing(objChildForm) Then
                 ' A return of -1 means the temporary files were written. With no child form

@@ -144,15 +144,15 @@ Partial Public Class frmCWMain
 
   ''' <summary>
   ''' Rewrites the IDX through a temporary file in the same folder, then copies it over the
-  ''' original. A path with no backslash leaves the file untouched.
+  ''' original. A path with no separator leaves the file untouched.
   ''' </summary>
   Private Sub AddHeaderCommentsToIDXFile(IdxFileFullPath As String, DescriptionText As String)
     Dim idxFolderPath As String
-    Dim lastSlashIndex As Integer = IdxFileFullPath.LastIndexOf("\", StringComparison.InvariantCultureIgnoreCase)
+    Dim lastSlashIndex As Integer = IdxFileFullPath.LastIndexOf(IO.Path.DirectorySeparatorChar)
     If -1 <> lastSlashIndex Then
       idxFolderPath = IdxFileFullPath.Substring(0, lastSlashIndex)
       ' The temporary name is fixed, so an earlier leftover is overwritten by CreateText.
-      Dim tmpIdxFilePath As String = idxFolderPath + "\TempIDX.txt"
+      Dim tmpIdxFilePath As String = idxFolderPath & IO.Path.DirectorySeparatorChar & "TempIDX.txt"
       Dim idxFile As System.IO.StreamWriter
       idxFile = System.IO.File.CreateText(tmpIdxFilePath)
       Dim orgFile As System.IO.StreamReader

@@ -675,7 +675,7 @@ Partial Public Class frmCWMain
                 If objCADInterface.useTracesDecal And objCADInterface.storeDecalsInModel Then
                     Try
                         Dim tempFolder As String = System.IO.Path.GetTempPath()
-                        Dim searchstring As Char = "\"
+                        Dim searchstring As Char = Path.DirectorySeparatorChar
                         Dim i As Integer
                         Dim filepath As String
                         ' Each trace bitmap is moved to the temp folder under the same file name,

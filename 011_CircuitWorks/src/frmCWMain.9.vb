@@ -207,8 +207,8 @@ UpdateToolbars:
                     Dim strTempPath As String = System.IO.Path.GetTempPath()
                     Dim topTracesBMPFileName As String
                     Dim bottomTracesBMPFileName As String
-                    Dim ichar As Char = "\"
-                    ' If there is no backslash, LastIndexOf gives -1 and Substring(0) keeps the
+                    Dim ichar As Char = Path.DirectorySeparatorChar
+                    ' If there is no separator, LastIndexOf gives -1 and Substring(0) keeps the
                     ' whole string. For example, C:\work\top.bmp becomes top.bmp, which is then
                     ' placed under the temp path.
                     Dim LastSlashIndex As Integer = objCADInterface.topTracesBMP.LastIndexOf(ichar)

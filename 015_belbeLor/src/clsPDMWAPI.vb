@@ -71,7 +71,7 @@ Public Class clsPDMWAPI
             End Try
             ' Success means the file now exists under destFolder with its vault name; for example,
             ' C:\Out and part.sldprt give C:\Out\part.sldprt.
-            If IO.File.Exists(destFolder & "\" & filenameonly) Then Return True
+            If IO.File.Exists(destFolder & IO.Path.DirectorySeparatorChar & filenameonly) Then Return True
             Return False
 
         Else

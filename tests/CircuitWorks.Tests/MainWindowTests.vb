@@ -65,13 +65,25 @@ Public Class MainWindowTests
         End Using
     End Function
 
-    ''' <summary>Runs the action, closing each dialog it shows (OK when it has one); returns their captions.</summary>
-    Private Function CloseDialogs(ByVal Action As Action) As List(Of String)
+    ''' <summary>
+    ''' Runs the action, closing each dialog it shows (OK when it has one); a file dialog saves as SaveAs
+    ''' in the file type numbered FilterIndex. Returns their captions.
+    ''' </summary>
+    Private Function CloseDialogs(ByVal Action As Action, Optional ByVal SaveAs As String = Nothing, Optional ByVal FilterIndex As Integer = 1) As List(Of String)
         Dim captions As New List(Of String)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
                                        captions.Add(f.Text)
+                                       Dim owner As Reflection.FieldInfo = f.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                       If SaveAs IsNot Nothing AndAlso owner IsNot Nothing Then
+                                           ' Mono's file dialog: the file type and name are chosen and Save pressed.
+                                           Dim Part = Function(name As String) GetType(FileDialog).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(owner.GetValue(f))
+                                           CType(Part("fileTypeComboBox"), ComboBox).SelectedIndex = FilterIndex - 1
+                                           CType(Part("fileNameComboBox"), ComboBox).Text = SaveAs
+                                           CType(Part("openSaveButton"), Button).PerformClick()
+                                           Continue For
+                                       End If
                                        f.DialogResult = DialogResult.OK
                                    Next
                                End Sub
@@ -106,6 +118,27 @@ Public Class MainWindowTests
         Dim b As clsBoard = reopened.GetobjRevisions().objECAD.Boards(0)
         Assert.Equal({"J1", "R1"}, b.Components.SelectMany(Function(x) x.Instances).Select(Function(x) x.RefDes).OrderBy(Function(x) x))
         Assert.Equal(8, b.Components.Single(Function(x) x.Instances(0).RefDes = "J1").Height, 3)
+    End Sub
+
+    <Fact>
+    Public Sub ABoardWithCapitalsInItsNameOpensWithItsLibraryUnderThatName()
+        Dim board As String = WriteBoard("CaseBoard")
+        Dim opened As Boolean
+        Assert.Empty(CloseDialogs(Sub() opened = Main.OpenECADFile(board)))
+        Assert.True(opened)
+        Assert.Equal(board, Child().GetobjRevisions().ECADFilePath)
+    End Sub
+
+    <Fact>
+    Public Sub ABoardSavedAsIdbOpensAgain()
+        Main.OpenECADFile(WriteBoard("toidb"))
+        Dim idb As String = Path.Combine(Folder, "toidb.idb")
+        ' IDF 3.0 (*.idb) is the ninth file type.
+        CloseDialogs(Sub() Assert.True(Child().SaveECADFile(True)), idb, 9)
+        Assert.True(File.Exists(Path.Combine(Folder, "toidb.idl")))
+        Dim opened As Boolean
+        Assert.Empty(CloseDialogs(Sub() opened = Main.OpenECADFile(idb)))
+        Assert.True(opened)
     End Sub
 
     <Fact>

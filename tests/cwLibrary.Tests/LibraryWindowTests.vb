@@ -172,6 +172,23 @@ Public Class LibraryWindowTests
     End Sub
 
     <Fact>
+    Public Sub TheDatabaseFolderTypedInTheSetupWizardServesTheDatabaseExport()
+        clsLocalOptions.Instance.ComponentPath = ""
+        Answers.Enqueue(Sub(wizard)
+                            Dim Part = Function(name As String) wizard.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(wizard)
+                            CType(Part("_txtDatabasePath"), TextBox).Text = Folder
+                            CType(Part("_btnFinish"), Button).PerformClick()
+                        End Sub)
+        Using wizard As New cwSetupWizardGui.wizForm
+            wizard.ShowDialog()
+        End Using
+        Dim copy As String = Path.Combine(Folder, "copy.db")
+        ChooseFile(copy)
+        Window.mnuToDB.PerformClick()
+        Assert.True(File.Exists(copy))
+    End Sub
+
+    <Fact>
     Public Sub SecondDatabaseIsImported()
         Dim other As String = Path.Combine(Folder, "other")
         Directory.CreateDirectory(other)

@@ -154,6 +154,20 @@ Public Class OptionsDialogTests
     End Sub
 
     <Fact>
+    Public Sub SharedAndModelFoldersTypedInTheDialogAreStoredEndingWithTheSeparator()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "cwoptions-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Using dlg As frmOptions = Open()
+            Ctl(dlg, "txtSharedfolder").Text = folder
+            Ctl(dlg, "txtBoardPath").Text = folder
+            GetType(Control).GetMethod("OnLostFocus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Ctl(dlg, "txtBoardPath"), {EventArgs.Empty})
+            DirectCast(Ctl(dlg, "btnOK"), Button).PerformClick()
+        End Using
+        Assert.Equal(folder & Path.DirectorySeparatorChar, Loaded(clsOptions.UserOptionsFile).EDMDSharedFolder)
+        Assert.Equal(folder & Path.DirectorySeparatorChar, clsLocalOptions.Instance.BoardPath)
+    End Sub
+
+    <Fact>
     Public Sub NonAdministratorCannotChangeTheAdministratorOptions()
         Assert.True(New clsOptions With {.HoleWarning = 5}.Save(clsOptions.AdminOptionsFile))
         swCADFunc.clsSWFunc.Instance.SetRegistryKey("AdminFileName", clsOptions.AdminOptionsFile)

@@ -91,6 +91,25 @@ Public Class WizardTests
     End Sub
 
     <Fact>
+    Public Sub AddAllQueuesEveryPartOfTheFolderAndThoseOfItsZip()
+        For Each name As String In {"A1.sldprt", "A2.sldprt", "A3.sldprt", "A4.sldprt"}
+            Part(name)
+        Next
+        Using archive As ZipArchive = ZipFile.Open(Path.Combine(mSource, "more.zip"), ZipArchiveMode.Create)
+            archive.CreateEntry("Z1.sldprt")
+        End Using
+        Using frm As New compWizForm
+            frm.Show()
+            Field(Of System.Windows.Forms.Button)(frm, "_btnNext").PerformClick()
+            ' The folder as the crumb bar takes a path typed into it.
+            Field(Of cwCustomControls.ctlCWCrumbBar)(frm, "_cbFolder").BuildCrumbPath(mSource)
+            Field(Of System.Windows.Forms.Button)(frm, "_btnAddAll").PerformClick()
+            Dim queued As System.Windows.Forms.ListView = Field(Of System.Windows.Forms.ListView)(frm, "_lvToAdd")
+            Assert.Equal({"A1.sldprt", "A2.sldprt", "A3.sldprt", "A4.sldprt", "Z1.sldprt"}, queued.Items.Cast(Of System.Windows.Forms.ListViewItem).Select(Function(i) i.Text).OrderBy(Function(t) t).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnExistingEntryIsReplacedOnlyWhenTheOverwriteRuleSaysSo()
         Dim library As clsLibrary = NewLibrary()
         Dim first As New clsComponent With {.Name = "R0805", .PartNumber = "RES-100", .CADPath = Part("R0805.sldprt")}

@@ -19,14 +19,14 @@ public class EDMDExternalSource : EDMDExtensibleObject {
 
     #region Public Instance Methods
     /// <summary>
-    /// Joins Location and the IDX_DESIGN_FILE value with a backslash. Without that property,
+    /// Joins Location and the IDX_DESIGN_FILE value with the separator. Without that property,
     /// Location alone is returned.
     /// </summary>
     public string GetExternalPath() {
         string path = this.Location;
         EDMDUserProperty prop = GetPropertyByName("IDX_DESIGN_FILE", this.UserProperty);
         if(prop != null)
-            path = path+"\\"+prop.GetValue();
+            path = path+System.IO.Path.DirectorySeparatorChar+prop.GetValue();
         return path;
     }
     #endregion

@@ -387,7 +387,7 @@ namespace EDMD
 				}
 			}
 			if (FullFolderName == "")
-				FullFolderName = folder.TrimEnd(new char[]{'\\'}) + "\\" + FolderName;
+				FullFolderName = folder.TrimEnd(new char[]{System.IO.Path.DirectorySeparatorChar}) + System.IO.Path.DirectorySeparatorChar + FolderName;
 			if( create && !System.IO.Directory.Exists( FullFolderName ) )
 				System.IO.Directory.CreateDirectory( FullFolderName );
 			return FullFolderName;
@@ -450,14 +450,14 @@ namespace EDMD
 				}
 				else
 				{
-                    return CheckFileExists(folderName + "\\"+MCADfilename, rev.ECADLibraryFilePath);
+                    return CheckFileExists(folderName + System.IO.Path.DirectorySeparatorChar + MCADfilename, rev.ECADLibraryFilePath);
 				}
 			}
 			else
 			{
 				if (revPath == "")
 				{
-                    return CheckFileExists(folderName + "\\" + MCADfilename, rev.ECADLibraryFilePath);
+                    return CheckFileExists(folderName + System.IO.Path.DirectorySeparatorChar + MCADfilename, rev.ECADLibraryFilePath);
 				}
                 else
                 {
@@ -666,7 +666,7 @@ namespace EDMD
 
                 if (!EDMDMain.IsEDMDFile(objRevs.Revisions[0].ECADFilePath))
                 {
-                    EDMDMain.LoadAll(folderName + "\\" + BoardName + "\\MCAD_Baseline.idx", null, null, decimalDelimiter, ref hasBaseline, ref errors2);
+                    EDMDMain.LoadAll(folderName + System.IO.Path.DirectorySeparatorChar + BoardName + System.IO.Path.DirectorySeparatorChar + "MCAD_Baseline.idx", null, null, decimalDelimiter, ref hasBaseline, ref errors2);
                 }
                 else
                 {
@@ -705,7 +705,7 @@ namespace EDMD
                     prevVersion = objRevs.Revisions[i].RevisionID;
 
                     newRev.MessageType = msgType;
-                    newRev.fileName    = boardFolderName + "\\" + appendStr;
+                    newRev.fileName    = boardFolderName + System.IO.Path.DirectorySeparatorChar + appendStr;
 
 					newRev.SetTransactionIdPrefixes(appendStr);
 
@@ -807,7 +807,7 @@ namespace EDMD
 
                     newRev.MessageType = msgType;
                     if (bAllSucceeded)
-                        bAllSucceeded = newRev.Save(folderName + "\\" + appendStr, (i==0), true, version, decimalDelimiter, ignoreOptions);
+                        bAllSucceeded = newRev.Save(folderName + System.IO.Path.DirectorySeparatorChar + appendStr, (i==0), true, version, decimalDelimiter, ignoreOptions);
                 }
             }
             outFolderName = folderName;
@@ -846,12 +846,12 @@ namespace EDMD
 			{
 				if (!EDMDMain.AppendEDMDFiles())
 				{
-					return System.IO.Path.GetDirectoryName(fileName) + "\\" + System.IO.Path.GetFileNameWithoutExtension(fileName) + ".idz";
+					return System.IO.Path.GetDirectoryName(fileName) + System.IO.Path.DirectorySeparatorChar + System.IO.Path.GetFileNameWithoutExtension(fileName) + ".idz";
 				}
 
 				// In append mode, the zip is named after its containing folder, so every revision
 				// of a board shares one .idz.
-				return System.IO.Path.GetDirectoryName(fileName) + "\\" + System.IO.Path.GetFileName(System.IO.Path.GetDirectoryName(fileName)) + ".idz";
+				return System.IO.Path.GetDirectoryName(fileName) + System.IO.Path.DirectorySeparatorChar + System.IO.Path.GetFileName(System.IO.Path.GetDirectoryName(fileName)) + ".idz";
 			}
 			else
 			{
@@ -864,11 +864,11 @@ namespace EDMD
 				{
 					if (System.IO.Path.GetFileName(fileName).ToUpper().StartsWith("MCAD_RESPONSE"))
 					{
-						return System.IO.Path.GetDirectoryName(fileName) + "\\MCAD_response.idx";
+						return System.IO.Path.GetDirectoryName(fileName) + System.IO.Path.DirectorySeparatorChar + "MCAD_response.idx";
 					}
 					else if (System.IO.Path.GetFileName(fileName).ToUpper().StartsWith("MCAD_CHANGE"))
 					{
-						return System.IO.Path.GetDirectoryName(fileName) + "\\MCAD_change.idx";
+						return System.IO.Path.GetDirectoryName(fileName) + System.IO.Path.DirectorySeparatorChar + "MCAD_change.idx";
 					}
 					else
 					{
@@ -1213,7 +1213,7 @@ namespace EDMD
 					}
 					else
 					{
-						fileName = System.IO.Path.GetDirectoryName(fileName) + "\\" + appendStr;
+						fileName = System.IO.Path.GetDirectoryName(fileName) + System.IO.Path.DirectorySeparatorChar + appendStr;
 					}
 				}
 

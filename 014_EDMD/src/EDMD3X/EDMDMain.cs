@@ -365,7 +365,7 @@ namespace EDMD3X
             }
             if (fld == "")
             {
-                fld = folder.TrimEnd('\\') + "\\" + boardName;
+                fld = folder.TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar + boardName;
             }
             if (create)
             {
@@ -441,14 +441,14 @@ namespace EDMD3X
                 }
                 else
                 {
-                    return CheckFileExists(folderName + "\\" + MCADfilename, rev.ECADLibraryFilePath);
+                    return CheckFileExists(folderName + Path.DirectorySeparatorChar + MCADfilename, rev.ECADLibraryFilePath);
                 }
             }
             else
             {
                 if (pathToRev == "")
                 {
-                    return CheckFileExists(folderName + "\\" + MCADfilename, rev.ECADLibraryFilePath);
+                    return CheckFileExists(folderName + Path.DirectorySeparatorChar + MCADfilename, rev.ECADLibraryFilePath);
                 }
                 else //response and spefified path in datastore
                 {
@@ -673,7 +673,7 @@ namespace EDMD3X
                 clsImportError[] errors = null;
                 if (!EDMDMain.IsEDMDFile(objRevs.Revisions[0].ECADFilePath))
                 {
-                    LoadAll(folderName + "\\" + boardName + "\\MCAD_Baseline.idx", null, null, decimalDelimiter, ref hasBaseline, ref errors);
+                    LoadAll(folderName + Path.DirectorySeparatorChar + boardName + Path.DirectorySeparatorChar + "MCAD_Baseline.idx", null, null, decimalDelimiter, ref hasBaseline, ref errors);
                 }
                 else if(objRevs.nRevisions > 0)
                 {
@@ -728,7 +728,7 @@ namespace EDMD3X
                         currBoardInstances = idx.dataset.Body.GetInstanceCount();
                         lastID = objRevs.Revisions[i].RevisionID;
                         idx.MessageType = msgType;
-                        idx.fileName = boardFolderName + "\\" + appendStr;
+                        idx.fileName = boardFolderName + Path.DirectorySeparatorChar + appendStr;
                         idx.SetTransactionIdPrefixes(appendStr);
                         if (SaveAsIDZ())
                         {
@@ -834,7 +834,7 @@ namespace EDMD3X
                         idx.MessageType = msgType;
                         if (success)
                         {
-                            success = idx.Save(folderName + "\\" + appendStr, (i == 0), true, version, decimalDelimiter, ignoreOptions);
+                            success = idx.Save(folderName + Path.DirectorySeparatorChar + appendStr, (i == 0), true, version, decimalDelimiter, ignoreOptions);
                         }
                     }
                 }
@@ -877,11 +877,11 @@ namespace EDMD3X
                 //IDZ format
                 if (!AppendEDMDFiles())
                 {
-                    return (Path.GetDirectoryName(fileName) + "\\" + Path.GetFileNameWithoutExtension(fileName) + ".idz");
+                    return (Path.GetDirectoryName(fileName) + Path.DirectorySeparatorChar + Path.GetFileNameWithoutExtension(fileName) + ".idz");
                 }
                 else
                 {
-                    return (Path.GetDirectoryName(fileName) + "\\" + Path.GetFileName(Path.GetDirectoryName(fileName)) + ".idz");
+                    return (Path.GetDirectoryName(fileName) + Path.DirectorySeparatorChar + Path.GetFileName(Path.GetDirectoryName(fileName)) + ".idz");
                 }
             }
             else
@@ -895,11 +895,11 @@ namespace EDMD3X
                 {
                     if (Path.GetFileName(fileName).ToUpper().StartsWith("MCAD_RESPONSE"))
                     {
-                        return (Path.GetDirectoryName(fileName) + "\\MCAD_response.idx");
+                        return (Path.GetDirectoryName(fileName) + Path.DirectorySeparatorChar + "MCAD_response.idx");
                     }
                     else if(Path.GetFileName(fileName).ToUpper().StartsWith("MCAD_CHANGE"))
                     {
-                        return (Path.GetDirectoryName(fileName) + "\\MCAD_change.idx");
+                        return (Path.GetDirectoryName(fileName) + Path.DirectorySeparatorChar + "MCAD_change.idx");
                     }
                 }
                 return (fileName);
@@ -948,14 +948,14 @@ namespace EDMD3X
         /// Rewrites the file line by line through a temporary TempIDX.txt in the same folder,
         /// replacing the whole second line that contains external:Location. The first one found is
         /// kept; only the second is replaced, and only once. Empty lines are dropped from the
-        /// output. A path without a backslash does nothing.
+        /// output. A path without a separator does nothing.
         /// </summary>
         static public void SetExternalLocation2(string fileName, string extFilename, bool isMCAD, string decimalDelimiter)
         {
-            int index = fileName.LastIndexOf("\\", System.StringComparison.InvariantCultureIgnoreCase);
+            int index = fileName.LastIndexOf(Path.DirectorySeparatorChar);
             if (-1 != index)
             {
-                string fname = fileName.Substring(0, index) + "\\" + "TempIDX.txt";
+                string fname = fileName.Substring(0, index) + Path.DirectorySeparatorChar + "TempIDX.txt";
                 System.IO.StreamWriter sw = File.CreateText(fname);
                 System.IO.StreamReader sr = File.OpenText(fileName);
                 string rLine = sr.ReadLine();
@@ -1333,7 +1333,7 @@ namespace EDMD3X
                     }
                     else
                     {
-                        fileName = System.IO.Path.GetDirectoryName(fileName) + "\\" + iName;
+                        fileName = System.IO.Path.GetDirectoryName(fileName) + Path.DirectorySeparatorChar + iName;
                     }
                 }
                 boardInfo = new EDMDBoardInfo(edmdChanges.id);

@@ -61,7 +61,7 @@ namespace EDMD3X
         public EDMDExternalSource() : base() { }
      
         /// <summary>
-        /// Joins the directory in Location with the IDX_DESIGN_FILE value using a backslash, e.g.
+        /// Joins the directory in Location with the IDX_DESIGN_FILE value using the separator, e.g.
         /// "C:\pcb" and "board.emn" give "C:\pcb\board.emn". Without that property, Location alone
         /// is returned.
         /// </summary>
@@ -73,7 +73,7 @@ namespace EDMD3X
 			EDMDUserProperty fileNameProp = GetPropertyByName("IDX_DESIGN_FILE", UserProperty);
 			if (fileNameProp != null)
 			{
-				path += @"\" + ((EDMDUserProperty)fileNameProp).GetValue();
+				path += System.IO.Path.DirectorySeparatorChar + ((EDMDUserProperty)fileNameProp).GetValue();
 			}
 
 			return path;

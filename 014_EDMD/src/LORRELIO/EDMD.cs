@@ -380,7 +380,7 @@ namespace LORRELIO
 
             if (prop != null)
             {
-                path += "\\" + prop.GetValue();
+                path += System.IO.Path.DirectorySeparatorChar + prop.GetValue();
             }
 
             return path;

@@ -249,7 +249,7 @@ namespace LORRELIO
             }
 
             if (newfolder == "")
-                newfolder = folder.TrimEnd('\\') + "\\" + newBoardName;
+                newfolder = folder.TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar + newBoardName;
 
             if (create && !Directory.Exists(newfolder))
             {
@@ -317,14 +317,14 @@ namespace LORRELIO
                     }
                     else
                     {
-                        return CheckFileExists(folderName + "\\" + MCADfilename, rev.ECADLibraryFilePath);
+                        return CheckFileExists(folderName + Path.DirectorySeparatorChar + MCADfilename, rev.ECADLibraryFilePath);
                     }
                 }
                 else
                 {
                     if (crevFile == "")
                     {
-                        return CheckFileExists(folderName + "\\" + MCADfilename, rev.ECADLibraryFilePath);
+                        return CheckFileExists(folderName + Path.DirectorySeparatorChar + MCADfilename, rev.ECADLibraryFilePath);
                     }
 
                     else
@@ -577,7 +577,7 @@ namespace LORRELIO
                 {
                     // The shared files are loaded first so that ExistsOnDisk can check the
                     // transaction prefixes against them.
-                    LoadAll(folderName + "\\" + boardName + "\\MCAD_Baseline.idx", null, null, decimalDelimiter, ref hasBaseline, ref errors, ref lastECADChangeFile);
+                    LoadAll(folderName + Path.DirectorySeparatorChar + boardName + Path.DirectorySeparatorChar + "MCAD_Baseline.idx", null, null, decimalDelimiter, ref hasBaseline, ref errors, ref lastECADChangeFile);
                 }
                 else
                 {
@@ -639,7 +639,7 @@ namespace LORRELIO
                     //
                     newRev.MessageType = msgType;
 
-                    newRev.fileName = boardFolderName + "\\" + appendstr;
+                    newRev.fileName = boardFolderName + Path.DirectorySeparatorChar + appendstr;
                     // The file name becomes the transaction prefix, which GetSplitChanges later
                     // uses to split the shared file.
                     newRev.SetTransactionIdPrefixes(appendstr);
@@ -768,7 +768,7 @@ namespace LORRELIO
                     // Save to file
                     //
                     if (bSuccess)
-                        bSuccess = newRev.Save(folderName + "\\" + appendStr, (revNo == 0), true, version, decimalDelimiter,ignoreOptions);
+                        bSuccess = newRev.Save(folderName + Path.DirectorySeparatorChar + appendStr, (revNo == 0), true, version, decimalDelimiter,ignoreOptions);
                 }
 
             }
@@ -810,27 +810,27 @@ namespace LORRELIO
                 // In append mode the archive is named after the folder, so all writes in a session
                 // go into the same archive.
                 if (AppendEDMDFiles())//RedMine 14478 - Multiple idz files happen when appending on direct-link path, so this will keep the same name throughout the session
-                    return Path.GetDirectoryName(fileName) + "\\" + Path.GetFileName(Path.GetDirectoryName(fileName)) + ".idz";
+                    return Path.GetDirectoryName(fileName) + Path.DirectorySeparatorChar + Path.GetFileName(Path.GetDirectoryName(fileName)) + ".idz";
                 else
-                    return Path.GetDirectoryName(fileName) + "\\" + Path.GetFileNameWithoutExtension(fileName) + ".idz";
+                    return Path.GetDirectoryName(fileName) + Path.DirectorySeparatorChar + Path.GetFileNameWithoutExtension(fileName) + ".idz";
             }
             string creator = DetermineCreatorFromIDXFile(fileName);
             if (AppendEDMDFiles() && (Path.GetFileName(fileName).ToUpper().StartsWith("MCAD_") || (Path.GetFileName(fileName).IndexOf("_INCREMENT", System.StringComparison.InvariantCultureIgnoreCase) >= 0 && creator.Equals("SOLIDWORKS", System.StringComparison.InvariantCultureIgnoreCase)) || (Path.GetFileName(fileName).IndexOf("_RESPONSE", System.StringComparison.InvariantCultureIgnoreCase) >= 0 && creator.Equals("SOLIDWORKS", System.StringComparison.InvariantCultureIgnoreCase))))
             {
                 if (Path.GetFileName(fileName).ToUpper().StartsWith("MCAD_RESPONSE"))
                 {
-                    return Path.GetDirectoryName(fileName) + "\\" + "MCAD_response" + ".idx";
+                    return Path.GetDirectoryName(fileName) + Path.DirectorySeparatorChar + "MCAD_response" + ".idx";
                 }
                 else if (Path.GetFileName(fileName).ToUpper().StartsWith("MCAD_CHANGE"))
                 {
-                    return Path.GetDirectoryName(fileName) + "\\" + "MCAD_change" + ".idx";
+                    return Path.GetDirectoryName(fileName) + Path.DirectorySeparatorChar + "MCAD_change" + ".idx";
                 }
                 else
                 {
                     if (Path.GetFileName(fileName).IndexOf("_RESPONSE", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
-                        return Path.GetDirectoryName(fileName) + "\\" + fileName + "_RESPONSE_" + System.DateTime.Now.ToString("yyyyMMddTHHmmss");
+                        return Path.GetDirectoryName(fileName) + Path.DirectorySeparatorChar + fileName + "_RESPONSE_" + System.DateTime.Now.ToString("yyyyMMddTHHmmss");
                     else if (Path.GetFileName(fileName).IndexOf("_INCREMENT", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
-                        return Path.GetDirectoryName(fileName) + "\\" + fileName + "_INCREMENT_" + System.DateTime.Now.ToString("yyyyMMddTHHmmss");
+                        return Path.GetDirectoryName(fileName) + Path.DirectorySeparatorChar + fileName + "_INCREMENT_" + System.DateTime.Now.ToString("yyyyMMddTHHmmss");
                     return fileName;
                 }
             }
@@ -866,14 +866,14 @@ namespace LORRELIO
         }
         public static void SetExternalLocation2(string fileName, string extFilename, bool isMCAD, string decimalDelimiter)
         {
-            int pos = fileName.LastIndexOf(@"\"); //redmine 23051
+            int pos = fileName.LastIndexOf(Path.DirectorySeparatorChar); //redmine 23051
             if ((-1 != pos))
             {
                 string directory = fileName.Substring(0, pos);
                 string[] files = Directory.GetFiles(directory, "*.idx");
                 if (files != null && files.Length > 1) //If the .idx file exists, then allow the C# Code to update the file; otherwise, fail safely by writing a copy of the file that the VB Code has created and then deleting it         
                     return;
-                string tempFileName = directory + @"\TempIDX.txt";//new file to copy idx over
+                string tempFileName = directory + Path.DirectorySeparatorChar + "TempIDX.txt";//new file to copy idx over
                 StreamWriter writer = File.CreateText(tempFileName);
                 StreamReader idxreader = File.OpenText(fileName);  // open old idx file to read line by line
                 string readString = idxreader.ReadLine();  // read from original idx file
@@ -1339,7 +1339,7 @@ namespace LORRELIO
                         fileName = appendEDMD.fileName;
                     }
                     else
-                        fileName = Path.GetDirectoryName(fileName) + "\\" + newFileName;
+                        fileName = Path.GetDirectoryName(fileName) + Path.DirectorySeparatorChar + newFileName;
                 }
 
                 //
