@@ -68,6 +68,17 @@ Public Class clsRules
             Found = False
             If ItemIn Is Nothing OrElse NameIn = "" Then Return Nothing
             Dim flags As BindingFlags = BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.IgnoreCase
+            ' An instance holds its own place, side and ref des; its name, part number and device class are its component's.
+            Dim objInstance As clsInstance = TryCast(ItemIn, clsInstance)
+            If objInstance IsNot Nothing AndAlso objInstance.parentComponent IsNot Nothing AndAlso
+               GetType(clsInstance).GetMember(NameIn, flags Or BindingFlags.DeclaredOnly).Length = 0 Then ItemIn = objInstance.parentComponent
+            ' A height is the instance's own where it has one (as the build takes it), else the entity's, else its shape's.
+            Dim objItem As clsBaseComponent = TryCast(ItemIn, clsBaseComponent)
+            If objItem IsNot Nothing AndAlso String.Equals(NameIn, "Height", StringComparison.OrdinalIgnoreCase) Then
+                Found = True
+                If objInstance IsNot Nothing AndAlso objInstance.InstanceHeight <> 0 Then Return objInstance.InstanceHeight
+                Return If(objItem.Height <> 0, objItem.Height, objItem.Shape.Height)
+            End If
             Dim fi As FieldInfo = ItemIn.GetType().GetField(NameIn, flags)
             If fi IsNot Nothing Then
                 Found = True
@@ -97,7 +108,7 @@ Public Class clsRules
     End Function
 
     ''' <summary>Filters the entities of a board by these rules. For components the rules are
-    ''' checked on each instance and then on its component; a component is out when all its
+    ''' checked on each instance (see PropertyValue); a component is out when all its
     ''' instances are.</summary>
     Friend Sub ApplyToBoard(ByVal BoardIn As clsBoard)
         Dim listsDone As New List(Of clsBaseComponent())
@@ -113,7 +124,7 @@ Public Class clsRules
                     Dim allOut As Boolean = True
                     For Each objInstance As clsInstance In objItem.Instances
                         If objInstance Is Nothing Then Continue For
-                        If MatchesAny(BoardIn, objInstance, arr) OrElse MatchesAny(BoardIn, objItem, arr) Then
+                        If MatchesAny(BoardIn, objInstance, arr) Then
                             objInstance.FilterOut()
                         Else
                             objInstance.FilterIn()
