@@ -82,6 +82,8 @@ Public Class frmImportFilters
             lvi.EnsureVisible()      ' scroll till visible
             lvRules.Items.Add(lvi)
         Next
+        ' The column is fitted to the rules now that they are listed.
+        Rules.Width = -1
 
     End Sub
 

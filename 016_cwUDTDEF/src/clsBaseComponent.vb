@@ -4,7 +4,7 @@
 Public Class clsBaseComponent
 
     ''' <summary>Kind of a board entity. Importers and writers of each format use their own spellings:
-    ''' one member per meaning, the other spellings are aliases.</summary>
+    ''' one member per meaning, the other spellings are aliases declared after it (a filter rule shows the first name).</summary>
     Public Enum ComponentType
         NONE = 0
         UNKNOWN = 1
@@ -13,7 +13,6 @@ Public Class clsBaseComponent
         enm_Unknown = UNKNOWN
         Note = 2
         ANNOTATION = Note
-        eBDFAnnotation = Text
         GEO_ANNOTATION = Note
         enm_Annotation = Note
         Assembly = 4
@@ -80,9 +79,9 @@ Public Class clsBaseComponent
         enComponent = Component
         eComponent = Component
         CWCOMPONENT = Component
-        eBDFComponent = Component_2D
         GEO_COMPONENT = Component
         Component_2D = 52
+        eBDFComponent = Component_2D
         COMPONENT_3D = 53
         COMPONENT_BOARD = BOARD
         COMPONENT_CAVITYPCB = 55
@@ -128,7 +127,6 @@ Public Class clsBaseComponent
         COMPONENT_VIA_KEEPOUT = 82
         ctConductiveLayer = 84
         Copper = 85
-        eBDFCopper = ctFilledArea
         ecaCopper = Copper
         cwCopperKeepIn = 86
         COPPERKEEPOUT = 87
@@ -148,6 +146,7 @@ Public Class clsBaseComponent
         ELECTRIC_COMPONENT = ElectricComponent
         enm_ElectricComponent = ElectricComponent
         ctFilledArea = 98
+        eBDFCopper = ctFilledArea
         FILLEDAREA = ctFilledArea
         eFilledArea = ctFilledArea
         FA = ctFilledArea
@@ -185,7 +184,6 @@ Public Class clsBaseComponent
         Keepout = 120
         componentTypeKeepOut = Keepout
         enKeepout = Keepout
-        eBDFKeepout = Outline_Line
         tdtKeepOut = Keepout
         eKeep_Out = Keepout
         KEEPOUT_ALLNOCOMP = 121
@@ -245,8 +243,8 @@ Public Class clsBaseComponent
         ctMiscLayer = 175
         [Module] = 176
         MountingHole = 177
-        eBDFNonPlated = NonPlatedHole
         NonPlatedHole = 179
+        eBDFNonPlated = NonPlatedHole
         NonPlateThroughHole = NonPlatedHole
         Hole_NonPlated = NonPlatedHole
         Holes_Non_Plated = NonPlatedHole
@@ -276,6 +274,7 @@ Public Class clsBaseComponent
         Outline_FreeSpline = 190
         ctOutlineLayer = 191
         Outline_Line = 192
+        eBDFKeepout = Outline_Line
         Outline_Mill = 193
         Outline_Partial3DFeature = 194
         Outline_Rect = 195
@@ -333,11 +332,11 @@ Public Class clsBaseComponent
         enm_PlacementGroupArea = PlacementGroupArea
         cwPlacementGroupKeepout = 223
         PlaceOut = 224
-        eBDFPlated = PlatedThroughHole
         PourIn = 227
         PourOut = 228
         PRIMITIVECOMPONENT = 229
         PlatedThroughHole = 230
+        eBDFPlated = PlatedThroughHole
         Hole_Plated = PlatedThroughHole
         ePlatedHole = PlatedThroughHole
         enPlatedThroughHole = PlatedThroughHole
@@ -457,6 +456,7 @@ Public Class clsBaseComponent
         TESTPOINT_OUTLINE = 285
         TestProbeKeepOut = 286
         Text = 287
+        eBDFAnnotation = Text
         TextOut = 288
         THICKENED_BOARD_OUTLINE = 289
         THICKENED_ISLAND_KEEPOUT = 290

@@ -40,7 +40,7 @@ Public Class clsRules
 
         ''' <summary>The rule as shown in a list, e.g. "Component: Name Contains RES".</summary>
         Public Overrides Function ToString() As String
-            Return RuleGeometry.ToString() & ": " & PropertyName & " " & Condition.ToString() & " " & Value
+            Return PlainName(RuleGeometry) & ": " & PropertyName & " " & Condition.ToString() & " " & Value
         End Function
 
         ''' <summary>True when the entity has the property and it meets the condition.</summary>
@@ -49,6 +49,11 @@ Public Class clsRules
             Dim actual As Object = PropertyValue(ItemIn, PropertyName, found)
             If Not found Then Return False
             Dim text As String = Convert.ToString(actual, CultureInfo.InvariantCulture)
+            ' An enum compares by value: a value that names the same member, in any of its spellings, is met.
+            If TypeOf actual Is [Enum] Then
+                Dim named As FieldInfo = actual.GetType().GetField(Value, BindingFlags.Public Or BindingFlags.Static Or BindingFlags.IgnoreCase)
+                text = If(named IsNot Nothing AndAlso actual.Equals(named.GetValue(Nothing)), Value, PlainName(actual))
+            End If
             Select Case Condition
                 Case enmCondition.Equals : Return String.Equals(text, Value, StringComparison.OrdinalIgnoreCase)
                 Case enmCondition.NotEquals : Return Not String.Equals(text, Value, StringComparison.OrdinalIgnoreCase)
@@ -64,10 +69,17 @@ Public Class clsRules
             Return False
         End Function
 
+        ''' <summary>The name first declared for an enum value: the member of its meaning, declared before its aliases.</summary>
+        Private Shared Function PlainName(ByVal ValueIn As Object) As String
+            Return If(ValueIn.GetType().GetFields(BindingFlags.Public Or BindingFlags.Static).FirstOrDefault(Function(f) ValueIn.Equals(f.GetValue(Nothing)))?.Name, ValueIn.ToString())
+        End Function
+
         Private Shared Function PropertyValue(ByVal ItemIn As Object, ByVal NameIn As String, ByRef Found As Boolean) As Object
             Found = False
             If ItemIn Is Nothing OrElse NameIn = "" Then Return Nothing
             Dim flags As BindingFlags = BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.IgnoreCase
+            ' A hole's name is the one the tree and its properties show.
+            If TypeOf ItemIn Is clsHole AndAlso String.Equals(NameIn, "Name", StringComparison.OrdinalIgnoreCase) Then NameIn = "customName"
             ' An instance holds its own place, side and ref des; its name, part number and device class are its component's.
             Dim objInstance As clsInstance = TryCast(ItemIn, clsInstance)
             If objInstance IsNot Nothing AndAlso objInstance.parentComponent IsNot Nothing AndAlso

@@ -71,6 +71,7 @@ Public Class FilterCtlTests
 
             Enter(panel, "Height", "LessThan", "2", panel.btnAdd)
             Assert.Equal(1, recalculated)
+            Assert.Equal("Component: Height LessThan 2", panel.lstRules.Items(0).Text)
             AssertOut(objECAD, True, True, False, False)
             ' A property the parts don't have matches nothing.
             Enter(panel, "Weight", "LessThan", "2", panel.btnAdd)
@@ -80,8 +81,17 @@ Public Class FilterCtlTests
             Dim objSerializer As New clsRulesSerializer
             Assert.True(objSerializer.SaveRules(Path.Combine(Folder, "four.cwf"), objRules))
             Dim objOther As clsUDTDEF = ReadBoard()
-            objOther.Boards(0).ApplyRules(objSerializer.LoadRules(Path.Combine(Folder, "four.cwf"), True))
+            Dim objLoaded As clsRules = objSerializer.LoadRules(Path.Combine(Folder, "four.cwf"), True)
+            objOther.Boards(0).ApplyRules(objLoaded)
             AssertOut(objOther, True, True, False, False)
+            ' The import dialog lists each rule's whole text.
+            Using dlg As New CircuitWorks.frmImportFilters
+                dlg.SetRules(objLoaded)
+                dlg.Show()
+                Dim lv As ListView = dlg.Controls.OfType(Of GroupBox)().Single().Controls.OfType(Of ListView)().Single()
+                Assert.Equal("Component: Height LessThan 2", lv.Items(0).Text)
+                Assert.True(lv.Columns(0).Width >= TextRenderer.MeasureText(lv.Items(0).Text, lv.Font).Width)
+            End Using
 
             panel.lstRules.Items(0).Selected = True
             panel.btnRemove.PerformClick()
@@ -116,6 +126,23 @@ Public Class FilterCtlTests
             Assert.Equal(1, objRules.nRules)
             Assert.Equal("2", objRules.Rules(0).Value)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub HoleRulesMatchTheNameTheUserSeesAndTheOwnerAndTypeInAnySpelling()
+        Dim objECAD As New clsUDTDEF
+        Dim b As clsBoard = objECAD.AddBoard()
+        Dim holes As clsHole() = {b.AddHole(True), b.AddHole(True)}
+        holes(0).customName = "Fixing"
+        holes(1).Name = "Fixing"
+        holes(0).HoleOwner = clsHole.enmHoleOwner.ECAD
+        holes(1).HoleOwner = clsHole.enmHoleOwner.MCAD
+        holes(0).HoleType = clsHole.enmHoleType.ElectricalPin
+        holes(1).HoleType = clsHole.enmHoleType.Tooling
+
+        AssertRuleFiltersTheFirst(New clsHoleFilter, objECAD, "Name Equals Fixing", holes)
+        AssertRuleFiltersTheFirst(New clsHoleFilter, objECAD, "HoleOwner Equals ECAD", holes)
+        AssertRuleFiltersTheFirst(New clsHoleFilter, objECAD, "HoleType Equals enmPinHole", holes)
     End Sub
 
     <Fact>
