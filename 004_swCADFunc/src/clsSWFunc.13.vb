@@ -131,9 +131,10 @@ Partial Public Class clsSWFunc
                             ReDim Preserve dblPoint(PtID)
 
                             'Create the 4x4 transformation matrix
-                            ' As in UpdateComponentPosition, a top-side instance without a height of its own sits on the board.
+                            ' As in UpdateComponentPosition, a top-side instance without a height of its own sits on the board:
+                            ' the one in the list, else (an update adding instances) the board last read from the assembly.
                             Dim objPlaced As clsInstance = Component.Instances(j)
-                            If objPlaced.OnTop And objPlaced.Zpos = 0 And Component.Type <> clsBaseComponent.ComponentType.Board Then objPlaced = objPlaced.CopyOf : objPlaced.Zpos = ComponentsIn.Where(Function(c) c.Type = clsBaseComponent.ComponentType.Board).Select(Function(c) c.Height).FirstOrDefault()
+                            If objPlaced.OnTop And objPlaced.Zpos = 0 And Component.Type <> clsBaseComponent.ComponentType.Board Then objPlaced = objPlaced.CopyOf : objPlaced.Zpos = ComponentsIn.Where(Function(c) c.Type = clsBaseComponent.ComponentType.Board).Select(Function(c) c.Height).DefaultIfEmpty(BoardZMax).First()
                             Dim transform() As Double = objPlaced.GetTransform(EnableRebuild, cwOPTDEF.clsOptions.Instance.IsUndersideRotationClockwise(SystemName), IsIDXFile)
 
                             If m_blnHasCWXFeature Then

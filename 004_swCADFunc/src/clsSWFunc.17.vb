@@ -172,6 +172,10 @@ Partial Public Class clsSWFunc
                         End If
                     End If
                 End If
+                AttPartNoValue = swAtt.GetParameter(AttPartNoName)
+                If PartNo <> "" Then AttPartNoValue.SetStringValue2(PartNo, swInConfigurationOpts_e.swAllConfiguration, "")
+                AttPackValue = swAtt.GetParameter(AttPackName)
+                If PackageName <> "" Then AttPackValue.SetStringValue2(PackageName, swInConfigurationOpts_e.swAllConfiguration, "")
 
 
                 If (AttributeType = AttributeTypes.Attr_4Param) Then

@@ -107,9 +107,6 @@ Partial Public Class clsSWFunc
             InstanceIndex = objComponent.nInstances - 1
             objInstance.ID = InstanceIndex
 
-            'Set the instance z,layer, xpos,ypos and rotation from the "objGeometryIn"
-            SetZHeightAndLayer(objECAD, objGeometryIn, objInstance, zMax, zMin, IsAssy)
-
             If IsAssy = True Then
                 ' The outline is read in the assembly: it is taken back about the component's origin
                 ' and turn, where the instance stands, before its origin coordinate system is applied.
@@ -119,6 +116,8 @@ Partial Public Class clsSWFunc
                 ApplyUserDefinedOffsetXY(objGeometryIn.Shape, xPos, yPos, Turn, False)
                 objGeometryIn.Shape.Rotation = Turn
             End If
+            'Set the instance z,layer, xpos,ypos and rotation from the "objGeometryIn"
+            SetZHeightAndLayer(objECAD, objGeometryIn, objInstance, zMax, zMin, IsAssy)
             If ApplyOffset = True Then
                 ApplyUserDefinedOffsetXY(objGeometryIn.Shape, xOffset, yOffset, RotOffset, UpsideDown)
             End If

@@ -56,8 +56,8 @@ Partial Public Class frmCWMain
                                 'move an exisitng instance to a new position
                                 Call objCADInterface.UpdateComponentPosition(objResultsIn.objECAD.Boards(0).Components(i), j,
                                                                              objRevisions.objECAD.Boards(0).Height, True, IsSourceProstep(objRevisions.SourceFormat))
-                            ' Configuration changes are only flagged here, and the rebuild is
-                            ' deferred to the second pass below.
+                            ' New instances are only flagged here: their parts are built when
+                            ' missing and they are placed in the second pass below.
                             Case clsInstance.InstanceChanged.eConfigurationChanged
                                 'force a rebuild
                                 bUpdateMassProperties = True

@@ -62,7 +62,7 @@ Public Class clsBaseComponent
         enBodyOutline = 35
         cwBookKeepIn = 36
         cwBookKeepOut = 37
-        BOTTOM_ROTATING = 38
+        BOTTOM_ROTATING = Assembly
         BoxForm = 39
         BSurface = 40
         CAPACITOR = 41
@@ -464,7 +464,7 @@ Public Class clsBaseComponent
         THTComp = Through
         cwtTHTResistor = 292
         TOOLHOLE = 293
-        TOP_ROTATING = 294
+        TOP_ROTATING = Component
         TRACE = 295
         eTrace = TRACE
         ctTrace = TRACE
@@ -520,7 +520,7 @@ Public Class clsBaseComponent
         Via_padstackdef = 313
         cwViaTransitionKeepout = 314
         eVoid = 315
-        XSECTION = 316
+        XSECTION = BOARD
     End Enum
 
     ''' <summary>Build state of an entity in the CAD model.</summary>

@@ -117,7 +117,7 @@ Public Class clsECADRevisions
         BUILDSTAGE_COMPARING = Reviewing
         InProgress = BuildStarted
         BuildModels0 = InitializatioinStarted
-        eCompleted = Complete
+        eCompleted = InitializatioinStarted
         CancelBuild = CANCELING
         break_Operation = CANCELING
         BuildCanceled = Cancelled

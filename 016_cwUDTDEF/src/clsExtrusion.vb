@@ -26,7 +26,7 @@ Public Class clsExtrusion
         emtContourVoid = Cut
         emtPolygonVoid = Cut
         Pierce = Cut
-        Cutout = 2
+        Cutout = Cut
         eCutOut = Cutout
         etCutout = Cutout
         eetCutout = Cutout

@@ -32,6 +32,7 @@ Public Class clsInstance
         eAdded = ADDED
         ichNew = ADDED
         insAdded = ADDED
+        eConfigurationChanged = ADDED
         Deleted = 2
         ICDeleted = Deleted
         INSTANCECHANGED_DELETED = Deleted
@@ -69,7 +70,6 @@ Public Class clsInstance
         [Part] = 128
         PartsOnly = [Part]
         Replaced = [Part]
-        eConfigurationChanged = [Part]
         AddedAndMoved = ADDED Or MOVED
         MovedAndDeleted = MOVED Or Deleted
         Rejected = 256
@@ -279,10 +279,10 @@ Public Class clsInstance
         If Not OnTop AndAlso UndersideClockwise AndAlso Not IDXIn Then Angle = -Angle
         Dim c As Double = Math.Cos(Angle)
         Dim s As Double = Math.Sin(Angle)
-        ' Rows of the rotation in board coordinates: turn about Z, then (bottom side) flip about X.
+        ' Rows of the rotation in board coordinates: turn about Z, then (bottom side) flip about Y.
         Dim m(,) As Double = {{c, -s, 0}, {s, c, 0}, {0, 0, 1}}
         If Not OnTop Then
-            m = {{c, -s, 0}, {-s, -c, 0}, {0, 0, -1}}
+            m = {{-c, s, 0}, {s, c, 0}, {0, 0, -1}}
         End If
         Dim t() As Double = {Xpos / 1000, Ypos / 1000, Zpos / 1000}
         ' Board axes into assembly axes.

@@ -271,10 +271,10 @@ Public Class clsLineSegment
         x1 = nx1 : y1 = ny1 : x2 = nx2 : y2 = ny2
     End Sub
 
-    ''' <summary>Mirrors the segment about the X axis; an arc then turns the other way.</summary>
+    ''' <summary>Mirrors the segment about the Y axis, as a bottom-side placement does; an arc then turns the other way.</summary>
     Public Sub Reflect()
-        y1 = -y1
-        y2 = -y2
+        x1 = -x1
+        x2 = -x2
         If Not IsCircle Then IncludeAngle = -IncludeAngle
     End Sub
 

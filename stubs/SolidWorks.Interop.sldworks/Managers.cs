@@ -235,7 +235,7 @@ namespace SolidWorks.Interop.sldworks
             var sketchFeat = TakeSketch();
             if (sketchFeat == null) return null;
             var def = new IExtrudeFeatureData2 { Forward = forward, Depth = depth, Offset = startCondition == 3 ? startOffset : 0, Thin = thin, ThinWall = wall, Cut = cut };
-            if (throughAll) def.Depth = 1;
+            if (throughAll) def.Depth = ThroughAll((Sketch)sketchFeat.Specific, forward);
             var f = doc.AddFeature(doc.NextName(stem), typeName);
             f.Definition = def;
             // The sketch becomes the feature's sub-feature and its parent.
@@ -248,6 +248,15 @@ namespace SolidWorks.Interop.sldworks
             // The new feature is left selected.
             doc.Selection.Add(f, false, f.SelectionType());
             return f;
+        }
+
+        /// <summary>The depth of a cut through all: as far as the document's bodies reach beyond the sketch plane.</summary>
+        private double ThroughAll(Sketch sketch, bool forward)
+        {
+            var normal = MathHelp.Mul(new[] { sketch.Plane[6], sketch.Plane[7], sketch.Plane[8] }, forward ? 1 : -1);
+            var origin = new[] { sketch.Plane[9], sketch.Plane[10], sketch.Plane[11] };
+            return doc.Bodies.SelectMany(b => b.Faces).SelectMany(x => x.Edges).SelectMany(e => e.Curve.Points())
+                .Select(p => MathHelp.Dot(MathHelp.Sub(p, origin), normal)).DefaultIfEmpty(0).Max();
         }
 
         internal static void Build(ModelDoc2 doc, Feature f)

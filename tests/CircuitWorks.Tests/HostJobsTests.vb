@@ -4,9 +4,10 @@ Imports CircuitWorks
 Imports SolidWorks.Interop.sldworks
 
 ''' <summary>
-''' The main window's jobs that work through the CAD host stand-in, on an IDF board written by the
+''' The main window's jobs that work through the CAD host stand-in, on IDF boards written by the
 ''' test: a 100 x 50 mm board 1.6 mm thick with a 3 mm hole at (10, 10), R1 at (20, 20) and R2 at
-''' (40, 20) turned 90 degrees on top, J1 at (70, 30) on the bottom.
+''' (40, 20) turned 90 degrees on top, J1 at (70, 30) on the bottom; and a 120 x 80 mm board with a
+''' cut-out, holes and parts turned on both sides.
 ''' </summary>
 Public Class HostJobsTests
     Implements IDisposable
@@ -56,6 +57,30 @@ Public Class HostJobsTests
             ".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 100 0 0", "0 100 50 0", "0 0 50 0", "0 0 0 0", ".END_BOARD_OUTLINE",
             ".DRILLED_HOLES", "3 10 10 NPTH BOARD OTHER UNOWNED", ".END_DRILLED_HOLES",
             ".PLACEMENT"}.Concat(Placed).Concat({".END_PLACEMENT"})))
+        Return Path.Combine(Folder, Name & ".emn")
+    End Function
+
+    ''' <summary>
+    ''' Writes the IDF pair of a 120 x 80 mm board 1.6 mm thick with a 20 x 15 mm cut-out at (50, 30), 3.2 mm
+    ''' NPTH holes at (5, 5) and (115, 75) and a PTH at (100, 10): U1 at (20, 20) and U2 at (20, 60) turned 90
+    ''' degrees on top, C1 at (80, 20) turned 45 and J1 at (90, 60) turned 180 underneath. Revised, U1 is at
+    ''' (30, 25), C1 is gone and R1 is at (70, 60) on top.
+    ''' </summary>
+    Private Shared Function WriteCutoutBoard(ByVal Name As String, Optional ByVal Revised As Boolean = False) As String
+        File.WriteAllText(Path.Combine(Folder, Name & ".emp"), String.Join(vbLf,
+            ".HEADER", "LIBRARY_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", ".END_HEADER",
+            ".ELECTRICAL", "SOIC8 SO8-PN MM 1.5", "0 -2.5 -2 0", "0 2.5 -2 0", "0 2.5 2 0", "0 -2.5 2 0", "0 -2.5 -2 0", ".END_ELECTRICAL",
+            ".ELECTRICAL", "CAP0805 C-100N MM 1.2", "0 -1 -0.6 0", "0 1 -0.6 0", "0 1 0.6 0", "0 -1 0.6 0", "0 -1 -0.6 0", ".END_ELECTRICAL",
+            ".ELECTRICAL", "RES R-10K MM 1", "0 -1 -0.5 0", "0 1 -0.5 0", "0 1 0.5 0", "0 -1 0.5 0", "0 -1 -0.5 0", ".END_ELECTRICAL",
+            ".MECHANICAL", "HDR HDR-4 MM 8", "0 -5 -1.3 0", "0 5 -1.3 0", "0 5 1.3 0", "0 -5 1.3 0", "0 -5 -1.3 0", ".END_MECHANICAL"))
+        File.WriteAllText(Path.Combine(Folder, Name & ".emn"), String.Join(vbLf,
+            ".HEADER", "BOARD_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", Name & " MM", ".END_HEADER",
+            ".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 120 0 0", "0 120 80 0", "0 0 80 0", "0 0 0 0",
+            "1 50 30 0", "1 70 30 0", "1 70 45 0", "1 50 45 0", "1 50 30 0", ".END_BOARD_OUTLINE",
+            ".DRILLED_HOLES", "3.2 5 5 NPTH BOARD OTHER UNOWNED", "3.2 115 75 NPTH BOARD OTHER UNOWNED", "1 100 10 PTH BOARD VIA ECAD", ".END_DRILLED_HOLES",
+            ".PLACEMENT", "SOIC8 SO8-PN U1", If(Revised, "30 25 0 0 TOP PLACED", "20 20 0 0 TOP PLACED"), "SOIC8 SO8-PN U2", "20 60 0 90 TOP PLACED",
+            If(Revised, "RES R-10K R1", "CAP0805 C-100N C1"), If(Revised, "70 60 0 0 TOP PLACED", "80 20 0 45 BOTTOM PLACED"),
+            "HDR HDR-4 J1", "90 60 0 180 BOTTOM PLACED", ".END_PLACEMENT"))
         Return Path.Combine(Folder, Name & ".emn")
     End Function
 
@@ -114,10 +139,10 @@ Public Class HostJobsTests
         Dim Assembly As String = SaveAssembly("built")
         Dim Placed As Dictionary(Of String, Double()) = SavedPlacements(Assembly)
         Assert.Equal({"", "J1", "R1", "R2"}, Placed.Keys.OrderBy(Function(k) k))
-        ' On top on the board's surface, underneath turned over at its underside.
+        ' On top on the board's surface, underneath turned over about the Y axis (X pointing back) at its underside.
         Assert.Equal({20, 20, 0, 1.6}, Placed("R1"))
         Assert.Equal({40, 20, 90, 1.6}, Placed("R2"))
-        Assert.Equal({70, 30, 0, 0}, Placed("J1"))
+        Assert.Equal({70, 30, 180, 0}, Placed("J1"))
         Assert.Equal({"REV A"}, Records(Assembly, "NOTE").Select(Function(r) r(1)))
         ' The board part: the 100 x 50 mm outline extruded 1.6 mm, the 3 mm hole cut at (10, 10).
         Dim BoardPart As String = Records(Assembly, "COMPONENT").Single(Function(r) r(4) = "")(1)
@@ -128,30 +153,53 @@ Public Class HostJobsTests
     End Sub
 
     <Fact>
-    Public Sub UpdateMovesTheInstanceThatMovedInTheBoardFile()
-        Main.OpenECADFile(WriteBoard("moved"))
+    Public Sub BuildModelCutsTheBoardCutoutThroughTheBoard()
+        Main.OpenECADFile(WriteCutoutBoard("cutout"))
         Click("btnToCAD")
-        Main.OpenECADFile(WriteBoard("moved", "25 22 0 0 TOP PLACED"))
+        Dim BoardPart As String = Records(SaveAssembly("cutout"), "COMPONENT").Single(Function(r) r(4) = "")(1)
+        ' The outline extruded 1.6 mm, then the cut-out (its sketch's second four lines) and both kinds of hole cut through it.
+        Assert.Equal({"0 0.0016", "1 0.0016", "1 0.0016", "1 0.0016"}, Records(BoardPart, "EXTRUDE").Select(Function(r) $"{r(6)} {r(2)}"))
+        Assert.Equal({"L;0.05,0.03,0", "L;0.07,0.03,0", "L;0.07,0.045,0", "L;0.05,0.045,0"}, Records(BoardPart, "SEG").Skip(4).Take(4).Select(Function(r) String.Join(";", r(5).Split(";"c).Take(2))))
+    End Sub
+
+    <Fact>
+    Public Sub BuildModelRecordsEachComponentsPackageAndPartNumberInItsAttribute()
+        Main.OpenECADFile(WriteCutoutBoard("attributes"))
         Click("btnToCAD")
-        Dim Placed As Dictionary(Of String, Double()) = SavedPlacements(SaveAssembly("moved"))
-        Assert.Equal({25, 22, 0, 1.6}, Placed("R1"))
-        Assert.Equal({40, 20, 90, 1.6}, Placed("R2"))
+        Assert.Equal({"C1 C-100N CAP0805", "J1 HDR-4 HDR", "U1 SO8-PN SOIC8", "U2 SO8-PN SOIC8"},
+                     Records(SaveAssembly("attributes"), "ATTR").Select(Function(r) String.Join(" ", r.Skip(3).Take(3).Select(Function(p) p.Split("="c)(1)))).Where(Function(a) Not a.StartsWith(" ")).OrderBy(Function(a) a))
+    End Sub
+
+    <Fact>
+    Public Sub UpdateMovesRemovesAndAddsTheInstancesThatChangedInTheBoardFile()
+        Main.OpenECADFile(WriteCutoutBoard("revised"))
+        Click("btnToCAD")
+        ' The assembly saved under the board's name, then built again with the revised board.
+        SaveAssembly("revised")
+        Main.OpenECADFile(WriteCutoutBoard("revised", True))
+        Click("btnToCAD")
+        Dim Placed As Dictionary(Of String, Double()) = SavedPlacements(SaveAssembly("revised"))
+        Assert.Equal({"", "J1", "R1", "U1", "U2"}, Placed.Keys.OrderBy(Function(k) k))
+        Assert.Equal({30, 25, 0, 1.6}, Placed("U1"))
+        Assert.Equal({70, 60, 0, 1.6}, Placed("R1"))
+        Assert.Equal({20, 60, 90, 1.6}, Placed("U2"))
     End Sub
 
     <Fact>
     Public Sub ImportModelReadsTheAssemblyBackIntoANewBoardWindow()
-        Main.OpenECADFile(WriteBoard("imported"))
+        Main.OpenECADFile(WriteCutoutBoard("imported"))
         Click("btnToCAD")
         ' With nothing selected in the host: the active assembly is read.
         CType(Host.ActiveDoc, ModelDoc2).ClearSelection2(True)
         Click("btnFromCAD")
         Assert.Equal(2, Main.MdiChildren.Length)
         Dim Boards As List(Of clsBoard) = Main.MdiChildren.OfType(Of frmCWChild)().Select(Function(c) c.GetobjRevisions().objECAD.Boards(0)).ToList()
-        ' The same placements, thickness and hole as the board it was built from.
-        Dim Placements = Function(b As clsBoard) b.Components.SelectMany(Function(c) c.Instances.Select(Function(i) $"{i.RefDes} {i.Xpos} {i.Ypos} {i.Rotation} {i.OnTop}")).OrderBy(Function(x) x)
+        ' The same names, part numbers and placements (turns underneath too), thickness, cut-out and hole as the board it was built from.
+        Dim Placements = Function(b As clsBoard) b.Components.SelectMany(Function(c) c.Instances.Select(Function(i) $"{i.RefDes} {c.Name} {c.PartNumber} {i.Xpos} {i.Ypos} {i.Rotation} {i.OnTop}")).OrderBy(Function(x) x)
         Assert.Equal(Placements(Boards(0)), Placements(Boards(1)))
         Assert.Equal(1.6, Boards(1).BoardZMax - Boards(1).BoardZMin, 6)
-        Assert.Equal({10.0, 10.0, 3.0}, {Boards(1).NonPlatedHoles(0).Xpos, Boards(1).NonPlatedHoles(0).Ypos, Math.Round(Boards(1).NonPlatedHoles(0).Shape.Extrusions(0).LineSegments(0).Diameter, 6)})
+        Assert.Equal(2, Boards(1).Shape.nExtrusions)
+        Assert.Equal({5.0, 5.0, 3.2}, {Boards(1).NonPlatedHoles(0).Xpos, Boards(1).NonPlatedHoles(0).Ypos, Math.Round(Boards(1).NonPlatedHoles(0).Shape.Extrusions(0).LineSegments(0).Diameter, 6)})
     End Sub
 
     <Fact>
@@ -202,14 +250,14 @@ Public Class HostJobsTests
             Assert.Equal({"", "J1", "R1", "R2"}, Placed.Keys.OrderBy(Function(k) k))
             Assert.Equal({40, 20, 90, 1.6}, Placed("R2"))
 
-            ' A note on each named part of the top side (R1, R2); a cancelled scan adds none.
+            ' A note on each named part of the top side (the board, R1, R2); a cancelled scan adds none.
             Host.OpenDoc6(Assembly, 2, 0, "", 0, 0)
             Dim Notes = Function() Records(SaveAssembly("api-notes"), "NOTE").Count
             Api.CancelAnnotations()
             Api.AddAnnotations("1", "0", 0, True)
             Assert.Equal(0, Notes())
             Assert.True(Api.AddAnnotations("1", "0", 0, True))
-            Assert.Equal(2, Notes())
+            Assert.Equal(3, Notes())
             Assert.True(Api.DeleteAnnotations())
             Assert.Equal(0, Notes())
         End Using

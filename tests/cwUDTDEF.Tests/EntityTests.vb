@@ -78,7 +78,7 @@ Public Class EntityTests
         objExtrusion.Reflect(True)
         Assert.Equal(-90.0, objArc.IncludeAngle)
         Assert.Equal(0.0, objArc.CenterX, 6)
-        Assert.Equal(-1.0, objArc.y2)
+        Assert.Equal(-1.0, objArc.x1)
     End Sub
 
 End Class

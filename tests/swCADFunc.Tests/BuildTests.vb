@@ -36,10 +36,10 @@ Public Class BuildTests
         Assert.NotEqual(objPlaced("R1").GetPathName(), objPlaced("C1").GetPathName())
         Assert.True(File.Exists(objPlaced("C1").GetPathName()))
 
-        ' Each placement at its position and rotation.
+        ' Each placement at its position and rotation; C1, underneath, turned over about the Y axis (X pointing back).
         Assert.Equal({30, 20, 0}, Placement(objPlaced("R1")))
         Assert.Equal({50, 40, 270}, Placement(objPlaced("R2")))
-        Assert.Equal({70, 30, 0}, Placement(objPlaced("C1")))
+        Assert.Equal({70, 30, 180}, Placement(objPlaced("C1")))
     End Sub
 
     <Fact>
