@@ -178,7 +178,7 @@ Public Class clsBaseComponent
         cwtIntegratedCircuit = 114
         Keepin = 115
         enKeepin = Keepin
-        eKeep_In = Keepin
+        eKeep_In = CompKeepIn
         KEEPIN_AREA_PLACE = 116
         KPI_COMPONENTS = 118
         KeepInOut = 119
@@ -187,7 +187,7 @@ Public Class clsBaseComponent
         enKeepout = Keepout
         eBDFKeepout = Outline_Line
         tdtKeepOut = Keepout
-        eKeep_Out = Keepout
+        eKeep_Out = CompKeepOut
         KEEPOUT_ALLNOCOMP = 121
         KEEPOUT_ALLNOVIAS = 122
         KEEPOUT_ALLTYPES = 123

@@ -280,10 +280,9 @@ namespace EDMD.Tests
         }
 
         /// <summary>
-        /// One keep-out of each kind a dialect carries comes back in its own list. Not carried: in 2.x component
-        /// keep-ins and keep-outs (read back as plain ones) and silkscreen keep-outs; in 3.x keep-ins, test point
-        /// and silkscreen keep-outs; in the newest dialect (both writers) keep-ins, route and silkscreen keep-outs;
-        /// in none hole or solder mask keep-outs.
+        /// One keep-out of each kind a dialect carries comes back in its own list. Not carried: in 2.x silkscreen
+        /// keep-outs; in 3.x keep-ins, test point and silkscreen keep-outs; in the newest dialect (both writers)
+        /// keep-ins, route and silkscreen keep-outs; in none hole or solder mask keep-outs.
         /// </summary>
         [Fact]
         public void EachKeepoutKindComesBackInItsOwnList()
@@ -292,12 +291,14 @@ namespace EDMD.Tests
             {
                 { clsBaseComponent.ComponentType.RouteKeepIn, b => b.RouteKeepIns },
                 { clsBaseComponent.ComponentType.RouteKeepOut, b => b.RouteKeepOuts },
+                { clsBaseComponent.ComponentType.CompKeepIn, b => b.CompKeepIns },
                 { clsBaseComponent.ComponentType.CompKeepOut, b => b.CompKeepOuts },
                 { clsBaseComponent.ComponentType.ViaKeepOut, b => b.ViaKeepOuts },
                 { clsBaseComponent.ComponentType.TraceKeepOut, b => b.TraceKeepOuts },
                 { clsBaseComponent.ComponentType.TestPointKeepOut, b => b.TestPKeepOuts },
             };
             clsBaseComponent.ComponentType[] kinds2x = { clsBaseComponent.ComponentType.RouteKeepIn, clsBaseComponent.ComponentType.RouteKeepOut,
+                clsBaseComponent.ComponentType.CompKeepIn, clsBaseComponent.ComponentType.CompKeepOut,
                 clsBaseComponent.ComponentType.ViaKeepOut, clsBaseComponent.ComponentType.TraceKeepOut, clsBaseComponent.ComponentType.TestPointKeepOut };
             clsBaseComponent.ComponentType[] kinds3x = { clsBaseComponent.ComponentType.RouteKeepOut, clsBaseComponent.ComponentType.CompKeepOut,
                 clsBaseComponent.ComponentType.ViaKeepOut, clsBaseComponent.ComponentType.TraceKeepOut };
