@@ -591,6 +591,7 @@ namespace EDMD
 
                 // The thickness is handed back in metric units.
                 boardHeight = EDMDBase.ConvertUnits(height, mUnits, EDMDBase.UnitsEnum.Metric);
+                board.Height = boardHeight;
                 shapes = GetShapes(GetStratum(brdItm.ItemInstance));
                 // The first shape of the board stratum is the outline.
                 if (shapes != null)

@@ -62,6 +62,7 @@ namespace EDMD3X
                     height = double.Parse(heightStr);
                 
                 boardHeight = ConvertUnits(height, mUnits, UnitsEnum.Metric);
+                outBoard.Height = boardHeight;
                 // shape
                 shapes = GetShapes(GetStratum(stratum.ItemInstance));
                 if (shapes != null)

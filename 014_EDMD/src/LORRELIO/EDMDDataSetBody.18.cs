@@ -541,6 +541,7 @@ namespace LORRELIO
 
                 // boardHeight is returned in metric; a missing thickness gives 0.
                 boardHeight = ConvertUnits(dblHeight, mUnits, UnitsEnum.Metric);
+                udtBoard.Height = boardHeight;
 
                 shapes = GetShapes(GetStratum(boardItem.ItemInstance));
                 if (shapes != null)

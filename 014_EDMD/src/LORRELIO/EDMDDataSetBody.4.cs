@@ -786,7 +786,9 @@ namespace LORRELIO
             // With a null resolver, external DTDs and entities in the baseline file are not
             // fetched.
             xDoc.XmlResolver = null;
-            xDoc.Load(iBaselineFile);
+            // A baseline read from an archive (.idz) has no file of its own: no stack-up is read.
+            if (iBaselineFile != "")
+                xDoc.Load(iBaselineFile);
 
             // Only foundation:Item elements are scanned. Their child names are matched lower-cased
             // with Contains, so any namespace prefix is tolerated.
