@@ -43,6 +43,69 @@ Public Class MainWindowTests
         Return Path.Combine(Folder, Name & ".emn")
     End Function
 
+    ''' <summary>The IDF 3.0 pair of the IDX tests: a 120 x 70 mm board 1.6 mm thick with a 20 x 10 mm cut-out, R1 and
+    ''' R2 (RES0805), C1 (CAP0603), U1 (SOIC8) on the bottom, J1 mechanical, two non-plated holes and a plated one, a
+    ''' note and a placement keep-out.</summary>
+    Private Shared Function WriteIdxBoard(ByVal Name As String) As String
+        File.WriteAllText(Path.Combine(Folder, Name & ".emp"), String.Join(vbLf,
+            ".HEADER", "LIBRARY_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", ".END_HEADER",
+            ".ELECTRICAL", "RES0805 RC0805-10K MM 0.6", "0 -1 -0.6 0", "0 1 -0.6 0", "0 1 0.6 0", "0 -1 0.6 0", "0 -1 -0.6 0", ".END_ELECTRICAL",
+            ".ELECTRICAL", "CAP0603 CC0603-100N MM 0.8", "0 -0.8 -0.4 0", "0 0.8 -0.4 0", "0 0.8 0.4 0", "0 -0.8 0.4 0", "0 -0.8 -0.4 0", ".END_ELECTRICAL",
+            ".ELECTRICAL", "SOIC8 LM358 MM 1.75", "0 -2.5 -2 0", "0 2.5 -2 0", "0 2.5 2 0", "0 -2.5 2 0", "0 -2.5 -2 0", ".END_ELECTRICAL",
+            ".MECHANICAL", "CONN2 J-2 MM 8", "0 0 0 0", "0 5 0 0", "0 5 2.5 0", "0 0 2.5 0", "0 0 0 0", ".END_MECHANICAL"))
+        File.WriteAllText(Path.Combine(Folder, Name & ".emn"), String.Join(vbLf,
+            ".HEADER", "BOARD_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", Name & " MM", ".END_HEADER",
+            ".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 120 0 0", "0 120 70 0", "0 0 70 0", "0 0 0 0",
+            "1 50 30 0", "1 70 30 0", "1 70 40 0", "1 50 40 0", "1 50 30 0", ".END_BOARD_OUTLINE",
+            ".DRILLED_HOLES", "3 5 5 NPTH BOARD MTG MCAD", "3 115 65 NPTH BOARD MTG MCAD", "1.2 60 60 PTH BOARD VIA ECAD", ".END_DRILLED_HOLES",
+            ".NOTES", "10 62 2 20 ""Board note""", ".END_NOTES",
+            ".PLACE_KEEPOUT MCAD", "BOTH 0", "0 85 10 0", "0 105 10 0", "0 105 25 0", "0 85 25 0", "0 85 10 0", ".END_PLACE_KEEPOUT",
+            ".PLACEMENT", "RES0805 RC0805-10K R1", "20 20 0 0 TOP PLACED", "RES0805 RC0805-10K R2", "20 30 0 90 TOP PLACED",
+            "CAP0603 CC0603-100N C1", "30 20 0 0 TOP PLACED", "SOIC8 LM358 U1", "40 50 0 180 BOTTOM PLACED",
+            "CONN2 J-2 J1", "100 40 0 0 TOP PLACED", ".END_PLACEMENT"))
+        Return Path.Combine(Folder, Name & ".emn")
+    End Function
+
+    ''' <summary>What the IDX tests compare of a board: thickness, keep-outs, outline and cut-out, placements (the
+    ''' mechanical ones only when Mechanical is True), holes and notes.</summary>
+    Private Shared Function Described(ByVal b As clsBoard, ByVal Mechanical As Boolean) As List(Of String)
+        Dim d As New List(Of String) From {"thickness " & b.Height, "placement keep-outs " & b.nCompKeepOuts & " of " & b.nKeepouts}
+        d.AddRange(b.Shape.Extrusions.Select(Function(e) If(e.ExtrudeType = clsExtrusion.enmExtrudeType.Extrude, "outline " & e.zMin & ".." & e.zMax, "cut-out") &
+                                                 String.Concat(e.LineSegments.Select(Function(s) " " & Math.Round(s.x1, 3) & "," & Math.Round(s.y1, 3)))))
+        d.AddRange(b.Components.Where(Function(c) Mechanical OrElse c.Type <> clsBaseComponent.ComponentType.MECHANICAL).SelectMany(Function(c) c.Instances.Select(Function(i) _
+            String.Join(" ", i.RefDes, c.Name, Math.Round(i.Xpos, 3), Math.Round(i.Ypos, 3), Math.Round(i.Rotation, 3), If(i.OnTop, "top", "bottom")))).OrderBy(Function(x) x))
+        d.AddRange(b.PlatedHoles.Select(Function(h) "plated " & Hole(h)).Concat(b.NonPlatedHoles.Select(Function(h) "non-plated " & Hole(h))).OrderBy(Function(x) x))
+        d.AddRange(b.Notes.Select(Function(n) String.Join(" ", n.Text, n.Xpos, n.Ypos)))
+        Return d
+    End Function
+
+    ''' <summary>A drilled hole's centre and diameter.</summary>
+    Private Shared Function Hole(ByVal h As clsHole) As String
+        Dim circle As clsLineSegment = h.Shape.Extrusions(0).LineSegments(0)
+        Return String.Join(" ", Math.Round(h.Instances(0).Xpos + circle.x1, 3), Math.Round(h.Instances(0).Ypos + circle.y1, 3), Math.Round(circle.Diameter, 3))
+    End Function
+
+    ''' <summary>Saves the IDX board in Format as .idx and as .idz, each in a folder of its own, and opens the file:
+    ''' the board comes back as it was saved (the 1.2/2.0 writer leaves mechanical parts out), with no message.</summary>
+    Private Sub SavesAsIdxAndOpensTheSameBoard(ByVal Format As clsECADRevisions.eSourceFormat)
+        ' As on a first start: no ECAD partner chosen yet.
+        clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
+        For Each ext As String In {"idx", "idz"}
+            ' The window looks for the library file under the board's name in lower case.
+            Dim name As String = (Format.ToString() & ext).ToLower()
+            Assert.True(Main.OpenECADFile(WriteIdxBoard(name)))
+            Dim revs As clsECADRevisions = Main.MdiChildren.OfType(Of frmCWChild)().Last().GetobjRevisions()
+            Dim saved As List(Of String) = Described(revs.objECAD.Boards(0), Format = clsECADRevisions.eSourceFormat.EDMD_3_0)
+            revs.ECADFilePath = Path.Combine(Directory.CreateDirectory(Path.Combine(Folder, name)).FullName, "board." & ext)
+            revs.SourceFormat = Format
+            Assert.True(Main.MdiChildren.OfType(Of frmCWChild)().Last().SaveECADFile(False))
+            Dim opened As Boolean
+            Assert.Empty(CloseDialogs(Sub() opened = Main.OpenECADFile(revs.ECADFilePath)))
+            Assert.True(opened)
+            Assert.Equal(saved, Described(Main.MdiChildren.OfType(Of frmCWChild)().Last().GetobjRevisions().objECAD.Boards(0), True))
+        Next
+    End Sub
+
     Private Function Child() As frmCWChild
         Return Main.MdiChildren.OfType(Of frmCWChild)().Single()
     End Function
@@ -106,6 +169,21 @@ Public Class MainWindowTests
         Dim b As clsBoard = reopened.GetobjRevisions().objECAD.Boards(0)
         Assert.Equal({"J1", "R1"}, b.Components.SelectMany(Function(x) x.Instances).Select(Function(x) x.RefDes).OrderBy(Function(x) x))
         Assert.Equal(8, b.Components.Single(Function(x) x.Instances(0).RefDes = "J1").Height, 3)
+    End Sub
+
+    <Fact>
+    Public Sub SavedAsIdx12TheBoardOpensAgain()
+        SavesAsIdxAndOpensTheSameBoard(clsECADRevisions.eSourceFormat.EDMD_1_2)
+    End Sub
+
+    <Fact>
+    Public Sub SavedAsIdx20TheBoardOpensAgain()
+        SavesAsIdxAndOpensTheSameBoard(clsECADRevisions.eSourceFormat.EDMD_2_0)
+    End Sub
+
+    <Fact>
+    Public Sub SavedAsIdx30TheBoardOpensAgain()
+        SavesAsIdxAndOpensTheSameBoard(clsECADRevisions.eSourceFormat.EDMD_3_0)
     End Sub
 
     <Fact>
