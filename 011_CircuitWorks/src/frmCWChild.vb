@@ -1352,8 +1352,8 @@ Public Class frmCWChild
                ElseIf clsOptions.Instance.NewIDX3ECADPARTNER = "CADENCE" Then
                   SaveECADObject = LORRELIO.EDMDMain.FromUDT(objRevisions.BoardName, objRevisions, -1, LORRELIO.EDMDBase.UnitsEnumFromExportUnits(clsOptions.Instance.EDMDExportUnits), LORRELIO.EDMDBase.AngularUnitsEnum.Degrees, "MCADSYSTEM", GetEDMDVersionFromSourceFormat(FileType), clsOptions.Instance.GetEDMDDecimalDelimiter(), clsOptions.Instance.EDMDRotate, "", False).Save(BoardFile, True, False, GetEDMDVersionFromSourceFormat(FileType), clsOptions.Instance.GetEDMDDecimalDelimiter, True)
                End If
-               ' Rewrites the saved file in place after the writer has produced it.
-               If clsOptions.Instance.UseNewIDX3Project Then
+               ' Rewrites the saved file in place after the writer has produced it; an archive (.idz) is not text and is left as written.
+               If clsOptions.Instance.UseNewIDX3Project AndAlso Not BoardFile.EndsWith(".idz", StringComparison.OrdinalIgnoreCase) Then
                   AlterIDXFileToIDX3Format(BoardFile)
                End If
             Else

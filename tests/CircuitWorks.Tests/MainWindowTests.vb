@@ -90,9 +90,9 @@ Public Class MainWindowTests
     Private Sub SavesAsIdxAndOpensTheSameBoard(ByVal Format As clsECADRevisions.eSourceFormat)
         ' As on a first start: no ECAD partner chosen yet.
         clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
+        clsOptions.Instance.UseNewIDX3Project = True
         For Each ext As String In {"idx", "idz"}
-            ' The window looks for the library file under the board's name in lower case.
-            Dim name As String = (Format.ToString() & ext).ToLower()
+            Dim name As String = Format.ToString() & ext
             Assert.True(Main.OpenECADFile(WriteIdxBoard(name)))
             Dim revs As clsECADRevisions = Main.MdiChildren.OfType(Of frmCWChild)().Last().GetobjRevisions()
             Dim saved As List(Of String) = Described(revs.objECAD.Boards(0), Format = clsECADRevisions.eSourceFormat.EDMD_3_0)
