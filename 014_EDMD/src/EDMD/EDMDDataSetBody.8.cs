@@ -433,6 +433,7 @@ public partial class EDMDDataSetBody : EDMDBase {
                         else
                             ext = comp.Shape.Extrusions[0];
                         ShapeFromCompositeCurves(composites, ext);
+                        ext.zMax = comp.Height;
                     }
                     else
                     {
