@@ -66,14 +66,14 @@ Public Class MainWindowTests
         Return Path.Combine(Folder, Name & ".emn")
     End Function
 
-    ''' <summary>What the IDX tests compare of a board: thickness, keep-outs, outline and cut-out, placements (the
+    ''' <summary>What the IDX tests compare of a board: thickness, keep-outs, outline and cut-out, part heights and placements (the
     ''' mechanical ones only when Mechanical is True), holes and notes.</summary>
     Private Shared Function Described(ByVal b As clsBoard, ByVal Mechanical As Boolean) As List(Of String)
         Dim d As New List(Of String) From {"thickness " & b.Height, "placement keep-outs " & b.nCompKeepOuts & " of " & b.nKeepouts}
         d.AddRange(b.Shape.Extrusions.Select(Function(e) If(e.ExtrudeType = clsExtrusion.enmExtrudeType.Extrude, "outline " & e.zMin & ".." & e.zMax, "cut-out") &
                                                  String.Concat(e.LineSegments.Select(Function(s) " " & Math.Round(s.x1, 3) & "," & Math.Round(s.y1, 3)))))
         d.AddRange(b.Components.Where(Function(c) Mechanical OrElse c.Type <> clsBaseComponent.ComponentType.MECHANICAL).SelectMany(Function(c) c.Instances.Select(Function(i) _
-            String.Join(" ", i.RefDes, c.Name, Math.Round(i.Xpos, 3), Math.Round(i.Ypos, 3), Math.Round(i.Rotation, 3), If(i.OnTop, "top", "bottom")))).OrderBy(Function(x) x))
+            String.Join(" ", i.RefDes, c.Name, Math.Round(c.Shape.Extrusions(0).zMax, 3), Math.Round(i.Xpos, 3), Math.Round(i.Ypos, 3), Math.Round(i.Rotation, 3), If(i.OnTop, "top", "bottom")))).OrderBy(Function(x) x))
         d.AddRange(b.PlatedHoles.Select(Function(h) "plated " & Hole(h)).Concat(b.NonPlatedHoles.Select(Function(h) "non-plated " & Hole(h))).OrderBy(Function(x) x))
         d.AddRange(b.Notes.Select(Function(n) String.Join(" ", n.Text, n.Xpos, n.Ypos)))
         Return d
