@@ -85,7 +85,6 @@ Public Class EdmdJobsTests
             AddHandler t.Tick, Sub()
                                                               For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
                                        captions.Add(f.Text)
-                                       Dim names As List(Of Control) = Descendants(f).Where(Function(x) TypeOf x Is ComboBox AndAlso x.Text.EndsWith(".csv")).ToList()
                                        If TypeOf f Is EDMDPushPull Then
                                            ' The collaborator is looked up by the start of the name.
                                            f.Controls.Find("txtUserName", True)(0).Text = "ECA"
@@ -93,12 +92,8 @@ Public Class EdmdJobsTests
                                            DirectCast(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
                                            Continue For
                                        End If
-                                       If SaveAs IsNot Nothing AndAlso names.Count = 1 Then
-                                           ' A file dialog: the path is typed and its Save button pressed.
-                                           names(0).Text = SaveAs
-                                           Descendants(f).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
-                                           Continue For
-                                       End If
+                                       ' A file dialog: the path is typed and its Save button pressed.
+                                       If SaveAs IsNot Nothing AndAlso SaveInFileDialog(f, SaveAs) Then Continue For
                                        f.DialogResult = Answer
                                    Next
                                End Sub

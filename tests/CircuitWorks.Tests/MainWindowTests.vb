@@ -138,15 +138,8 @@ Public Class MainWindowTests
             AddHandler t.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
                                        captions.Add(f.Text)
-                                       Dim owner As Reflection.FieldInfo = f.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                       If SaveAs IsNot Nothing AndAlso owner IsNot Nothing Then
-                                           ' Mono's file dialog: the file type and name are chosen and Save pressed.
-                                           Dim Part = Function(name As String) GetType(FileDialog).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(owner.GetValue(f))
-                                           CType(Part("fileTypeComboBox"), ComboBox).SelectedIndex = FilterIndex - 1
-                                           CType(Part("fileNameComboBox"), ComboBox).Text = SaveAs
-                                           CType(Part("openSaveButton"), Button).PerformClick()
-                                           Continue For
-                                       End If
+                                       ' Mono's file dialog: the file type and name are chosen and Save pressed.
+                                       If SaveAs IsNot Nothing AndAlso SaveInFileDialog(f, SaveAs, FilterIndex) Then Continue For
                                        f.DialogResult = DialogResult.OK
                                    Next
                                End Sub

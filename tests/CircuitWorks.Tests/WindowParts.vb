@@ -15,4 +15,16 @@ Friend Module WindowParts
         Return Items.Cast(Of BaseItem)().SelectMany(Function(i) {i}.Concat(AllItems(i.SubItems)))
     End Function
 
+    ''' <summary>When f is Mono's file dialog, chooses the file type numbered FilterIndex (0 keeps the shown one),
+    ''' types FileName and presses its Save button; returns False for any other form.</summary>
+    Friend Function SaveInFileDialog(ByVal f As Form, ByVal FileName As String, Optional ByVal FilterIndex As Integer = 0) As Boolean
+        Dim owner As Reflection.FieldInfo = f.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        If owner Is Nothing Then Return False
+        Dim Part = Function(name As String) GetType(FileDialog).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(owner.GetValue(f))
+        If FilterIndex > 0 Then CType(Part("fileTypeComboBox"), ComboBox).SelectedIndex = FilterIndex - 1
+        CType(Part("fileNameComboBox"), ComboBox).Text = FileName
+        CType(Part("openSaveButton"), Button).PerformClick()
+        Return True
+    End Function
+
 End Module
