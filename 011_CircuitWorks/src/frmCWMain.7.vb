@@ -37,10 +37,11 @@ Partial Public Class frmCWMain
     Inherits Office2007RibbonForm
 
     ''' <summary>
-    ''' True for the idx, edmdXML and inputFiles source formats.
+    ''' True for the idx, edmdXML and inputFiles source formats and the EDMD versions the IDX readers give.
     ''' </summary>
     Private Function IsSourceProstep(ByVal srcFormat As clsECADRevisions.eSourceFormat) As Boolean
-        Return (srcFormat = clsECADRevisions.eSourceFormat.idx Or srcFormat = clsECADRevisions.eSourceFormat.edmdXML Or srcFormat = clsECADRevisions.eSourceFormat.inputFiles)
+        Return (srcFormat = clsECADRevisions.eSourceFormat.idx Or srcFormat = clsECADRevisions.eSourceFormat.edmdXML Or srcFormat = clsECADRevisions.eSourceFormat.inputFiles Or
+                (srcFormat >= clsECADRevisions.eSourceFormat.EDMD_1_2 And srcFormat <= clsECADRevisions.eSourceFormat.EDMD_3_0))
     End Function
 
     ''' <summary>

@@ -63,6 +63,8 @@ Public Class EdmdJobsTests
         Child().GetobjRevisions().ECADFilePath = idx
         Child().GetobjRevisions().SourceFormat = clsECADRevisions.eSourceFormat.EDMD_2_0
         Assert.True(Child().SaveECADFile(False))
+        Child().ResetDirtyFlag()
+        Child().Close()
         Assert.True(Main.OpenECADFile(idx))
         Return Child().GetobjRevisions()
     End Function
@@ -232,6 +234,58 @@ Public Class EdmdJobsTests
             End Try
         End Using
     End Sub
+
+    <Fact>
+    Public Sub TheRoundFromTheMcadSideBuildsImportsSyncsRevertsAndReviewsAChange()
+        ' The host as started, with no document open; model folders, a receiver and mail as set in the options.
+        App.CloseAllDocuments(True)
+        For Each p As String In {"BoardPath", "OutlinePath", "ComponentPath", "AssyModelsPath"}
+            GetType(clsLocalOptions).GetProperty(p).SetValue(clsLocalOptions.Instance, Directory.CreateDirectory(Path.Combine(Folder, "models")).FullName & Path.DirectorySeparatorChar)
+        Next
+        clsOptions.Instance.EDMDReceiverEmail = "ecad@example.com"
+        clsOptions.Instance.EDMDCommunication = clsOptions.enumEDMDCommunication.ecMail
+        Dim outbox As String = Directory.CreateDirectory(Path.Combine(Folder, "outbox")).FullName
+        Environment.SetEnvironmentVariable("MAPI_OUTBOX", outbox)
+        Dim revs As clsECADRevisions = OpenBaseline("round")
+        ' 1. Build Model: the board part and both components.
+        CloseDialogs(Sub() Click("btnToCAD"))
+        Dim asm As SolidWorks.Interop.sldworks.AssemblyDoc = CType(App.ActiveDoc, SolidWorks.Interop.sldworks.AssemblyDoc)
+        Dim comps As Object() = CType(asm.GetComponents(True), Object())
+        Assert.Equal(3, comps.Length)
+        ' 2. J1 moved in the host, then Import Model.
+        Dim j1 As Object = comps.Single(Function(c) c.ComponentReference = "J1")
+        Dim d As Double() = CType(j1.Transform2.ArrayData, Double())
+        d(9) -= 0.01
+        j1.Transform2 = App.GetMathUtility().CreateTransform(d)
+        Click("btnFromCAD")
+        ' The export wizard in the host's task pane: Next, Next, Finish.
+        Dim wizard As Control = GetType(swCADFunc.clsSWFunc).GetField("_objExpWizard", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(swCADFunc.clsSWFunc.Instance())
+        Dim press = Sub(Id As Integer) Descendants(wizard).OfType(Of Button)().Single(Function(b) b.Text = cwLanguage.clsLanguage.langStr(Id)).PerformClick()
+        press(1258)
+        press(1258)
+        CloseDialogs(Sub() press(1763))
+        revs = Child().GetobjRevisions()
+        Assert.Equal(2, revs.nRevisions)
+        Assert.Equal(clsRevision.RevisionOwner.MCAD, revs.Revisions(1).Owner)
+        Assert.True(Item("btnSync").Enabled)
+        ' 3. Sync: the change file in the shared folder, under Sent items and mailed.
+        CloseDialogs(Sub() Click("btnSync"))
+        Dim change As String = revs.Revisions(1).EDMDChangeFile
+        Assert.True(File.Exists(Path.Combine(Shared_, change)))
+        Assert.True(revs.Revisions.All(Function(r) r.synchronised))
+        Assert.Single(Directory.GetFiles(outbox, change, SearchOption.AllDirectories))
+        Click("btnSentItems")
+        Dim sent As DevComponents.AdvTree.AdvTree = GetType(frmCWMain).GetField("_tvProgress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Main)
+        Assert.Contains(sent.Nodes.Cast(Of DevComponents.AdvTree.Node)(), Function(n) n.Cells.Cast(Of DevComponents.AdvTree.Cell)().Any(Function(c) c.Text.EndsWith(change)))
+    End Sub
+
+    Private Sub Click(ByVal Name As String)
+        Item(Name).RaiseClick()
+    End Sub
+
+    Private Function Item(ByVal Name As String) As DevComponents.DotNetBar.BaseItem
+        Return Descendants(Main.RibbonMain).OfType(Of DevComponents.DotNetBar.RibbonBar)().SelectMany(Function(b) AllItems(b.Items)).Single(Function(i) i.Name = Name)
+    End Function
 
     ''' <summary>The host's platform session becomes this user's; the window signs in again.</summary>
     Private Sub SignIn(ByVal User As String, ByVal Ticket As String)

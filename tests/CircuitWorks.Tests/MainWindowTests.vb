@@ -99,6 +99,9 @@ Public Class MainWindowTests
             revs.ECADFilePath = Path.Combine(Directory.CreateDirectory(Path.Combine(Folder, name)).FullName, "board." & ext)
             revs.SourceFormat = Format
             Assert.True(Main.MdiChildren.OfType(Of frmCWChild)().Last().SaveECADFile(False))
+            ' Closed as after the save button; open, it would take the file as a new revision of the same board.
+            Main.MdiChildren.OfType(Of frmCWChild)().Last().ResetDirtyFlag()
+            Main.MdiChildren.OfType(Of frmCWChild)().Last().Close()
             Dim opened As Boolean
             Assert.Empty(CloseDialogs(Sub() opened = Main.OpenECADFile(revs.ECADFilePath)))
             Assert.True(opened)
