@@ -764,6 +764,8 @@ Partial Public Class frmCWMain
                     'Set status to design modelled
                     objRevisions.Revisions(objRevisions.nRevisions - 1).SetRevisionStatus(clsRevision.RevisionStatus.eDFMMade, False, False)
                     GetChildWindowFromBoardName(objRevisions.BoardName).DisplayData(False)
+                    ' Build set the toolbars before this status, which enables Revert MCAD Changes.
+                    SetToolbars(objRevisions)
                     MessageBox.Show(langStr(1341), Appname, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
 

@@ -268,6 +268,7 @@ Public Class EdmdJobsTests
         Assert.Equal(2, revs.nRevisions)
         Assert.Equal(clsRevision.RevisionOwner.MCAD, revs.Revisions(1).Owner)
         Assert.True(Item("btnSync").Enabled)
+        Assert.Contains(Descendants(Child().ctlUDTTree2).OfType(Of TreeView)().SelectMany(Function(t) AllNodes(t.Nodes)), Function(n) n.Text.StartsWith(cwLanguage.clsLanguage.langStr(1313) & " 1"))
         ' 3. Sync: the change file in the shared folder, under Sent items and mailed.
         CloseDialogs(Sub() Click("btnSync"))
         Dim change As String = revs.Revisions(1).EDMDChangeFile
@@ -277,6 +278,15 @@ Public Class EdmdJobsTests
         Click("btnSentItems")
         Dim sent As DevComponents.AdvTree.AdvTree = GetType(frmCWMain).GetField("_tvProgress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Main)
         Assert.Contains(sent.Nodes.Cast(Of DevComponents.AdvTree.Node)(), Function(n) n.Cells.Cast(Of DevComponents.AdvTree.Cell)().Any(Function(c) c.Text.EndsWith(change)))
+        ' 4. Build Model marks the synchronised change modelled; Revert MCAD Changes deletes its file, opens revision 0 and builds it.
+        CloseDialogs(Sub() Click("btnToCAD"))
+        Dim J1X = Function() CType(CType(CType(App.ActiveDoc, SolidWorks.Interop.sldworks.AssemblyDoc).GetComponents(True), Object()).Single(Function(c) c.ComponentReference = "J1").Transform2.ArrayData, Double())(9)
+        Assert.Equal(0.06, J1X(), 6)
+        Assert.True(Item("btnRevertMCADChanges").Enabled)
+        Assert.Single(CloseDialogs(Sub() Click("btnRevertMCADChanges"), Nothing, DialogResult.Yes))
+        Assert.Equal({Path.Combine(Shared_, "round.idx")}, SharedFiles())
+        Assert.Equal(1, Child().GetobjRevisions().nRevisions)
+        Assert.Equal(0.07, J1X(), 6)
     End Sub
 
     Private Sub Click(ByVal Name As String)
