@@ -296,7 +296,8 @@ Public Class clsECADRevisions
     End Function
 
     ''' <summary>Accepts or rejects a whole revision. With SetChanges each change it carries takes
-    ''' the same decision. Returns False when there is no revision at the index.</summary>
+    ''' the same decision, and the decision is yet to be synchronised; without, the revision keeps the
+    ''' status its message gave it. Returns False when there is no revision at the index.</summary>
     Public Function AcceptRejectRevision(ByVal RevIndex As Integer, ByVal Accept As Boolean, ByVal SetChanges As Boolean,
                                          ByVal Undo As Boolean, ByVal Notify As Boolean,
                                          Optional ByVal UseNewIDX3Project As Boolean = False, Optional ByVal Reload As Boolean = False,
@@ -304,7 +305,9 @@ Public Class clsECADRevisions
         Dim objRevision As clsRevision = RevisionAt(RevIndex)
         If objRevision Is Nothing Then Return False
         If Undo Then Return UndoChange(RevIndex)
+        If Not SetChanges Then Return True
         objRevision.SetRevisionStatus(If(Accept, clsRevision.RevisionStatus.Accepted, clsRevision.RevisionStatus.Rejected), SetChanges, UseNewIDX3Project)
+        objRevision.synchronised = False
         Return True
     End Function
 

@@ -115,9 +115,9 @@ Public Class clsInstance
         stRejected = Rejected
         REVISIONSTATUS_REJECTED = Rejected
         eAliasRejected = Rejected
-        AllAccepted = 4
+        AllAccepted = Accepted
         ALL_ACCEPTED = AllAccepted
-        AllRejected = 5
+        AllRejected = Rejected
         ALL_REJECTED = AllRejected
         Added = 6
         revAdded = Added

@@ -59,9 +59,10 @@ Public Class clsRevision
         ECAD = 1
         MCAD = 2
         Owned_By_eDMD = 4
+        ''' <summary>The ECAD tool itself; a revision read from an EDMD file is ECAD.</summary>
+        eECADTool = 8
 
         cwECAD = ECAD
-        eECADTool = ECAD
         Layout = ECAD
         Board = ECAD
         Client = MCAD
@@ -162,21 +163,21 @@ Public Class clsRevision
         If anyDecided Then m_Status = If(anyAccepted, RevisionStatus.Accepted, RevisionStatus.Rejected)
     End Sub
 
-    ''' <summary>AllAccepted when every item (instances of an item counted one by one) is accepted,
-    ''' AllRejected when every one is rejected, None otherwise.</summary>
+    ''' <summary>AllAccepted when every changed item (instances of an item counted one by one) is
+    ''' accepted, or none is changed, AllRejected when every one is rejected, None otherwise.</summary>
     Private Shared Function AllAccepted(ByVal ItemsIn As IEnumerable(Of clsBaseComponent)) As clsInstance.RevisionStatus
         Dim nAccepted As Integer = 0
         Dim nRejected As Integer = 0
         Dim n As Integer = 0
-        If ItemsIn Is Nothing Then Return clsInstance.RevisionStatus.None
+        If ItemsIn Is Nothing Then Return clsInstance.RevisionStatus.AllAccepted
         For Each objItem As clsBaseComponent In ItemsIn
             If objItem Is Nothing Then Continue For
             Dim statuses As New List(Of clsInstance.RevisionStatus)
             If objItem.nInstances = 0 Then
-                statuses.Add(objItem.Status)
+                If objItem.Changed <> clsInstance.InstanceChanged.NoChange Then statuses.Add(objItem.Status)
             Else
                 For Each objInstance As clsInstance In objItem.Instances
-                    If objInstance IsNot Nothing Then statuses.Add(objInstance.Status)
+                    If objInstance IsNot Nothing AndAlso objInstance.Changed <> clsInstance.InstanceChanged.NoChange Then statuses.Add(objInstance.Status)
                 Next
             End If
             For Each st As clsInstance.RevisionStatus In statuses
@@ -185,7 +186,7 @@ Public Class clsRevision
                 If st = clsInstance.RevisionStatus.Rejected OrElse st = clsInstance.RevisionStatus.AllRejected Then nRejected += 1
             Next
         Next
-        If n > 0 AndAlso nAccepted = n Then Return clsInstance.RevisionStatus.AllAccepted
+        If nAccepted = n Then Return clsInstance.RevisionStatus.AllAccepted
         If n > 0 AndAlso nRejected = n Then Return clsInstance.RevisionStatus.AllRejected
         Return clsInstance.RevisionStatus.None
     End Function
