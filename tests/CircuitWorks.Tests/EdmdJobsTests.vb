@@ -94,6 +94,18 @@ Public Class EdmdJobsTests
                                            DirectCast(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
                                            Continue For
                                        End If
+                                       ' The change report: saved as CSV (once), then closed.
+                                       If TypeOf f Is frmEDMDReport AndAlso SaveAs IsNot Nothing Then
+                                           Dim report As Form = f
+                                           ' Clicked from the report's own loop, so that this timer goes on answering the dialogs it opens.
+                                           If captions.Where(Function(c) c = f.Text).Count() = 1 Then
+                                               report.BeginInvoke(Sub()
+                                                                      DirectCast(report.Controls.Find("btnSaveAsCSV", True)(0), Button).PerformClick()
+                                                                      report.DialogResult = Answer
+                                                                  End Sub)
+                                           End If
+                                           Continue For
+                                       End If
                                        ' A file dialog: the path is typed and its Save button pressed.
                                        If SaveAs IsNot Nothing AndAlso SaveInFileDialog(f, SaveAs) Then Continue For
                                        f.DialogResult = Answer
@@ -277,6 +289,71 @@ Public Class EdmdJobsTests
         Click("btnSentItems")
         Dim sent As DevComponents.AdvTree.AdvTree = GetType(frmCWMain).GetField("_tvProgress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Main)
         Assert.Contains(sent.Nodes.Cast(Of DevComponents.AdvTree.Node)(), Function(n) n.Cells.Cast(Of DevComponents.AdvTree.Cell)().Any(Function(c) c.Text.EndsWith(change)))
+    End Sub
+
+    <Fact>
+    Public Sub AnEcadChangeInTheSharedFolderIsReloadedReviewedInTheTreeAndReported()
+        ReviewsAnEcadChange(OpenBaseline("review"))
+    End Sub
+
+    ''' <summary>
+    ''' The electrical side moves J1 in a second copy of the board and the program writes that change file; dropped
+    ''' in the shared folder, Yes at the reload prompt shows its revision in the board's tree, where it is accepted,
+    ''' undone and rejected; the report saved as CSV gives the revision's status and date as the tree does.
+    ''' </summary>
+    Private Sub ReviewsAnEcadChange(ByVal Revs As clsECADRevisions)
+        Dim other As String = Directory.CreateDirectory(Path.Combine(Folder, "ecad-" & Guid.NewGuid().ToString("N"))).FullName
+        Dim copy As String = Path.Combine(other, Path.GetFileName(Revs.Revisions(0).ECADFilePath))
+        File.Copy(Revs.Revisions(0).ECADFilePath, copy)
+        Assert.True(Main.OpenECADFile(copy))
+        Dim ecad As clsECADRevisions = Child().GetobjRevisions()
+        MoveJ1(ecad, 55)
+        ' A new revision of the other side, stamped (to the second) later than the baseline.
+        With ecad.Revisions(ecad.nRevisions - 1)
+            .Owner = clsRevision.RevisionOwner.ECAD
+            .ECADFilePath = ""
+            .objECAD.Boards(0).ID = ""
+        End With
+        Threading.Thread.Sleep(1000)
+        Dim version As EDMD.Namespaces.EDMDSchemaVersion = CType(clsOptions.Instance.EDMDExportVersion, EDMD.Namespaces.EDMDSchemaVersion)
+        Dim written As EDMD.EDMDMain() = Nothing
+        EDMD.EDMDMain.GetRevisionsToBeSaved(other, ".idx", ecad, EDMD.EDMDBase.UnitsEnumFromExportUnits(clsOptions.Instance.EDMDExportUnits), EDMD.EDMDBase.AngularUnitsEnum.euDegrees,
+                                            version, clsOptions.Instance.GetEDMDDecimalDelimiter(), clsOptions.Instance.EDMDRotate, written)
+        written.Last().Save(written.Last().fileName, False, False, version, clsOptions.Instance.GetEDMDDecimalDelimiter(), False)
+        Child().ResetDirtyFlag()
+        Child().Close()
+        Dim text As String = System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(written.Last().fileName), "<foundation:CreatorSystem>[^<]*<", "<foundation:CreatorSystem>ECAD<")
+        Dim n As Integer = Revs.nRevisions
+        Dim captions As List(Of String) = CloseDialogs(Sub()
+                                                           File.WriteAllText(Path.Combine(Shared_, "ECAD_change" & n & ".idx"), text)
+                                                           Dim t As DateTime = DateTime.Now
+                                                           While DateTime.Now < t.AddSeconds(10) AndAlso Child().GetobjRevisions().nRevisions = n
+                                                               Application.DoEvents()
+                                                           End While
+                                                       End Sub, Nothing, DialogResult.Yes)
+        ' The reload prompt, once (the reader's own load error boxes have no caption).
+        Assert.Single(captions, Function(c) c <> "")
+        ' The new revision's node in the board window's revision tree, and its context menu.
+        Dim tree As TreeView = DirectCast(Child().Controls.Find("ctlUDTTree2", True)(0), cwUDTTree.ctlUDTTree).GetECADTreeView()
+        Dim node = Function() AllNodes(tree.Nodes).Single(Function(x) Convert.ToString(x.Tag) = (n + 2) & ",RV,0,0")
+        Dim menu = Sub(Name As String)
+                       tree.SelectedNode = node()
+                       tree.ContextMenuStrip.Show(tree, Point.Empty)
+                       tree.ContextMenuStrip.Items.Find(Name, False)(0).PerformClick()
+                       tree.ContextMenuStrip.Close()
+                   End Sub
+        menu("mnuAcceptChange")
+        Assert.Equal(cwLanguage.clsLanguage.langStr(1313) & " " & n & " (" & cwLanguage.clsLanguage.langStr(1372) & ")", node().Text)
+        menu("mnuUndoChange")
+        Assert.Equal(cwLanguage.clsLanguage.langStr(1313) & " " & n & " (" & cwLanguage.clsLanguage.langStr(1350) & ")", node().Text)
+        menu("mnuRejectChange")
+        Assert.Equal(cwLanguage.clsLanguage.langStr(1313) & " " & n & " (" & cwLanguage.clsLanguage.langStr(1338) & ")", node().Text)
+        Dim csv As String = Path.Combine(Folder, "review-" & Guid.NewGuid().ToString("N") & ".csv")
+        CloseDialogs(Sub() menu("mnuShowReport"), csv)
+        Dim changed As DateTime = DateTime.Parse(node().ToolTipText.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Single(Function(l) l.StartsWith("Change Date: ")).Substring(13))
+        Dim line As String = File.ReadAllLines(csv).Single(Function(l) l.StartsWith(""""",""Change" & n & """"))
+        Assert.Contains("""" & changed.ToShortDateString() & " " & changed.ToShortTimeString() & """", line)
+        Assert.Contains("""" & clsInstance.RevisionStatus.Rejected.ToString() & """", line)
     End Sub
 
     Private Sub Click(ByVal Name As String)
