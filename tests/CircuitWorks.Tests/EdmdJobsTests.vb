@@ -143,36 +143,6 @@ Public Class EdmdJobsTests
     End Sub
 
     <Fact>
-    Public Sub ANewIdxFileInTheSharedFolderReachesTheReloadPrompt()
-        OpenBaseline("dropped")
-        ' The same board as the electrical side would send it.
-        Dim text As String = System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(Path.Combine(Shared_, "dropped.idx")),
-                                                                   "<foundation:CreatorSystem>[^<]*<", "<foundation:CreatorSystem>ECAD<")
-        Dim captions As List(Of String) = CloseDialogs(Sub()
-                                                           File.WriteAllText(Path.Combine(Shared_, "ECAD_change1.idx"), text)
-                                                           Dim t As DateTime = DateTime.Now
-                                                           While DateTime.Now < t.AddSeconds(10) AndAlso Not Application.OpenForms.Cast(Of Form)().Any(Function(x) x.Modal)
-                                                               Application.DoEvents()
-                                                           End While
-                                                       End Sub)
-        Assert.Single(captions)
-    End Sub
-
-    <Fact>
-    Public Sub TheChangeReportSavedAsCsvListsTheChanges()
-        Dim revs As clsECADRevisions = OpenBaseline("report")
-        MoveJ1(revs, 60)
-        Dim csv As String = Path.Combine(Folder, "report.csv")
-        Directory.SetCurrentDirectory(Folder)
-        Using r As New frmEDMDReport(revs)
-            r.Show()
-            CloseDialogs(Sub() DirectCast(r.Controls.Find("btnSaveAsCSV", True)(0), Button).PerformClick(), csv)
-        End Using
-        Dim lines As String() = File.ReadAllLines(csv)
-        Assert.Contains(lines, Function(l) l.Contains("""J1"""))
-    End Sub
-
-    <Fact>
     Public Sub ThePushedBaselineIsPulledByTheCollaboratorFromThePlatform()
         Dim users As New Dictionary(Of String, String) From {{"mcad", "ticket-m"}, {"ecad", "ticket-e"}}
         Using server As New PlatformServer.PlatformServer(PlatformServer.PlatformServer.FreePort(), users)
@@ -299,11 +269,8 @@ Public Class EdmdJobsTests
         Assert.Equal({Path.Combine(Shared_, "round.idx")}, SharedFiles())
         Assert.Equal(1, Child().GetobjRevisions().nRevisions)
         Assert.Equal(0.07, J1X(), 6)
-    End Sub
-
-    <Fact>
-    Public Sub AnEcadChangeInTheSharedFolderIsReloadedReviewedInTheTreeAndReported()
-        ReviewsAnEcadChange(OpenBaseline("review"))
+        ' 5. A change of the other side: reloaded, reviewed in the tree and reported.
+        ReviewsAnEcadChange(Child().GetobjRevisions())
     End Sub
 
     ''' <summary>
