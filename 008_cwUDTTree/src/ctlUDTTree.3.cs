@@ -304,6 +304,8 @@ namespace cwUDTTree
                                 childnode.SelectedImageIndex = 40;
                                 break;
 
+                            // A change not yet decided (RS_NONE, expanded when the tree is drawn) is pending.
+                            case clsRevision.RevisionStatus.RS_NONE:
                             case clsRevision.RevisionStatus.REVISIONSTATUS_PENDING:
                                 // A pending revision owned locally gets its own caption without
                                 // regard to synchronisation. Only a pending revision from

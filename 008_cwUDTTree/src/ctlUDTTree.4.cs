@@ -504,7 +504,8 @@ namespace cwUDTTree
                                     // Change-type icons are shown only when the revision has both
                                     // a change object and transaction IDs. Otherwise the plain
                                     // extrusion icon is used.
-                                    if (objCurrentRevision.EDMDChangeObject != null && objCurrentRevision.TransactionIDS != null)
+                                    if (objCurrentRevision.EDMDChangeObject != null && objCurrentRevision.TransactionIDS != null &&
+                                        objCurrentRevision.objECAD.Boards[0].Shape.Extrusions[ext - 1].SingleInstance != null)
                                     {
                                         switch (objCurrentRevision.objECAD.Boards[0].Shape.Extrusions[ext - 1].SingleInstance.Changed)
                                         {

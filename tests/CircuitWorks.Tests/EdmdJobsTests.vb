@@ -271,6 +271,10 @@ Public Class EdmdJobsTests
         Assert.Equal(0.07, J1X(), 6)
         ' 5. A change of the other side: reloaded, reviewed in the tree and reported.
         ReviewsAnEcadChange(Child().GetobjRevisions())
+        ' Opened again from its files, the board shows the change as received, its decision not yet sent.
+        CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
+        CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(Shared_, "round.idx"))))
+        Assert.Contains(Descendants(Child().ctlUDTTree2).OfType(Of TreeView)().SelectMany(Function(t) AllNodes(t.Nodes)), Function(n) n.Text = cwLanguage.clsLanguage.langStr(1313) & " 1 (" & cwLanguage.clsLanguage.langStr(1350) & ")")
     End Sub
 
     ''' <summary>
