@@ -257,6 +257,8 @@ Public Class EdmdJobsTests
         Assert.True(File.Exists(Path.Combine(Shared_, change)))
         Assert.True(revs.Revisions.All(Function(r) r.synchronised))
         Assert.Single(Directory.GetFiles(outbox, change, SearchOption.AllDirectories))
+        ' The shared folder's watcher has seen the file by now.
+        Threading.Thread.Sleep(2000)
         Click("btnSentItems")
         Dim sent As DevComponents.AdvTree.AdvTree = GetType(frmCWMain).GetField("_tvProgress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Main)
         Assert.Contains(sent.Nodes.Cast(Of DevComponents.AdvTree.Node)(), Function(n) n.Cells.Cast(Of DevComponents.AdvTree.Cell)().Any(Function(c) c.Text.EndsWith(change)))

@@ -97,11 +97,12 @@ namespace cwEDMDUDT
 
         /// <summary>
         /// A new file in the shared folder: waits until the writer has closed it, records it in the
-        /// inbox and raises OpenBaseline (for a baseline) or MessageCreated.
+        /// inbox and raises OpenBaseline (for a baseline) or MessageCreated. A file already in the
+        /// table, such as one this program sent (recorded before it is written), is left as it is.
         /// </summary>
         public static void FileArrived(string fileName)
         {
-            if (!WaitUntilReadable(fileName, 50, 100))
+            if (!WaitUntilReadable(fileName, 50, 100) || clsDatabase.Message.MessageExists(fileName))
                 return;
 
             clsImportError[] errors = null;
