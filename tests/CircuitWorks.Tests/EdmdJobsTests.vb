@@ -50,15 +50,11 @@ Public Class EdmdJobsTests
 
     ''' <summary>Opens the board, saves it as an IDX 2.0 baseline in the shared folder and opens that.</summary>
     Private Function OpenBaseline(ByVal Name As String) As clsECADRevisions
-        File.WriteAllText(Path.Combine(Folder, Name & ".emp"), String.Join(vbLf,
-            ".HEADER", "LIBRARY_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", ".END_HEADER",
+        Assert.True(Main.OpenECADFile(WriteIdf(Folder, Name, {
             ".ELECTRICAL", "RES R-10K MM 1", "0 0 0 0", "0 2.5 0 0", "0 2.5 1.3 0", "0 0 1.3 0", "0 0 0 0", ".END_ELECTRICAL",
-            ".ELECTRICAL", "CONN J-2 MM 8", "0 0 0 0", "0 5 0 0", "0 5 2.5 0", "0 0 2.5 0", "0 0 0 0", ".END_ELECTRICAL"))
-        File.WriteAllText(Path.Combine(Folder, Name & ".emn"), String.Join(vbLf,
-            ".HEADER", "BOARD_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", Name & " MM", ".END_HEADER",
-            ".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 100 0 0", "0 100 50 0", "0 0 50 0", "0 0 0 0", ".END_BOARD_OUTLINE",
-            ".PLACEMENT", "RES R-10K R1", "20 20 0 0 TOP PLACED", "CONN J-2 J1", "70 30 0 0 TOP PLACED", ".END_PLACEMENT"))
-        Assert.True(Main.OpenECADFile(Path.Combine(Folder, Name & ".emn")))
+            ".ELECTRICAL", "CONN J-2 MM 8", "0 0 0 0", "0 5 0 0", "0 5 2.5 0", "0 0 2.5 0", "0 0 0 0", ".END_ELECTRICAL"},
+            {".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 100 0 0", "0 100 50 0", "0 0 50 0", "0 0 0 0", ".END_BOARD_OUTLINE",
+            ".PLACEMENT", "RES R-10K R1", "20 20 0 0 TOP PLACED", "CONN J-2 J1", "70 30 0 0 TOP PLACED", ".END_PLACEMENT"})))
         Dim idx As String = Path.Combine(Shared_, Name & ".idx")
         Child().GetobjRevisions().ECADFilePath = idx
         Child().GetobjRevisions().SourceFormat = clsECADRevisions.eSourceFormat.EDMD_2_0
@@ -249,8 +245,8 @@ Public Class EdmdJobsTests
         revs = Child().GetobjRevisions()
         Assert.Equal(2, revs.nRevisions)
         Assert.Equal(clsRevision.RevisionOwner.MCAD, revs.Revisions(1).Owner)
-        Assert.True(Item("btnSync").Enabled)
-        Assert.Contains(Descendants(Child().ctlUDTTree2).OfType(Of TreeView)().SelectMany(Function(t) AllNodes(t.Nodes)), Function(n) n.Text.StartsWith(cwLanguage.clsLanguage.langStr(1313) & " 1"))
+        Assert.True(RibbonItem(Main.RibbonMain, "btnSync").Enabled)
+        Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes), Function(n) n.Text.StartsWith(cwLanguage.clsLanguage.langStr(1313) & " 1"))
         ' 3. Sync: the change file in the shared folder, under Sent items and mailed.
         CloseDialogs(Sub() Click("btnSync"))
         Dim change As String = revs.Revisions(1).EDMDChangeFile
@@ -266,7 +262,7 @@ Public Class EdmdJobsTests
         CloseDialogs(Sub() Click("btnToCAD"))
         Dim J1X = Function() CType(CType(CType(App.ActiveDoc, SolidWorks.Interop.sldworks.AssemblyDoc).GetComponents(True), Object()).Single(Function(c) c.ComponentReference = "J1").Transform2.ArrayData, Double())(9)
         Assert.Equal(0.06, J1X(), 6)
-        Assert.True(Item("btnRevertMCADChanges").Enabled)
+        Assert.True(RibbonItem(Main.RibbonMain, "btnRevertMCADChanges").Enabled)
         Assert.Single(CloseDialogs(Sub() Click("btnRevertMCADChanges"), Nothing, DialogResult.Yes))
         Assert.Equal({Path.Combine(Shared_, "round.idx")}, SharedFiles())
         Assert.Equal(1, Child().GetobjRevisions().nRevisions)
@@ -276,7 +272,7 @@ Public Class EdmdJobsTests
         ' Opened again from its files, the board shows the change as received, its decision not yet sent.
         CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
         CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(Shared_, "round.idx"))))
-        Assert.Contains(Descendants(Child().ctlUDTTree2).OfType(Of TreeView)().SelectMany(Function(t) AllNodes(t.Nodes)), Function(n) n.Text = cwLanguage.clsLanguage.langStr(1313) & " 1 (" & cwLanguage.clsLanguage.langStr(1350) & ")")
+        Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes), Function(n) n.Text = cwLanguage.clsLanguage.langStr(1313) & " 1 (" & cwLanguage.clsLanguage.langStr(1350) & ")")
     End Sub
 
     ''' <summary>
@@ -317,7 +313,7 @@ Public Class EdmdJobsTests
         ' The reload prompt, once (the reader's own load error boxes have no caption).
         Assert.Single(captions, Function(c) c <> "")
         ' The new revision's node in the board window's revision tree, and its context menu.
-        Dim tree As TreeView = DirectCast(Child().Controls.Find("ctlUDTTree2", True)(0), cwUDTTree.ctlUDTTree).GetECADTreeView()
+        Dim tree As TreeView = Child().ctlUDTTree2.GetECADTreeView()
         Dim node = Function() AllNodes(tree.Nodes).Single(Function(x) Convert.ToString(x.Tag) = (n + 2) & ",RV,0,0")
         Dim menu = Sub(Name As String)
                        tree.SelectedNode = node()
@@ -340,12 +336,8 @@ Public Class EdmdJobsTests
     End Sub
 
     Private Sub Click(ByVal Name As String)
-        Item(Name).RaiseClick()
+        RibbonItem(Main.RibbonMain, Name).RaiseClick()
     End Sub
-
-    Private Function Item(ByVal Name As String) As DevComponents.DotNetBar.BaseItem
-        Return Descendants(Main.RibbonMain).OfType(Of DevComponents.DotNetBar.RibbonBar)().SelectMany(Function(b) AllItems(b.Items)).Single(Function(i) i.Name = Name)
-    End Function
 
     ''' <summary>The host's platform session becomes this user's; the window signs in again.</summary>
     Private Sub SignIn(ByVal User As String, ByVal Ticket As String)

@@ -45,19 +45,15 @@ Public Class HostJobsTests
 
     ''' <summary>Writes the IDF pair; R1 gives R1's placement line, and R2 is left out unless WithR2.</summary>
     Private Shared Function WriteBoard(ByVal Name As String, Optional ByVal R1 As String = "20 20 0 0 TOP PLACED", Optional ByVal WithR2 As Boolean = True) As String
-        File.WriteAllText(Path.Combine(Folder, Name & ".emp"), String.Join(vbLf,
-            ".HEADER", "LIBRARY_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", ".END_HEADER",
-            ".ELECTRICAL", "RES R-10K MM 1", "0 -1 -0.5 0", "0 1 -0.5 0", "0 1 0.5 0", "0 -1 0.5 0", "0 -1 -0.5 0", ".END_ELECTRICAL",
-            ".MECHANICAL", "CONN J-2 MM 8", "0 -2 -1 0", "0 2 -1 0", "0 2 1 0", "0 -2 1 0", "0 -2 -1 0", ".END_MECHANICAL"))
         Dim Placed As New List(Of String) From {"RES R-10K R1", R1}
         If WithR2 Then Placed.AddRange({"RES R-10K R2", "40 20 0 90 TOP PLACED"})
         Placed.AddRange({"CONN J-2 J1", "70 30 0 0 BOTTOM PLACED"})
-        File.WriteAllText(Path.Combine(Folder, Name & ".emn"), String.Join(vbLf,
-            {".HEADER", "BOARD_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", Name & " MM", ".END_HEADER",
-            ".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 100 0 0", "0 100 50 0", "0 0 50 0", "0 0 0 0", ".END_BOARD_OUTLINE",
+        Return WriteIdf(Folder, Name, {
+            ".ELECTRICAL", "RES R-10K MM 1", "0 -1 -0.5 0", "0 1 -0.5 0", "0 1 0.5 0", "0 -1 0.5 0", "0 -1 -0.5 0", ".END_ELECTRICAL",
+            ".MECHANICAL", "CONN J-2 MM 8", "0 -2 -1 0", "0 2 -1 0", "0 2 1 0", "0 -2 1 0", "0 -2 -1 0", ".END_MECHANICAL"},
+            {".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 100 0 0", "0 100 50 0", "0 0 50 0", "0 0 0 0", ".END_BOARD_OUTLINE",
             ".DRILLED_HOLES", "3 10 10 NPTH BOARD OTHER UNOWNED", ".END_DRILLED_HOLES",
-            ".PLACEMENT"}.Concat(Placed).Concat({".END_PLACEMENT"})))
-        Return Path.Combine(Folder, Name & ".emn")
+            ".PLACEMENT"}.Concat(Placed).Concat({".END_PLACEMENT"}))
     End Function
 
     ''' <summary>
@@ -67,21 +63,17 @@ Public Class HostJobsTests
     ''' (30, 25), C1 is gone and R1 is at (70, 60) on top.
     ''' </summary>
     Private Shared Function WriteCutoutBoard(ByVal Name As String, Optional ByVal Revised As Boolean = False) As String
-        File.WriteAllText(Path.Combine(Folder, Name & ".emp"), String.Join(vbLf,
-            ".HEADER", "LIBRARY_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", ".END_HEADER",
+        Return WriteIdf(Folder, Name, {
             ".ELECTRICAL", "SOIC8 SO8-PN MM 1.5", "0 -2.5 -2 0", "0 2.5 -2 0", "0 2.5 2 0", "0 -2.5 2 0", "0 -2.5 -2 0", ".END_ELECTRICAL",
             ".ELECTRICAL", "CAP0805 C-100N MM 1.2", "0 -1 -0.6 0", "0 1 -0.6 0", "0 1 0.6 0", "0 -1 0.6 0", "0 -1 -0.6 0", ".END_ELECTRICAL",
             ".ELECTRICAL", "RES R-10K MM 1", "0 -1 -0.5 0", "0 1 -0.5 0", "0 1 0.5 0", "0 -1 0.5 0", "0 -1 -0.5 0", ".END_ELECTRICAL",
-            ".MECHANICAL", "HDR HDR-4 MM 8", "0 -5 -1.3 0", "0 5 -1.3 0", "0 5 1.3 0", "0 -5 1.3 0", "0 -5 -1.3 0", ".END_MECHANICAL"))
-        File.WriteAllText(Path.Combine(Folder, Name & ".emn"), String.Join(vbLf,
-            ".HEADER", "BOARD_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", Name & " MM", ".END_HEADER",
-            ".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 120 0 0", "0 120 80 0", "0 0 80 0", "0 0 0 0",
+            ".MECHANICAL", "HDR HDR-4 MM 8", "0 -5 -1.3 0", "0 5 -1.3 0", "0 5 1.3 0", "0 -5 1.3 0", "0 -5 -1.3 0", ".END_MECHANICAL"},
+            {".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 120 0 0", "0 120 80 0", "0 0 80 0", "0 0 0 0",
             "1 50 30 0", "1 70 30 0", "1 70 45 0", "1 50 45 0", "1 50 30 0", ".END_BOARD_OUTLINE",
             ".DRILLED_HOLES", "3.2 5 5 NPTH BOARD OTHER UNOWNED", "3.2 115 75 NPTH BOARD OTHER UNOWNED", "1 100 10 PTH BOARD VIA ECAD", ".END_DRILLED_HOLES",
             ".PLACEMENT", "SOIC8 SO8-PN U1", If(Revised, "30 25 0 0 TOP PLACED", "20 20 0 0 TOP PLACED"), "SOIC8 SO8-PN U2", "20 60 0 90 TOP PLACED",
             If(Revised, "RES R-10K R1", "CAP0805 C-100N C1"), If(Revised, "70 60 0 0 TOP PLACED", "80 20 0 45 BOTTOM PLACED"),
-            "HDR HDR-4 J1", "90 60 0 180 BOTTOM PLACED", ".END_PLACEMENT"))
-        Return Path.Combine(Folder, Name & ".emn")
+            "HDR HDR-4 J1", "90 60 0 180 BOTTOM PLACED", ".END_PLACEMENT"})
     End Function
 
     ''' <summary>Runs the action, answering each dialog it shows with Yes or OK; returns their captions.</summary>
@@ -103,11 +95,7 @@ Public Class HostJobsTests
 
     ''' <summary>Clicks the ribbon button of that name, closing the dialogs it shows; returns their captions.</summary>
     Private Function Click(ByVal Name As String) As List(Of String)
-        Return CloseDialogs(Sub() Item(Name).RaiseClick())
-    End Function
-
-    Private Function Item(ByVal Name As String) As DevComponents.DotNetBar.BaseItem
-        Return Descendants(Main.RibbonMain).OfType(Of DevComponents.DotNetBar.RibbonBar)().SelectMany(Function(b) AllItems(b.Items)).Single(Function(i) i.Name = Name)
+        Return CloseDialogs(Sub() RibbonItem(Main.RibbonMain, Name).RaiseClick())
     End Function
 
     ''' <summary>The records of a saved document's listing, by their first field.</summary>
@@ -288,7 +276,7 @@ Public Class HostJobsTests
 
     <Fact>
     Public Sub BuildWithNoBoardOpenDoesNothingAndSaysSo()
-        Assert.False(Item("btnToCAD").Enabled)
+        Assert.False(RibbonItem(Main.RibbonMain, "btnToCAD").Enabled)
         Assert.Equal(0, Main.Build(False, ""))
         Assert.Null(Host.GetFirstDocument())
     End Sub

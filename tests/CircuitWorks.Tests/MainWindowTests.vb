@@ -32,38 +32,30 @@ Public Class MainWindowTests
     End Sub
 
     Private Shared Function WriteBoard(ByVal Name As String) As String
-        File.WriteAllText(Path.Combine(Folder, Name & ".emp"), String.Join(vbLf,
-            ".HEADER", "LIBRARY_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", ".END_HEADER",
+        Return WriteIdf(Folder, Name, {
             ".ELECTRICAL", "RES R-10K MM 1", "0 0 0 0", "0 2.5 0 0", "0 2.5 1.3 0", "0 0 1.3 0", "0 0 0 0", ".END_ELECTRICAL",
-            ".MECHANICAL", "CONN J-2 MM 8", "0 0 0 0", "0 5 0 0", "0 5 2.5 0", "0 0 2.5 0", "0 0 0 0", ".END_MECHANICAL"))
-        File.WriteAllText(Path.Combine(Folder, Name & ".emn"), String.Join(vbLf,
-            ".HEADER", "BOARD_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", Name & " MM", ".END_HEADER",
-            ".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 100 0 0", "0 100 50 0", "0 0 50 0", "0 0 0 0", ".END_BOARD_OUTLINE",
-            ".PLACEMENT", "RES R-10K R1", "20 20 0 0 TOP PLACED", "CONN J-2 J1", "70 30 0 0 TOP PLACED", ".END_PLACEMENT"))
-        Return Path.Combine(Folder, Name & ".emn")
+            ".MECHANICAL", "CONN J-2 MM 8", "0 0 0 0", "0 5 0 0", "0 5 2.5 0", "0 0 2.5 0", "0 0 0 0", ".END_MECHANICAL"},
+            {".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 100 0 0", "0 100 50 0", "0 0 50 0", "0 0 0 0", ".END_BOARD_OUTLINE",
+            ".PLACEMENT", "RES R-10K R1", "20 20 0 0 TOP PLACED", "CONN J-2 J1", "70 30 0 0 TOP PLACED", ".END_PLACEMENT"})
     End Function
 
     ''' <summary>The IDF 3.0 pair of the IDX tests: a 120 x 70 mm board 1.6 mm thick with a 20 x 10 mm cut-out, R1 and
     ''' R2 (RES0805), C1 (CAP0603), U1 (SOIC8) on the bottom, J1 mechanical, two non-plated holes and a plated one, a
     ''' note and a placement keep-out.</summary>
     Private Shared Function WriteIdxBoard(ByVal Name As String) As String
-        File.WriteAllText(Path.Combine(Folder, Name & ".emp"), String.Join(vbLf,
-            ".HEADER", "LIBRARY_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", ".END_HEADER",
+        Return WriteIdf(Folder, Name, {
             ".ELECTRICAL", "RES0805 RC0805-10K MM 0.6", "0 -1 -0.6 0", "0 1 -0.6 0", "0 1 0.6 0", "0 -1 0.6 0", "0 -1 -0.6 0", ".END_ELECTRICAL",
             ".ELECTRICAL", "CAP0603 CC0603-100N MM 0.8", "0 -0.8 -0.4 0", "0 0.8 -0.4 0", "0 0.8 0.4 0", "0 -0.8 0.4 0", "0 -0.8 -0.4 0", ".END_ELECTRICAL",
             ".ELECTRICAL", "SOIC8 LM358 MM 1.75", "0 -2.5 -2 0", "0 2.5 -2 0", "0 2.5 2 0", "0 -2.5 2 0", "0 -2.5 -2 0", ".END_ELECTRICAL",
-            ".MECHANICAL", "CONN2 J-2 MM 8", "0 0 0 0", "0 5 0 0", "0 5 2.5 0", "0 0 2.5 0", "0 0 0 0", ".END_MECHANICAL"))
-        File.WriteAllText(Path.Combine(Folder, Name & ".emn"), String.Join(vbLf,
-            ".HEADER", "BOARD_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", Name & " MM", ".END_HEADER",
-            ".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 120 0 0", "0 120 70 0", "0 0 70 0", "0 0 0 0",
+            ".MECHANICAL", "CONN2 J-2 MM 8", "0 0 0 0", "0 5 0 0", "0 5 2.5 0", "0 0 2.5 0", "0 0 0 0", ".END_MECHANICAL"},
+            {".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 120 0 0", "0 120 70 0", "0 0 70 0", "0 0 0 0",
             "1 50 30 0", "1 70 30 0", "1 70 40 0", "1 50 40 0", "1 50 30 0", ".END_BOARD_OUTLINE",
             ".DRILLED_HOLES", "3 5 5 NPTH BOARD MTG MCAD", "3 115 65 NPTH BOARD MTG MCAD", "1.2 60 60 PTH BOARD VIA ECAD", ".END_DRILLED_HOLES",
             ".NOTES", "10 62 2 20 ""Board note""", ".END_NOTES",
             ".PLACE_KEEPOUT MCAD", "BOTH 0", "0 85 10 0", "0 105 10 0", "0 105 25 0", "0 85 25 0", "0 85 10 0", ".END_PLACE_KEEPOUT",
             ".PLACEMENT", "RES0805 RC0805-10K R1", "20 20 0 0 TOP PLACED", "RES0805 RC0805-10K R2", "20 30 0 90 TOP PLACED",
             "CAP0603 CC0603-100N C1", "30 20 0 0 TOP PLACED", "SOIC8 LM358 U1", "40 50 0 180 BOTTOM PLACED",
-            "CONN2 J-2 J1", "100 40 0 0 TOP PLACED", ".END_PLACEMENT"))
-        Return Path.Combine(Folder, Name & ".emn")
+            "CONN2 J-2 J1", "100 40 0 0 TOP PLACED", ".END_PLACEMENT"})
     End Function
 
     ''' <summary>What the IDX tests compare of a board: thickness, keep-outs, outline and cut-out, part heights and placements (the
@@ -230,7 +222,7 @@ Public Class MainWindowTests
     Public Sub AFilterRuleHidesTheMatchingComponentInThePreview()
         Main.OpenECADFile(WriteBoard("filtered"))
         Dim before As Integer = ComponentPixels()
-        Dim btn As BaseItem = Descendants(Main.RibbonMain).OfType(Of RibbonBar)().SelectMany(Function(b) AllItems(b.Items)).Single(Function(i) i.Name = "btnComponents")
+        Dim btn As BaseItem = RibbonItem(Main.RibbonMain, "btnComponents")
         btn.RaiseClick()
         Dim panel As Control = Main.ctlAdvComponentFilter
         Assert.True(panel.Visible)
