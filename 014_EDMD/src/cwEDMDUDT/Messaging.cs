@@ -102,7 +102,7 @@ namespace cwEDMDUDT
         /// </summary>
         public static void FileArrived(string fileName)
         {
-            if (!WaitUntilReadable(fileName, 50, 100) || clsDatabase.Message.MessageExists(fileName))
+            if (clsDatabase.Message.MessageExists(fileName) || !WaitUntilReadable(fileName, 50, 100))
                 return;
 
             clsImportError[] errors = null;
