@@ -424,7 +424,7 @@ Public Class clsBaseComponent
         SILKSCREEN_OUTLINE = 269
         cwSlot = 270
         SLOT_HOLE = 271
-        Smd = 272
+        Smd = Component
         SMTComp = Smd
         SMT = Smd
         cwtSMTResistor = 273
@@ -460,7 +460,7 @@ Public Class clsBaseComponent
         TextOut = 288
         THICKENED_BOARD_OUTLINE = 289
         THICKENED_ISLAND_KEEPOUT = 290
-        Through = 291
+        Through = Component
         THTComp = Through
         cwtTHTResistor = 292
         TOOLHOLE = 293

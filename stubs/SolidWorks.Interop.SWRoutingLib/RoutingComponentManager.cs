@@ -10,6 +10,11 @@ namespace SolidWorks.Interop.SWRoutingLib
 {
     public class RoutingComponentManager
     {
+        private readonly Func<string, bool> saveOpenDocument;
+
+        /// <summary>A manager whose SaveFileOnDisk saves through the host's save of the open document at a path.</summary>
+        public RoutingComponentManager(Func<string, bool> saveOpenDocument) { this.saveOpenDocument = saveOpenDocument; }
+
         /// <summary>One sign-in value: 0 the space URL, 1 the user name, 2 the sign-in cookie, 3 the passport URL.</summary>
         public string GetLoginInformation(object which)
         {
@@ -43,7 +48,7 @@ namespace SolidWorks.Interop.SWRoutingLib
         public string DownloadFileFromPlatform(string docId) { return ""; }
         public string DownloadFileFromPlatformForUES(string docId) { return ""; }
 
-        /// <summary>"True" when the file is on disk.</summary>
-        public string SaveFileOnDisk(string filePath) { return File.Exists(filePath) ? "True" : "False"; }
+        /// <summary>Saves the open document at that path: "True" when it is saved there.</summary>
+        public string SaveFileOnDisk(string filePath) { return saveOpenDocument(filePath) ? "True" : "False"; }
     }
 }

@@ -156,7 +156,15 @@ namespace SolidWorks.Interop.sldworks
 
         public CustomPropertyManager CustomPropertyManager(string configuration) { return new CustomPropertyManager(doc, configuration); }
 
-        public object GetRoutingComponentManager() { return new RoutingComponentManager(); }
+        public object GetRoutingComponentManager() { return new RoutingComponentManager(SaveOpenDocument); }
+
+        /// <summary>Saves the open document of that path there; False when none is open.</summary>
+        private bool SaveOpenDocument(string path)
+        {
+            var open = doc.App.Find(path);
+            int errors = 0, warnings = 0;
+            return open != null && open.SaveAs4(path, 0, 0, ref errors, ref warnings);
+        }
 
         public string GetPLMID() { return doc.PLMID; }
 

@@ -31,6 +31,9 @@ Public Class HostJobsTests
         ' Electrical components' parts are named by their part alone: each test has a folder of its own for them.
         clsLocalOptions.Instance.ComponentPath = ComponentParts & Path.DirectorySeparatorChar
         clsLocalOptions.Instance.AssyModelsPath = Parts
+        ' So is a library: the one in the machine's folder keeps parts from earlier runs.
+        clsLocalOptions.Instance.DatabasePath = Directory.CreateDirectory(Path.Combine(ComponentParts, "library")).FullName & Path.DirectorySeparatorChar
+        belbeLor.clsLibrary.Instance().SetupCWLibrary()
         Main = New frmCWMain()
         Main.Show()
         Application.DoEvents()
@@ -60,14 +63,14 @@ Public Class HostJobsTests
     ''' Writes the IDF pair of a 120 x 80 mm board 1.6 mm thick with a 20 x 15 mm cut-out at (50, 30), 3.2 mm
     ''' NPTH holes at (5, 5) and (115, 75) and a PTH at (100, 10): U1 at (20, 20) and U2 at (20, 60) turned 90
     ''' degrees on top, C1 at (80, 20) turned 45 and J1 at (90, 60) turned 180 underneath. Revised, U1 is at
-    ''' (30, 25), C1 is gone and R1 is at (70, 60) on top.
+    ''' (30, 25), C1 is gone and R1, of a package only the revised library has, is at (70, 60) on top.
     ''' </summary>
     Private Shared Function WriteCutoutBoard(ByVal Name As String, Optional ByVal Revised As Boolean = False) As String
         Return WriteIdf(Folder, Name, {
             ".ELECTRICAL", "SOIC8 SO8-PN MM 1.5", "0 -2.5 -2 0", "0 2.5 -2 0", "0 2.5 2 0", "0 -2.5 2 0", "0 -2.5 -2 0", ".END_ELECTRICAL",
             ".ELECTRICAL", "CAP0805 C-100N MM 1.2", "0 -1 -0.6 0", "0 1 -0.6 0", "0 1 0.6 0", "0 -1 0.6 0", "0 -1 -0.6 0", ".END_ELECTRICAL",
-            ".ELECTRICAL", "RES R-10K MM 1", "0 -1 -0.5 0", "0 1 -0.5 0", "0 1 0.5 0", "0 -1 0.5 0", "0 -1 -0.5 0", ".END_ELECTRICAL",
-            ".MECHANICAL", "HDR HDR-4 MM 8", "0 -5 -1.3 0", "0 5 -1.3 0", "0 5 1.3 0", "0 -5 1.3 0", "0 -5 -1.3 0", ".END_MECHANICAL"},
+            ".MECHANICAL", "HDR HDR-4 MM 8", "0 -5 -1.3 0", "0 5 -1.3 0", "0 5 1.3 0", "0 -5 1.3 0", "0 -5 -1.3 0", ".END_MECHANICAL"}.Concat(
+            If(Revised, {".ELECTRICAL", "RES R-10K MM 1", "0 -1 -0.5 0", "0 1 -0.5 0", "0 1 0.5 0", "0 -1 0.5 0", "0 -1 -0.5 0", ".END_ELECTRICAL"}, New String() {})),
             {".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 120 0 0", "0 120 80 0", "0 0 80 0", "0 0 0 0",
             "1 50 30 0", "1 70 30 0", "1 70 45 0", "1 50 45 0", "1 50 30 0", ".END_BOARD_OUTLINE",
             ".DRILLED_HOLES", "3.2 5 5 NPTH BOARD OTHER UNOWNED", "3.2 115 75 NPTH BOARD OTHER UNOWNED", "1 100 10 PTH BOARD VIA ECAD", ".END_DRILLED_HOLES",
@@ -162,7 +165,9 @@ Public Class HostJobsTests
     Public Sub UpdateMovesRemovesAndAddsTheInstancesThatChangedInTheBoardFile()
         Main.OpenECADFile(WriteCutoutBoard("revised"))
         Click("btnToCAD")
-        ' The assembly saved under the board's name, then built again with the revised board.
+        ' The electrical parts built go into the library.
+        Assert.Equal({"CAP0805 C-100N", "SOIC8 SO8-PN"}, belbeLor.clsLibrary.Instance().GetAllComponents(False).Select(Function(c) $"{c.Name} {c.PartNumber}").OrderBy(Function(c) c))
+        ' The assembly saved under the board's name, then built again with the revised board: R1's part, not in the library, is built while the assembly is saved and closed.
         SaveAssembly("revised")
         Main.OpenECADFile(WriteCutoutBoard("revised", True))
         Click("btnToCAD")
