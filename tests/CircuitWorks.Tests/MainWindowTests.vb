@@ -220,7 +220,10 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub AFilterRuleHidesTheMatchingComponentInThePreview()
-        Main.OpenECADFile(WriteBoard("filtered"))
+        ' The board has a placement keep-out too, which the tree shows and refreshes as one.
+        Dim Board As String = WriteBoard("filtered")
+        File.AppendAllText(Board, vbLf & String.Join(vbLf, ".PLACE_KEEPOUT MCAD", "TOP 0", "0 85 10 0", "0 95 10 0", "0 95 20 0", "0 85 20 0", "0 85 10 0", ".END_PLACE_KEEPOUT"))
+        Main.OpenECADFile(Board)
         Dim before As Integer = ComponentPixels()
         Dim btn As BaseItem = RibbonItem(Main.RibbonMain, "btnComponents")
         btn.RaiseClick()
@@ -230,7 +233,7 @@ Public Class MainWindowTests
         boxes(1).Text = "Height"
         boxes(2).SelectedItem = "GreaterThan"
         Descendants(panel).OfType(Of TextBox)().First().Text = "5"
-        Descendants(panel).OfType(Of Button)().First().PerformClick()
+        Assert.Empty(CloseDialogs(Sub() Descendants(panel).OfType(Of Button)().First().PerformClick()))
         Dim j1 As clsComponent = Child().GetobjRevisions().objECAD.Boards(0).Components.Single(Function(x) x.Instances(0).RefDes = "J1")
         Assert.True(j1.IsFilteredOut())
         Dim after As Integer = ComponentPixels()
