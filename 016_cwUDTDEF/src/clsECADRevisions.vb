@@ -102,7 +102,6 @@ Public Class clsECADRevisions
         bsModelSketchReady = 6
         ModelEnterpriseBoard = 7
         CreateCADAssy = 8
-        Complete = 9
         CleanUp = 10
         BuildError = 11
         CANCELING = 12
@@ -111,6 +110,7 @@ Public Class clsECADRevisions
 
         NotStarted = None
         NotInprogress = None
+        Complete = NotInprogress
         noError = None
         NOTCANCELED = None
         BUILDSTAGE_INITIALISED = None
@@ -118,7 +118,7 @@ Public Class clsECADRevisions
         InProgress = BuildStarted
         BuildModels0 = InitializatioinStarted
         eCompleted = InitializatioinStarted
-        CancelBuild = CANCELING
+        CancelBuild = Modelling
         break_Operation = CANCELING
         BuildCanceled = Cancelled
     End Enum

@@ -262,6 +262,9 @@ Public Class HostJobsTests
         Dim Part As String = Directory.GetFiles(ComponentParts, "RES.SLDPRT").Single()
         Assert.Equal({"1 0.001 0"}, Records(Part, "EXTRUDE").Select(Function(r) $"{r(1)} {r(2)} {r(6)}"))
         Assert.Empty(Directory.GetFiles(Folder, "*one_CONN.SLDPRT"))
+        ' Nothing is left being built (closing the window would ask to stop the build).
+        Dim Revisions As clsECADRevisions = Main.MdiChildren.OfType(Of frmCWChild)().Single().GetobjRevisions()
+        Assert.Equal(clsECADRevisions.eBuildStage.None, Revisions.BuildStage)
     End Sub
 
     <Fact>

@@ -146,4 +146,10 @@ Public Class ModelTests
         Assert.False(objRevisions.UndoChange(1))
     End Sub
 
+    <Fact>
+    Public Sub CancellingABuildSetsTheStageItsStepsStopAt()
+        ' The progress bar's cancel, as Esc's, is the stage 3 that the board step and the part loop's callers stop at.
+        Assert.Equal(3, CInt(clsECADRevisions.eBuildStage.CancelBuild))
+    End Sub
+
 End Class
