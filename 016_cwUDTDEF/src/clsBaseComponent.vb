@@ -531,6 +531,7 @@ Public Class clsBaseComponent
         NotPresent = NotBuilt
         NOT_PRESSENT = NotBuilt
         NotExists = NotBuilt
+        Undefined = NotBuilt
         Built = 1
         BS_BUILT = Built
         Present = Built
@@ -538,18 +539,17 @@ Public Class clsBaseComponent
         Exists = Built
         CADExists = Built
         blnCADEXISTS = Built
+        Normal = Built
         BuiltNotSynchronised = 2
         BUILT_NOT_SYNCHRONISED = BuiltNotSynchronised
         ModelingInCAD = 3
         BUILD_STATUS_MODELING_IN_CAD = ModelingInCAD
-        Normal = 4
-        NoChange = Normal
-        CW_STATUS_NOTHING = Normal
+        NoChange = 4
+        CW_STATUS_NOTHING = NoChange
         LibraryComponent = 5
         CW_STATUS_LIBRARYCOMPONENT = LibraryComponent
         NotPublished = 6
-        Undefined = 7
-        UNKNOWN = Undefined
+        UNKNOWN = 7
         NotValid = 8
     End Enum
 

@@ -15,6 +15,7 @@ Public Class HostJobsTests
     Private Shared ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "cw-host-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly Main As frmCWMain
     Private ReadOnly ComponentParts As String = Directory.CreateDirectory(Path.Combine(Folder, Guid.NewGuid().ToString("N"))).FullName
+    Private ReadOnly SharedLibrary As String = clsLocalOptions.Instance.DatabasePath
 
     Shared Sub New()
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Folder)
@@ -39,6 +40,9 @@ Public Class HostJobsTests
     Public Sub Dispose() Implements IDisposable.Dispose
         Main.Dispose()
         Host.CloseAllDocuments(True)
+        ' The machine's component library again, where a test took one of its own.
+        clsLocalOptions.Instance.DatabasePath = SharedLibrary
+        belbeLor.clsLibrary.Instance.SetupCWLibrary()
     End Sub
 
     Private Shared ReadOnly Host As SldWorks = CType(CreateObject(clsOptions.OEMProgId), SldWorks)
@@ -76,13 +80,14 @@ Public Class HostJobsTests
             "HDR HDR-4 J1", "90 60 0 180 BOTTOM PLACED", ".END_PLACEMENT"})
     End Function
 
-    ''' <summary>Runs the action, answering each dialog it shows with Yes or OK; returns their captions.</summary>
-    Private Function CloseDialogs(ByVal Action As Action) As List(Of String)
+    ''' <summary>Runs the action, answering each dialog it shows with Yes or OK (a file dialog with FileName); returns their captions.</summary>
+    Private Function CloseDialogs(ByVal Action As Action, Optional ByVal FileName As String = Nothing) As List(Of String)
         Dim captions As New List(Of String)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
                                        captions.Add(f.Text)
+                                       If FileName IsNot Nothing AndAlso SaveInFileDialog(f, FileName) Then Continue For
                                        Dim Yes As Button = Descendants(f).OfType(Of Button)().FirstOrDefault(Function(b) {"Yes", "OK"}.Contains(b.Text.Replace("&", "")))
                                        If Yes Is Nothing Then f.DialogResult = DialogResult.OK Else Yes.PerformClick()
                                    Next
@@ -252,7 +257,7 @@ Public Class HostJobsTests
     End Sub
 
     <Fact>
-    Public Sub BuildInCadFromTheTreeBuildsThePartOfTheSelectedComponent()
+    Public Sub BuildInCadFromTheTreeBuildsThePartOfTheSelectedComponentAndDisassociateUndoesAnAssociation()
         Main.OpenECADFile(WriteBoard("one"))
         Dim Tree As TreeView = Descendants(Main.MdiChildren.OfType(Of frmCWChild)().Single().ctlUDTTree).OfType(Of TreeView)().First(Function(t) t.Visible)
         Tree.SelectedNode = AllNodes(Tree.Nodes).First(Function(n) n.Text.Contains("R1"))
@@ -265,6 +270,25 @@ Public Class HostJobsTests
         ' Nothing is left being built (closing the window would ask to stop the build).
         Dim Revisions As clsECADRevisions = Main.MdiChildren.OfType(Of frmCWChild)().Single().GetobjRevisions()
         Assert.Equal(clsECADRevisions.eBuildStage.None, Revisions.BuildStage)
+
+        ' The connector associated with that part can be disassociated: out of the library, no part, not built.
+        ' (In a library of the test's own: the machine's shared one can hold the connector from another run.)
+        clsLocalOptions.Instance.DatabasePath = ComponentParts & ".db"
+        belbeLor.clsLibrary.Instance.SetupCWLibrary()
+        Dim Conn As clsBaseComponent = Revisions.latest.objECAD.Boards(0).Components.Single(Function(c) c.Name = "CONN")
+        Dim MenuItem = Function(Name As String) As ToolStripItem
+                           Tree.ContextMenuStrip.Show(Tree, Point.Empty)
+                           Tree.ContextMenuStrip.Close()
+                           Return Tree.ContextMenuStrip.Items(Name)
+                       End Function
+        Tree.SelectedNode = AllNodes(Tree.Nodes).First(Function(n) n.Text = "CONN")
+        CloseDialogs(Sub() MenuItem("mnuAssociate").PerformClick(), Part)
+        Assert.Equal(Part, Conn.CADPath)
+        Dim Disassociate As ToolStripItem = MenuItem("mnuDisassociate")
+        Assert.True(Disassociate.Enabled)
+        CloseDialogs(Sub() Disassociate.PerformClick())
+        Assert.Equal("", Conn.CADPath)
+        Assert.False(MenuItem("mnuDisassociate").Enabled)
     End Sub
 
     <Fact>
