@@ -101,6 +101,22 @@ Public Class frmEDMDReport
     End Function
 
     ''' <summary>
+    ''' The status as the report shows it. The enumeration gives each of these values several
+    ''' names, and Enum.ToString may return any of them (Mono's gives "eRejected"), so the three
+    ''' review states are named here; any other value keeps its ToString text.
+    ''' </summary>
+    Private Function GetStatusText(ByVal status As cwUDTDEF.clsInstance.RevisionStatus) As String
+        Select Case status
+            Case cwUDTDEF.clsInstance.RevisionStatus.Pending
+                Return "Pending"
+            Case cwUDTDEF.clsInstance.RevisionStatus.Accepted
+                Return "Accepted"
+            Case cwUDTDEF.clsInstance.RevisionStatus.Rejected
+                Return "Rejected"
+        End Select
+        Return status.ToString()
+    End Function
+    ''' <summary>
     ''' Folds the status of every component type into one image index for the revision node. Because
     ''' 0 wins in GetResultantImageIndex, a single pending type makes the whole revision show as
     ''' pending.
@@ -203,7 +219,7 @@ Public Class frmEDMDReport
         AddCell(node1, "")
         AddCell(node1, "")
         AddCell(node1, "")
-        AddCell(node1, instance.Status.ToString())
+        AddCell(node1, GetStatusText(instance.Status))
         AddCell(node1, "")
         AddCell(node1, instance.EDMDChangeNote)
         AddCell(node1, instance.EDMDResponseNote)
@@ -245,7 +261,7 @@ Public Class frmEDMDReport
         AddCell(node1, "")
         AddCell(node1, "")
         AddCell(node1, "")
-        AddCell(node1, boardExt.SingleInstance.Status.ToString())
+        AddCell(node1, GetStatusText(boardExt.SingleInstance.Status))
         AddCell(node1, "")
         AddCell(node1, boardExt.SingleInstance.EDMDChangeNote)
         AddCell(node1, boardExt.SingleInstance.EDMDResponseNote)
@@ -324,7 +340,7 @@ Public Class frmEDMDReport
                 Else
                     AddCell(revNode, "")
                 End If
-                AddCell(revNode, GetStatusFromImageIndex(messageImageIndex).ToString)
+                AddCell(revNode, GetStatusText(GetStatusFromImageIndex(messageImageIndex)))
                 ' This is shown as True when the revision is owned by CircuitWorks or counts as
                 ' rejected, and False otherwise.
                 AddCell(revNode, ((rev.Owner = cwUDTDEF.clsRevision.RevisionOwner.CircuitWorks) Or (rev.GetRevisionStatus(cwOPTDEF.clsOptions.Instance.UseNewIDX3Project) = cwUDTDEF.clsRevision.RevisionStatus.Rejected)).ToString())

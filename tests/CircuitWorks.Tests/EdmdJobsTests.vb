@@ -278,7 +278,7 @@ Public Class EdmdJobsTests
     ''' <summary>
     ''' The electrical side moves J1 in a second copy of the board and the program writes that change file; dropped
     ''' in the shared folder, Yes at the reload prompt shows its revision in the board's tree, where it is accepted,
-    ''' undone and rejected; the report saved as CSV gives the revision's status and date as the tree does.
+    ''' undone and rejected; the report saved as CSV gives the revision's status and date, and J1's status, as the tree does.
     ''' </summary>
     Private Sub ReviewsAnEcadChange(ByVal Revs As clsECADRevisions)
         Dim other As String = Directory.CreateDirectory(Path.Combine(Folder, "ecad-" & Guid.NewGuid().ToString("N"))).FullName
@@ -332,7 +332,8 @@ Public Class EdmdJobsTests
         Dim changed As DateTime = DateTime.Parse(node().ToolTipText.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Single(Function(l) l.StartsWith("Change Date: ")).Substring(13))
         Dim line As String = File.ReadAllLines(csv).Single(Function(l) l.StartsWith(""""",""Change" & n & """"))
         Assert.Contains("""" & changed.ToShortDateString() & " " & changed.ToShortTimeString() & """", line)
-        Assert.Contains("""" & clsInstance.RevisionStatus.Rejected.ToString() & """", line)
+        Assert.Contains("""Rejected""", line)
+        Assert.Contains("""Rejected""", File.ReadAllLines(csv).Single(Function(l) l.StartsWith(""""",""J1""")))
     End Sub
 
     Private Sub Click(ByVal Name As String)
