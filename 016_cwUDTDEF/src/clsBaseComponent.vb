@@ -214,18 +214,10 @@ Public Class clsBaseComponent
         enKeepoutPinsGM2 = 150
         enKeepoutRegion = 151
         KEEPOUT_TOP = 152
-        KOZ_CIRCUITRY_COMP_KEEPOUT_COPPER = 153
         KOZ_COMP_CLEARANCE = 154
-        KOZ_COMP_INSERTION_PROFILE = 155
+        KOZ_COMP_INSERTION_PROFILE = CompKeepIn
         KOZ_COMP_KEEPOUT_COPPER = CompKeepOut
-        KOZ_RAISED_COMP_INSERTION_PROFILE = 157
-        KOZ_RAISED_COMP_KEEPOUT_COPPER = 158
-        KOZ_SOLDER_MASK_OPENING = 159
-        KOZ_SURFACE_COMP_KEEPOUT_COPPER = 160
-        KOZ_TRACE_COMP_KEEPOUT_COPPER = 161
         KOZ_VLP_OVERALL_OUTLINE = 162
-        KOZ_VOLUME_COMP_KEEPOUT_COPPER = 163
-        KOZ_WIREHARNESS_COMP_KEEPOUT_COPPER = 164
         eLayer24 = 165
         eLayer25 = 166
         LAYERGEOMETRICALKEEPOUT = 167
@@ -521,6 +513,14 @@ Public Class clsBaseComponent
         cwViaTransitionKeepout = 314
         eVoid = 315
         XSECTION = BOARD
+        KOZ_CIRCUITRY_COMP_KEEPOUT_COPPER = TraceKeepOut
+        KOZ_RAISED_COMP_INSERTION_PROFILE = RouteKeepIn
+        KOZ_RAISED_COMP_KEEPOUT_COPPER = RouteKeepOut
+        KOZ_SOLDER_MASK_OPENING = iTypeSoldermaskKeepOut
+        KOZ_SURFACE_COMP_KEEPOUT_COPPER = SilkKeepOut
+        KOZ_TRACE_COMP_KEEPOUT_COPPER = TestPointKeepOut
+        KOZ_VOLUME_COMP_KEEPOUT_COPPER = ViaKeepOut
+        KOZ_WIREHARNESS_COMP_KEEPOUT_COPPER = HoleKeepOut
     End Enum
 
     ''' <summary>Build state of an entity in the CAD model.</summary>
