@@ -39,6 +39,10 @@ Public Class LanguageTests
         clsLanguage.OEMName = ""
         Assert.Equal("Update A from B", clsLanguage.langStr(196, "A", "B"))
         Assert.Equal("10 records read: 4 new, 6 already in the library.", clsLanguage.langStr(351, "10", "4", "6"))
+        ' Texts whose callers fill them through Replace keep the placeholder.
+        Assert.Contains("'C:\Lib'", clsLanguage.langStr(1872, "C:\Lib"))
+        Assert.Equal("Size: 10 bytes", clsLanguage.langStr(1888, "10 bytes"))
+        Assert.Contains("'QFN16.sldprt'", clsLanguage.langStr(1893, "QFN16.sldprt"))
     End Sub
 
     <Fact>
@@ -50,6 +54,9 @@ Public Class LanguageTests
         Assert.Equal("Save the changes to QFN16?", clsLanguage.langStr(362, "QFN16"))
         Assert.Equal("Component keepouts", clsLanguage.langStr(582))
         Assert.Equal("Route keepins", clsLanguage.langStr(590))
+        ' The mailbox's fourth and fifth columns head the file and time cells.
+        Assert.Equal("File", clsLanguage.langStr(1382))
+        Assert.Equal("Time", clsLanguage.langStr(1383))
     End Sub
 
     <Fact>
@@ -89,7 +96,10 @@ Public Class LanguageTests
         Dim literal As New Regex("langStr\(\s*(&H[0-9A-Fa-f]+|\d+)\s*[,)]")
         Dim symbolic As New Regex("langStr\(\s*(?:[\w.]*\.)?((?:importedLanguage|EnuActionStrings|StringID)\.\w+)")
         Dim tooltip As New Regex("AddTooltip\(\w+,\s*(\d+),\s*(\d+)\)")
+        ' A call that passes a value besides the brand flag fills %1.
+        Dim filled As New Regex("langStr\(\s*(\d+)\s*,(?!\s*(?:True|False|true|false)\s*\))")
         Dim missing As New SortedSet(Of String)
+        Dim unfilled As New SortedSet(Of String)
         For Each part In root.GetDirectories("0*")
             Dim src = Path.Combine(part.FullName, "src")
             If Not Directory.Exists(src) Then Continue For
@@ -104,6 +114,10 @@ Public Class LanguageTests
                 For Each m As Match In symbolic.Matches(text)
                     ids.Add(If(named.ContainsKey(m.Groups(1).Value), named(m.Groups(1).Value).ToString(), m.Groups(1).Value))
                 Next
+                For Each m As Match In filled.Matches(text)
+                    Dim t = clsLanguage.langStr(CInt(m.Groups(1).Value), False)
+                    If t IsNot Nothing AndAlso Not t.Contains("%1") Then unfilled.Add(m.Groups(1).Value)
+                Next
                 For Each m As Match In tooltip.Matches(text)
                     ids.Add(m.Groups(1).Value)
                     ids.Add(m.Groups(2).Value)
@@ -115,5 +129,6 @@ Public Class LanguageTests
             Next
         Next
         Assert.Empty(missing)
+        Assert.Empty(unfilled)
     End Sub
 End Class
