@@ -108,19 +108,19 @@ Partial Public Class frmMain
                                     Case 0
                                         'only a path to the file is given
                                         Path = objDatabase.PathOnly(Fields2(0))
-                                        shortName = objDatabase.ShortNameOnly(Fields2(0))
+                                        shortName = objDatabase.NameOnly(Fields2(0))
                                         PartNum = splitFile
                                         ConfigName = ""
                                     Case 1
                                         'path and config data is given
                                         Path = objDatabase.PathOnly(Fields2(0))
-                                        shortName = objDatabase.ShortNameOnly(Fields2(0))
+                                        shortName = objDatabase.NameOnly(Fields2(0))
                                         PartNum = splitFile
                                         ConfigName = Fields2(1)
                                     Case Else
                                         'Weird data is given, treat it as just a path
                                         Path = objDatabase.PathOnly(Fields2(0))
-                                        shortName = objDatabase.ShortNameOnly(Fields2(0))
+                                        shortName = objDatabase.NameOnly(Fields2(0))
                                         PartNum = splitFile
                                         ConfigName = ""
                                 End Select

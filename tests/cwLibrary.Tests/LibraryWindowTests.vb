@@ -150,18 +150,18 @@ Public Class LibraryWindowTests
 
     <Fact>
     Public Sub TextFilesAreImportedAndTheLibraryExported()
-        ' A .csv line of name, folder, part file, configuration and height; a .xrf line of name=part|configuration.
+        ' A .csv line of name, folder, part file, configuration and height; a .xrf line of name=part|configuration (the part file kept as given).
         Dim csv As String = Path.Combine(Folder, "parts.csv")
         File.WriteAllText(csv, "D1206," & Folder & ",D1206.SLDPRT,Default,2.1" & vbCrLf)
         ChooseFile(csv)
         Window.mnuFromText.PerformClick()
         Dim xrf As String = Path.Combine(Folder, "parts.xrf")
-        File.WriteAllText(xrf, "l0402=" & Path.Combine(Folder, "L0402.SLDPRT") & "|Small" & vbCrLf)
+        File.WriteAllText(xrf, "l0402=" & Path.Combine(Folder, "L0402.sldprt") & "|Small" & vbCrLf)
         ChooseFile(xrf, 5)
         Window.mnuFromText.PerformClick()
         Assert.Equal({"C0603", "D1206", "L0402", "R0805", "SOT23"}, Names())
         Dim comp As clsComponent = Library.GetAllComponents(False).Single(Function(c) c.Name = "L0402")
-        Assert.Equal({"L0402", "Small", Path.Combine(Folder, "L0402.SLDPRT")}, {comp.PartNumber, comp.CADConfig, comp.CADPath})
+        Assert.Equal({"L0402", "Small", Path.Combine(Folder, "L0402.sldprt")}, {comp.PartNumber, comp.CADConfig, comp.CADPath})
 
         Dim exported As String = Path.Combine(Folder, "export.csv")
         ChooseFile(exported)
