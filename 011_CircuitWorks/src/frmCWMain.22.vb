@@ -171,7 +171,8 @@ Partial Public Class frmCWMain
             End If
         End If
         'Form.ActiveForm wouldn't work here because this part of the form is an MDI container.
-        objChildForm.SaveECADFile(True)
+        ' After a Save As that wrote the file, closing compares against the saved board (as after Save).
+        If objChildForm.SaveECADFile(True) Then objChildForm.ResetDirtyFlag()
         ' After Save As this shows the newly chosen file name.
         objChildForm.FormCaption = Path.GetFileName(objRevisions.ECADFilePath)
     End Sub
