@@ -142,6 +142,8 @@ Partial Public Class clsSWFunc
                 ' Example: zMax 3.6 and zMin 1.6 give 2.0.
                 objComponent.Shape.Extrusions(0).zMax = Math.Round(Math.Abs(zMax - zMin), tolerance)
                 objComponent.Shape.Extrusions(0).zMin = 0.0
+                ' The component's height, as the readers give it: that of its extrusion.
+                objComponent.Height = objComponent.Shape.Extrusions(0).zMax
             End If
             'Make sure rotation is set between 0 and 360
             If objInstance.Rotation >= 360 Then objInstance.Rotation = objInstance.Rotation - 360.0

@@ -192,8 +192,8 @@ Public Class HostJobsTests
         Click("btnFromCAD")
         Assert.Equal(2, Main.MdiChildren.Length)
         Dim Boards As List(Of clsBoard) = Main.MdiChildren.OfType(Of frmCWChild)().Select(Function(c) c.GetobjRevisions().objECAD.Boards(0)).ToList()
-        ' The same names, part numbers and placements (turns underneath too), thickness, cut-out and hole as the board it was built from.
-        Dim Placements = Function(b As clsBoard) b.Components.SelectMany(Function(c) c.Instances.Select(Function(i) $"{i.RefDes} {c.Name} {c.PartNumber} {i.Xpos} {i.Ypos} {i.Rotation} {i.OnTop}")).OrderBy(Function(x) x)
+        ' The same names, part numbers, heights and placements (turns underneath too), thickness, cut-out and hole as the board it was built from.
+        Dim Placements = Function(b As clsBoard) b.Components.SelectMany(Function(c) c.Instances.Select(Function(i) $"{i.RefDes} {c.Name} {c.PartNumber} {c.Height} {i.Xpos} {i.Ypos} {i.Rotation} {i.OnTop}")).OrderBy(Function(x) x)
         Assert.Equal(Placements(Boards(0)), Placements(Boards(1)))
         Assert.Equal(1.6, Boards(1).BoardZMax - Boards(1).BoardZMin, 6)
         Assert.Equal(2, Boards(1).Shape.nExtrusions)
