@@ -105,7 +105,7 @@ Public Class clsBaseComponent
         IDFCompLocationKeepOut = CompKeepOut
         componentTypePlacementKeepOut = CompKeepOut
         COMPONENT_KEEPOUT = CompKeepOut
-        COMPONENT_SMD = 64
+        COMPONENT_SMD = Component
         Component_Mount_Pad = 65
         COMPONENT_NONPLATEDHOLE = 66
         enm_ComponentObstruct = 67

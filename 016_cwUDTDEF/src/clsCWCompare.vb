@@ -68,7 +68,7 @@ Public Class clsCWCompare
         ' changed: the updates of the model take each of them as a change to apply.
         If boardChange = clsInstance.InstanceChanged.NoChange Then boardR.Instances = New clsInstance() {}
 
-        If CompareComponents Then CompareInstances(boardA, boardR, IgnoreFiltered)
+        If CompareComponents Then CompareInstances(boardA, boardR, IgnoreFiltered, KeepIDs)
         If CompareHoles Then
             boardR.PlatedHoles = CompareEntities(boardA.PlatedHoles, boardR.PlatedHoles, IgnoreFiltered)
             boardR.NonPlatedHoles = CompareEntities(boardA.NonPlatedHoles, boardR.NonPlatedHoles, IgnoreFiltered)
@@ -122,7 +122,7 @@ Public Class clsCWCompare
         Return If(InstIn.RefDes <> "", "R:" & InstIn.RefDes.ToUpperInvariant(), "I:" & InstIn.ID.ToUpperInvariant())
     End Function
 
-    Private Shared Sub CompareInstances(ByVal BoardA As clsBoard, ByVal BoardR As clsBoard, ByVal IgnoreFiltered As Boolean)
+    Private Shared Sub CompareInstances(ByVal BoardA As clsBoard, ByVal BoardR As clsBoard, ByVal IgnoreFiltered As Boolean, ByVal KeepIDs As Boolean)
         Dim instancesA As New Dictionary(Of String, clsInstance)
         For Each objInstance As clsInstance In BoardA.GetAllInstances(False)
             If IgnoreFiltered AndAlso (objInstance.IsFilteredOut OrElse objInstance.parentComponent IsNot Nothing AndAlso objInstance.parentComponent.IsFilteredOut) Then Continue For
@@ -142,6 +142,8 @@ Public Class clsCWCompare
             Else
                 objInstance.Changed = clsInstance.InstanceChanged.NoChange
             End If
+            ' With KeepIDs a matched instance keeps A's id (the package's, when the model's export is compared with it).
+            If KeepIDs AndAlso objOld IsNot Nothing Then objInstance.ID = objOld.ID
         Next
 
         ' Instances only in A are added to the result, under a component of the same name and

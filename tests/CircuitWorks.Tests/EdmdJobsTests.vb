@@ -245,6 +245,8 @@ Public Class EdmdJobsTests
         revs = Child().GetobjRevisions()
         Assert.Equal(2, revs.nRevisions)
         Assert.Equal(clsRevision.RevisionOwner.MCAD, revs.Revisions(1).Owner)
+        ' Its parts keep the package's ids, which the change file names.
+        Assert.Equal(revs.Revisions(0).objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID), revs.Revisions(1).objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID))
         Assert.True(RibbonItem(Main.RibbonMain, "btnSync").Enabled)
         Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes), Function(n) n.Text.StartsWith(cwLanguage.clsLanguage.langStr(1313) & " 1"))
         ' 3. Sync: the change file in the shared folder, under Sent items and mailed.
@@ -272,6 +274,7 @@ Public Class EdmdJobsTests
         ' Opened again from its files, the board shows the change as received, its decision not yet sent.
         CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
         CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(Shared_, "round.idx"))))
+        AssertJ1Moved(Child().GetobjRevisions().Revisions(1), clsInstance.InstanceChanged.MOVED)
         Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes), Function(n) n.Text = cwLanguage.clsLanguage.langStr(1313) & " 1 (" & cwLanguage.clsLanguage.langStr(1350) & ")")
     End Sub
 
@@ -321,6 +324,8 @@ Public Class EdmdJobsTests
                        tree.ContextMenuStrip.Items.Find(Name, False)(0).PerformClick()
                        tree.ContextMenuStrip.Close()
                    End Sub
+        ' The 3.0 reader marks a part it found in the earlier revision Changed.
+        AssertJ1Moved(Child().GetobjRevisions().Revisions(n), clsInstance.InstanceChanged.Changed)
         menu("mnuAcceptChange")
         Assert.Equal(cwLanguage.clsLanguage.langStr(1313) & " " & n & " (" & cwLanguage.clsLanguage.langStr(1372) & ")", node().Text)
         menu("mnuUndoChange")
@@ -334,6 +339,13 @@ Public Class EdmdJobsTests
         Assert.Contains("""" & changed.ToShortDateString() & " " & changed.ToShortTimeString() & """", line)
         Assert.Contains("""Rejected""", line)
         Assert.Contains("""Rejected""", File.ReadAllLines(csv).Single(Function(l) l.StartsWith(""""",""J1""")))
+    End Sub
+
+    ''' <summary>In the revision J1 reads as moved, and no part as added.</summary>
+    Private Shared Sub AssertJ1Moved(ByVal Rev As clsRevision, ByVal Moved As clsInstance.InstanceChanged)
+        Dim instances As List(Of clsInstance) = Rev.objECAD.Boards(0).Components.SelectMany(Function(c) c.Instances).ToList()
+        Assert.Equal(Moved, instances.Single(Function(i) i.RefDes = "J1").Changed)
+        Assert.DoesNotContain(instances, Function(i) i.Changed = clsInstance.InstanceChanged.ADDED)
     End Sub
 
     Private Sub Click(ByVal Name As String)

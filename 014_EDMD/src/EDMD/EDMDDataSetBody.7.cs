@@ -699,7 +699,7 @@ namespace EDMD
                             switch (geoType)
                             {
                                 case clsBaseComponent.ComponentType.CompKeepOut:
-                                    compObjs = brd.ViaKeepOuts;
+                                    compObjs = brd.CompKeepOuts;
                                     break;
                                 case clsBaseComponent.ComponentType.TraceKeepOut:
                                     compObjs = brd.TraceKeepOuts;
@@ -717,7 +717,7 @@ namespace EDMD
                                     compObjs = brd.HoleKeepOuts;
                                     break;
                                 case clsBaseComponent.ComponentType.Component:
-                                    compObjs = brd.CompKeepOuts;
+                                    compObjs = brd.Components;
                                     break;
                                 case clsBaseComponent.ComponentType.Note:
                                     compObjs = brd.Notes;
