@@ -2,12 +2,15 @@
 ''' Compares two revisions of a design entity by entity and lists the differences: the result is
 ''' a copy of the second design in which each instance (and each hole and keep-out) carries its
 ''' change against the first (added, deleted, moved), and the board carries its shape and height
-''' changes. A difference can then be merged into either design.
+''' changes. A difference can then be merged into either design. Between two designs of the
+''' program (CWtoCW) the compare window reads each instance's change from the first design's side:
+''' added marks an instance only in the first, deleted one only in the second, and a moved
+''' instance's dLocation is its offset (the first's place less the second's).
 ''' </summary>
 Public Class clsCWCompare
 
     ''' <summary>The second design with the changes marked; instances only in the first design
-    ''' are added to it marked deleted.</summary>
+    ''' are added to it marked deleted (added, CWtoCW).</summary>
     Public objResults As clsRevision
 
     Private objA As clsRevision
@@ -68,7 +71,7 @@ Public Class clsCWCompare
         ' changed: the updates of the model take each of them as a change to apply.
         If boardChange = clsInstance.InstanceChanged.NoChange Then boardR.Instances = New clsInstance() {}
 
-        If CompareComponents Then CompareInstances(boardA, boardR, IgnoreFiltered, KeepIDs)
+        If CompareComponents Then CompareInstances(boardA, boardR, IgnoreFiltered, KeepIDs, CWtoCW)
         If CompareHoles Then
             boardR.PlatedHoles = CompareEntities(boardA.PlatedHoles, boardR.PlatedHoles, IgnoreFiltered)
             boardR.NonPlatedHoles = CompareEntities(boardA.NonPlatedHoles, boardR.NonPlatedHoles, IgnoreFiltered)
@@ -122,7 +125,7 @@ Public Class clsCWCompare
         Return If(InstIn.RefDes <> "", "R:" & InstIn.RefDes.ToUpperInvariant(), "I:" & InstIn.ID.ToUpperInvariant())
     End Function
 
-    Private Shared Sub CompareInstances(ByVal BoardA As clsBoard, ByVal BoardR As clsBoard, ByVal IgnoreFiltered As Boolean, ByVal KeepIDs As Boolean)
+    Private Shared Sub CompareInstances(ByVal BoardA As clsBoard, ByVal BoardR As clsBoard, ByVal IgnoreFiltered As Boolean, ByVal KeepIDs As Boolean, ByVal CWtoCW As Boolean)
         Dim instancesA As New Dictionary(Of String, clsInstance)
         For Each objInstance As clsInstance In BoardA.GetAllInstances(False)
             If IgnoreFiltered AndAlso (objInstance.IsFilteredOut OrElse objInstance.parentComponent IsNot Nothing AndAlso objInstance.parentComponent.IsFilteredOut) Then Continue For
@@ -136,9 +139,10 @@ Public Class clsCWCompare
             seen.Add(key)
             Dim objOld As clsInstance = Nothing
             If Not instancesA.TryGetValue(key, objOld) Then
-                objInstance.Changed = CW_CH_ADDED
+                objInstance.Changed = If(CWtoCW, CW_CH_DELETED, CW_CH_ADDED)
             ElseIf Not SamePlace(objOld, objInstance) Then
                 objInstance.Changed = CW_CH_MOVED
+                If CWtoCW Then objInstance.dLocation = Offset(objOld, objInstance)
             Else
                 objInstance.Changed = clsInstance.InstanceChanged.NoChange
             End If
@@ -147,7 +151,7 @@ Public Class clsCWCompare
         Next
 
         ' Instances only in A are added to the result, under a component of the same name and
-        ' part number (made when the result has none), marked deleted.
+        ' part number (made when the result has none), marked deleted (added, CWtoCW).
         For Each kv As KeyValuePair(Of String, clsInstance) In instancesA
             If seen.Contains(kv.Key) Then Continue For
             Dim objOldComponent As clsBaseComponent = kv.Value.parentComponent
@@ -165,10 +169,17 @@ Public Class clsCWCompare
             End If
             Dim objDeleted As clsInstance = kv.Value.CopyOf()
             objDeleted.parentComponent = objComponent
-            objDeleted.Changed = CW_CH_DELETED
+            objDeleted.Changed = If(CWtoCW, CW_CH_ADDED, CW_CH_DELETED)
             Append(objComponent.Instances, objDeleted)
         Next
     End Sub
+
+    ''' <summary>How far an instance lies in A from where it lies in B (A's place less B's), and on top when it
+    ''' came to the top side in B.</summary>
+    Private Shared Function Offset(ByVal InstA As clsInstance, ByVal InstB As clsInstance) As clsLocation
+        Return New clsLocation With {.Xpos = InstA.Xpos - InstB.Xpos, .Ypos = InstA.Ypos - InstB.Ypos, .Zpos = InstA.Zpos - InstB.Zpos,
+                                     .Rotation = InstA.Rotation - InstB.Rotation, .OnTop = InstB.OnTop AndAlso Not InstA.OnTop}
+    End Function
 
     ''' <summary>Marks the entities of a list of the result against those of A, matched by type and
     ''' name: added or moved (other position or side); the entities only in A are appended marked
@@ -229,7 +240,7 @@ Public Class clsCWCompare
         ' ends up there.
         Dim objTarget As clsBoard = FirstBoard(If(IntoA, objA, objB))
         If objTarget Is Nothing Then Return False
-        Dim present As Boolean = If(IntoA, objChange.Changed <> CW_CH_DELETED, objChange.Changed <> CW_CH_ADDED)
+        Dim present As Boolean = If(IntoA, objChange.Changed <> CW_CH_ADDED, objChange.Changed <> CW_CH_DELETED)
         Dim objExisting As clsInstance = FindInstance(objTarget, objChange)
 
         If Not present Then
@@ -242,12 +253,12 @@ Public Class clsCWCompare
                 objTargetComponent.Instances = New clsInstance() {}
                 objTarget.AddExistingComponent(objTargetComponent)
             End If
-            Dim objNew As clsInstance = If(IntoA, objChange.CopyOf(), FindInstance(FirstBoard(objA), objChange).CopyOf())
+            Dim objNew As clsInstance = FindInstance(FirstBoard(If(IntoA, objB, objA)), objChange).CopyOf()
             objNew.parentComponent = objTargetComponent
             objNew.Changed = clsInstance.InstanceChanged.NoChange
             Append(objTargetComponent.Instances, objNew)
         Else
-            Dim objSource As clsInstance = If(IntoA, objChange, FindInstance(FirstBoard(objA), objChange))
+            Dim objSource As clsInstance = FindInstance(FirstBoard(If(IntoA, objB, objA)), objChange)
             If objSource Is Nothing Then Return False
             objExisting.Xpos = objSource.Xpos
             objExisting.Ypos = objSource.Ypos

@@ -228,6 +228,9 @@ Public Class HostJobsTests
         Click("btnCompare")
         Dim Rows As List(Of ListViewItem) = Main.lvResults.Items.Cast(Of ListViewItem)().Where(Function(r) r.SubItems(1).Text <> "").ToList()
         Assert.Equal({"R1", "R2"}, Rows.Select(Function(r) r.Text).OrderBy(Function(t) t))
+        ' Each row names the difference where it is, a move by its offset, in the second board's view.
+        Assert.Equal("R2 deleted in after", Rows.Single(Function(r) r.Text = "R2").SubItems(1).Text)
+        Assert.Equal("X: 5mm. , Y: 2mm. ", Rows.Single(Function(r) r.Text = "R1").SubItems(2).Text)
         ' The move is merged into the first board; the removal stays listed.
         Rows.Single(Function(r) r.Text = "R1").Selected = True
         CloseDialogs(Sub() Main.mnuUpdate1.PerformClick())

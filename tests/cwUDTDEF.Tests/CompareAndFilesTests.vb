@@ -37,8 +37,10 @@ Public Class CompareAndFilesTests
         Dim objResult As clsBoard = objCompare.objResults.objECAD.Boards(0)
         Assert.Equal(clsInstance.InstanceChanged.NoChange, objResult.GetInstanceByRefDes("R1").Changed)
         Assert.Equal(CW_CH_MOVED, objResult.GetInstanceByRefDes("R2").Changed)
-        Assert.Equal(CW_CH_DELETED, objResult.GetInstanceByRefDes("R3").Changed)
-        Assert.Equal(CW_CH_ADDED, objResult.GetInstanceByRefDes("R4").Changed)
+        ' Read from A's side: R3 only in A, R4 only in B, R2 1 mm further in B.
+        Assert.Equal(CW_CH_ADDED, objResult.GetInstanceByRefDes("R3").Changed)
+        Assert.Equal(CW_CH_DELETED, objResult.GetInstanceByRefDes("R4").Changed)
+        Assert.Equal(-1.0, objResult.GetInstanceByRefDes("R2").dLocation.Xpos)
         Assert.Equal("A", objCompare.GetobjAName())
 
         ' Merging the move into A moves A's R2 and clears the difference.
