@@ -165,7 +165,7 @@ namespace SolidWorks.Interop.sldworks
             doc.PathName = Path.GetFullPath(path);
             doc.ReadOnly = new FileInfo(path).IsReadOnly;
             doc.Dirty = false;
-            if (activate) SetActive(doc);
+            if (activate && GetDocumentVisible(type.Value)) SetActive(doc);
             DocumentLoadNotify2?.Invoke(doc.Title, doc.PathName);
             FileOpenPostNotify?.Invoke(doc.PathName);
             return doc;
@@ -182,7 +182,8 @@ namespace SolidWorks.Interop.sldworks
                 if (doc == null) return null;
             }
             if (!string.IsNullOrEmpty(configuration)) doc.ShowConfiguration(configuration);
-            SetActive(doc);
+            // A document of a type set invisible (DocumentVisible) opens hidden: neither active nor shown in a window.
+            if (GetDocumentVisible(doc.GetType())) SetActive(doc);
             return doc;
         }
 
@@ -246,6 +247,9 @@ namespace SolidWorks.Interop.sldworks
             Documents.Remove(doc);
             doc.RaiseDestroy();
             if (active == doc) SetActive(Documents.LastOrDefault(d => d.InWindow));
+            // The documents an assembly loaded for its components close with it, unless shown in a window or used by another open assembly.
+            foreach (var m in ((doc as AssemblyDoc)?.Components.Select(c => c.Model) ?? Enumerable.Empty<ModelDoc2>()).Distinct().ToList())
+                if (!m.InWindow && Documents.Contains(m) && !Documents.OfType<AssemblyDoc>().Any(a => a.Components.Any(c => c.Model == m))) { Documents.Remove(m); m.RaiseDestroy(); }
         }
 
         public void QuitDoc(string name) { CloseDoc(name); }

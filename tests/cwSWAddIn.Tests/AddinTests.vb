@@ -6,7 +6,7 @@ Imports SolidWorks.Interop.swpublished
 ''' <summary>
 ''' The add-in on the host stand-in, whose licence call always refuses. What lies behind the licence
 ''' is called directly. Boards are small IDF pairs written by the test: R1 and R2 of one resistor
-''' package and J1 of a connector on a 100 x 50 mm board.
+''' package, C1 of a capacitor and J1 of a connector on a 100 x 50 mm board.
 ''' </summary>
 Public Class AddinTests
     Implements IDisposable
@@ -22,6 +22,8 @@ Public Class AddinTests
         clsOptions.Instance.ShowSetupWizard = False
         ' Where the host is installed: the main window warns and falls back without it.
         clsOptions.Instance.CADExecPath = GetType(SldWorks).Assembly.Location
+        ' A library of the tests' own: the one in the machine's folder keeps parts from earlier runs.
+        clsLocalOptions.Instance.DatabasePath = Directory.CreateDirectory(Path.Combine(Folder, "library")).FullName & Path.DirectorySeparatorChar
     End Sub
 
     Public Sub New()
@@ -55,11 +57,12 @@ Public Class AddinTests
         File.WriteAllText(Path.Combine(Dir, Name & ".emp"), String.Join(vbLf,
             ".HEADER", "LIBRARY_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", ".END_HEADER",
             ".ELECTRICAL", "RES R-10K MM 1", "0 0 0 0", "0 2.5 0 0", "0 2.5 1.3 0", "0 0 1.3 0", "0 0 0 0", ".END_ELECTRICAL",
+            ".ELECTRICAL", "CAP C-1U MM 1", "0 0 0 0", "0 2.5 0 0", "0 2.5 1.3 0", "0 0 1.3 0", "0 0 0 0", ".END_ELECTRICAL",
             ".MECHANICAL", "CONN J-2 MM 8", "0 0 0 0", "0 5 0 0", "0 5 2.5 0", "0 0 2.5 0", "0 0 0 0", ".END_MECHANICAL"))
         File.WriteAllText(Path.Combine(Dir, Name & ".emn"), String.Join(vbLf,
             ".HEADER", "BOARD_FILE 3.0 ""Tester 1"" 2026/12/15.01:00:00 1", Name & " MM", ".END_HEADER",
             ".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 100 0 0", "0 100 50 0", "0 0 50 0", "0 0 0 0", ".END_BOARD_OUTLINE",
-            ".PLACEMENT", "RES R-10K R1", "20 20 0 0 TOP PLACED", "RES R-10K R2", "40 20 0 0 TOP PLACED",
+            ".PLACEMENT", "RES R-10K R1", "20 20 0 0 TOP PLACED", "RES R-10K R2", "40 20 0 0 TOP PLACED", "CAP C-1U C1", "50 20 0 0 TOP PLACED",
             "CONN J-2 J1", "70 30 0 0 TOP PLACED", ".END_PLACEMENT"))
         Return Path.Combine(Dir, Name & ".emn")
     End Function
@@ -108,7 +111,7 @@ Public Class AddinTests
         Assert.Equal({"alpha.sldasm", "beta.sldasm"}, saved.Select(Function(f) Path.GetFileName(f)))
         For Each asm As String In saved
             Dim components = File.ReadAllLines(asm).Where(Function(l) l.StartsWith("COMPONENT")).ToList()
-            Assert.Equal(4, components.Count)
+            Assert.Equal(5, components.Count)
         Next
     End Sub
 
@@ -116,8 +119,12 @@ Public Class AddinTests
     Public Sub ASecondBatchInTheSameHostSessionBuildsItsBoardsToo()
         Dim out As String = Path.Combine(Folder, "twice-out")
         Build(WriteBoard(Path.Combine(Folder, "first"), "delta"), out)
-        Dim saved() As String = Build(WriteBoard(Path.Combine(Folder, "second"), "epsilon"), out)
-        Assert.Equal({"delta.sldasm", "epsilon.sldasm"}, saved.Select(Function(f) Path.GetFileName(f)))
+        ' The second batch's boards reuse the part files the first built.
+        Dim second As String = Path.Combine(Folder, "second")
+        WriteBoard(second, "epsilon")
+        WriteBoard(second, "zeta")
+        Dim saved() As String = Build(second, out)
+        Assert.Equal({"delta.sldasm", "epsilon.sldasm", "zeta.sldasm"}, saved.Select(Function(f) Path.GetFileName(f)))
     End Sub
 
     <Fact>
@@ -135,7 +142,7 @@ Public Class AddinTests
         handler.OnComboboxSelectionChanged(12, 1) ' joined by "-"
         handler.OnButtonPress(13) ' annotate
         Dim notes As List(Of String) = CType(App.ActiveDoc, ModelDoc2).Notes.Select(Function(n) n.GetText()).ToList()
-        Assert.Equal({"J1-J1", "R1-R1", "R2-R2"}, notes.OrderBy(Function(n) n))
+        Assert.Equal({"C1-C1", "J1-J1", "R1-R1", "R2-R2"}, notes.OrderBy(Function(n) n))
         handler.OnButtonPress(14) ' delete
         Assert.Empty(CType(App.ActiveDoc, ModelDoc2).Notes)
     End Sub
