@@ -46,12 +46,12 @@ Partial Public Class clsSWFunc
 
     Public Sub DetachAssyEventHandler(ByVal modDoc As ModelDoc2)
         ' Hashtable returns Nothing for an unknown key, and Remove ignores a missing one, so
-        ' detaching an untracked document does nothing. Afterwards AssyEventHandler is Nothing
-        ' until the next assembly is attached, even if others stay open.
+        ' detaching an untracked document does nothing. Afterwards AssyEventHandler is that of
+        ' the active assembly, or Nothing when no tracked assembly is active.
         AssyEventHandler = openAssyDocs.Item(modDoc)
         openAssyDocs.Remove(modDoc)
         modDoc = Nothing
-        AssyEventHandler = Nothing
+        AssyEventHandler = If(objSWApp.ActiveDoc Is Nothing, Nothing, openAssyDocs.Item(objSWApp.ActiveDoc))
     End Sub
 
     Public Sub DetachPartEventHandler(ByVal modDoc As ModelDoc2)
@@ -122,9 +122,11 @@ Partial Public Class clsSWFunc
                 objExpWizard.ShowWarningIfInterupted()
             End If
         End If
-        ' When no document is active, objSWModel keeps the previous document.
+        ' When no document is active, objSWModel keeps the previous document. Component info
+        ' follows the active assembly.
         If Not objSWApp.ActiveDoc Is Nothing Then
             objSWModel = objSWApp.ActiveDoc
+            If openAssyDocs.Contains(objSWModel) Then AssyEventHandler = openAssyDocs.Item(objSWModel)
         End If
     End Function
 

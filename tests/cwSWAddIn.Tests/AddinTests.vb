@@ -147,4 +147,32 @@ Public Class AddinTests
         Assert.Empty(CType(App.ActiveDoc, ModelDoc2).Notes)
     End Sub
 
+    <Fact>
+    Public Sub ComponentInfoShowsTheSelectedComponentOfTheActiveAssembly()
+        Dim boards As String = Path.Combine(Folder, "info")
+        WriteBoard(boards, "alpha")
+        WriteBoard(boards, "beta")
+        Dim saved() As String = Build(boards, Path.Combine(Folder, "info-out"))
+        App.OpenDoc(saved(0), 2)
+        App.OpenDoc(saved(1), 2)
+        Assert.Contains("R1", ComponentInfo("RES-1"))
+        App.ActivateDoc(saved(0))
+        Assert.Contains("J1", ComponentInfo("alpha_CONN-1"))
+        App.CloseDoc(saved(1))
+        Assert.Contains("C1", ComponentInfo("CAP-1"))
+    End Sub
+
+    ''' <summary>Closes the Component info window, selects the component of the active assembly and asks for its
+    ''' Component info; returns the texts the window shows.</summary>
+    Private Function ComponentInfo(ByVal Name As String) As String()
+        Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Name = "frmSWProperties").ToList().ForEach(Sub(f) f.Close())
+        CType(CType(App.ActiveDoc, AssemblyDoc).GetComponentByName(Name), Component2).Select2(False, 0)
+        Addin.ComponentInfo_Item()
+        Return Shown(Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Name = "frmSWProperties"))
+    End Function
+
+    Private Shared Function Shown(ByVal Parent As Control) As String()
+        Return Parent.Controls.Cast(Of Control)().Where(Function(c) c.Visible).SelectMany(Function(c) If(TypeOf c Is TextBox, {c.Text}, Shown(c))).ToArray()
+    End Function
+
 End Class
