@@ -13,6 +13,7 @@ Public Class EdmdJobsTests
     Private ReadOnly Shared_ As String = Path.Combine(Folder, "shared-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly Main As frmCWMain
     Private Shared ReadOnly App As Object
+    Private ReadOnly SharedLibrary As String = clsLocalOptions.Instance.DatabasePath
 
     Shared Sub New()
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Folder)
@@ -25,6 +26,9 @@ Public Class EdmdJobsTests
         Directory.CreateDirectory(Shared_)
         clsOptions.Instance.EDMDSharedFolder = Shared_
         clsOptions.Instance.UseEDMD = True
+        ' A library of the test's own: the one in the machine's folder keeps parts and messages from earlier runs.
+        clsLocalOptions.Instance.DatabasePath = Directory.CreateDirectory(Path.Combine(Shared_ & "-library")).FullName & Path.DirectorySeparatorChar
+        belbeLor.clsLibrary.Instance().SetupCWLibrary()
         swCADFunc.clsSWFunc.CreateInstance(App)
         Main = New frmCWMain()
         Main.Show()
@@ -42,6 +46,8 @@ Public Class EdmdJobsTests
         CloseDialogs(Sub() Main.Close())
         Main.Dispose()
         Messaging.GetMethod("Stop").Invoke(Nothing, Nothing)
+        clsLocalOptions.Instance.DatabasePath = SharedLibrary
+        belbeLor.clsLibrary.Instance.SetupCWLibrary()
     End Sub
 
     Private Function Child() As frmCWChild
