@@ -93,6 +93,9 @@ Partial Public Class frmMain
     ' Lets the form paint before the list build blocks the UI thread.
     Application.DoEvents()
 
+    Call clsSWFunc.Instance().GetSW3DExperienceState()
+    Call clsSWFunc.Instance().GetComponentTableName()
+
     ' After the database location changes the library is set up again, and file paths are not
     ' checked on this build.
     If objDatabase.DBLocationChanged Then
@@ -101,9 +104,6 @@ Partial Public Class frmMain
     Else
       Call BuildComponentList(clsOptions.Instance.ComponentLibrayIntegrity)
     End If
-
-    Call clsSWFunc.Instance().GetSW3DExperienceState()
-    Call clsSWFunc.Instance().GetComponentTableName()
 
     Call SetCustomPropertyControls()
 

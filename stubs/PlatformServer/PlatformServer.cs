@@ -208,15 +208,20 @@ namespace PlatformServer
                 return Products(((JArray)body["ItemRequestModels"]).Select(r => CreateEngItem(r, session)).ToList());
             if (method == "GET" && path == items + "/search")
                 return Products(SearchEngItems(query["$searchStr"]).ToList());
+            if ((rest = Under(path, items)) != null && rest.Length == 1 && method == "GET")
+                return Products(new List<EngItem> { Find(_engItems, rest[0]) });
             if ((rest = Under(path, items)) != null && rest.Length == 2 && rest[1] == "dseng:EngInstance" && method == "POST")
             {
                 var parent = Find(_engItems, rest[0]);
                 var placed = new List<string>();
                 foreach (var instance in (JArray)body["Instances"])
                 {
-                    var child = Find(_engItems, (string)instance["ReferencedObject"]?["Identifier"]);
-                    parent.Instances.Add(child.Id);
-                    placed.Add(child.Id);
+                    // An item, or a document (a part saved by the CAD host).
+                    string child = (string)instance["ReferencedObject"]?["Identifier"];
+                    if (!_documents.ContainsKey(child ?? ""))
+                        child = Find(_engItems, child).Id;
+                    parent.Instances.Add(child);
+                    placed.Add(child);
                 }
                 parent.Modified = DateTime.Now;
                 return new JObject { ["TotalItems"] = placed.Count, ["PhysicalProducts"] = new JArray(placed.Select(id => new JObject { ["ID"] = id })) };
@@ -564,7 +569,8 @@ namespace PlatformServer
                 ["Description"] = Description,
                 ["Owner"] = Owner,
                 ["LastModifiedDateTime"] = Modified,
-                ["CollabSpace"] = CollabSpace
+                ["CollabSpace"] = CollabSpace,
+                ["Instances"] = new JArray(Instances)
             };
         }
 

@@ -7,6 +7,7 @@ using System.Linq;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using SolidWorks.Interop.swconst;
+using SolidWorks.Interop.SWRoutingLib;
 using SWDSInternalLib;
 
 namespace SolidWorks.Interop.sldworks
@@ -273,10 +274,23 @@ namespace SolidWorks.Interop.sldworks
             return list.Count == 0 ? null : list.ToArray();
         }
 
+        /// <summary>The platform id kept with a file: the open document's, else the one in the file.</summary>
         public string GetFilePLMID(string fileName)
         {
             var doc = Find(fileName);
-            return doc == null ? "" : doc.PLMID;
+            if (doc != null) return doc.PLMID;
+            return File.Exists(fileName) ? DocumentFile.ReadPLMID(fileName) : "";
+        }
+
+        /// <summary>Keeps a platform id with the file at that path: in its open document and in the file; a missing file is
+        /// made an empty assembly of that id (a physical product the platform holds no file of).</summary>
+        internal void KeepPLMID(string path, string id)
+        {
+            string full = Path.GetFullPath(path);
+            var doc = Documents.FirstOrDefault(d => string.Equals(d.PathName, full, StringComparison.OrdinalIgnoreCase));
+            if (doc != null) doc.PLMID = id;
+            if (File.Exists(path)) DocumentFile.WritePLMID(path, id);
+            else DocumentFile.Write(new AssemblyDoc(this, Path.GetFileName(path)) { PLMID = id }, path);
         }
 
         // Attributes
@@ -395,12 +409,33 @@ namespace SolidWorks.Interop.sldworks
             return true;
         }
 
-        // Internal calls for the platform. The sign-in token is never granted, so nothing is saved to a platform.
-        public Token GetToken(string applicationName, object applicationIds) { return null; }
+        // Internal calls for the platform, with the sign-in values of the routing manager.
+        /// <summary>The platform sign-in token: null when the host is not signed in to the platform.</summary>
+        public Token GetToken(string applicationName, object applicationIds)
+        {
+            var login = RoutingComponentManager.SignIn();
+            return login == null ? null : new PlatformToken { Login = login };
+        }
 
+        /// <summary>Saves each file as a new platform document and keeps the document's id with the file; False when the
+        /// token is not one of a sign-in or a file is not saved.</summary>
         public bool SaveFilesOn3dExpPlatformWithoutOpen(Token token, object paths, bool silent)
         {
-            return false;
+            var login = (token as PlatformToken)?.Login;
+            var files = (paths as IEnumerable<string>)?.ToList();
+            if (login == null || files == null || files.Count == 0) return false;
+            foreach (var path in files)
+            {
+                string id = File.Exists(path) ? RoutingComponentManager.SaveOnPlatform(login, path) : "";
+                if (id == "") return false;
+                KeepPLMID(path, id);
+            }
+            return true;
+        }
+
+        private class PlatformToken : Token
+        {
+            internal _cw3DXWebClient.APIHelper.LoginHelper Login;
         }
     }
 

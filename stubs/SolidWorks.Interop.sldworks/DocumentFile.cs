@@ -128,6 +128,21 @@ namespace SolidWorks.Interop.sldworks
             catch (Exception) { return null; }
         }
 
+        public static string ReadPLMID(string path)
+        {
+            try { return Records(path).FirstOrDefault(r => r[0] == "PLMID")?.ElementAtOrDefault(1) ?? ""; }
+            catch (Exception) { return ""; }
+        }
+
+        /// <summary>Sets the file's PLMID record, the rest of the file as it is (a file of another kind is left alone).</summary>
+        public static void WritePLMID(string path, string id)
+        {
+            if (ReadType(path) == null) return;
+            var lines = File.ReadAllLines(path, Encoding.UTF8).Where(l => !l.StartsWith("PLMID\t")).ToList();
+            lines.Insert(1, Line("PLMID", id));
+            File.WriteAllLines(path, lines, Encoding.UTF8);
+        }
+
         public static List<string> ReadHistory(string path)
         {
             try { return Records(path).Where(r => r[0] == "HISTORY").Select(r => r[1]).ToList(); }

@@ -156,7 +156,7 @@ namespace SolidWorks.Interop.sldworks
 
         public CustomPropertyManager CustomPropertyManager(string configuration) { return new CustomPropertyManager(doc, configuration); }
 
-        public object GetRoutingComponentManager() { return new RoutingComponentManager(SaveOpenDocument); }
+        public object GetRoutingComponentManager() { return new RoutingComponentManager(SaveOpenDocument, doc.App.GetFilePLMID, doc.App.KeepPLMID); }
 
         /// <summary>Saves the open document of that path there; False when none is open.</summary>
         private bool SaveOpenDocument(string path)
