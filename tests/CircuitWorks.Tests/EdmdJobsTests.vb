@@ -90,6 +90,10 @@ Public Class EdmdJobsTests
                                            DirectCast(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
                                            Continue For
                                        End If
+                                       If TypeOf f Is frmSaveTo3DExperience Then
+                                           DirectCast(f.Controls.Find("btnSaveTo3dexperince", True)(0), Button).PerformClick()
+                                           Continue For
+                                       End If
                                        ' The change report: saved as CSV (once), then closed.
                                        If TypeOf f Is frmEDMDReport AndAlso SaveAs IsNot Nothing Then
                                            Dim report As Form = f
@@ -209,6 +213,50 @@ Public Class EdmdJobsTests
                 Assert.Equal(ids(0), args(2))
             Finally
                 Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", Nothing)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BuiltModelsSavedOnThePlatformOpenFromTheLibraryAsTheDocumentsTheHostDownloads()
+        Dim users As New Dictionary(Of String, String) From {{"mcad", "ticket-m"}}
+        Dim sharedLibrary As String = clsLocalOptions.Instance.DatabasePath
+        Using server As New PlatformServer.PlatformServer(PlatformServer.PlatformServer.FreePort(), users)
+            server.Start()
+            Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", server.Port.ToString())
+            Try
+                ' Model folders and a library of the test's own.
+                Dim models As String = Directory.CreateDirectory(Path.Combine(Folder, "models-" & Guid.NewGuid().ToString("N"))).FullName & Path.DirectorySeparatorChar
+                For Each p As String In {"BoardPath", "OutlinePath", "ComponentPath", "AssyModelsPath"}
+                    GetType(clsLocalOptions).GetProperty(p).SetValue(clsLocalOptions.Instance, models)
+                Next
+                clsLocalOptions.Instance.DatabasePath = models
+                belbeLor.clsLibrary.Instance().SetupCWLibrary()
+                SignIn("mcad", "ticket-m")
+                OpenBaseline("saved")
+                ' Build Model, then Save in the save-to-platform dialog.
+                CloseDialogs(Sub() Click("btnToCAD"))
+                Dim part As String = Path.Combine(models, "RES" & clsOptions.Instance.CADPartExt)
+                Dim res As clsComponent = belbeLor.clsLibrary.Instance().GetAllComponents(False).Single(Function(c) c.Name = "RES")
+                Assert.NotEqual("", res.swDocID)
+                ' Opened from the library, the models closed in the host: the host downloads the document of that id into its cache and opens it.
+                App.CloseAllDocuments(True)
+                Using library As New cwLibrary.frmMain()
+                    library.Show()
+                    Application.DoEvents()
+                    Dim list As ListView = GetType(cwLibrary.frmMain).GetProperty("ComponentList", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(library)
+                    list.SelectedItems.Clear()
+                    list.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "RES").Selected = True
+                    GetType(cwLibrary.frmMain).GetMethod("OpenComponent", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(library, Nothing)
+                End Using
+                Dim opened As String = CType(App.ActiveDoc, SolidWorks.Interop.sldworks.ModelDoc2).GetPathName()
+                Assert.NotEqual(part, opened)
+                Assert.Equal(res.swDocID, App.GetFilePLMID(opened))
+                Assert.Equal(File.ReadAllText(part), File.ReadAllText(opened))
+            Finally
+                Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", Nothing)
+                clsLocalOptions.Instance.DatabasePath = sharedLibrary
+                belbeLor.clsLibrary.Instance().SetupCWLibrary()
             End Try
         End Using
     End Sub
