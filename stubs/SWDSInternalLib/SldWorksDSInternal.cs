@@ -4,7 +4,7 @@ namespace SWDSInternalLib
     /// <summary>The application object's internal calls for the web platform.</summary>
     public interface SldWorksDSInternal
     {
-        /// <summary>A sign-in token for a registered application; this host grants none.</summary>
+        /// <summary>A sign-in token for a registered application; null when the host is not signed in to the platform.</summary>
         Token GetToken(string applicationName, object applicationIds);
 
         bool SaveFilesOn3dExpPlatformWithoutOpen(Token token, object paths, bool silent);

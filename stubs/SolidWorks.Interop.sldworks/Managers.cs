@@ -168,11 +168,14 @@ namespace SolidWorks.Interop.sldworks
 
         public string GetPLMID() { return doc.PLMID; }
 
-        /// <summary>There is no platform behind this host: the save is refused.</summary>
+        /// <summary>Saves the document's file as a new platform document, its id kept (GetPLMID); refused when the host is not
+        /// signed in to the platform or the document has no file.</summary>
         public bool SaveTo3DExperience(object options, ref int errors, ref int warnings)
         {
-            errors = 1; warnings = 0;
-            return false;
+            warnings = 0;
+            bool saved = doc.PathName != "" && doc.App.SaveFilesOn3dExpPlatformWithoutOpen(doc.App.GetToken("", null), new[] { doc.PathName }, true);
+            errors = saved ? 0 : 1;
+            return saved;
         }
 
         public object CreateDecal() { return new Decal(); }
