@@ -247,7 +247,7 @@ Public Class EdmdJobsTests
                     Dim list As ListView = GetType(cwLibrary.frmMain).GetProperty("ComponentList", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(library)
                     list.SelectedItems.Clear()
                     list.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "RES").Selected = True
-                    GetType(cwLibrary.frmMain).GetMethod("OpenComponent", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(library, Nothing)
+                    CloseDialogs(Sub() GetType(cwLibrary.frmMain).GetMethod("OpenComponent", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(library, Nothing))
                 End Using
                 Dim opened As String = CType(App.ActiveDoc, SolidWorks.Interop.sldworks.ModelDoc2).GetPathName()
                 Assert.NotEqual(part, opened)
