@@ -297,7 +297,9 @@ Public Class clsECADRevisions
 
     ''' <summary>Accepts or rejects a whole revision. With SetChanges each change it carries takes
     ''' the same decision, and the decision is yet to be synchronised; without, the revision keeps the
-    ''' status its message gave it. Returns False when there is no revision at the index.</summary>
+    ''' status its message gave it. The changes of a revision made on the MCAD side are this side's own
+    ''' proposal and take no decision (Sync would write it as a response to them). Returns False when
+    ''' there is no revision at the index.</summary>
     Public Function AcceptRejectRevision(ByVal RevIndex As Integer, ByVal Accept As Boolean, ByVal SetChanges As Boolean,
                                          ByVal Undo As Boolean, ByVal Notify As Boolean,
                                          Optional ByVal UseNewIDX3Project As Boolean = False, Optional ByVal Reload As Boolean = False,
@@ -306,7 +308,7 @@ Public Class clsECADRevisions
         If objRevision Is Nothing Then Return False
         If Undo Then Return UndoChange(RevIndex)
         If Not SetChanges Then Return True
-        objRevision.SetRevisionStatus(If(Accept, clsRevision.RevisionStatus.Accepted, clsRevision.RevisionStatus.Rejected), SetChanges, UseNewIDX3Project)
+        objRevision.SetRevisionStatus(If(Accept, clsRevision.RevisionStatus.Accepted, clsRevision.RevisionStatus.Rejected), SetChanges AndAlso objRevision.Owner <> clsRevision.RevisionOwner.MCAD, UseNewIDX3Project)
         objRevision.synchronised = False
         Return True
     End Function
