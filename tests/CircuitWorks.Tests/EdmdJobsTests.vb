@@ -266,12 +266,17 @@ Public Class EdmdJobsTests
         Click("btnSentItems")
         Dim sent As DevComponents.AdvTree.AdvTree = GetType(frmCWMain).GetField("_tvProgress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Main)
         Assert.Contains(sent.Nodes.Cast(Of DevComponents.AdvTree.Node)(), Function(n) n.Cells.Cast(Of DevComponents.AdvTree.Cell)().Any(Function(c) c.Text.EndsWith(change)))
+        ' Closed and opened again from its files, the board reads the synchronised change as the MCAD side's: J1 moved.
+        CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
+        CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(Shared_, "round.idx"))))
+        AssertJ1Moved(Child().GetobjRevisions().Revisions(1), clsInstance.InstanceChanged.MOVED)
         ' 4. Build Model marks the synchronised change modelled; Revert MCAD Changes deletes its file, opens revision 0 and builds it.
         CloseDialogs(Sub() Click("btnToCAD"))
         Dim J1X = Function() CType(CType(CType(App.ActiveDoc, SolidWorks.Interop.sldworks.AssemblyDoc).GetComponents(True), Object()).Single(Function(c) c.ComponentReference = "J1").Transform2.ArrayData, Double())(9)
         Assert.Equal(0.06, J1X(), 6)
         Assert.True(RibbonItem(Main.RibbonMain, "btnRevertMCADChanges").Enabled)
-        Assert.Single(CloseDialogs(Sub() Click("btnRevertMCADChanges"), Nothing, DialogResult.Yes))
+        ' It asks whether to revert, and, the build having changed the reopened board, whether to close it.
+        Assert.Equal(2, CloseDialogs(Sub() Click("btnRevertMCADChanges"), Nothing, DialogResult.Yes).Count)
         Assert.Equal({Path.Combine(Shared_, "round.idx")}, SharedFiles())
         Assert.Equal(1, Child().GetobjRevisions().nRevisions)
         Assert.Equal(0.07, J1X(), 6)
