@@ -119,9 +119,9 @@ Public Class clsInstance
         ALL_ACCEPTED = AllAccepted
         AllRejected = Rejected
         ALL_REJECTED = AllRejected
-        Added = 6
+        Added = Accepted
         revAdded = Added
-        Deleted = 7
+        Deleted = Rejected
         revDeleted = Deleted
         AddedRejected = 8
         IS_ADDED_REJECTED = AddedRejected

@@ -449,6 +449,17 @@ namespace EDMD.Tests
         }
 
         [Fact]
+        public void AnAcceptedOrRejectedPartIsWrittenAndReadBackWithThatAnswer()
+        {
+            var item = new EDMDItem();
+            item.SetAccept(clsInstance.RevisionStatus.Accepted, clsRevision.RevisionStatus.Accepted);
+            Assert.Equal("True", item.Accept.Value);
+            Assert.Equal(clsInstance.RevisionStatus.Accepted, item.GetInstanceStatus(null));
+            item.SetAccept(clsInstance.RevisionStatus.Rejected, clsRevision.RevisionStatus.Rejected);
+            Assert.Equal(clsInstance.RevisionStatus.Rejected, item.GetInstanceStatus(null));
+        }
+
+        [Fact]
         public void A3xChangeFileCarriesAMovedPart()
         {
             clsECADRevisions revs = Board(clsBaseComponent.ComponentType.Board_Fill, clsBaseComponent.ComponentType.Component);
