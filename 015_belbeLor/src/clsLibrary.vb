@@ -383,6 +383,8 @@ Public Class clsLibrary
             Dim id As Integer = InsertRow(TableFor(TableName), ComponentValues(Component, Location), If(SetPLMID, If(Component.swDocID, ""), ""))
             If id = 0 Then Return False
             Component.ID = id.ToString
+            ' Its part is the library's now: the component counts as built (a caller modelling it sets its own state after).
+            Component.Buildstatus = clsBaseComponent.enmBuildStatus.Built
             Return True
         Catch ex As Exception
             Return False

@@ -278,17 +278,20 @@ Public Class HostJobsTests
         ' Nothing is left being built (closing the window would ask to stop the build).
         Dim Revisions As clsECADRevisions = Main.MdiChildren.OfType(Of frmCWChild)().Single().GetobjRevisions()
         Assert.Equal(clsECADRevisions.eBuildStage.None, Revisions.BuildStage)
+        Dim MenuItem = Function(Name As String) As ToolStripItem
+                           Tree.ContextMenuStrip.Show(Tree, Point.Empty)
+                           Tree.ContextMenuStrip.Close()
+                           Return Tree.ContextMenuStrip.Items(Name)
+                       End Function
+        ' The built resistor, whose part went into the library, can be disassociated too.
+        Tree.SelectedNode = AllNodes(Tree.Nodes).First(Function(n) n.Text = "RES")
+        Assert.True(MenuItem("mnuDisassociate").Enabled)
 
         ' The connector associated with that part can be disassociated: out of the library, no part, not built.
         ' (In a library of the test's own: the machine's shared one can hold the connector from another run.)
         clsLocalOptions.Instance.DatabasePath = ComponentParts & ".db"
         belbeLor.clsLibrary.Instance.SetupCWLibrary()
         Dim Conn As clsBaseComponent = Revisions.latest.objECAD.Boards(0).Components.Single(Function(c) c.Name = "CONN")
-        Dim MenuItem = Function(Name As String) As ToolStripItem
-                           Tree.ContextMenuStrip.Show(Tree, Point.Empty)
-                           Tree.ContextMenuStrip.Close()
-                           Return Tree.ContextMenuStrip.Items(Name)
-                       End Function
         Tree.SelectedNode = AllNodes(Tree.Nodes).First(Function(n) n.Text = "CONN")
         CloseDialogs(Sub() MenuItem("mnuAssociate").PerformClick(), Part)
         Assert.Equal(Part, Conn.CADPath)
