@@ -226,18 +226,15 @@ Public Class EdmdJobsTests
     <Fact>
     Public Sub BuiltModelsSavedOnThePlatformOpenFromTheLibraryAsTheDocumentsTheHostDownloads()
         Dim users As New Dictionary(Of String, String) From {{"mcad", "ticket-m"}}
-        Dim sharedLibrary As String = clsLocalOptions.Instance.DatabasePath
         Using server As New PlatformServer.PlatformServer(PlatformServer.PlatformServer.FreePort(), users)
             server.Start()
             Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", server.Port.ToString())
             Try
-                ' Model folders and a library of the test's own.
+                ' Model folders of the test's own (its library is, as for every test here).
                 Dim models As String = Directory.CreateDirectory(Path.Combine(Folder, "models-" & Guid.NewGuid().ToString("N"))).FullName & Path.DirectorySeparatorChar
                 For Each p As String In {"BoardPath", "OutlinePath", "ComponentPath", "AssyModelsPath"}
                     GetType(clsLocalOptions).GetProperty(p).SetValue(clsLocalOptions.Instance, models)
                 Next
-                clsLocalOptions.Instance.DatabasePath = models
-                belbeLor.clsLibrary.Instance().SetupCWLibrary()
                 SignIn("mcad", "ticket-m")
                 OpenBaseline("saved")
                 ' Build Model, then Save in the save-to-platform dialog.
@@ -261,8 +258,6 @@ Public Class EdmdJobsTests
                 Assert.Equal(File.ReadAllText(part), File.ReadAllText(opened))
             Finally
                 Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", Nothing)
-                clsLocalOptions.Instance.DatabasePath = sharedLibrary
-                belbeLor.clsLibrary.Instance().SetupCWLibrary()
             End Try
         End Using
     End Sub

@@ -288,9 +288,6 @@ Public Class HostJobsTests
         Assert.True(MenuItem("mnuDisassociate").Enabled)
 
         ' The connector associated with that part can be disassociated: out of the library, no part, not built.
-        ' (In a library of the test's own: the machine's shared one can hold the connector from another run.)
-        clsLocalOptions.Instance.DatabasePath = ComponentParts & ".db"
-        belbeLor.clsLibrary.Instance.SetupCWLibrary()
         Dim Conn As clsBaseComponent = Revisions.latest.objECAD.Boards(0).Components.Single(Function(c) c.Name = "CONN")
         Tree.SelectedNode = AllNodes(Tree.Nodes).First(Function(n) n.Text = "CONN")
         CloseDialogs(Sub() MenuItem("mnuAssociate").PerformClick(), Part)
