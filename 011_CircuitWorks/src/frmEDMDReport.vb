@@ -100,12 +100,17 @@ Public Class frmEDMDReport
         End If
     End Function
 
+    ''' <summary>The decision of the revision whose rows are being added, as the tree shows it.</summary>
+    Private mRevDecision As cwUDTDEF.clsInstance.RevisionStatus
+
     ''' <summary>
     ''' The status as the report shows it. The enumeration gives each of these values several
     ''' names, and Enum.ToString may return any of them (Mono's gives "eRejected"), so the three
-    ''' review states are named here; any other value keeps its ToString text.
+    ''' review states are named here; any other value keeps its ToString text. A change with no
+    ''' decision of its own (a revision made on the MCAD side and accepted) has its revision's.
     ''' </summary>
     Private Function GetStatusText(ByVal status As cwUDTDEF.clsInstance.RevisionStatus) As String
+        If status = cwUDTDEF.clsInstance.RevisionStatus.None Then status = mRevDecision
         Select Case status
             Case cwUDTDEF.clsInstance.RevisionStatus.Pending
                 Return "Pending"
@@ -319,6 +324,14 @@ Public Class frmEDMDReport
                     AddCell(revNode, rev.EDMDChangeFile)
                 End If
                 messageImageIndex = GetMessageImageIndex(rev)
+                ' The revision's own decision, which the tree shows, wins over the fold of its parts'.
+                Select Case rev.GetRevisionStatus(cwOPTDEF.clsOptions.Instance.UseNewIDX3Project)
+                    Case cwUDTDEF.clsRevision.RevisionStatus.Accepted, cwUDTDEF.clsRevision.RevisionStatus.Synchronised
+                        messageImageIndex = 1
+                    Case cwUDTDEF.clsRevision.RevisionStatus.Rejected
+                        messageImageIndex = 2
+                End Select
+                mRevDecision = GetStatusFromImageIndex(messageImageIndex)
                 revNode.Image = ImageList1.Images.Item(messageImageIndex)
                 revNode.Cells(0).Editable = False
                 AddCell(revNode, rev.EDMDResponseFile)

@@ -4,8 +4,9 @@
 ''' change against the first (added, deleted, moved), and the board carries its shape and height
 ''' changes. A difference can then be merged into either design. Between two designs of the
 ''' program (CWtoCW) the compare window reads each instance's change from the first design's side:
-''' added marks an instance only in the first, deleted one only in the second, and a moved
-''' instance's dLocation is its offset (the first's place less the second's).
+''' added marks an instance only in the first, deleted one only in the second. A moved instance's
+''' dLocation is its offset (the first's place less the second's, as the readers give a revision's
+''' move: previous less current).
 ''' </summary>
 Public Class clsCWCompare
 
@@ -142,7 +143,7 @@ Public Class clsCWCompare
                 objInstance.Changed = If(CWtoCW, CW_CH_DELETED, CW_CH_ADDED)
             ElseIf Not SamePlace(objOld, objInstance) Then
                 objInstance.Changed = CW_CH_MOVED
-                If CWtoCW Then objInstance.dLocation = Offset(objOld, objInstance)
+                objInstance.dLocation = Offset(objOld, objInstance)
             Else
                 objInstance.Changed = clsInstance.InstanceChanged.NoChange
             End If

@@ -165,8 +165,11 @@ Public Class clsInstance
     Public AssociatedCADFeature As String = ""
     Public RefDes As String = ""
     Public Owner As InstanceOwner = InstanceOwner.Unknown
-    ''' <summary>Placement of the instance (in compare results: how far it moved).</summary>
+    ''' <summary>How far the instance moved against the previous revision (previous less current), or in
+    ''' compare results against the other board.</summary>
     Public dLocation As New clsLocation
+    ''' <summary>Placement of the instance.</summary>
+    Private m_Location As New clsLocation
     Public EDMDAssemblyID As String = ""
     Public AssembleToName As String = ""
     Public isMechComp As Boolean = False
@@ -188,83 +191,83 @@ Public Class clsInstance
         If Not AssociatedHoles.Contains(HoleIndexIn) Then AssociatedHoles.Add(HoleIndexIn)
     End Sub
 
-    ''' <summary>Same object as dLocation.</summary>
+    ''' <summary>Placement of the instance: Xpos, Ypos, Zpos, Rotation, OnTop, Layer and InstanceHeight.</summary>
     Public ReadOnly Property Location() As clsLocation
         Get
-            Return dLocation
+            Return m_Location
         End Get
     End Property
 
     Public Shadows Property Xpos() As Double
         Get
-            Return dLocation.Xpos
+            Return m_Location.Xpos
         End Get
         Set(ByVal value As Double)
-            dLocation.Xpos = value
+            m_Location.Xpos = value
         End Set
     End Property
 
     Public Shadows Property Ypos() As Double
         Get
-            Return dLocation.Ypos
+            Return m_Location.Ypos
         End Get
         Set(ByVal value As Double)
-            dLocation.Ypos = value
+            m_Location.Ypos = value
         End Set
     End Property
 
     Public Property Zpos() As Double
         Get
-            Return dLocation.Zpos
+            Return m_Location.Zpos
         End Get
         Set(ByVal value As Double)
-            dLocation.Zpos = value
+            m_Location.Zpos = value
         End Set
     End Property
 
     ''' <summary>Absolute Z of the instance in board coordinates (same as Zpos).</summary>
     Public ReadOnly Property ZAbs() As Double
         Get
-            Return dLocation.Zpos
+            Return m_Location.Zpos
         End Get
     End Property
 
     ''' <summary>Rotation in degrees.</summary>
     Public Shadows Property Rotation() As Double
         Get
-            Return dLocation.Rotation
+            Return m_Location.Rotation
         End Get
         Set(ByVal value As Double)
-            dLocation.Rotation = value
+            m_Location.Rotation = value
         End Set
     End Property
 
     ''' <summary>True when the instance sits on the top side of the board.</summary>
     Public Shadows Property OnTop() As Boolean
         Get
-            Return dLocation.OnTop
+            Return m_Location.OnTop
         End Get
         Set(ByVal value As Boolean)
-            dLocation.OnTop = value
+            m_Location.OnTop = value
         End Set
     End Property
 
     ''' <summary>Number of the layer the instance sits on.</summary>
     Public Property Layer() As Integer
         Get
-            Return dLocation.layer
+            Return m_Location.layer
         End Get
         Set(ByVal value As Integer)
-            dLocation.layer = value
+            m_Location.layer = value
         End Set
     End Property
 
     Public Property InstanceHeight() As Double
         Get
-            Return dLocation.instanceHeight
+            Return m_Location.instanceHeight
         End Get
         Set(ByVal value As Double)
-            dLocation.instanceHeight = value
+            m_Location.instanceHeight = value
         End Set
     End Property
 
@@ -314,20 +317,18 @@ Public Class clsInstance
 
     Protected Overrides Sub CopyOwnedState()
         MyBase.CopyOwnedState()
-        Dim objLocation As New clsLocation
-        objLocation.Xpos = dLocation.Xpos
-        objLocation.Ypos = dLocation.Ypos
-        objLocation.Zpos = dLocation.Zpos
-        objLocation.Rotation = dLocation.Rotation
-        objLocation.OnTop = dLocation.OnTop
-        objLocation.layer = dLocation.layer
-        objLocation.instanceHeight = dLocation.instanceHeight
-        dLocation = objLocation
+        dLocation = CopyLocation(dLocation)
+        m_Location = CopyLocation(m_Location)
         AssociatedHoles = New List(Of Integer)(AssociatedHoles)
         compAssociatedChanges = New List(Of Object)(compAssociatedChanges)
         compAssociatedHoles = New List(Of Tuple(Of String, ComponentType))(compAssociatedHoles)
         compAssociatedKeepInKeepOuts = New List(Of Tuple(Of String, ComponentType))(compAssociatedKeepInKeepOuts)
     End Sub
+
+    Private Shared Function CopyLocation(ByVal LocationIn As clsLocation) As clsLocation
+        Return New clsLocation With {.Xpos = LocationIn.Xpos, .Ypos = LocationIn.Ypos, .Zpos = LocationIn.Zpos, .Rotation = LocationIn.Rotation,
+                                     .OnTop = LocationIn.OnTop, .layer = LocationIn.layer, .instanceHeight = LocationIn.instanceHeight}
+    End Function
 
     ''' <summary>A copy that shares no state with this instance; it keeps the same parent.</summary>
     Public Shadows Function CopyOf() As clsInstance

@@ -294,6 +294,7 @@ Public Class EdmdJobsTests
         revs = Child().GetobjRevisions()
         Assert.Equal(2, revs.nRevisions)
         Assert.Equal(clsRevision.RevisionOwner.MCAD, revs.Revisions(1).Owner)
+        AssertJ1Moved(revs.Revisions(1), 10, clsInstance.InstanceChanged.MOVED)
         ' Its parts keep the package's ids, which the change file names.
         Assert.Equal(revs.Revisions(0).objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID), revs.Revisions(1).objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID))
         Assert.True(RibbonItem(Main.RibbonMain, "btnSync").Enabled)
@@ -312,7 +313,7 @@ Public Class EdmdJobsTests
         ' Closed and opened again from its files, the board reads the synchronised change as the MCAD side's: J1 moved.
         CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
         CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(Shared_, "round.idx"))))
-        AssertJ1Moved(Child().GetobjRevisions().Revisions(1), clsInstance.InstanceChanged.MOVED)
+        AssertJ1Moved(Child().GetobjRevisions().Revisions(1), 10, clsInstance.InstanceChanged.MOVED)
         ' 4. Build Model marks the synchronised change modelled; Revert MCAD Changes deletes its file, opens revision 0 and builds it.
         CloseDialogs(Sub() Click("btnToCAD"))
         Dim J1X = Function() CType(CType(CType(App.ActiveDoc, SolidWorks.Interop.sldworks.AssemblyDoc).GetComponents(True), Object()).Single(Function(c) c.ComponentReference = "J1").Transform2.ArrayData, Double())(9)
@@ -328,7 +329,7 @@ Public Class EdmdJobsTests
         ' Opened again from its files, the board shows the change as received, its decision not yet sent.
         CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
         CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(Shared_, "round.idx"))))
-        AssertJ1Moved(Child().GetobjRevisions().Revisions(1), clsInstance.InstanceChanged.MOVED)
+        AssertJ1Moved(Child().GetobjRevisions().Revisions(1), 15, clsInstance.InstanceChanged.MOVED)
         Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes), Function(n) n.Text = cwLanguage.clsLanguage.langStr(1313) & " 1 (" & cwLanguage.clsLanguage.langStr(1350) & ")")
     End Sub
 
@@ -380,7 +381,7 @@ Public Class EdmdJobsTests
                    End Sub
         ' The 3.0 reader marks a part it found in the earlier revision Changed; in some runs under Mono (where the
         ' reader's serializer fails on a second version and it retries) J1 comes back marked moved. Either reads as moved.
-        AssertJ1Moved(Child().GetobjRevisions().Revisions(n), clsInstance.InstanceChanged.Changed, clsInstance.InstanceChanged.MOVED)
+        AssertJ1Moved(Child().GetobjRevisions().Revisions(n), 15, clsInstance.InstanceChanged.Changed, clsInstance.InstanceChanged.MOVED)
         menu("mnuAcceptChange")
         Assert.Equal(cwLanguage.clsLanguage.langStr(1313) & " " & n & " (" & cwLanguage.clsLanguage.langStr(1372) & ")", node().Text)
         menu("mnuUndoChange")
@@ -396,11 +397,16 @@ Public Class EdmdJobsTests
         Assert.Contains("""Rejected""", File.ReadAllLines(csv).Single(Function(l) l.StartsWith(""""",""J1""")))
     End Sub
 
-    ''' <summary>In the revision J1 reads as moved, and no part as added.</summary>
-    Private Shared Sub AssertJ1Moved(ByVal Rev As clsRevision, ByVal ParamArray Moved() As clsInstance.InstanceChanged)
+    ''' <summary>In the revision J1 reads as moved by DX in X (previous less current), no other part moved, and no part
+    ''' as added.</summary>
+    Private Shared Sub AssertJ1Moved(ByVal Rev As clsRevision, ByVal DX As Double, ByVal ParamArray Moved() As clsInstance.InstanceChanged)
         Dim instances As List(Of clsInstance) = Rev.objECAD.Boards(0).Components.SelectMany(Function(c) c.Instances).ToList()
         Assert.Contains(instances.Single(Function(i) i.RefDes = "J1").Changed, Moved)
         Assert.DoesNotContain(instances, Function(i) i.Changed = clsInstance.InstanceChanged.ADDED)
+        For Each i As clsInstance In instances
+            Assert.Equal(If(i.RefDes = "J1", DX, 0), i.dLocation.Xpos, 6)
+            Assert.Equal(0, i.dLocation.Ypos, 6)
+        Next
     End Sub
 
     Private Sub Click(ByVal Name As String)
