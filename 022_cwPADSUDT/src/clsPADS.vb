@@ -589,6 +589,7 @@ Public Class clsPADS
                             objExtrusion.Name = clsLanguage.langStr(939)
                             objExtrusion.zMinDef = clsExtrusion.enmZdefinition.cwBack
                             objExtrusion.zMaxDef = clsExtrusion.enmZdefinition.cwTop
+                            objExtrusion.zMax = objBoard.Height
                         Else
                             nCutouts += 1
                             objExtrusion.ExtrudeType = clsExtrusion.enmExtrudeType.cwCutout

@@ -367,6 +367,7 @@ Public Class clsIDF4UDT
                 objExtrusion.zMaxDef = clsExtrusion.enmZdefinition.cwTop
                 objExtrusion.zMinLayer = 0
                 objExtrusion.zMaxLayer = 0
+                objExtrusion.zMax = objBoard.Height
             End If
         Next
 

@@ -159,6 +159,18 @@ Public Class HostJobsTests
     End Sub
 
     <Fact>
+    Public Sub BuildModelExtrudesAPadsBoardToItsThickness()
+        ' A 100 x 50 mm PADS board 62.5 mil thick, in mils.
+        Dim Board As String = Path.Combine(Folder, "pads.asc")
+        File.WriteAllText(Board, String.Join(vbLf, "!PADS-POWERPCB-V2007.0-MILS! DESIGN DATABASE ASCII FILE 1.0", "*PCB*", "UNITS 0", "BOARD_THICKNESS 62.5",
+                                             "*LINES*", "BOARD BOARD 0 0 1 0", "CLOSED 5 10 0 0", "0 0", "4000 0", "4000 2000", "0 2000", "0 0", "*END*"))
+        Assert.True(Main.OpenECADFile(Board))
+        Click("btnToCAD")
+        Dim BoardPart As String = Records(SaveAssembly("pads"), "COMPONENT").Single(Function(r) r(4) = "")(1)
+        Assert.Equal({"1 0.0015875"}, Records(BoardPart, "EXTRUDE").Select(Function(r) $"{r(1)} {r(2)}"))
+    End Sub
+
+    <Fact>
     Public Sub BuildModelRecordsEachComponentsPackageAndPartNumberInItsAttribute()
         Main.OpenECADFile(WriteCutoutBoard("attributes"))
         Click("btnToCAD")
