@@ -198,12 +198,14 @@ Public Class clsInstance
         End Get
     End Property
 
+    ''' <summary>A hole's instance is its centre: the hole's own Xpos and Ypos, which the build reads, follow it.</summary>
     Public Shadows Property Xpos() As Double
         Get
             Return m_Location.Xpos
         End Get
         Set(ByVal value As Double)
             m_Location.Xpos = value
+            If TypeOf parentComponent Is clsHole Then parentComponent.Xpos = value
         End Set
     End Property
 
@@ -213,6 +215,7 @@ Public Class clsInstance
         End Get
         Set(ByVal value As Double)
             m_Location.Ypos = value
+            If TypeOf parentComponent Is clsHole Then parentComponent.Ypos = value
         End Set
     End Property
 
