@@ -7,10 +7,7 @@ Imports cwUDTDEF
 Partial Public Class frmOptions
 
     ''' <summary>The entity types of the colour list, by the names shown in its first column.</summary>
-    Private Shared ReadOnly ColourListTypes() As String = {"Board", "BoardOutline", "OtherOutline", "Component", "Pin",
-        "PlatedHole", "NonPlatedHole", "eViaHole", "Pad", "Trace", "FilledArea", "RouteKeepIn", "RouteKeepOut",
-        "CompKeepIn", "CompKeepOut", "CompGroup", "HoleKeepOut", "TraceKeepOut", "ViaKeepOut", "SilkKeepOut",
-        "TestPointKeepOut", "SoldermaskKeepOut"}
+    Private Shared ReadOnly ColourListTypes() As String = clsFeature.ListedTypes
 
     Private ReadOnly ColourDialog As New ColorDialog With {.FullOpen = True}
 
