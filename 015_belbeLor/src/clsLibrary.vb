@@ -438,9 +438,9 @@ Public Class clsLibrary
     ''' <summary>
     ''' Looks the component up in the library by name and part number (with MatchSubstring, part numbers that contain
     ''' it). Found, UpdateFromLibrary gives the component the library's ID, part file, configuration, orientation,
-    ''' reference designator prefix, offsets and platform id (through the export wizard it keeps its own part file);
-    ''' found with AddToLibrary alone, the library takes the component's values. Not found, AddToLibrary adds a
-    ''' component that has a part file. MatchedLibrary tells whether an entry was found.
+    ''' reference designator prefix, offsets and platform id (through the export wizard it keeps its own part file)
+    ''' and marks it built; found with AddToLibrary alone, the library takes the component's values. Not found,
+    ''' AddToLibrary adds a component that has a part file. MatchedLibrary tells whether an entry was found.
     ''' </summary>
     Public Function IsComponentInLibrary(Component As clsBaseComponent, Optional AddToLibrary As Boolean = False, Optional UpdateFromLibrary As Boolean = True, Optional MatchSubstring As Boolean = False, Optional ByRef MatchedLibrary As Boolean = False, Optional ThroughExportWizard As Boolean = False) As Boolean
         MatchedLibrary = False
@@ -472,6 +472,8 @@ Public Class clsLibrary
             Component.Shape.Rotation = found.Shape.Rotation
             Component.Shape.Zpos = found.Shape.Zpos
             If found.swDocID <> "" Then Component.swDocID = found.swDocID
+            ' Its part is the library's: the component counts as built, as for one just added.
+            Component.Buildstatus = clsBaseComponent.enmBuildStatus.Built
             Dim comp As clsComponent = TryCast(Component, clsComponent)
             If comp IsNot Nothing Then
                 comp.CADConfig = found.CADConfig

@@ -266,7 +266,8 @@ Public Class HostJobsTests
 
     <Fact>
     Public Sub BuildInCadFromTheTreeBuildsThePartOfTheSelectedComponentAndDisassociateUndoesAnAssociation()
-        Main.OpenECADFile(WriteBoard("one"))
+        Dim Board As String = WriteBoard("one")
+        Main.OpenECADFile(Board)
         Dim Tree As TreeView = Descendants(Main.MdiChildren.OfType(Of frmCWChild)().Single().ctlUDTTree).OfType(Of TreeView)().First(Function(t) t.Visible)
         Tree.SelectedNode = AllNodes(Tree.Nodes).First(Function(n) n.Text.Contains("R1"))
         Dim Menu As ToolStripItem = Tree.ContextMenuStrip.Items("mnuBuildinCAD")
@@ -297,6 +298,18 @@ Public Class HostJobsTests
         CloseDialogs(Sub() Disassociate.PerformClick())
         Assert.Equal("", Conn.CADPath)
         Assert.False(MenuItem("mnuDisassociate").Enabled)
+
+        ' Opened again, the board's resistor is found in the library: it can be disassociated, which takes it out.
+        CloseDialogs(Sub() Main.MdiChildren.OfType(Of frmCWChild)().Single().Close())
+        Main.OpenECADFile(Board)
+        Tree = Descendants(Main.MdiChildren.OfType(Of frmCWChild)().Single().ctlUDTTree).OfType(Of TreeView)().First(Function(t) t.Visible)
+        Dim Res As clsBaseComponent = Main.MdiChildren.OfType(Of frmCWChild)().Single().GetobjRevisions().latest.objECAD.Boards(0).Components.Single(Function(c) c.Name = "RES")
+        Tree.SelectedNode = AllNodes(Tree.Nodes).First(Function(n) n.Text = "RES")
+        Disassociate = MenuItem("mnuDisassociate")
+        Assert.True(Disassociate.Enabled)
+        CloseDialogs(Sub() Disassociate.PerformClick())
+        Assert.Equal("", Res.CADPath)
+        Assert.False(belbeLor.clsLibrary.Instance.IsComponentInLibrary(Res))
     End Sub
 
     <Fact>
