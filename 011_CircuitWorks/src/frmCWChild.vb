@@ -902,9 +902,10 @@ Public Class frmCWChild
             End If
          End If
          If IsInLib = True And Not FileName = "" Then
+            Dim InLibrary As Boolean = objDatabase.IsComponentInLibrary(component, False, True, False, False, False)
             component.CADPath = FileName
             component.swDocID = DocID
-            If objDatabase.IsComponentInLibrary(component, False, True, False, False, False) Then
+            If InLibrary Then
                'update component
                IsInLib = objDatabase.UpdateComponent(component.ID, component, "", "", False)
             Else

@@ -375,12 +375,12 @@ Public Class clsLibrary
 
     ''' <summary>
     ''' Adds a component to the table (empty: the current mode's), its file taken to lie in Location (empty: its own
-    ''' folder). In the platform table the row keeps, with SetPLMID, the component's platform id, else (or while it has
-    ''' none) "Temp": not yet saved on the platform. The component gets the new row's ID.
+    ''' folder). In the platform table the row keeps the component's platform id, or while it has none "Temp": not yet
+    ''' saved on the platform. The component gets the new row's ID.
     ''' </summary>
     Public Function AddComponent(Component As clsBaseComponent, Optional Location As String = "", Optional TableName As String = "", Optional SetPLMID As Boolean = False) As Boolean
         Try
-            Dim id As Integer = InsertRow(TableFor(TableName), ComponentValues(Component, Location), If(SetPLMID, If(Component.swDocID, ""), ""))
+            Dim id As Integer = InsertRow(TableFor(TableName), ComponentValues(Component, Location), If(Component.swDocID, ""))
             If id = 0 Then Return False
             Component.ID = id.ToString
             ' Its part is the library's now: the component counts as built (a caller modelling it sets its own state after).
@@ -392,11 +392,12 @@ Public Class clsLibrary
     End Function
 
     ''' <summary>
-    ''' Writes a component over the library row ID. The row's platform id is replaced only with SetPLMID.
+    ''' Writes a component over the library row ID. The row's platform id is replaced by the component's when it has
+    ''' one, and with SetPLMID even by an empty one.
     ''' </summary>
     Public Function UpdateComponent(ID As Integer, Component As clsBaseComponent, Optional Location As String = "", Optional TableName As String = "", Optional SetPLMID As Boolean = False) As Boolean
         Try
-            Return UpdateRow(TableFor(TableName), ID, ComponentValues(Component, Location), If(SetPLMID, If(Component.swDocID, ""), Nothing))
+            Return UpdateRow(TableFor(TableName), ID, ComponentValues(Component, Location), If(SetPLMID OrElse Component.swDocID <> "", If(Component.swDocID, ""), Nothing))
         Catch ex As Exception
             Return False
         End Try

@@ -82,8 +82,9 @@ Public Class EdmdJobsTests
         Revs.AddExistingRevision(rev)
     End Sub
 
-    ''' <summary>Runs the action, answering each dialog it shows with OK (or Answer); returns their captions.</summary>
-    Private Shared Function CloseDialogs(ByVal Action As Action, Optional ByVal SaveAs As String = Nothing, Optional ByVal Answer As DialogResult = DialogResult.OK) As List(Of String)
+    ''' <summary>Runs the action, answering each dialog it shows with OK (or Answer), in the platform components' list
+    ''' with the row whose description is Pick; returns their captions.</summary>
+    Private Shared Function CloseDialogs(ByVal Action As Action, Optional ByVal SaveAs As String = Nothing, Optional ByVal Answer As DialogResult = DialogResult.OK, Optional ByVal Pick As String = Nothing) As List(Of String)
         Dim captions As New List(Of String)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
@@ -111,6 +112,11 @@ Public Class EdmdJobsTests
                                                                   End Sub)
                                            End If
                                            Continue For
+                                       End If
+                                       If TypeOf f Is frmElectronicComponents AndAlso Pick IsNot Nothing Then
+                                           Dim rows As ListView = DirectCast(f.Controls.Find("electronicCompsLstView", True)(0), ListView)
+                                           rows.SelectedItems.Clear()
+                                           rows.Items.Cast(Of ListViewItem)().Single(Function(i) i.SubItems(7).Text = Pick).Selected = True
                                        End If
                                        ' A file dialog: the path is typed and its Save button pressed.
                                        If SaveAs IsNot Nothing AndAlso SaveInFileDialog(f, SaveAs) Then Continue For
@@ -243,19 +249,39 @@ Public Class EdmdJobsTests
                 Dim res As clsComponent = belbeLor.clsLibrary.Instance().GetAllComponents(False).Single(Function(c) c.Name = "RES")
                 Assert.NotEqual("", res.swDocID)
                 ' Opened from the library, the models closed in the host: the host downloads the document of that id into its cache and opens it.
-                App.CloseAllDocuments(True)
-                Using library As New cwLibrary.frmMain()
-                    library.Show()
-                    Application.DoEvents()
-                    Dim list As ListView = GetType(cwLibrary.frmMain).GetProperty("ComponentList", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(library)
-                    list.SelectedItems.Clear()
-                    list.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "RES").Selected = True
-                    CloseDialogs(Sub() GetType(cwLibrary.frmMain).GetMethod("OpenComponent", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(library, Nothing))
-                End Using
-                Dim opened As String = CType(App.ActiveDoc, SolidWorks.Interop.sldworks.ModelDoc2).GetPathName()
+                Dim OpenFromLibrary = Function() As String
+                                          App.CloseAllDocuments(True)
+                                          Using library As New cwLibrary.frmMain()
+                                              library.Show()
+                                              Application.DoEvents()
+                                              Dim list As ListView = GetType(cwLibrary.frmMain).GetProperty("ComponentList", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(library)
+                                              list.SelectedItems.Clear()
+                                              list.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "RES").Selected = True
+                                              CloseDialogs(Sub() GetType(cwLibrary.frmMain).GetMethod("OpenComponent", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(library, Nothing))
+                                          End Using
+                                          Return CType(App.ActiveDoc, SolidWorks.Interop.sldworks.ModelDoc2).GetPathName()
+                                      End Function
+                Dim opened As String = OpenFromLibrary()
                 Assert.NotEqual(part, opened)
                 Assert.Equal(res.swDocID, App.GetFilePLMID(opened))
                 Assert.Equal(File.ReadAllText(part), File.ReadAllText(opened))
+                ' Tree > Associate on RES with the platform's component of its part number, which holds another part: the
+                ' library row holds that part and the component's id, and Open opens that part.
+                Dim other As String = Path.Combine(models, "RES_bob" & clsOptions.Instance.CADPartExt)
+                File.WriteAllText(other, "# CAD document" & vbLf & "TYPE" & vbTab & "1" & vbLf)
+                Assert.True(swCADFunc.clsSWFunc.Instance().SaveFilesOnPlatformWithoutOpen({other}))
+                Dim client As Object = GetType(frmCWMain).GetField("platformClient", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Main)
+                Dim item As String = Enumerable.Single(Of String)(client.CreateNewPLMPCBComponents(New List(Of Tuple(Of String, String, String)) From {Tuple.Create("R-10K", "Bob's", "3")}))
+                client.AddPartsReferenceToElectronicComponent(item, New List(Of Tuple(Of String, String, String)) From {Tuple.Create("RES package", "", "4")}, New List(Of String) From {App.GetFilePLMID(other)})
+                Dim tree As TreeView = Descendants(Child().ctlUDTTree).OfType(Of TreeView)().First(Function(t) t.Visible)
+                tree.SelectedNode = AllNodes(tree.Nodes).First(Function(n) n.Text = "RES")
+                tree.ContextMenuStrip.Show(tree, Point.Empty)
+                tree.ContextMenuStrip.Close()
+                CloseDialogs(Sub() tree.ContextMenuStrip.Items("mnuAssociate").PerformClick(), Nothing, DialogResult.OK, "Bob's")
+                res = belbeLor.clsLibrary.Instance().GetAllComponents(False).Single(Function(c) c.Name = "RES")
+                Assert.Equal(item, res.swDocID)
+                Assert.Equal(Path.GetFileName(other), Path.GetFileName(res.CADPath))
+                Assert.Equal(File.ReadAllText(other), File.ReadAllText(OpenFromLibrary()))
             Finally
                 Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", Nothing)
             End Try
