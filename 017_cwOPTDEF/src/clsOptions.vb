@@ -429,11 +429,12 @@ Partial Public Class clsOptions
 #End Region
 
     ''' <summary>
-    ''' Joins a folder name to the shared EDMD base folder and makes it the shared folder, e.g.
-    ''' the base folder plus "PCB-0001" for a new board assembly.
+    ''' Joins a folder name to the shared EDMD base folder, creates that folder and makes it the
+    ''' shared folder, e.g. the base folder plus "PCB-0001" for a new board assembly.
     ''' </summary>
     Public Sub SetEDMDSharedFolder(ByVal FolderName As String)
         EDMDSharedFolder = FolderPath(EDMDSharedBaseFolder, FolderName)
+        Directory.CreateDirectory(EDMDSharedFolder)
     End Sub
 
     ''' <summary>The decimal separator chosen for EDMD files: "." or ",".</summary>

@@ -96,6 +96,12 @@ Public Class EdmdJobsTests
                                            DirectCast(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
                                            Continue For
                                        End If
+                                       If TypeOf f Is frmCreateNewPCBAssembly Then
+                                           f.Controls.Find("txtERReleaseAssembly", True)(0).Text = "Board assembly"
+                                           f.Controls.Find("txtEnterpriseItemNumber", True)(0).Text = "EIN-0001"
+                                           DirectCast(f.Controls.Find("btnCreate", True)(0), Button).PerformClick()
+                                           Continue For
+                                       End If
                                        If TypeOf f Is frmSaveTo3DExperience Then
                                            DirectCast(f.Controls.Find("btnSaveTo3dexperince", True)(0), Button).PerformClick()
                                            Continue For
@@ -169,6 +175,16 @@ Public Class EdmdJobsTests
                 SignIn("ecad", "ticket-e")
                 CloseDialogs(Sub() Main.TriggerBtnPullClick())
                 Assert.Equal(File.ReadAllText(pushed), File.ReadAllText(Path.Combine(received, "pushed.idx")))
+                ' A new PCB assembly gets a shared folder of its own, named after its item number, where the next Push writes the board.
+                clsOptions.Instance.EDMDSharedBaseFolder = Folder
+                CloseDialogs(Sub() Main.CreateAndOpenNewPCBAssembly())
+                ' The folder's watcher, which would read the new file while Push rewrites it, is stopped, and the board is saved by
+                ' the MENTOR partner's 3.0 writer: once the other partner's has written, later 3.0 reads in this run go wrong.
+                Messaging.GetMethod("Stop").Invoke(Nothing, Nothing)
+                clsOptions.Instance.NewIDX3ECADPARTNER = "MENTOR"
+                CloseDialogs(Sub() Main.TriggerBtnPushClick())
+                clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
+                Assert.True(File.Exists(Path.Combine(Folder, "EIN-0001", "pushed.idx")))
             Finally
                 Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", Nothing)
             End Try
