@@ -187,18 +187,18 @@ Partial Public Class clsSWFunc
     End Function
 
     Public Function CopyPartToLibraryFolder(ByRef objComponent As cwUDTDEF.clsBaseComponent, ByVal IsBoard As Boolean, ByRef strCompPath As String) As Boolean
-        Dim CompPath As String = objComponent.CADPath.ToLower
+        Dim CompPath As String = objComponent.CADPath
         Dim STARTLocation As String = ""
         If IsBoard Then
-            STARTLocation = cwOPTDEF.clsOptions.Instance.BoardPath.ToLower
+            STARTLocation = cwOPTDEF.clsOptions.Instance.BoardPath
         Else
-            STARTLocation = cwOPTDEF.clsOptions.Instance.ComponentPath.ToLower
+            STARTLocation = cwOPTDEF.clsOptions.Instance.ComponentPath
         End If
 
 
         ' The match is a case-insensitive substring test. A part already under the library folder
         ' keeps its path and is not copied.
-        If CompPath.Contains(STARTLocation) Then
+        If CompPath.ToLower.Contains(STARTLocation.ToLower) Then
             strCompPath = objComponent.CADPath
             Return True
         End If
