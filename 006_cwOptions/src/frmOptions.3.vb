@@ -198,6 +198,7 @@ Partial Public Class frmOptions
 
         'Get list of Collab Spaces
         'do only for platform sw, sw.x and 3DEXP
+        Call clsSWFunc.Instance().GetComponentTableName()
         If (cwOPTDEF.clsOptions.Instance.IsSwXDotWorks Or cwOPTDEF.clsOptions.Instance.Is3DEXPConnector) Then
             clsSWFunc.Instance.GetAllCollabSpaces(arrCollabSpaceNames)
         End If
