@@ -184,12 +184,9 @@ Public Class EdmdJobsTests
                 ' A new PCB assembly gets a shared folder of its own, named after its item number, where the next Push writes the board.
                 clsOptions.Instance.EDMDSharedBaseFolder = Folder
                 CloseDialogs(Sub() Main.CreateAndOpenNewPCBAssembly())
-                ' The folder's watcher, which would read the new file while Push rewrites it, is stopped, and the board is saved by
-                ' the MENTOR partner's 3.0 writer: once the other partner's has written, later 3.0 reads in this run go wrong.
+                ' The folder's watcher, which would read the new file while Push rewrites it, is stopped.
                 Messaging.GetMethod("Stop").Invoke(Nothing, Nothing)
-                clsOptions.Instance.NewIDX3ECADPARTNER = "MENTOR"
                 CloseDialogs(Sub() Main.TriggerBtnPushClick())
-                clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
                 Assert.True(File.Exists(Path.Combine(Folder, "EIN-0001", "pushed.idx")))
             Finally
                 Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", Nothing)
@@ -421,9 +418,8 @@ Public Class EdmdJobsTests
                        tree.ContextMenuStrip.Items.Find(Name, False)(0).PerformClick()
                        tree.ContextMenuStrip.Close()
                    End Sub
-        ' The 3.0 reader marks a part it found in the earlier revision Changed; in some runs under Mono (where the
-        ' reader's serializer fails on a second version and it retries) J1 comes back marked moved. Either reads as moved.
-        AssertJ1Moved(Child().GetobjRevisions().Revisions(n), 15, clsInstance.InstanceChanged.Changed, clsInstance.InstanceChanged.MOVED)
+        ' The 3.0 reader marks a part it found in the earlier revision Changed.
+        AssertJ1Moved(Child().GetobjRevisions().Revisions(n), 15, clsInstance.InstanceChanged.Changed)
         menu("mnuAcceptChange")
         Assert.Equal(cwLanguage.clsLanguage.langStr(1313) & " " & n & " (" & cwLanguage.clsLanguage.langStr(1372) & ")", node().Text)
         menu("mnuUndoChange")

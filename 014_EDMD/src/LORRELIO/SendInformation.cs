@@ -108,6 +108,9 @@ namespace LORRELIO
 				ns = new XmlSerializerNamespaces();
 		
 				Namespaces.SchemaNo = version;				
+				// The change and transaction types take their namespaces from EDMD.Namespaces; the serializer
+				// made below is kept for the type and reads later files too, so both are set to this version.
+				EDMD.Namespaces.SchemaNo = (EDMD.Namespaces.EDMDSchemaVersion)version;
 				ns.Add("administration", Namespaces.administration);
 				ns.Add("annotation",     Namespaces.annotation);
 				ns.Add("computational",  Namespaces.computational);
