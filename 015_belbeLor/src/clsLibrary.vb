@@ -427,10 +427,10 @@ Public Class clsLibrary
         End Try
     End Function
 
-    ''' <summary>Deletes the platform rows of a document: a board by its name, a part by its file name.</summary>
+    ''' <summary>Deletes the platform rows of a document: a board by its file name without extension, a part by its file name.</summary>
     Public Function DeleteComponent2(DocumentName As String, IsBoard As Boolean) As Boolean
         Try
-            Return Execute("DELETE FROM " & PlatformTableName & DocumentWhere(IsBoard), DocumentName, CInt(clsBaseComponent.ComponentType.BOARD)) > 0
+            Return Execute("DELETE FROM " & PlatformTableName & DocumentWhere(IsBoard), DocumentName & If(IsBoard, clsOptions.Instance.CADPartExt, ""), CInt(clsBaseComponent.ComponentType.BOARD)) > 0
         Catch ex As Exception
             Return False
         End Try
@@ -492,19 +492,22 @@ Public Class clsLibrary
 #End Region
 
 #Region "Boards and platform documents"
-    ' The rows of a document: a board by name, a part by file name. Its two values are parameters First and First + 1.
+    ' The rows of a document, by its file name: a board's row (callers name a board by its file name without extension,
+    ' to which the functions below add the part extension), or any row, a board's too, as the library window takes each
+    ' row for a part.
+    ' Its two values are parameters First and First + 1.
     Private Shared Function DocumentWhere(IsBoard As Boolean, Optional First As Integer = 0) As String
         Dim name As String = "@p" & First.ToString
         Dim board As String = "@p" & (First + 1).ToString
-        If IsBoard Then Return " WHERE UPPER(Name)=UPPER(" & name & ") AND COALESCE(ComponentType,0)=" & board
-        Return " WHERE UPPER(Part)=UPPER(" & name & ") AND COALESCE(ComponentType,0)<>" & board
+        If IsBoard Then Return " WHERE UPPER(Part)=UPPER(" & name & ") AND COALESCE(ComponentType,0)=" & board
+        Return " WHERE UPPER(Part)=UPPER(" & name & ")"
     End Function
 
-    ''' <summary>Whether the board is in the platform table (by name); BoardID gets its row ID.</summary>
+    ''' <summary>Whether the board is in the platform table (by its file name); BoardID gets its row ID.</summary>
     Public Function IsBoardInLibrary(Board As clsBaseComponent, ByRef BoardID As String) As Boolean
         BoardID = ""
         Try
-            Dim id As Object = Scalar("SELECT ID FROM " & PlatformTableName & DocumentWhere(True) & " ORDER BY ID", If(Board.Name, ""), CInt(clsBaseComponent.ComponentType.BOARD))
+            Dim id As Object = Scalar("SELECT ID FROM " & PlatformTableName & DocumentWhere(True) & " ORDER BY ID", NameOnly(Board.CADPath), CInt(clsBaseComponent.ComponentType.BOARD))
             If id Is Nothing Then Return False
             BoardID = Convert.ToString(id)
             Return True
@@ -538,11 +541,11 @@ Public Class clsLibrary
         End Try
     End Function
 
-    ''' <summary>The platform id of a document (a board by name, a part by file name); False when it has no row.</summary>
+    ''' <summary>The platform id of a document (a board by its file name without extension, a part by its file name); False when it has no row.</summary>
     Public Function GetPLMIDForDocument(DocumentName As String, ByRef PLMID As String, IsBoard As Boolean) As Boolean
         PLMID = ""
         Try
-            Using cmd As DbCommand = Command("SELECT PLMID FROM " & PlatformTableName & DocumentWhere(IsBoard) & " ORDER BY ID", If(DocumentName, ""), CInt(clsBaseComponent.ComponentType.BOARD))
+            Using cmd As DbCommand = Command("SELECT PLMID FROM " & PlatformTableName & DocumentWhere(IsBoard) & " ORDER BY ID", If(DocumentName, "") & If(IsBoard, clsOptions.Instance.CADPartExt, ""), CInt(clsBaseComponent.ComponentType.BOARD))
                 Using rdr As DbDataReader = cmd.ExecuteReader()
                     If Not rdr.Read() Then Return False
                     PLMID = Text(rdr, "PLMID")
@@ -558,7 +561,7 @@ Public Class clsLibrary
     Public Function GetCachePathForDocument(DocumentName As String, ByRef CachePath As String, IsBoard As Boolean) As Boolean
         CachePath = ""
         Try
-            Using cmd As DbCommand = Command("SELECT Location, Part FROM " & PlatformTableName & DocumentWhere(IsBoard) & " ORDER BY ID", If(DocumentName, ""), CInt(clsBaseComponent.ComponentType.BOARD))
+            Using cmd As DbCommand = Command("SELECT Location, Part FROM " & PlatformTableName & DocumentWhere(IsBoard) & " ORDER BY ID", If(DocumentName, "") & If(IsBoard, clsOptions.Instance.CADPartExt, ""), CInt(clsBaseComponent.ComponentType.BOARD))
                 Using rdr As DbDataReader = cmd.ExecuteReader()
                     If Not rdr.Read() Then Return False
                     CachePath = JoinPath(Text(rdr, "Location"), Text(rdr, "Part"))
@@ -570,20 +573,20 @@ Public Class clsLibrary
         End Try
     End Function
 
-    ''' <summary>Sets the platform id of a document's rows (a board by name, a part by file name).</summary>
+    ''' <summary>Sets the platform id of a document's rows (a board by its file name without extension, a part by its file name).</summary>
     Public Function UpdatePLMIDForDocument(DocumentName As String, PLMID As String, IsBoard As Boolean) As Boolean
         Try
-            Return Execute("UPDATE " & PlatformTableName & " SET PLMID=@p0" & DocumentWhere(IsBoard, 1), If(PLMID, ""), If(DocumentName, ""), CInt(clsBaseComponent.ComponentType.BOARD)) > 0
+            Return Execute("UPDATE " & PlatformTableName & " SET PLMID=@p0" & DocumentWhere(IsBoard, 1), If(PLMID, ""), If(DocumentName, "") & If(IsBoard, clsOptions.Instance.CADPartExt, ""), CInt(clsBaseComponent.ComponentType.BOARD)) > 0
         Catch ex As Exception
             Return False
         End Try
     End Function
 
-    ''' <summary>Sets the local file of the document with a platform id; False when no row has that id.</summary>
+    ''' <summary>Sets the local file of the document with a platform id (a board's row, or any row); False when no row has that id.</summary>
     Public Function UpdatePathForDocument(PLMID As String, DocumentPath As String, IsBoard As Boolean) As Boolean
         Try
-            Dim kind As String = If(IsBoard, "=", "<>")
-            Return Execute("UPDATE " & PlatformTableName & " SET Location=@p0, Part=@p1 WHERE PLMID=@p2 AND COALESCE(ComponentType,0)" & kind & "@p3",
+            Dim kind As String = If(IsBoard, " AND COALESCE(ComponentType,0)=@p3", "")
+            Return Execute("UPDATE " & PlatformTableName & " SET Location=@p0, Part=@p1 WHERE PLMID=@p2" & kind,
                            PathOnly(DocumentPath), NameOnly(DocumentPath), If(PLMID, ""), CInt(clsBaseComponent.ComponentType.BOARD)) > 0
         Catch ex As Exception
             Return False

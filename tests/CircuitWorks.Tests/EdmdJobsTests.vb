@@ -261,6 +261,7 @@ Public Class EdmdJobsTests
                 Dim part As String = Path.Combine(models, "RES" & clsOptions.Instance.CADPartExt)
                 Dim res As clsComponent = belbeLor.clsLibrary.Instance().GetAllComponents(False).Single(Function(c) c.Name = "RES")
                 Assert.NotEqual("", res.swDocID)
+                Assert.NotEqual("Temp", belbeLor.clsLibrary.Instance().GetAllComponents(False).Single(Function(c) c.Type = clsBaseComponent.ComponentType.BOARD).swDocID)
                 ' Opened from the library, the models closed in the host: the host downloads the document of that id into its cache and opens it.
                 Dim OpenFromLibrary = Function() As String
                                           App.CloseAllDocuments(True)

@@ -143,26 +143,30 @@ Public Class LibraryTests
     <Fact>
     Public Sub PlatformDocumentsKeepTheirIdsAndFiles()
         Dim library As clsLibrary = NewLibrary("platform")
-        Dim board As New clsBoard With {.Name = "MainBoard", .CADPath = "/boards/MainBoard.sldprt"}
+        Dim board As New clsBoard With {.Name = "MainBoard", .CADPath = "/boards/Main_MainBoard.sldprt"}
         Assert.True(library.AddBoardComponent(board, "Temp", ""))
         library.AddComponent(Resistor("MainBoard", "P1", "/parts/MainBoard.sldprt"), "", clsLibrary.PlatformTableName, False)
 
         Dim boardId As String = ""
         Assert.True(library.IsBoardInLibrary(board, boardId))
-        Assert.True(library.UpdatePLMIDForDocument("MainBoard", "PLM-42", True))
+        ' A board is named by its file name without extension.
+        Assert.True(library.UpdatePLMIDForDocument("Main_MainBoard", "PLM-42", True))
         Dim plmId As String = ""
-        Assert.True(library.GetPLMIDForDocument("MainBoard", plmId, True))
+        Assert.True(library.GetPLMIDForDocument("Main_MainBoard", plmId, True))
         Assert.Equal("PLM-42", plmId)
         ' The part of the same name is another document: it keeps "Temp" until saved on the platform.
         Assert.True(library.GetPLMIDForDocument("MainBoard.sldprt", plmId, False))
         Assert.Equal("Temp", plmId)
+        ' As the library window takes it, for a part, the board's row is found by its file name.
+        Assert.True(library.GetPLMIDForDocument("Main_MainBoard.sldprt", plmId, False))
+        Assert.Equal("PLM-42", plmId)
 
-        Assert.True(library.UpdatePathForDocument("PLM-42", "/cache/MainBoard.sldprt", True))
+        Assert.True(library.UpdatePathForDocument("PLM-42", "/cache/Main_MainBoard.sldprt", True))
         Dim cachePath As String = ""
-        Assert.True(library.GetCachePathForDocument("MainBoard", cachePath, True))
-        Assert.Equal("/cache/MainBoard.sldprt", cachePath)
+        Assert.True(library.GetCachePathForDocument("Main_MainBoard", cachePath, True))
+        Assert.Equal("/cache/Main_MainBoard.sldprt", cachePath)
 
-        Assert.True(library.DeleteComponent2("MainBoard", True))
+        Assert.True(library.DeleteComponent2("Main_MainBoard", True))
         Assert.False(library.IsBoardInLibrary(board, boardId))
         Assert.True(library.GetPLMIDForDocument("MainBoard.sldprt", plmId, False))
     End Sub
