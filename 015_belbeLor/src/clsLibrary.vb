@@ -430,7 +430,7 @@ Public Class clsLibrary
     ''' <summary>Deletes the platform rows of a document: a board by its file name without extension, a part by its file name.</summary>
     Public Function DeleteComponent2(DocumentName As String, IsBoard As Boolean) As Boolean
         Try
-            Return Execute("DELETE FROM " & PlatformTableName & DocumentWhere(IsBoard), DocumentName & If(IsBoard, clsOptions.Instance.CADPartExt, ""), CInt(clsBaseComponent.ComponentType.BOARD)) > 0
+            Return Execute("DELETE FROM " & PlatformTableName & DocumentWhere(IsBoard), DocumentFile(DocumentName, IsBoard), CInt(clsBaseComponent.ComponentType.BOARD)) > 0
         Catch ex As Exception
             Return False
         End Try
@@ -492,15 +492,20 @@ Public Class clsLibrary
 #End Region
 
 #Region "Boards and platform documents"
-    ' The rows of a document, by its file name: a board's row (callers name a board by its file name without extension,
-    ' to which the functions below add the part extension), or any row, a board's too, as the library window takes each
-    ' row for a part.
+    ' The rows of a document, by its file name (DocumentFile): a board's row, or any row, a board's too, as the library
+    ' window takes each row for a part.
     ' Its two values are parameters First and First + 1.
     Private Shared Function DocumentWhere(IsBoard As Boolean, Optional First As Integer = 0) As String
         Dim name As String = "@p" & First.ToString
         Dim board As String = "@p" & (First + 1).ToString
         If IsBoard Then Return " WHERE UPPER(Part)=UPPER(" & name & ") AND COALESCE(ComponentType,0)=" & board
         Return " WHERE UPPER(Part)=UPPER(" & name & ")"
+    End Function
+
+    ''' <summary>The file name a document's rows are found by: a board, named by its file name without extension, with
+    ''' the part extension.</summary>
+    Private Shared Function DocumentFile(DocumentName As String, IsBoard As Boolean) As String
+        Return If(DocumentName, "") & If(IsBoard, clsOptions.Instance.CADPartExt, "")
     End Function
 
     ''' <summary>Whether the board is in the platform table (by its file name); BoardID gets its row ID.</summary>
@@ -545,7 +550,7 @@ Public Class clsLibrary
     Public Function GetPLMIDForDocument(DocumentName As String, ByRef PLMID As String, IsBoard As Boolean) As Boolean
         PLMID = ""
         Try
-            Using cmd As DbCommand = Command("SELECT PLMID FROM " & PlatformTableName & DocumentWhere(IsBoard) & " ORDER BY ID", If(DocumentName, "") & If(IsBoard, clsOptions.Instance.CADPartExt, ""), CInt(clsBaseComponent.ComponentType.BOARD))
+            Using cmd As DbCommand = Command("SELECT PLMID FROM " & PlatformTableName & DocumentWhere(IsBoard) & " ORDER BY ID", DocumentFile(DocumentName, IsBoard), CInt(clsBaseComponent.ComponentType.BOARD))
                 Using rdr As DbDataReader = cmd.ExecuteReader()
                     If Not rdr.Read() Then Return False
                     PLMID = Text(rdr, "PLMID")
@@ -561,7 +566,7 @@ Public Class clsLibrary
     Public Function GetCachePathForDocument(DocumentName As String, ByRef CachePath As String, IsBoard As Boolean) As Boolean
         CachePath = ""
         Try
-            Using cmd As DbCommand = Command("SELECT Location, Part FROM " & PlatformTableName & DocumentWhere(IsBoard) & " ORDER BY ID", If(DocumentName, "") & If(IsBoard, clsOptions.Instance.CADPartExt, ""), CInt(clsBaseComponent.ComponentType.BOARD))
+            Using cmd As DbCommand = Command("SELECT Location, Part FROM " & PlatformTableName & DocumentWhere(IsBoard) & " ORDER BY ID", DocumentFile(DocumentName, IsBoard), CInt(clsBaseComponent.ComponentType.BOARD))
                 Using rdr As DbDataReader = cmd.ExecuteReader()
                     If Not rdr.Read() Then Return False
                     CachePath = JoinPath(Text(rdr, "Location"), Text(rdr, "Part"))
@@ -576,7 +581,7 @@ Public Class clsLibrary
     ''' <summary>Sets the platform id of a document's rows (a board by its file name without extension, a part by its file name).</summary>
     Public Function UpdatePLMIDForDocument(DocumentName As String, PLMID As String, IsBoard As Boolean) As Boolean
         Try
-            Return Execute("UPDATE " & PlatformTableName & " SET PLMID=@p0" & DocumentWhere(IsBoard, 1), If(PLMID, ""), If(DocumentName, "") & If(IsBoard, clsOptions.Instance.CADPartExt, ""), CInt(clsBaseComponent.ComponentType.BOARD)) > 0
+            Return Execute("UPDATE " & PlatformTableName & " SET PLMID=@p0" & DocumentWhere(IsBoard, 1), If(PLMID, ""), DocumentFile(DocumentName, IsBoard), CInt(clsBaseComponent.ComponentType.BOARD)) > 0
         Catch ex As Exception
             Return False
         End Try

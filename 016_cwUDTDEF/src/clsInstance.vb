@@ -320,18 +320,13 @@ Public Class clsInstance
 
     Protected Overrides Sub CopyOwnedState()
         MyBase.CopyOwnedState()
-        dLocation = CopyLocation(dLocation)
-        m_Location = CopyLocation(m_Location)
+        dLocation = dLocation.CopyOf()
+        m_Location = m_Location.CopyOf()
         AssociatedHoles = New List(Of Integer)(AssociatedHoles)
         compAssociatedChanges = New List(Of Object)(compAssociatedChanges)
         compAssociatedHoles = New List(Of Tuple(Of String, ComponentType))(compAssociatedHoles)
         compAssociatedKeepInKeepOuts = New List(Of Tuple(Of String, ComponentType))(compAssociatedKeepInKeepOuts)
     End Sub
-
-    Private Shared Function CopyLocation(ByVal LocationIn As clsLocation) As clsLocation
-        Return New clsLocation With {.Xpos = LocationIn.Xpos, .Ypos = LocationIn.Ypos, .Zpos = LocationIn.Zpos, .Rotation = LocationIn.Rotation,
-                                     .OnTop = LocationIn.OnTop, .layer = LocationIn.layer, .instanceHeight = LocationIn.instanceHeight}
-    End Function
 
     ''' <summary>A copy that shares no state with this instance; it keeps the same parent.</summary>
     Public Shadows Function CopyOf() As clsInstance

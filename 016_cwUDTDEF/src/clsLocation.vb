@@ -17,4 +17,9 @@ Public Class clsLocation
     Public Sub New()
     End Sub
 
+    ''' <summary>A copy of the location.</summary>
+    Public Function CopyOf() As clsLocation
+        Return DirectCast(MemberwiseClone(), clsLocation)
+    End Function
+
 End Class
