@@ -232,7 +232,8 @@ namespace EDMD.Tests
         {
             clsImportError[] errors = null;
             clsECADRevisions current = null;
-            string file = Path.Combine(folder, name);
+            // A folder of its own: the 3.x reader takes every IDX file beside the one it reads as a revision of the board.
+            string file = Path.Combine(Directory.CreateDirectory(Path.Combine(folder, "3x-" + name)).FullName, name);
             Assert.True(EDMD3X.EDMDMain.FromUDT("BRD1", revs, -1, EDMD3X.EDMDBase.UnitsEnum.Metric, EDMD3X.EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM",
                 EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", false).Save(file, true, false, EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", true));
             EDMD3X.EDMDMain loaded = EDMD3X.EDMDMain.Load(file, ".", ref errors, null);
