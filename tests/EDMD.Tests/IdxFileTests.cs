@@ -394,7 +394,8 @@ namespace EDMD.Tests
 
         /// <summary>
         /// An IDF 3.0 pair read as the main window reads it (parts typed as the ECAD readers type them, holes placed
-        /// by their centre) is saved in each dialect and read back with its parts and drilled holes.
+        /// by their centre) is saved in each dialect and read back with its parts, its mechanical part J1 (typed so where
+        /// the reader tells it) and its drilled holes, the outline and each hole as thick as the board.
         /// </summary>
         [Fact]
         public void BoardReadFromIdfKeepsItsPartsAndHolesInEachDialect()
@@ -403,26 +404,32 @@ namespace EDMD.Tests
             File.WriteAllText(emn, string.Join("\n", ".HEADER", "BOARD_FILE 3.0 \"T\" 2026/12/15.01:00:00 1", "BRD1 MM", ".END_HEADER",
                 ".BOARD_OUTLINE ECAD", "1.6", "0 0 0 0", "0 100 0 0", "0 100 80 0", "0 0 80 0", "0 0 0 0", ".END_BOARD_OUTLINE",
                 ".DRILLED_HOLES", "3.2 5 5 PTH R1 PIN ECAD", "2.5 95 75 NPTH BOARD MTG MCAD", ".END_DRILLED_HOLES", ".PLACEMENT",
-                "RES R-1 R1", "10 20 0 0 TOP PLACED", "RES R-1 C1", "40 25 0 90 TOP PLACED", "RES R-1 U1", "60 50 0 180 BOTTOM PLACED", ".END_PLACEMENT"));
+                "RES R-1 R1", "10 20 0 0 TOP PLACED", "RES R-1 C1", "40 25 0 90 TOP PLACED", "RES R-1 U1", "60 50 0 180 BOTTOM PLACED", "CON J-1 J1", "80 20 0 180 BOTTOM PLACED", ".END_PLACEMENT"));
             File.WriteAllText(emp, string.Join("\n", ".HEADER", "LIBRARY_FILE 3.0 \"T\" 2026/12/15.01:00:00 1", ".END_HEADER",
-                ".ELECTRICAL", "RES R-1 MM 0.5", "0 -1 -0.5 0", "0 1 -0.5 0", "0 1 0.5 0", "0 -1 0.5 0", "0 -1 -0.5 0", ".END_ELECTRICAL"));
+                ".ELECTRICAL", "RES R-1 MM 0.5", "0 -1 -0.5 0", "0 1 -0.5 0", "0 1 0.5 0", "0 -1 0.5 0", "0 -1 -0.5 0", ".END_ELECTRICAL",
+                ".MECHANICAL", "CON J-1 MM 0.5", "0 -3 -2 0", "0 3 -2 0", "0 3 2 0", "0 -3 2 0", "0 -3 -2 0", ".END_MECHANICAL"));
             Func<clsECADRevisions> read = () =>
             {
                 bool errorsFound = false;
                 clsImportError[] errors = null;
                 return new cwIDFUDT.clsIDFUDT().IDFFiletoUDT(emn, emp, ref errorsFound, ref errors);
             };
-            foreach (var dialect in new[] { Tuple.Create(RoundTripNewest(read(), "INew"), 0.5), Tuple.Create(RoundTrip3x(read(), "I3.idx"), 0.5), Tuple.Create(RoundTrip2x(read(), "I2.idx"), 0.5) })
+            // The 3.x readers take a part with a reference designator for an electrical one.
+            foreach (var dialect in new[] { Tuple.Create(RoundTripNewest(read(), "INew"), clsBaseComponent.ComponentType.Component),
+                Tuple.Create(RoundTrip3x(read(), "I3.idx"), clsBaseComponent.ComponentType.Component), Tuple.Create(RoundTrip2x(read(), "I2.idx"), clsBaseComponent.ComponentType.MechanicalComponent) })
             {
                 clsBoard board = LoadedBoard(dialect.Item1);
                 Assert.Equal(clsBaseComponent.ComponentType.BOARD, board.Type);
-                Assert.Equal(new[] { "C1 40 25 90 True", "R1 10 20 0 True", "U1 60 50 180 False" }.Select(t => t + " " + dialect.Item2), board.Components
+                Assert.Equal(1.6, board.Shape.Extrusions[0].zMax - board.Shape.Extrusions[0].zMin, 6);
+                Assert.Equal(dialect.Item2, board.Components.Single(c => c.Instances.Any(i => i.RefDes == "J1")).Type);
+                Assert.Equal(new[] { "C1 40 25 90 True", "J1 80 20 180 False", "R1 10 20 0 True", "U1 60 50 180 False" }.Select(t => t + " 0.5"), board.Components
                     .SelectMany(c => c.Instances.Select(i => string.Join(" ", i.RefDes, Math.Round(i.Xpos, 3), Math.Round(i.Ypos, 3), Math.Round(i.Rotation, 3), i.OnTop, Math.Round(c.Height, 3))))
                     .OrderBy(t => t));
                 foreach (var hole in new[] { Tuple.Create(board.PlatedHoles.Single(), 5.0, 5.0, 3.2), Tuple.Create(board.NonPlatedHoles.Single(), 95.0, 75.0, 2.5) })
                 {
                     clsLineSegment circle = hole.Item1.Shape.Extrusions[0].LineSegments.Single();
-                    Assert.Equal(new[] { hole.Item2, hole.Item3, hole.Item4 }, new[] { hole.Item1.Instances[0].Xpos + circle.x1, hole.Item1.Instances[0].Ypos + circle.y1, circle.Diameter }.Select(v => Math.Round(v, 3)));
+                    Assert.Equal(new[] { hole.Item2, hole.Item3, hole.Item4, 1.6 }, new[] { hole.Item1.Instances[0].Xpos + circle.x1, hole.Item1.Instances[0].Ypos + circle.y1, circle.Diameter,
+                        hole.Item1.Shape.Extrusions[0].zMax - hole.Item1.Shape.Extrusions[0].zMin }.Select(v => Math.Round(v, 3)));
                 }
             }
         }

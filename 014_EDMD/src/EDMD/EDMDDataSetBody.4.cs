@@ -759,7 +759,7 @@ namespace EDMD
 		//________________________________________________________________
 		private string AddComponent(clsBaseComponent geometry, string shapeId)
 		{
-			EDMDAssemblyComponent aComponent = new EDMDAssemblyComponent ("COMPONENT", shapeId, "Physical");
+			EDMDAssemblyComponent aComponent = new EDMDAssemblyComponent ("COMPONENT", shapeId, geometry.Type == clsBaseComponent.ComponentType.MechanicalComponent ? "MechanicalComponent" : "Physical");
 
 			Common.AddItem<EDMDAssemblyComponent>(ref AssemblyComponent5, aComponent, "COMPONENT", true);
 			

@@ -245,6 +245,7 @@ namespace EDMD
                                 definitionType = "COMPONENT";
                                 break;
                             case clsBaseComponent.ComponentType.VendorPart:
+                            case clsBaseComponent.ComponentType.MechanicalComponent:
                                 definitionId = AddComponent(geometry, shape.id);
                                 definitionType = "COMPONENT";
                                 break;

@@ -329,6 +329,8 @@ namespace EDMD
                                     clsExtrusion holeShape = holeComps.Shape.AddExtrusion();
                                     holeComps.Type = compType;
                                     holeShape.ExtrudeType = clsExtrusion.enmExtrudeType.Path;
+                                    holeShape.zMax = EDMDBase.ConvertUnits(defShape.GetUpperBound(), mUnits, EDMDBase.UnitsEnum.Metric);
+                                    holeShape.zMin = EDMDBase.ConvertUnits(defShape.GetLowerBound(), mUnits, EDMDBase.UnitsEnum.Metric);
                                     if (ii.UserProperty != null)
                                     {
                                         foreach (EDMDUserProperty up in ii.UserProperty)

@@ -332,6 +332,7 @@ namespace EDMD3X
                                 designType = "COMPONENT";
                                 break;
                             case cwUDTDEF.clsBaseComponent.ComponentType.Package:
+                            case cwUDTDEF.clsBaseComponent.ComponentType.MechanicalComponent:
                                 designId = AddComponent(geometry, shape.id);
                                 designType = "COMPONENT";
                                 break;
@@ -350,7 +351,7 @@ namespace EDMD3X
                             {
                                 item = new EDMDItem(prefix + "ITEM", "PCB", GetItemDescription(geometry.Type, "GEOMETRY"), "single", new EDMDIdentifier(scope, "RBGEOM", 1, 0, 1), designId, baseLine);
                                 item.BaseLine = null;
-                            } else if ((geometry.Type == cwUDTDEF.clsBaseComponent.ComponentType.Component) || (geometry.Type == cwUDTDEF.clsBaseComponent.ComponentType.Package))
+                            } else if ((geometry.Type == cwUDTDEF.clsBaseComponent.ComponentType.Component) || (geometry.Type == cwUDTDEF.clsBaseComponent.ComponentType.Package) || (geometry.Type == cwUDTDEF.clsBaseComponent.ComponentType.MechanicalComponent))
                             {
                                 cwUDTDEF.clsComponent comp = (cwUDTDEF.clsComponent)component;
                                 // Component items are numbered by itemNumber and have no design
@@ -402,6 +403,7 @@ namespace EDMD3X
                 }
 
                 if (geometry.Type == cwUDTDEF.clsBaseComponent.ComponentType.Component ||
+                    geometry.Type == cwUDTDEF.clsBaseComponent.ComponentType.MechanicalComponent ||
                     geometry.Type == cwUDTDEF.clsBaseComponent.ComponentType.Package)
                 {
                     string compName = ((cwUDTDEF.clsComponent)component).PartNumber;
@@ -450,6 +452,7 @@ namespace EDMD3X
 
                             asyItem = brdAssyItem;
                         } else if ((geometry.Type != cwUDTDEF.clsBaseComponent.ComponentType.Component) &&
+                                  (geometry.Type != cwUDTDEF.clsBaseComponent.ComponentType.MechanicalComponent) &&
                                   (geometry.Type != cwUDTDEF.clsBaseComponent.ComponentType.Package) &&
                                   (geometry.Type != cwUDTDEF.clsBaseComponent.ComponentType.PlacementGroupArea))
                         {
@@ -696,6 +699,7 @@ namespace EDMD3X
                                     // never have design type COMPONENT. The component path goes to
                                     // the else branch.
                                     if ((geometry.Type != cwUDTDEF.clsBaseComponent.ComponentType.Component) &&
+                                       (geometry.Type != cwUDTDEF.clsBaseComponent.ComponentType.MechanicalComponent) &&
                                        (geometry.Type != cwUDTDEF.clsBaseComponent.ComponentType.Package))
                                     {
                                         item.SetProperties(component.PartNumber, component.Name, scope, version);
@@ -763,6 +767,7 @@ namespace EDMD3X
                 }
 
                 if ((geometry.Type == cwUDTDEF.clsBaseComponent.ComponentType.Component) ||
+                   (geometry.Type == cwUDTDEF.clsBaseComponent.ComponentType.MechanicalComponent) ||
                    (geometry.Type == cwUDTDEF.clsBaseComponent.ComponentType.Package))
                 {
                     // The board-level component item is identified by "SW::" plus the geometry ID

@@ -673,7 +673,7 @@ namespace EDMD3X
         /// </summary>
         public void ArrangeUDTLayers(cwUDTDEF.clsUDTDEF objECAD)
         {
-            if (objECAD.Layers.Length <= 1)
+            if (objECAD.Layers.Length < 1)
                 return;
 
             List<cwUDTDEF.clsLayer> finalList = new List<cwUDTDEF.clsLayer>();
