@@ -401,7 +401,7 @@ Public Class clsUDTIDF
                             ' segment that is a full circle. Other hole shapes are skipped
                             ' without notice. The position comes from the hole's Xpos and Ypos,
                             ' not from the circle's centre.
-                            If Hole.Shape.Extrusions(0).nLineSegments = 1 And Hole.Shape.Extrusions(0).LineSegments(0).segType = cwUDTDEF.clsLineSegment.enumsegType.Circle And Not Hole.IsFilteredOut Then
+                            If Hole.Shape.Extrusions(0).nLineSegments = 1 And Hole.Shape.Extrusions(0).LineSegments(0).IsCircle And Not Hole.IsFilteredOut Then
                                 s = RoundValue(Hole.Shape.Extrusions(0).LineSegments(0).Diameter, True, True) & " "
                                 s = s & RoundValue(Hole.Xpos, True, True) & " "
                                 s = s & RoundValue(Hole.Ypos, True, True) & " "

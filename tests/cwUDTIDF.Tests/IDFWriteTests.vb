@@ -38,7 +38,8 @@ Public Class IDFWriteTests
 
     ''' <summary>
     ''' A board read, saved as the board window saves it and read again gives the same model, in
-    ''' both versions and in millimetres or thou.
+    ''' both versions and in millimetres or thou. Its hole is saved as one arc of 360 degrees, as
+    ''' a hole read back from the model is, and is read again as the circle it was.
     ''' </summary>
     <Theory>
     <InlineData(3, options.EnumExportUnits.idf_SameAsCAD, " MM")>
@@ -46,6 +47,9 @@ Public Class IDFWriteTests
     Public Sub SavedBoardReadsBackToTheSameModel(ByVal Version As Byte, ByVal Units As options.EnumExportUnits, ByVal UnitsField As String)
         Dim model As clsECADRevisions = Open(Samples.Write(Version & ".0", "MM"), Path.Combine(Samples.Folder, "board.emp"))
         Dim expected As String() = Describe(model)
+        Dim hole As clsLineSegment = model.objECAD.Boards(0).NonPlatedHoles.Single().Shape.Extrusions(0).LineSegments.Single()
+        hole.segType = clsLineSegment.enumsegType.Arc
+        hole.IncludeAngle = 360
 
         clsOptions.Instance.ExportUnits = Units
         Dim BoardFile As String = Path.Combine(Samples.Folder, "saved.emn")
