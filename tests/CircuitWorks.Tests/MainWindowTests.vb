@@ -58,13 +58,13 @@ Public Class MainWindowTests
             "CONN2 J-2 J1", "100 40 0 0 TOP PLACED", ".END_PLACEMENT"})
     End Function
 
-    ''' <summary>What the IDX tests compare of a board: thickness, keep-outs, outline and cut-out, part heights and placements (the
-    ''' mechanical ones only when Mechanical is True), holes and notes.</summary>
-    Private Shared Function Described(ByVal b As clsBoard, ByVal Mechanical As Boolean) As List(Of String)
+    ''' <summary>What the IDX tests compare of a board: thickness, keep-outs, outline and cut-out, part heights and placements,
+    ''' holes and notes.</summary>
+    Private Shared Function Described(ByVal b As clsBoard) As List(Of String)
         Dim d As New List(Of String) From {"thickness " & b.Height, "placement keep-outs " & b.nCompKeepOuts & " of " & b.nKeepouts}
         d.AddRange(b.Shape.Extrusions.Select(Function(e) If(e.ExtrudeType = clsExtrusion.enmExtrudeType.Extrude, "outline " & e.zMin & ".." & e.zMax, "cut-out") &
                                                  String.Concat(e.LineSegments.Select(Function(s) " " & Math.Round(s.x1, 3) & "," & Math.Round(s.y1, 3)))))
-        d.AddRange(b.Components.Where(Function(c) Mechanical OrElse c.Type <> clsBaseComponent.ComponentType.MECHANICAL).SelectMany(Function(c) c.Instances.Select(Function(i) _
+        d.AddRange(b.Components.SelectMany(Function(c) c.Instances.Select(Function(i) _
             String.Join(" ", i.RefDes, c.Name, Math.Round(c.Shape.Extrusions(0).zMax, 3), Math.Round(i.Xpos, 3), Math.Round(i.Ypos, 3), Math.Round(i.Rotation, 3), If(i.OnTop, "top", "bottom")))).OrderBy(Function(x) x))
         d.AddRange(b.PlatedHoles.Select(Function(h) "plated " & Hole(h)).Concat(b.NonPlatedHoles.Select(Function(h) "non-plated " & Hole(h))).OrderBy(Function(x) x))
         d.AddRange(b.Notes.Select(Function(n) String.Join(" ", n.Text, n.Xpos, n.Ypos)))
@@ -78,7 +78,7 @@ Public Class MainWindowTests
     End Function
 
     ''' <summary>Saves the IDX board in Format as .idx and as .idz, each in a folder of its own, and opens the file:
-    ''' the board comes back as it was saved (the 1.2/2.0 writer leaves mechanical parts out), with no message.</summary>
+    ''' the board comes back as it was saved, with no message.</summary>
     Private Sub SavesAsIdxAndOpensTheSameBoard(ByVal Format As clsECADRevisions.eSourceFormat)
         ' As on a first start: no ECAD partner chosen yet.
         clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
@@ -87,7 +87,7 @@ Public Class MainWindowTests
             Dim name As String = Format.ToString() & ext
             Assert.True(Main.OpenECADFile(WriteIdxBoard(name)))
             Dim revs As clsECADRevisions = Main.MdiChildren.OfType(Of frmCWChild)().Last().GetobjRevisions()
-            Dim saved As List(Of String) = Described(revs.objECAD.Boards(0), Format = clsECADRevisions.eSourceFormat.EDMD_3_0)
+            Dim saved As List(Of String) = Described(revs.objECAD.Boards(0))
             revs.ECADFilePath = Path.Combine(Directory.CreateDirectory(Path.Combine(Folder, name)).FullName, "board." & ext)
             revs.SourceFormat = Format
             Assert.True(Main.MdiChildren.OfType(Of frmCWChild)().Last().SaveECADFile(False))
@@ -97,7 +97,7 @@ Public Class MainWindowTests
             Dim opened As Boolean
             Assert.Empty(CloseDialogs(Sub() opened = Main.OpenECADFile(revs.ECADFilePath)))
             Assert.True(opened)
-            Assert.Equal(saved, Described(Main.MdiChildren.OfType(Of frmCWChild)().Last().GetobjRevisions().objECAD.Boards(0), True))
+            Assert.Equal(saved, Described(Main.MdiChildren.OfType(Of frmCWChild)().Last().GetobjRevisions().objECAD.Boards(0)))
         Next
     End Sub
 
