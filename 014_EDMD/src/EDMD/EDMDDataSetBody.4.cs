@@ -759,7 +759,7 @@ namespace EDMD
 		//________________________________________________________________
 		private string AddComponent(clsBaseComponent geometry, string shapeId)
 		{
-			EDMDAssemblyComponent aComponent = new EDMDAssemblyComponent ("COMPONENT", shapeId, geometry.Type == clsBaseComponent.ComponentType.MechanicalComponent ? "MechanicalComponent" : "Physical");
+			EDMDAssemblyComponent aComponent = new EDMDAssemblyComponent ("COMPONENT", shapeId, geometry.Type == clsBaseComponent.ComponentType.MechanicalComponent ? clsCommonBoardDefs.cnMechanicalComponent : "Physical");
 
 			Common.AddItem<EDMDAssemblyComponent>(ref AssemblyComponent5, aComponent, "COMPONENT", true);
 			
