@@ -100,7 +100,7 @@ Public Class ctlExportWizard
         lvHoles.CheckBoxes = True
         lvHoles.FullRowSelect = True
         lvHoles.Dock = DockStyle.Fill
-        lvHoles.Columns.Add(langStr(1221), 120)
+        lvHoles.Columns.Add(langStr(1571), 120)
         lvHoles.Columns.Add("", 120)
         lvHoles.Groups.Add("NPTH", langStr(580))
         lvHoles.Groups.Add("PTH", langStr(579))

@@ -43,6 +43,10 @@ Public Class LanguageTests
         Assert.Contains("'C:\Lib'", clsLanguage.langStr(1872, "C:\Lib"))
         Assert.Equal("Size: 10 bytes", clsLanguage.langStr(1888, "10 bytes"))
         Assert.Contains("'QFN16.sldprt'", clsLanguage.langStr(1893, "QFN16.sldprt"))
+        ' The compare list's hole rows name their kind and read added or deleted as the view swaps them.
+        Assert.Equal({"Non-plated holes", "Plated holes"}, {clsLanguage.langStr(1220), clsLanguage.langStr(1221)})
+        Assert.Equal({"3 added in B", "3 deleted in B", "1 added in A", "1 deleted in A"},
+                     {clsLanguage.langStr(1223, "3", "B"), clsLanguage.langStr(1224, "3", "B"), clsLanguage.langStr(1225, "1", "A"), clsLanguage.langStr(1226, "1", "A")})
     End Sub
 
     <Fact>
