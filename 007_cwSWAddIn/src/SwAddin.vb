@@ -623,6 +623,7 @@ Public Class SwAddin
     'Component info flyout
 
     Public Sub ComponentInfo_Item()
+        ConnectToCW(False, False)
         If Not objCircuitWorks Is Nothing Then
             objCircuitWorks.ShowPropertiesInSW()
         End If

@@ -67,15 +67,15 @@ Public Class AddinTests
         Return Path.Combine(Dir, Name & ".emn")
     End Function
 
-    ''' <summary>Builds the boards of the folder through the batch entry point into Out; returns the assemblies saved.</summary>
-    Private Function Build(ByVal Boards As String, ByVal Out As String) As String()
+    ''' <summary>Builds the boards of the folder through the batch entry point (of By, else of this add-in) into Out; returns the assemblies saved.</summary>
+    Private Function Build(ByVal Boards As String, ByVal Out As String, Optional ByVal By As SwAddin = Nothing) As String()
         Directory.CreateDirectory(Out)
         Dim o As clsLocalOptions = clsLocalOptions.Instance
         o.AssyModelsPath = Out & Path.DirectorySeparatorChar
         o.BoardPath = o.AssyModelsPath
         o.ComponentPath = o.AssyModelsPath
         o.OutlinePath = o.AssyModelsPath
-        Assert.True(Addin.ProcessECADFiles(App, Boards, "", True))
+        Assert.True(If(By, Addin).ProcessECADFiles(App, Boards, "", True))
         Return Directory.GetFiles(Out, "*.sldasm").OrderBy(Function(f) f).ToArray()
     End Function
 
@@ -152,7 +152,8 @@ Public Class AddinTests
         Dim boards As String = Path.Combine(Folder, "info")
         WriteBoard(boards, "alpha")
         WriteBoard(boards, "beta")
-        Dim saved() As String = Build(boards, Path.Combine(Folder, "info-out"))
+        ' Built earlier, in another session: this add-in has run no other command before Component info.
+        Dim saved() As String = Build(boards, Path.Combine(Folder, "info-out"), New SwAddin)
         App.OpenDoc(saved(0), 2)
         App.OpenDoc(saved(1), 2)
         Assert.Contains("R1", ComponentInfo("RES-1"))
