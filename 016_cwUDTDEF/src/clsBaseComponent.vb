@@ -493,6 +493,7 @@ Public Class clsBaseComponent
         eBDFVia = Via
         VIA_FEATURE = 306
         eViaHole = 307
+        ViaHole = eViaHole
         ViaHoleKeepOut = 308
         ViaKeepOut = 309
         KEEPOUT_AREA_VIA = ViaKeepOut

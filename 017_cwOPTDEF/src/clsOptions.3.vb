@@ -178,19 +178,22 @@ Public Class clsFeature
 
     ''' <summary>The entity types the Features page lists, by the names shown in its first column.</summary>
     Public Shared ReadOnly ListedTypes() As String = {"Board", "BoardOutline", "OtherOutline", "Component", "Pin",
-        "PlatedHole", "NonPlatedHole", "eViaHole", "Pad", "Trace", "FilledArea", "RouteKeepIn", "RouteKeepOut",
+        "PlatedHole", "NonPlatedHole", "ViaHole", "Pad", "Trace", "FilledArea", "RouteKeepIn", "RouteKeepOut",
         "CompKeepIn", "CompKeepOut", "CompGroup", "HoleKeepOut", "TraceKeepOut", "ViaKeepOut", "SilkKeepOut",
         "TestPointKeepOut", "SoldermaskKeepOut"}
 
     ''' <summary>
     ''' Default settings: the type's name as the Features page lists it (else its first-declared
-    ''' name) with underscores as spaces, grey, the board green.
+    ''' name) with underscores as spaces, plated and non-plated holes PTH and NPTH (the names the
+    ''' export wizard and the read-back find hole features by), grey, the board green.
     ''' </summary>
     Public Shared Function CreateDefault(ByVal Type As clsBaseComponent.ComponentType) As clsFeature
         Dim f As New clsFeature
         f.FeatureType = Type
         Dim listed As String = Array.Find(ListedTypes, Function(n) CInt([Enum].Parse(GetType(clsBaseComponent.ComponentType), n, True)) = CInt(Type))
         f.FeatureName = If(listed, f.ComponentType).Replace("_", " ")
+        If Type = clsBaseComponent.ComponentType.PlatedThroughHole Then f.FeatureName = "PTH"
+        If Type = clsBaseComponent.ComponentType.NonPlatedHole Then f.FeatureName = "NPTH"
         If Type = clsBaseComponent.ComponentType.BOARD Then
             f.ModelRed = 0 : f.ModelGreen = 128 : f.ModelBlue = 0
             f.PreviewRed = 0 : f.PreviewGreen = 128 : f.PreviewBlue = 0

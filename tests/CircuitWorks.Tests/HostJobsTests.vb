@@ -199,9 +199,23 @@ Public Class HostJobsTests
     Public Sub ImportModelReadsTheAssemblyBackIntoANewBoardWindow()
         Main.OpenECADFile(WriteCutoutBoard("imported"))
         Click("btnToCAD")
-        ' With nothing selected in the host: the active assembly is read.
+        ' With nothing selected in the host: the active assembly is read, through the export wizard when the
+        ' options ask for the board face; its holes page lists the board's holes (built with the default feature
+        ' names), each to be exported, under its kind.
         CType(Host.ActiveDoc, ModelDoc2).ClearSelection2(True)
-        Click("btnFromCAD")
+        clsOptions.Instance.SelectBoardFace = 1
+        Try
+            Click("btnFromCAD")
+            Dim Wizard As Control = GetType(swCADFunc.clsSWFunc).GetField("_objExpWizard", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(swCADFunc.clsSWFunc.Instance())
+            Dim Press = Sub(Id As Integer) Descendants(Wizard).OfType(Of Button)().Single(Function(b) b.Text = cwLanguage.clsLanguage.langStr(Id)).PerformClick()
+            Press(1258)
+            Dim Holes As ListView = Descendants(Wizard).OfType(Of ListView)().Single(Function(l) l.Visible)
+            Assert.Equal({"Non-plated holes", "Non-plated holes", "Plated holes"}, Holes.Items.Cast(Of ListViewItem)().Where(Function(i) i.Checked).Select(Function(i) i.Group.Header))
+            Press(1258)
+            CloseDialogs(Sub() Press(1763))
+        Finally
+            clsOptions.Instance.SelectBoardFace = 0
+        End Try
         Assert.Equal(2, Main.MdiChildren.Length)
         Dim Boards As List(Of clsBoard) = Main.MdiChildren.OfType(Of frmCWChild)().Select(Function(c) c.GetobjRevisions().objECAD.Boards(0)).ToList()
         ' The same names, part numbers, heights and placements (turns underneath too), thickness, cut-out and hole as the board it was built from.

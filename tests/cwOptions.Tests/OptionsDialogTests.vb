@@ -145,11 +145,16 @@ Public Class OptionsDialogTests
     <Fact>
     Public Sub ResetRestoresTheDefaults()
         clsOptions.Instance.HoleWarning = 77
+        clsOptions.Instance.GetFeature(clsBaseComponent.ComponentType.PlatedThroughHole).FeatureName = "Drilled"
         Using dlg As frmOptions = Open()
             Assert.Equal("77", Ctl(dlg, "txtHoleWarning").Text)
             AnswerNextWindow(dlg, "Yes")
             DirectCast(Member(dlg, "btnReset"), DevComponents.DotNetBar.BaseItem).RaiseClick()
             Assert.Equal(CStr(New clsOptions().HoleWarning), Ctl(dlg, "txtHoleWarning").Text)
+            ' Holes take the feature names the CAD side finds them by; via holes a readable name in both columns.
+            Dim list As ListView = DirectCast(Ctl(dlg, "lvColours"), ListView)
+            Assert.Equal({"PlatedHole PTH", "NonPlatedHole NPTH", "ViaHole ViaHole"},
+                         list.Items.Cast(Of ListViewItem).Where(Function(i) i.Text.EndsWith("Hole")).Select(Function(i) i.Text & " " & i.SubItems(1).Text))
         End Using
     End Sub
 
