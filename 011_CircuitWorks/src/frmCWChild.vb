@@ -1342,6 +1342,8 @@ Public Class frmCWChild
             End If
 
          Case clsECADRevisions.eSourceFormat.EDMD_1_2, clsECADRevisions.eSourceFormat.EDMD_2_0, clsECADRevisions.eSourceFormat.EDMD_3_0
+            ' Recorded before it is written, so the shared folder's watcher leaves the file to this save and its rewrite.
+            cwEDMDUDT.Messaging.RecordSent(BoardFile)
             If FileType = clsECADRevisions.eSourceFormat.EDMD_3_0 Then
                ' An unset partner defaults to CADENCE. Only MENTOR and CADENCE write a file; any
                ' other value leaves the result False.

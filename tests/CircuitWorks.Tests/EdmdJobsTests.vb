@@ -184,10 +184,10 @@ Public Class EdmdJobsTests
                 ' A new PCB assembly gets a shared folder of its own, named after its item number, where the next Push writes the board.
                 clsOptions.Instance.EDMDSharedBaseFolder = Folder
                 CloseDialogs(Sub() Main.CreateAndOpenNewPCBAssembly())
-                ' The folder's watcher, which would read the new file while Push rewrites it, is stopped.
-                Messaging.GetMethod("Stop").Invoke(Nothing, Nothing)
                 CloseDialogs(Sub() Main.TriggerBtnPushClick())
                 Assert.True(File.Exists(Path.Combine(Folder, "EIN-0001", "pushed.idx")))
+                ' Push records the board it writes in the sent box before writing it, so the folder's watcher, which runs, leaves it alone.
+                Assert.Equal(Path.Combine(Folder, "EIN-0001", "pushed.idx"), belbeLor.clsDatabase.Message.FromDatabase(Path.Combine(Folder, "EIN-0001"), True, True, 1).Single().Filename)
             Finally
                 Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", Nothing)
             End Try

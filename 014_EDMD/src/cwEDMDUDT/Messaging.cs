@@ -169,6 +169,16 @@ namespace cwEDMDUDT
         }
 
         /// <summary>
+        /// Records in the sent box a file this program is about to write in the watched folder, unless
+        /// the table holds it already, so that the watcher leaves it to its writer.
+        /// </summary>
+        public static void RecordSent(string fileName)
+        {
+            if (WatchedFolder != "" && fileName.StartsWith(WatchedFolder) && !clsDatabase.Message.MessageExists(fileName))
+                Store(NewMessage(fileName, EDMD.EDMDMain.MessageTypes.Baseline, "", "", false, clsEDMDMessage.Sent));
+        }
+
+        /// <summary>
         /// Enters a 2.x file in the message table (mailBox: clsEDMDMessage.Inbox or Sent).
         /// </summary>
         public static bool CreateMessage(EDMD.EDMDMain edmd, bool isRead, int mailBox, out clsDatabase.Message msg)
