@@ -175,7 +175,7 @@ namespace cwEDMDUDT
         public static void RecordSent(string fileName)
         {
             if (WatchedFolder != "" && fileName.StartsWith(WatchedFolder) && !clsDatabase.Message.MessageExists(fileName))
-                Store(NewMessage(fileName, EDMD.EDMDMain.MessageTypes.Baseline, "", "", false, clsEDMDMessage.Sent));
+                NewMessage(fileName, EDMD.EDMDMain.MessageTypes.Baseline, "", "", false, clsEDMDMessage.Sent).ToDatabase(false);
         }
 
         /// <summary>
