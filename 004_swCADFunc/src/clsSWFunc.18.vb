@@ -517,10 +517,9 @@ Partial Public Class clsSWFunc
                 Dim ExtrusionLineSegArray() As cwUDTDEF.clsLineSegment = Nothing
                 Dim FirstLineSegmentItem As Integer = 1
 
-                    ' FeatureItem counts every extrusion of every hole feature, including those
-                    ' skipped here, so a hole keeps its number whatever the ignore flags are. For
-                    ' example, if a skipped feature has 2 extrusions and comes first, the next
-                    ' included hole is numbered 3.
+                    ' FeatureItem counts the extrusions of the included hole features only, so each
+                    ' call numbers its kind from 1, as the read-back numbers non-plated and plated
+                    ' holes. Other features of the part, such as a cut-out, take no number.
                     If ((holeFeature.Name.Contains("NPTH") And Not bIgnoreNPTHs) Or (holeFeature.Name.StartsWith("P") And holeFeature.Name.Contains("PTH") And Not bIgnorePTHs)) Then
 
                         For extrusionItem = 0 To holeFeature.Shape.nExtrusions - 1
@@ -566,8 +565,6 @@ Partial Public Class clsSWFunc
                             End If
                         Next extrusionItem
 
-                    Else
-                        FeatureItem += holeFeature.Shape.nExtrusions
                     End If
 
 

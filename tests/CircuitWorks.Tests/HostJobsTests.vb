@@ -210,7 +210,17 @@ Public Class HostJobsTests
             Dim Press = Sub(Id As Integer) Descendants(Wizard).OfType(Of Button)().Single(Function(b) b.Text = cwLanguage.clsLanguage.langStr(Id)).PerformClick()
             Press(1258)
             Dim Holes As ListView = Descendants(Wizard).OfType(Of ListView)().Single(Function(l) l.Visible)
-            Assert.Equal({"Non-plated holes", "Non-plated holes", "Plated holes"}, Holes.Items.Cast(Of ListViewItem)().Where(Function(i) i.Checked).Select(Function(i) i.Group.Header))
+            Dim Rows As List(Of ListViewItem) = Holes.Items.Cast(Of ListViewItem)().ToList()
+            ' Each kind numbered from 1 past the cut-out, as the read-back numbers them.
+            Assert.Equal({"Non-plated holes Hole 1", "Non-plated holes Hole 2", "Plated holes Hole 1"}, Rows.Where(Function(i) i.Checked).Select(Function(i) $"{i.Group.Header} {i.Text}"))
+            ' The first non-plated and the plated hole renamed in the name editor, the second non-plated hole left out.
+            For Each Row In {Rows(0), Rows(2)}
+                Holes.SelectedItems.Clear()
+                Row.Selected = True
+                GetType(ListView).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Holes, {EventArgs.Empty})
+                Descendants(Wizard).OfType(Of TextBox)().Single(Function(t) t.Visible).Text = If(Row Is Rows(0), "MountNP", "ViaP")
+            Next
+            Rows(1).Checked = False
             Press(1258)
             CloseDialogs(Sub() Press(1763))
         Finally
@@ -224,6 +234,7 @@ Public Class HostJobsTests
         Assert.Equal(1.6, Boards(1).BoardZMax - Boards(1).BoardZMin, 6)
         Assert.Equal(2, Boards(1).Shape.nExtrusions)
         Assert.Equal({5.0, 5.0, 3.2}, {Boards(1).NonPlatedHoles(0).Xpos, Boards(1).NonPlatedHoles(0).Ypos, Math.Round(Boards(1).NonPlatedHoles(0).Shape.Extrusions(0).LineSegments(0).Diameter, 6)})
+        Assert.Equal({"MountNP 5 5", "ViaP 100 10"}, Boards(1).NonPlatedHoles.Concat(Boards(1).PlatedHoles).Select(Function(h) $"{h.customName} {Math.Round(h.Xpos, 6)} {Math.Round(h.Ypos, 6)}"))
     End Sub
 
     <Fact>
