@@ -38,7 +38,7 @@ Public Class clsCWCompare
     End Function
 
     ''' <summary>Compares revision B with revision A and fills <see cref="objResults"/>. The names
-    ''' shown for the two sides are the board names when given, the source names otherwise.
+    ''' shown for the two sides (B's first when not CWtoCW) are the board names when given, the source names otherwise.
     ''' With IgnoreFiltered, entities filtered out on either side are left out of the result.
     ''' Returns False, with ErrorMessage set, when either side has no board.</summary>
     Public Function Compare(ByVal RevisionA As clsRevision, ByVal NameA As String, ByVal RevisionB As clsRevision, ByVal NameB As String,
@@ -50,8 +50,12 @@ Public Class clsCWCompare
         objResults = Nothing
         objA = RevisionA
         objB = RevisionB
-        strAName = If(BoardNameA <> "", BoardNameA, NameA)
-        strBName = If(BoardNameB <> "", BoardNameB, NameB)
+        ' The window reads added as only in the side it names first and deleted as only in the other: A
+        ' between two designs; B against the model, where added marks what only B has.
+        Dim shownA As String = If(BoardNameA <> "", BoardNameA, NameA)
+        Dim shownB As String = If(BoardNameB <> "", BoardNameB, NameB)
+        strAName = If(CWtoCW, shownA, shownB)
+        strBName = If(CWtoCW, shownB, shownA)
         blnCWtoCW = CWtoCW
         If FirstBoard(RevisionA) Is Nothing OrElse FirstBoard(RevisionB) Is Nothing Then
             ErrorMessage = "No board to compare."
@@ -68,9 +72,6 @@ Public Class clsCWCompare
         If Math.Abs(boardA.Height - boardR.Height) > Tolerance Then boardChange = boardChange Or CW_CH_HEIGHT
         If Not SameShape(boardA.Shape, boardR.Shape) Then boardChange = boardChange Or CW_CH_SHAPE
         boardR.Instances(0).Changed = boardChange
-        ' The result keeps the board's instance and its holes, keep-outs and outlines only where they
-        ' changed: the updates of the model take each of them as a change to apply.
-        If boardChange = clsInstance.InstanceChanged.NoChange Then boardR.Instances = New clsInstance() {}
 
         If CompareComponents Then CompareInstances(boardA, boardR, IgnoreFiltered, KeepIDs, CWtoCW)
         If CompareHoles Then
@@ -91,6 +92,9 @@ Public Class clsCWCompare
             boardR.CompGroups = CompareEntities(boardA.CompGroups, boardR.CompGroups, IgnoreFiltered)
             boardR.OtherOutlines = CompareEntities(boardA.OtherOutlines, boardR.OtherOutlines, IgnoreFiltered)
         End If
+        ' The result keeps its holes, keep-outs and outlines only where they changed, and the board's
+        ' instance only where the board or one of them changed: the updates of the model apply them through it.
+        If boardChange = clsInstance.InstanceChanged.NoChange AndAlso If(CompareHoles, boardR.nPlatedHoles + boardR.nNonPlatedHoles, 0) + If(CompareKeepouts, boardR.nKeepouts, 0) = 0 Then boardR.Instances = New clsInstance() {}
         Return True
     End Function
 
@@ -182,9 +186,9 @@ Public Class clsCWCompare
                                      .Rotation = InstA.Rotation - InstB.Rotation, .OnTop = InstB.OnTop AndAlso Not InstA.OnTop}
     End Function
 
-    ''' <summary>Marks the entities of a list of the result against those of A, matched by type and
-    ''' name: added or moved (other position or side); the entities only in A are appended marked
-    ''' deleted. Returns the new list, without the unchanged entities.</summary>
+    ''' <summary>Marks the entities of a list of the result against those of A, matched as
+    ''' <see cref="SameEntity"/> does: added or moved (other position or side); the entities only in A are appended
+    ''' marked deleted. Returns the new list, without the unchanged entities.</summary>
     Private Shared Function CompareEntities(Of T As clsBaseComponent)(ByVal ListA As T(), ByVal ListR As T(), ByVal IgnoreFiltered As Boolean) As T()
         Dim result As New List(Of T)(If(ListR, New T() {}))
         Dim used As New HashSet(Of T)
@@ -193,8 +197,7 @@ Public Class clsCWCompare
             Dim objOld As T = Nothing
             If ListA IsNot Nothing Then
                 For Each candidate As T In ListA
-                    If candidate IsNot Nothing AndAlso Not used.Contains(candidate) AndAlso candidate.Type = objItem.Type AndAlso
-                       String.Equals(candidate.Name, objItem.Name, StringComparison.OrdinalIgnoreCase) AndAlso
+                    If candidate IsNot Nothing AndAlso Not used.Contains(candidate) AndAlso SameEntity(candidate, objItem) AndAlso
                        Not (IgnoreFiltered AndAlso candidate.IsFilteredOut) Then
                         objOld = candidate
                         Exit For
@@ -222,6 +225,14 @@ Public Class clsCWCompare
             Next
         End If
         Return result.Where(Function(x) x Is Nothing OrElse x.Changed <> clsInstance.InstanceChanged.NoChange).ToArray()
+    End Function
+
+    ''' <summary>Holes match where they lie (the readers give them no names, and types of their own); the
+    ''' other entities match by type and name.</summary>
+    Private Shared Function SameEntity(ByVal EntityA As clsBaseComponent, ByVal EntityB As clsBaseComponent) As Boolean
+        Dim holeA As clsHole = TryCast(EntityA, clsHole), holeB As clsHole = TryCast(EntityB, clsHole)
+        If holeA IsNot Nothing AndAlso holeB IsNot Nothing Then Return Math.Abs(holeA.Xpos - holeB.Xpos) <= Tolerance AndAlso Math.Abs(holeA.Ypos - holeB.Ypos) <= Tolerance
+        Return EntityA.Type = EntityB.Type AndAlso String.Equals(EntityA.Name, EntityB.Name, StringComparison.OrdinalIgnoreCase)
     End Function
 
     ''' <summary>Merges one difference of the compare window (row "CO,component,instance") into a

@@ -83,6 +83,20 @@ Public Class HostJobsTests
             "HDR HDR-4 J1", "90 60 0 180 BOTTOM PLACED", ".END_PLACEMENT"})
     End Function
 
+    ''' <summary>
+    ''' Writes the IDF pair of a 120 x 70 mm board 1.6 mm thick with 3 mm NPTH holes at (5, 5), (115, 65) and (60, 5),
+    ''' 1.2 mm PTH at (100, 20) and (30, 60), R1 and C1. Revised, the NPTH at (60, 5), the PTH at (30, 60) and C1 are gone
+    ''' and an NPTH is at (20, 60).
+    ''' </summary>
+    Private Shared Function WriteHolesBoard(ByVal Name As String, Optional ByVal Revised As Boolean = False) As String
+        Return WriteIdf(Folder, Name, {
+            ".ELECTRICAL", "RES R-10K MM 1", "0 -1 -0.5 0", "0 1 -0.5 0", "0 1 0.5 0", "0 -1 0.5 0", "0 -1 -0.5 0", ".END_ELECTRICAL"},
+            {".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 120 0 0", "0 120 70 0", "0 0 70 0", "0 0 0 0", ".END_BOARD_OUTLINE",
+            ".DRILLED_HOLES", "3 5 5 NPTH BOARD MTG MCAD", "3 115 65 NPTH BOARD MTG MCAD", If(Revised, "3 20 60 NPTH BOARD MTG MCAD", "3 60 5 NPTH BOARD MTG MCAD"),
+            "1.2 100 20 PTH BOARD VIA ECAD"}.Concat(If(Revised, {".END_DRILLED_HOLES", ".PLACEMENT"}, {"1.2 30 60 PTH BOARD VIA ECAD", ".END_DRILLED_HOLES", ".PLACEMENT", "RES R-10K C1", "30 20 0 0 TOP PLACED"})).Concat(
+            {"RES R-10K R1", "20 20 0 0 TOP PLACED", ".END_PLACEMENT"}))
+    End Function
+
     ''' <summary>Runs the action, answering each dialog it shows with Yes or OK (a file dialog with FileName); returns their captions.</summary>
     Private Function CloseDialogs(ByVal Action As Action, Optional ByVal FileName As String = Nothing) As List(Of String)
         Dim captions As New List(Of String)
@@ -194,6 +208,52 @@ Public Class HostJobsTests
         Assert.Equal({70, 60, 0, 1.6}, Placed("R1"))
         Assert.Equal({20, 60, 90, 1.6}, Placed("U2"))
     End Sub
+
+    <Fact>
+    Public Sub UpdateOfAnIdxBoardCutsTheHolesThatChangedAndLeavesTheModelAloneWhenNothingDid()
+        clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
+        clsOptions.Instance.UseNewIDX3Project = True
+        ' Each board saved as IDX 2.0 in one folder, whose files the baseline, opened again, reads as its revisions.
+        Dim Idx As String = Directory.CreateDirectory(Path.Combine(Folder, "holes")).FullName
+        Dim Revise = Sub(Name As String, Revised As Boolean)
+                         Main.OpenECADFile(WriteHolesBoard(Name, Revised))
+                         Dim Child As frmCWChild = Main.MdiChildren.OfType(Of frmCWChild)().Last()
+                         Child.GetobjRevisions().ECADFilePath = Path.Combine(Idx, Name & ".idx")
+                         Child.GetobjRevisions().SourceFormat = clsECADRevisions.eSourceFormat.EDMD_2_0
+                         Assert.True(Child.SaveECADFile(False))
+                         Child.ResetDirtyFlag()
+                         Child.Close()
+                         Main.OpenECADFile(Path.Combine(Idx, "HolesBoard.idx"))
+                     End Sub
+        Revise("HolesBoard", False)
+        Click("btnToCAD")
+        SaveAssembly("HolesModel")
+        ' The update's list as it shows it before applying the changes: its rows naming a difference.
+        Dim Rows As New List(Of String)
+        AddHandler Main.CursorChanged, Sub() If Main.lvResults.Items.Count > 0 Then Rows = ListedDifferences()
+        Revise("HolesBoardB", True)
+        Click("btnToCAD")
+        ' Each row names the side that has the hole or part, or lacks it: one NPTH removed and one added, one PTH removed.
+        Assert.Equal({"Non-plated holes 1 added in HolesBoard", "Non-plated holes 1 deleted in HolesBoard", "Plated holes 1 deleted in HolesBoard", "C1 added in HolesModel"}, Rows)
+        Main.mnuRes2.PerformClick()
+        Assert.Equal({"Non-plated holes 1 deleted in HolesModel", "Non-plated holes 1 added in HolesModel", "Plated holes 1 added in HolesModel", "C1 deleted in HolesBoard"}, ListedDifferences())
+        Main.mnuRes1.PerformClick()
+        ' The board part has the revised board's holes.
+        Dim BoardPart As String = Records(SaveAssembly("HolesModel"), "COMPONENT").Single(Function(r) r(4) = "")(1)
+        Assert.Equal({"0.005,0.005,0", "0.02,0.06,0", "0.1,0.02,0", "0.115,0.065,0"}, Records(BoardPart, "SEG").Where(Function(r) r(5).StartsWith("C;")).Select(Function(r) r(5).Split(";"c)(1)).OrderBy(Function(c) c))
+        ' The same board again: nothing listed, and the board part is left as it was.
+        Dim Before As String = File.ReadAllText(BoardPart)
+        Revise("HolesBoardC", True)
+        Click("btnToCAD")
+        Assert.Empty(Rows)
+        SaveAssembly("HolesModel")
+        Assert.Equal(Before, File.ReadAllText(BoardPart))
+    End Sub
+
+    ''' <summary>The compare list's rows that name a difference: their second and third columns.</summary>
+    Private Function ListedDifferences() As List(Of String)
+        Return Main.lvResults.Items.Cast(Of ListViewItem)().Where(Function(r) r.SubItems(1).Text <> "").Select(Function(r) (r.SubItems(1).Text & " " & r.SubItems(2).Text).Trim()).ToList()
+    End Function
 
     <Fact>
     Public Sub ImportModelReadsTheAssemblyBackIntoANewBoardWindow()

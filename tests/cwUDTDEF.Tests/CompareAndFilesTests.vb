@@ -52,6 +52,28 @@ Public Class CompareAndFilesTests
 
         Assert.False(objCompare.Compare(objA, "A", New clsRevision, "B", "", "", True, False, True, errorMessage, True, True, False, "", False))
         Assert.NotEqual("", errorMessage)
+
+        ' As an update compares the model with the board file: holes pair by place, whatever type the readers give
+        ' them; the board stays in the result when its holes changed; the file, where added marks what it alone has, is named first.
+        Dim objModel As clsRevision = NewRevision("R1", 0.0, 0.0)
+        Dim objFile As clsRevision = NewRevision("R1", 0.0, 0.0)
+        For Each x As Double In {5.0, 60.0}
+            objModel.objECAD.Boards(0).AddHole(False).Xpos = x
+            objFile.objECAD.Boards(0).AddHole(False).Xpos = If(x = 60.0, 20.0, x)
+        Next
+        objFile.objECAD.Boards(0).NonPlatedHoles(0).Type = clsBaseComponent.ComponentType.CutOut
+        Assert.True(objCompare.Compare(objModel, "Model", objFile, "File", "", "", True, False, False, errorMessage, True, True, False, "", False))
+        Dim objHoles As clsBoard = objCompare.objResults.objECAD.Boards(0)
+        Assert.Equal({20.0, 60.0}, objHoles.NonPlatedHoles.Select(Function(h) h.Xpos))
+        Assert.Equal(CW_CH_ADDED, objHoles.NonPlatedHoles(0).Changed)
+        Assert.Equal(CW_CH_DELETED, objHoles.NonPlatedHoles(1).Changed)
+        Assert.Equal(1, objHoles.nInstances)
+        Assert.Equal({"File", "Model"}, {objCompare.GetobjAName(), objCompare.GetobjBName()})
+        ' Nothing changed: no hole and no board.
+        objModel.objECAD.Boards(0).NonPlatedHoles(1).Xpos = 20.0
+        Assert.True(objCompare.Compare(objModel, "Model", objFile, "File", "", "", True, False, False, errorMessage, True, True, False, "", False))
+        Assert.Equal(0, objCompare.objResults.objECAD.Boards(0).nNonPlatedHoles)
+        Assert.Equal(0, objCompare.objResults.objECAD.Boards(0).nInstances)
     End Sub
 
     <Fact>
