@@ -178,7 +178,7 @@ Public Class clsInstance
     Public compAssociatedChanges As New List(Of Object)
     Public compAssociatedHoles As New List(Of Tuple(Of String, ComponentType))
     Public compAssociatedKeepInKeepOuts As New List(Of Tuple(Of String, ComponentType))
-    Public Placement As InstancePlacement = InstancePlacement.Unknown
+    Public Placement As InstancePlacement = InstancePlacement.Placed
     Public Selected As Boolean = False
     <NonSerialized>
     Public Tag As Object = Nothing

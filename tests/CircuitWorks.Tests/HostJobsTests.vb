@@ -221,6 +221,8 @@ Public Class HostJobsTests
         ' The same names, part numbers, heights and placements (turns underneath too), thickness, cut-out and hole as the board it was built from.
         Dim Placements = Function(b As clsBoard) b.Components.SelectMany(Function(c) c.Instances.Select(Function(i) $"{i.RefDes} {c.Name} {c.PartNumber} {c.Height} {i.Xpos} {i.Ypos} {i.Rotation} {i.OnTop}")).OrderBy(Function(x) x)
         Assert.Equal(Placements(Boards(0)), Placements(Boards(1)))
+        ' Each part read back is on the board, as an IDF file saves it (PLACED).
+        Assert.All(Boards(1).Components.SelectMany(Function(c) c.Instances), Sub(i) Assert.Equal(clsInstance.InstancePlacement.Placed, i.Placement))
         Assert.Equal(1.6, Boards(1).BoardZMax - Boards(1).BoardZMin, 6)
         Assert.Equal(2, Boards(1).Shape.nExtrusions)
         Assert.Equal({5.0, 5.0, 3.2}, {Boards(1).NonPlatedHoles(0).Xpos, Boards(1).NonPlatedHoles(0).Ypos, Math.Round(Boards(1).NonPlatedHoles(0).Shape.Extrusions(0).LineSegments(0).Diameter, 6)})

@@ -61,6 +61,11 @@ Public Class IDFWriteTests
         Assert.StartsWith("BOARD_FILE " & Version & ".0 ", boardLines(1))
         Assert.EndsWith(UnitsField, boardLines(2))
         Assert.Equal(expected, Describe(Open(BoardFile, Libraryfile)))
+
+        ' Parts the file gives to ECAD or MCAD stay on the board: saved again, they are PLACED.
+        File.WriteAllText(BoardFile, String.Join(vbLf, boardLines).Replace(" TOP PLACED", " TOP ECAD").Replace(" BOTTOM PLACED", " BOTTOM MCAD"))
+        Assert.True(objUDTIDF.UDTtoIDFfile(Open(BoardFile, Libraryfile), Version, BoardFile, Libraryfile))
+        Assert.Equal(boardLines.Where(Function(l) l.EndsWith("PLACED")), File.ReadAllLines(BoardFile).Where(Function(l) l.EndsWith("PLACED")))
     End Sub
 
 End Class
