@@ -1364,6 +1364,7 @@ Public Class frmCWChild
                ' GetEDMDVersionFromSourceFormat tells it which one to produce.
                SaveECADObject = EDMD.EDMDMain.FromUDT(objRevisions.BoardName, objRevisions, -1, EDMD.EDMDBase.UnitsEnumFromExportUnits(clsOptions.Instance.EDMDExportUnits), EDMD.EDMDBase.AngularUnitsEnum.Degrees, "MCADSYSTEM", GetEDMDVersionFromSourceFormat(FileType), clsOptions.Instance.GetEDMDDecimalDelimiter(), clsOptions.Instance.EDMDRotate).Save(BoardFile, True, False, GetEDMDVersionFromSourceFormat(FileType), clsOptions.Instance.GetEDMDDecimalDelimiter, True)
             End If
+            cwEDMDUDT.Messaging.DescribeSent(BoardFile)
       End Select
       Cursor.Current = Cursors.Default
    End Function

@@ -175,6 +175,7 @@ Partial Public Class frmCWMain
       idxFile.Close()
       System.IO.File.Copy(tmpIdxFilePath, IdxFileFullPath, True)
       System.IO.File.Delete(tmpIdxFilePath)
+      cwEDMDUDT.Messaging.DescribeSent(IdxFileFullPath)
     End If
   End Sub
 

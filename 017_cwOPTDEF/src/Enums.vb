@@ -99,10 +99,10 @@ Public Enum eProStepFileFormat
     eIDXFormat = FileFormatOption.eIDX
 End Enum
 
-''' <summary>Whether EDMD changes update the baseline file or go to a new file.</summary>
+''' <summary>Whether each EDMD change goes to a new file or is added to one file.</summary>
 Public Enum HandleChangeOption
-    eUpdate = 0
-    eCreateNew = 1
+    eCreateNew = 0
+    eUpdate = 1
 End Enum
 
 Public Enum eProStepIDZChangeFile

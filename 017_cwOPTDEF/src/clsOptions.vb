@@ -238,7 +238,7 @@ Partial Public Class clsOptions
     Public Property EDMDSharedFolder As String = FolderPath(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "SOLIDWORKS", AppFolderName, "EDMD")
     Public Property EDMDReceiverEmail As String = ""
     Public Property EDMDFileFormat As Integer = FileFormatOption.eIDX
-    Public Property EDMDChangeFiles As Integer = HandleChangeOption.eUpdate
+    Public Property EDMDChangeFiles As Integer = HandleChangeOption.eCreateNew
     Public Property EDMDAnimate As Boolean = False
     Public Property EDMDRotate As Boolean = False
     Public Property EDMDCheckChangeInSW As Boolean = False

@@ -93,6 +93,7 @@ Public Class EdmdJobsTests
                                        If TypeOf f Is EDMDPushPull Then
                                            ' The collaborator is looked up by the start of the name.
                                            f.Controls.Find("txtUserName", True)(0).Text = "ECA"
+                                           If f.Controls.Find("txtComments", True)(0).Enabled Then f.Controls.Find("txtComments", True)(0).Text = "Board for review"
                                            DirectCast(f.Controls.Find("btnSearchUser", True)(0), Button).PerformClick()
                                            DirectCast(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
                                            Continue For
@@ -139,6 +140,14 @@ Public Class EdmdJobsTests
         Return Directory.GetFiles(Shared_, "*.idx", SearchOption.AllDirectories)
     End Function
 
+    ''' <summary>The shared folder's rows in the Inbox (0) or Sent items (1) as their lists read them: file name and description.</summary>
+    Private Function Mailbox(ByVal Box As Integer) As String()
+        ' The shared folder's watcher has seen the files written by now.
+        Threading.Thread.Sleep(2000)
+        Dim rows As belbeLor.clsDatabase.Message() = belbeLor.clsDatabase.Message.FromDatabase(Shared_, True, Box = 1, Box)
+        Return If(rows, {}).Select(Function(m) Path.GetFileName(m.Filename) & " " & m.Description).OrderBy(Function(r) r, StringComparer.Ordinal).ToArray()
+    End Function
+
     <Fact>
     Public Sub SyncWritesTheMovedComponentToAChangeFileInTheSharedFolder()
         Dim revs As clsECADRevisions = OpenBaseline("moved")
@@ -149,6 +158,41 @@ Public Class EdmdJobsTests
         Assert.True(j1 > 0)
         Assert.Contains("<property:Value>60</property:Value>", text.Substring(j1, 400))
         Assert.True(revs.Revisions.All(Function(r) r.synchronised))
+        ' The saved baseline and the change file are the program's own: under Sent items with their files' descriptions,
+        ' none in the Inbox; so again after the program is started anew.
+        Dim sent As String() = {"MCAD_response1.idx PCB Design", "moved.idx PCB Design"}
+        Assert.Equal(sent, Mailbox(1))
+        Assert.Empty(Mailbox(0))
+        CloseDialogs(Sub()
+                         Using again As New frmCWMain()
+                             again.Show()
+                             again.Close()
+                         End Using
+                     End Sub)
+        Assert.Equal(sent, Mailbox(1))
+        Assert.Empty(Mailbox(0))
+    End Sub
+
+    <Fact>
+    Public Sub SyncAddsEachChangeToOneFileWhenChangesAreAddedToAFile()
+        clsOptions.Instance.EDMDChangeFiles = HandleChangeOption.eUpdate
+        Try
+            Dim revs As clsECADRevisions = OpenBaseline("onefile")
+            MoveJ1(revs, 60)
+            CloseDialogs(Sub() Main.SyncToECAD(False))
+            MoveJ1(revs, 50)
+            CloseDialogs(Sub() Main.SyncToECAD(False))
+            Assert.Equal({"MCAD_change.idx", "onefile.idx"}, SharedFiles().Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f, StringComparer.Ordinal))
+            ' Both changes are in its list, each once.
+            Dim text As String = File.ReadAllText(Path.Combine(Shared_, "MCAD_change.idx"))
+            For Each change As String In {"MCAD_response1.idx", "MCAD_response2.idx"}
+                Assert.Single(System.Text.RegularExpressions.Regex.Matches(text, "id=""" & change & "::TRANSACTION1"""))
+            Next
+            Assert.Equal({"MCAD_change.idx PCB Design", "onefile.idx PCB Design"}, Mailbox(1))
+            Assert.Empty(Mailbox(0))
+        Finally
+            clsOptions.Instance.EDMDChangeFiles = HandleChangeOption.eCreateNew
+        End Try
     End Sub
 
     <Fact>
@@ -186,8 +230,11 @@ Public Class EdmdJobsTests
                 CloseDialogs(Sub() Main.CreateAndOpenNewPCBAssembly())
                 CloseDialogs(Sub() Main.TriggerBtnPushClick())
                 Assert.True(File.Exists(Path.Combine(Folder, "EIN-0001", "pushed.idx")))
-                ' Push records the board it writes in the sent box before writing it, so the folder's watcher, which runs, leaves it alone.
-                Assert.Equal(Path.Combine(Folder, "EIN-0001", "pushed.idx"), belbeLor.clsDatabase.Message.FromDatabase(Path.Combine(Folder, "EIN-0001"), True, True, 1).Single().Filename)
+                ' Push records the board it writes in the sent box before writing it, so the folder's watcher, which runs, leaves it
+                ' alone; the row shows the comment the board was pushed with.
+                Dim sent As belbeLor.clsDatabase.Message = belbeLor.clsDatabase.Message.FromDatabase(Path.Combine(Folder, "EIN-0001"), True, True, 1).Single()
+                Assert.Equal(Path.Combine(Folder, "EIN-0001", "pushed.idx"), sent.Filename)
+                Assert.Equal("Board for review", sent.Description)
             Finally
                 Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", Nothing)
             End Try

@@ -82,13 +82,22 @@ Public Class MessagingTests
     <Fact>
     Public Sub SyncEntersTheFilesAlreadyInTheFolderOnce()
         Dim watched As String = Directory.CreateDirectory(Path.Combine(mFolder, "sync")).FullName
-        File.Copy(WriteBaseline("A.idx"), Path.Combine(watched, "A.idx"))
+        ' A file of another system, and two of this program's own: its change file and a board it saved.
+        File.WriteAllText(Path.Combine(watched, "A.idx"), Text.RegularExpressions.Regex.Replace(File.ReadAllText(WriteBaseline("A.idx")), "<foundation:CreatorSystem>[^<]*<", "<foundation:CreatorSystem>ECAD<"))
+        File.Copy(WriteBaseline("B.idx"), Path.Combine(watched, "MCAD_change.idx"))
+        File.Copy(WriteBaseline("B.idx"), Path.Combine(watched, "Board S.idx"))
         File.WriteAllText(Path.Combine(watched, "notes.txt"), "not a message")
+        Dim box = Function(mailBox As Integer) Messaging.GetMessages(watched, True, True, mailBox).Select(Function(m) Path.GetFileName(m.Filename)).OrderBy(Function(n) n)
 
         Assert.Equal(1, Messaging.SyncToDB(watched, False, False))
         Assert.Equal(0, Messaging.SyncToDB(watched, False, False))
         Assert.Single(Messaging.GetMessages(watched, False, True, clsEDMDMessage.Inbox))
         Assert.NotEqual(DateTime.MinValue, Messaging.GetLastSynchronisation())
+        ' Started anew, the program enters its own files in the sent box again.
+        clsDatabase.Message.ClearMessageTable()
+        Messaging.Reset(watched, True)
+        Assert.Equal({"A.idx"}, box(clsEDMDMessage.Inbox))
+        Assert.Equal({"Board S.idx", "MCAD_change.idx"}, box(clsEDMDMessage.Sent))
     End Sub
 
     <Fact>

@@ -81,10 +81,16 @@ Public Class OptionsDialogTests
     <Fact>
     Public Sub OkSavesAnOptionChangedInTheDialogAndCancelLeavesIt()
         Using dlg As frmOptions = Open()
+            ' The options start on a new EDMD file for each change, which the writers take as not adding to one file.
+            Assert.True(DirectCast(Ctl(dlg, "rbCreateNew"), RadioButton).Checked)
+            Assert.False(EDMD.EDMDMain.AppendEDMDFiles())
             Ctl(dlg, "txtHoleWarning").Text = "42"
+            DirectCast(Ctl(dlg, "rbAddtoFile"), RadioButton).Checked = True
             DirectCast(Ctl(dlg, "btnOK"), Button).PerformClick()
         End Using
         Assert.Equal(42, Loaded(clsOptions.UserOptionsFile).HoleWarning)
+        Assert.Equal(CInt(HandleChangeOption.eUpdate), Loaded(clsOptions.UserOptionsFile).EDMDChangeFiles)
+        Assert.True(EDMD.EDMDMain.AppendEDMDFiles() And EDMD3X.EDMDMain.AppendEDMDFiles() And LORRELIO.EDMDMain.AppendEDMDFiles())
 
         Using dlg As frmOptions = Open()
             Assert.Equal("42", Ctl(dlg, "txtHoleWarning").Text)

@@ -415,7 +415,8 @@ namespace EDMD
 
 		/// <summary>
 		/// In grouped idx mode, change and response revisions exist when the shared object holds
-		/// transactions with that file-name prefix; the baseline falls through to the file checks
+		/// transactions with that file-name prefix (a response may also be in the changes object, where
+		/// Save puts one without an accept item); the baseline falls through to the file checks
 		/// below.
 		/// </summary>
 		private static bool ExistsOnDisk(string folderName, string MCADfilename, clsRevision rev, bool isBaseline)
@@ -430,7 +431,8 @@ namespace EDMD
             {
                 if (MCADfilename.ToUpper().Contains("RESPONSE"))
                 {
-                    return (SingularResponsesObject != null && SingularResponsesObject.HasChangesWithPrefix(MCADfilename));
+                    return (SingularResponsesObject != null && SingularResponsesObject.HasChangesWithPrefix(MCADfilename))
+                        || (SingularChangesObject != null && SingularChangesObject.HasChangesWithPrefix(MCADfilename));
                 } 
                 else if (!MCADfilename.ToUpper().Contains("BASELINE"))
                 {
@@ -1215,6 +1217,7 @@ namespace EDMD
 					{
 						fileName = System.IO.Path.GetDirectoryName(fileName) + System.IO.Path.DirectorySeparatorChar + appendStr;
 					}
+					this.fileName = fileName;
 				}
 
 				this.boardInfo = new EDMDBoardInfo(sc.id);

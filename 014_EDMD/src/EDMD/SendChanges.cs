@@ -47,13 +47,14 @@ namespace EDMD
 
         /// <summary>
         /// Writes the changes. The transactions of Changes become the DataSet's send-changes process
-        /// instruction under the change id. When the file came from an archive (idzFileName) and the
+        /// instruction unless it holds one already (as a file that changes were added to does); the
+        /// change id is set on it. When the file came from an archive (idzFileName) and the
         /// options save archives, the file goes into that archive as an entry named after fileName;
         /// otherwise it is written as SendInformation writes a file.
         /// </summary>
         public bool Save(string fileName, Namespaces.EDMDSchemaVersion version, bool ignoreOptions, string idzFileName)
         {
-            if (Changes != null)
+            if (Changes != null && !DataSet.HasChanges())
                 DataSet.SetChanges(Changes);
             if (!string.IsNullOrEmpty(id))
                 DataSet.SetChangeId(id);

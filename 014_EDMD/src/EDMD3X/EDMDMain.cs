@@ -419,10 +419,11 @@ namespace EDMD3X
             }
             if (AppendEDMDFiles() && !SaveAsIDZ())
             {
-                //if fileName is response mcad_response.idx is the file
+                //if fileName is response mcad_response.idx is the file (mcad_change.idx for one that accepts nothing)
                 if (MCADfilename.ToUpper().Contains("RESPONSE"))
                 {
-                    return SingularResponsesObject != null ? SingularResponsesObject.HasChangesWithPrefix(MCADfilename) : false;
+                    return (SingularResponsesObject != null ? SingularResponsesObject.HasChangesWithPrefix(MCADfilename) : false)
+                        || (SingularChangesObject != null && SingularChangesObject.HasChangesWithPrefix(MCADfilename));
                 }
                 else if (!MCADfilename.ToUpper().Contains("BASELINE"))
                 {
@@ -1335,6 +1336,7 @@ namespace EDMD3X
                     {
                         fileName = System.IO.Path.GetDirectoryName(fileName) + Path.DirectorySeparatorChar + iName;
                     }
+                    this.fileName = fileName;
                 }
                 boardInfo = new EDMDBoardInfo(edmdChanges.id);
                 if (updateDatabase)

@@ -295,8 +295,10 @@ namespace LORRELIO
                 {
                     // In append mode the shared files always exist, so a revision counts as
                     // present only if a transaction with its file-name prefix is found in the
-                    // loaded shared object.
-                    return SingularResponsesObject != null && SingularResponsesObject.HasChangesWithPrefix(MCADfilename);
+                    // loaded shared object (for a response without an accept item, which Save
+                    // writes to the change file, the changes object).
+                    return (SingularResponsesObject != null && SingularResponsesObject.HasChangesWithPrefix(MCADfilename))
+                        || (SingularChangesObject != null && SingularChangesObject.HasChangesWithPrefix(MCADfilename));
                 }
                 else if (!MCADfilename.ToUpper().Contains("BASELINE"))
                 {
@@ -1340,6 +1342,7 @@ namespace LORRELIO
                     }
                     else
                         fileName = Path.GetDirectoryName(fileName) + Path.DirectorySeparatorChar + newFileName;
+                    this.fileName = fileName;
                 }
 
                 //

@@ -72,13 +72,13 @@ namespace cwEDMDUDT
 
         /// <summary>
         /// Watches folder from now on; with resync the files already there are first entered in the
-        /// message table (SyncToDB).
+        /// message table (SyncToDB), this program's own in the sent box.
         /// </summary>
         public static void Reset(string folder, bool resync)
         {
             Stop();
             if (resync && !string.IsNullOrEmpty(folder) && Directory.Exists(folder))
-                SyncToDB(folder, true, false);
+                SyncToDB(folder, true, true);
             Start(folder);
         }
 
@@ -179,6 +179,28 @@ namespace cwEDMDUDT
         }
 
         /// <summary>
+        /// Gives the sent box's row of a file this program has written (RecordSent) the description the
+        /// file holds, as a received file's row has.
+        /// </summary>
+        public static void DescribeSent(string fileName)
+        {
+            clsDatabase.Message[] rows = clsDatabase.Message.FromDatabase(fileName, true, true, clsEDMDMessage.Sent);
+            if (rows == null)
+                return;
+            clsImportError[] errors = null;
+            EDMD.EDMDMain edmd = EDMD.EDMDMain.Load(fileName, cwOPTDEF.clsOptions.Instance.GetEDMDDecimalDelimiter(), ref errors, null);
+            if (edmd == null || edmd.dataset == null || edmd.dataset.Header == null)
+                return;
+            foreach (clsDatabase.Message row in rows)
+            {
+                if (row.Filename != fileName)
+                    continue;
+                row.Description = edmd.dataset.Header.Description ?? "";
+                row.ToDatabase(true);
+            }
+        }
+
+        /// <summary>
         /// Enters a 2.x file in the message table (mailBox: clsEDMDMessage.Inbox or Sent).
         /// </summary>
         public static bool CreateMessage(EDMD.EDMDMain edmd, bool isRead, int mailBox, out clsDatabase.Message msg)
@@ -247,8 +269,9 @@ namespace cwEDMDUDT
 
         /// <summary>
         /// Enters every IDX/IDZ file under folder that the table doesn't hold yet in the inbox, as read
-        /// when markRead, and records the synchronisation. Files this program wrote (MCAD_*) go to the
-        /// sent box unless includeSent is False, in which case they are skipped. Returns the number added.
+        /// when markRead, and records the synchronisation. Files this program wrote (MCAD_*, or made by
+        /// this CAD system as its header tells) go to the sent box unless includeSent is False, in which
+        /// case they are skipped. Returns the number added.
         /// </summary>
         public static int SyncToDB(string folder, bool markRead, bool includeSent)
         {
@@ -260,7 +283,8 @@ namespace cwEDMDUDT
             {
                 if (!IsMessageFile(file) || clsDatabase.Message.MessageExists(file))
                     continue;
-                bool sent = Path.GetFileName(file).ToUpperInvariant().StartsWith("MCAD_");
+                bool sent = Path.GetFileName(file).ToUpperInvariant().StartsWith("MCAD_")
+                    || LORRELIO.EDMDMain.DetermineCreatorFromIDXFile(file) == cwLanguage.clsLanguage.langStr(630);
                 if (sent && !includeSent)
                     continue;
 
