@@ -213,13 +213,15 @@ Public Class HostJobsTests
     Public Sub UpdateOfAnIdxBoardCutsTheHolesThatChangedAndLeavesTheModelAloneWhenNothingDid()
         clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
         clsOptions.Instance.UseNewIDX3Project = True
-        ' Each board saved as IDX 2.0 in one folder, whose files the baseline, opened again, reads as its revisions.
+        ' Each board saved as IDX 2.0 over the same file, which the open board window, opened again, reads as a new revision.
         Dim Idx As String = Directory.CreateDirectory(Path.Combine(Folder, "holes")).FullName
         Dim Revise = Sub(Name As String, Revised As Boolean)
                          Main.OpenECADFile(WriteHolesBoard(Name, Revised))
                          Dim Child As frmCWChild = Main.MdiChildren.OfType(Of frmCWChild)().Last()
-                         Child.GetobjRevisions().ECADFilePath = Path.Combine(Idx, Name & ".idx")
+                         Child.GetobjRevisions().ECADFilePath = Path.Combine(Idx, "HolesBoard.idx")
                          Child.GetobjRevisions().SourceFormat = clsECADRevisions.eSourceFormat.EDMD_2_0
+                         ' A saved board's version is the second of its save: each save gets one of its own.
+                         Threading.Thread.Sleep(1000)
                          Assert.True(Child.SaveECADFile(False))
                          Child.ResetDirtyFlag()
                          Child.Close()

@@ -1267,7 +1267,7 @@ namespace EDMD
 			foreach (clsRevision rev in revs.Revisions)
 			{
 				// Change revisions match by id against the version; all other revisions match by
-				// file path, ignoring case.
+				// file path, ignoring case, and by version, so a file saved again over one read is new.
 				if (this.MessageType == MessageTypes.Change)
 				{
 					if (this.boardInfo != null)
@@ -1281,7 +1281,7 @@ namespace EDMD
 				{
 					if (this.fileName != "" && rev.ECADFilePath != "")
 					{
-						bFound = (this.fileName.ToUpper() == rev.ECADFilePath.ToUpper());
+						bFound = (this.fileName.ToUpper() == rev.ECADFilePath.ToUpper()) && (this.boardInfo == null || rev.RevisionID == this.boardInfo.GetVersionAsLong());
 						if (bFound)
 							break;
 					}
