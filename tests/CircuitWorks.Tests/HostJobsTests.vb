@@ -259,6 +259,8 @@ Public Class HostJobsTests
 
     <Fact>
     Public Sub ImportModelReadsTheAssemblyBackIntoANewBoardWindow()
+        ' No IDX 3.0 ECAD partner, as on a fresh install (an IDX 3.0 save in another test picks one).
+        clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
         Main.OpenECADFile(WriteCutoutBoard("imported"))
         Click("btnToCAD")
         ' With nothing selected in the host: the active assembly is read, through the export wizard when the
