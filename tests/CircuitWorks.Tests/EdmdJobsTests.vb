@@ -71,11 +71,17 @@ Public Class EdmdJobsTests
         Return Child().GetobjRevisions()
     End Function
 
-    ''' <summary>A new revision in which J1 is moved to (X, 30).</summary>
+    ''' <summary>A new revision of the MCAD side, as Import Model makes it (no change list or review status read from a
+    ''' file), in which J1 is moved to (X, 30).</summary>
     Private Shared Sub MoveJ1(ByVal Revs As clsECADRevisions, ByVal X As Double)
         Dim rev As clsRevision = Revs.Revisions(Revs.nRevisions - 1).CopyOf()
         rev.RevisionID = 0
+        rev.Owner = clsRevision.RevisionOwner.MCAD
+        rev.EDMDChangeObject = Nothing
         rev.synchronised = False
+        For Each i As clsInstance In rev.objECAD.Boards(0).Components.SelectMany(Function(c) c.Instances)
+            i.Status = clsInstance.RevisionStatus.None
+        Next
         Dim j1 As clsInstance = rev.objECAD.Boards(0).Components.SelectMany(Function(c) c.Instances).Single(Function(i) i.RefDes = "J1")
         j1.Xpos = X
         j1.Changed = clsInstance.InstanceChanged.Moved
@@ -178,18 +184,30 @@ Public Class EdmdJobsTests
         clsOptions.Instance.EDMDChangeFiles = HandleChangeOption.eUpdate
         Try
             Dim revs As clsECADRevisions = OpenBaseline("onefile")
+            clsOptions.Instance.EDMDCommunication = clsOptions.enumEDMDCommunication.ecMail
+            Dim outbox As String = Directory.CreateDirectory(Path.Combine(Folder, "outbox-" & Guid.NewGuid().ToString("N"))).FullName
+            Environment.SetEnvironmentVariable("MAPI_OUTBOX", outbox)
             MoveJ1(revs, 60)
             CloseDialogs(Sub() Main.SyncToECAD(False))
+            ' The ECAD side answers with a change of its own, which is accepted; its file is left as it is.
+            DropEcadChange(revs)
+            revs = Child().GetobjRevisions()
+            revs.latest.SetRevisionStatus(clsRevision.RevisionStatus.Accepted, True)
+            Dim answer As String = File.ReadAllText(Path.Combine(Shared_, "ECAD_change2.idx"))
             MoveJ1(revs, 50)
             CloseDialogs(Sub() Main.SyncToECAD(False))
-            Assert.Equal({"MCAD_change.idx", "onefile.idx"}, SharedFiles().Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f, StringComparer.Ordinal))
-            ' Both changes are in its list, each once.
+            Assert.Equal({"ECAD_change2.idx", "MCAD_change.idx", "onefile.idx"}, SharedFiles().Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f, StringComparer.Ordinal))
+            Assert.Equal(answer, File.ReadAllText(Path.Combine(Shared_, "ECAD_change2.idx")))
+            ' Both changes are in its list, each once, and each Sync mailed it.
             Dim text As String = File.ReadAllText(Path.Combine(Shared_, "MCAD_change.idx"))
-            For Each change As String In {"MCAD_response1.idx", "MCAD_response2.idx"}
+            For Each change As String In {"MCAD_response1.idx", "MCAD_response3.idx"}
                 Assert.Single(System.Text.RegularExpressions.Regex.Matches(text, "id=""" & change & "::TRANSACTION1"""))
             Next
+            Dim mailed As String() = Directory.GetFiles(outbox, "MCAD_change.idx", SearchOption.AllDirectories)
+            Assert.Equal(2, mailed.Length)
+            Assert.Equal(text, File.ReadAllText(mailed.Max()))
             Assert.Equal({"MCAD_change.idx PCB Design", "onefile.idx PCB Design"}, Mailbox(1))
-            Assert.Empty(Mailbox(0))
+            Assert.Equal({"ECAD_change2.idx PCB Design"}, Mailbox(0))
         Finally
             clsOptions.Instance.EDMDChangeFiles = HandleChangeOption.eCreateNew
         End Try
@@ -422,10 +440,10 @@ Public Class EdmdJobsTests
 
     ''' <summary>
     ''' The electrical side moves J1 in a second copy of the board and the program writes that change file; dropped
-    ''' in the shared folder, Yes at the reload prompt shows its revision in the board's tree, where it is accepted,
-    ''' undone and rejected; the report saved as CSV gives the revision's status and date, and J1's status, as the tree does.
+    ''' in the shared folder, Yes at the reload prompt adds its revision to the open board. Returns the number of
+    ''' revisions before it.
     ''' </summary>
-    Private Sub ReviewsAnEcadChange(ByVal Revs As clsECADRevisions)
+    Private Function DropEcadChange(ByVal Revs As clsECADRevisions) As Integer
         Dim other As String = Directory.CreateDirectory(Path.Combine(Folder, "ecad-" & Guid.NewGuid().ToString("N"))).FullName
         Dim copy As String = Path.Combine(other, Path.GetFileName(Revs.Revisions(0).ECADFilePath))
         File.Copy(Revs.Revisions(0).ECADFilePath, copy)
@@ -457,6 +475,15 @@ Public Class EdmdJobsTests
                                                        End Sub, Nothing, DialogResult.Yes)
         ' The reload prompt, once (the reader's own load error boxes have no caption).
         Assert.Single(captions, Function(c) c <> "")
+        Return n
+    End Function
+
+    ''' <summary>
+    ''' A change of the electrical side (DropEcadChange) shows its revision in the board's tree, where it is accepted,
+    ''' undone and rejected; the report saved as CSV gives the revision's status and date, and J1's status, as the tree does.
+    ''' </summary>
+    Private Sub ReviewsAnEcadChange(ByVal Revs As clsECADRevisions)
+        Dim n As Integer = DropEcadChange(Revs)
         ' The new revision's node in the board window's revision tree, and its context menu.
         Dim tree As TreeView = Child().ctlUDTTree2.GetECADTreeView()
         Dim node = Function() AllNodes(tree.Nodes).Single(Function(x) Convert.ToString(x.Tag) = (n + 2) & ",RV,0,0")

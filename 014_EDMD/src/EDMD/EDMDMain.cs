@@ -331,7 +331,8 @@ namespace EDMD
         /// <summary>
         /// In grouped idx mode, the last revision containing changes is kept as the shared object.
         /// Revisions with an accept item become the shared responses object; all others become the
-        /// shared changes object.
+        /// shared changes object, where the program's own change file (MCAD_...) wins over a later
+        /// change file of the ECAD side.
         /// </summary>
         public static void GetSingularFileObjects(EDMDMain[] idxFiles)
         {
@@ -348,7 +349,7 @@ namespace EDMD
                         {
                             SingularResponsesObject = rev;
                         }
-                        else
+                        else if (SingularChangesObject == null || !System.IO.Path.GetFileName(SingularChangesObject.fileName).ToUpper().StartsWith("MCAD_"))
                         {
                             SingularChangesObject = rev;
                         }
@@ -416,8 +417,8 @@ namespace EDMD
 		/// <summary>
 		/// In grouped idx mode, change and response revisions exist when the shared object holds
 		/// transactions with that file-name prefix (a response may also be in the changes object, where
-		/// Save puts one without an accept item); the baseline falls through to the file checks
-		/// below.
+		/// Save puts one without an accept item); the baseline and a change with a file of its own
+		/// (one received from the ECAD side) fall through to the file checks below.
 		/// </summary>
 		private static bool ExistsOnDisk(string folderName, string MCADfilename, clsRevision rev, bool isBaseline)
 		{
@@ -434,7 +435,7 @@ namespace EDMD
                     return (SingularResponsesObject != null && SingularResponsesObject.HasChangesWithPrefix(MCADfilename))
                         || (SingularChangesObject != null && SingularChangesObject.HasChangesWithPrefix(MCADfilename));
                 } 
-                else if (!MCADfilename.ToUpper().Contains("BASELINE"))
+                else if (!MCADfilename.ToUpper().Contains("BASELINE") && revPath == "")
                 {
                     return (SingularChangesObject != null && SingularChangesObject.HasChangesWithPrefix(MCADfilename));
                 }
