@@ -92,9 +92,9 @@ Public Class clsCWCompare
             boardR.CompGroups = CompareEntities(boardA.CompGroups, boardR.CompGroups, IgnoreFiltered)
             boardR.OtherOutlines = CompareEntities(boardA.OtherOutlines, boardR.OtherOutlines, IgnoreFiltered)
         End If
-        ' The result keeps its holes, keep-outs and outlines only where they changed, and the board's
-        ' instance only where the board or one of them changed: the updates of the model apply them through it.
-        If boardChange = clsInstance.InstanceChanged.NoChange AndAlso If(CompareHoles, boardR.nPlatedHoles + boardR.nNonPlatedHoles, 0) + If(CompareKeepouts, boardR.nKeepouts, 0) = 0 Then boardR.Instances = New clsInstance() {}
+        ' The result keeps the board's instance only where the board or its holes changed: the updates of the model
+        ' apply them through it. Keep-outs do not count: the model's read-back holds none where the build made none.
+        If boardChange = clsInstance.InstanceChanged.NoChange AndAlso Not (CompareHoles AndAlso boardR.PlatedHoles.Concat(boardR.NonPlatedHoles).Any(Function(h) h IsNot Nothing AndAlso h.Changed <> clsInstance.InstanceChanged.NoChange)) Then boardR.Instances = New clsInstance() {}
         Return True
     End Function
 
@@ -188,7 +188,7 @@ Public Class clsCWCompare
 
     ''' <summary>Marks the entities of a list of the result against those of A, matched as
     ''' <see cref="SameEntity"/> does: added or moved (other position or side); the entities only in A are appended
-    ''' marked deleted. Returns the new list, without the unchanged entities.</summary>
+    ''' marked deleted. Returns the new list, its unchanged entities kept and marked so.</summary>
     Private Shared Function CompareEntities(Of T As clsBaseComponent)(ByVal ListA As T(), ByVal ListR As T(), ByVal IgnoreFiltered As Boolean) As T()
         Dim result As New List(Of T)(If(ListR, New T() {}))
         Dim used As New HashSet(Of T)
@@ -224,7 +224,7 @@ Public Class clsCWCompare
                 result.Add(objDeleted)
             Next
         End If
-        Return result.Where(Function(x) x Is Nothing OrElse x.Changed <> clsInstance.InstanceChanged.NoChange).ToArray()
+        Return result.ToArray()
     End Function
 
     ''' <summary>Holes match where they lie (the readers give them no names, and types of their own); the

@@ -84,14 +84,15 @@ Public Class HostJobsTests
     End Function
 
     ''' <summary>
-    ''' Writes the IDF pair of a 120 x 70 mm board 1.6 mm thick with 3 mm NPTH holes at (5, 5), (115, 65) and (60, 5),
+    ''' Writes the IDF pair of a 120 x 70 mm board 1.6 mm thick with a 20 x 10 mm cut-out at (50, 30), 3 mm NPTH holes at (5, 5), (115, 65) and (60, 5),
     ''' 1.2 mm PTH at (100, 20) and (30, 60), R1 and C1. Revised, the NPTH at (60, 5), the PTH at (30, 60) and C1 are gone
     ''' and an NPTH is at (20, 60).
     ''' </summary>
     Private Shared Function WriteHolesBoard(ByVal Name As String, Optional ByVal Revised As Boolean = False) As String
         Return WriteIdf(Folder, Name, {
             ".ELECTRICAL", "RES R-10K MM 1", "0 -1 -0.5 0", "0 1 -0.5 0", "0 1 0.5 0", "0 -1 0.5 0", "0 -1 -0.5 0", ".END_ELECTRICAL"},
-            {".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 120 0 0", "0 120 70 0", "0 0 70 0", "0 0 0 0", ".END_BOARD_OUTLINE",
+            {".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 120 0 0", "0 120 70 0", "0 0 70 0", "0 0 0 0",
+            "1 50 30 0", "1 70 30 0", "1 70 40 0", "1 50 40 0", "1 50 30 0", ".END_BOARD_OUTLINE",
             ".DRILLED_HOLES", "3 5 5 NPTH BOARD MTG MCAD", "3 115 65 NPTH BOARD MTG MCAD", If(Revised, "3 20 60 NPTH BOARD MTG MCAD", "3 60 5 NPTH BOARD MTG MCAD"),
             "1.2 100 20 PTH BOARD VIA ECAD"}.Concat(If(Revised, {".END_DRILLED_HOLES", ".PLACEMENT"}, {"1.2 30 60 PTH BOARD VIA ECAD", ".END_DRILLED_HOLES", ".PLACEMENT", "RES R-10K C1", "30 20 0 0 TOP PLACED"})).Concat(
             {"RES R-10K R1", "20 20 0 0 TOP PLACED", ".END_PLACEMENT"}))
@@ -131,6 +132,13 @@ Public Class HostJobsTests
                                                                                   Dim t() As Double = r(7).Split(","c).Select(Function(x) Double.Parse(x, Globalization.CultureInfo.InvariantCulture)).ToArray()
                                                                                   Return {Math.Round(t(9) * 1000, 3), Math.Round(t(10) * 1000, 3), Math.Round((Math.Atan2(t(1), t(0)) * 180 / Math.PI + 360) Mod 360, 3), Math.Round(t(11) * 1000, 3)}
                                                                               End Function)
+    End Function
+
+    ''' <summary>Saves the board part of the host's active assembly (saving the assembly leaves it unsaved); returns its listing but for its save history.</summary>
+    Private Shared Function SavedBoardPart() As List(Of String)
+        Dim BoardPart As ModelDoc2 = CType(CType(Host.ActiveDoc, AssemblyDoc).GetComponents(True), Object()).Cast(Of Component2)().Single(Function(c) c.ComponentReference = "").GetModelDoc2()
+        BoardPart.Save3(0, 0, 0)
+        Return File.ReadAllLines(BoardPart.GetPathName()).Where(Function(l) Not l.StartsWith("HISTORY")).ToList()
     End Function
 
     ''' <summary>Saves the host's active assembly into the test folder (as the user does after a build); returns its path.</summary>
@@ -194,6 +202,8 @@ Public Class HostJobsTests
 
     <Fact>
     Public Sub UpdateMovesRemovesAndAddsTheInstancesThatChangedInTheBoardFile()
+        ' No IDX 3.0 ECAD partner, as on a fresh install: the update changes the board part in place.
+        clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
         Main.OpenECADFile(WriteCutoutBoard("revised"))
         Click("btnToCAD")
         ' The electrical parts built go into the library.
@@ -207,6 +217,12 @@ Public Class HostJobsTests
         Assert.Equal({30, 25, 0, 1.6}, Placed("U1"))
         Assert.Equal({70, 60, 0, 1.6}, Placed("R1"))
         Assert.Equal({20, 60, 90, 1.6}, Placed("U2"))
+        ' The revised board again, with a placement keep-out, which the build leaves out of the model: the board part is left as it was, its cut-out with it.
+        Dim Before As List(Of String) = SavedBoardPart()
+        File.AppendAllText(WriteCutoutBoard("revised", True), vbLf & String.Join(vbLf, ".PLACE_KEEPOUT MCAD", "BOTH 0", "0 10 50 0", "0 30 50 0", "0 30 70 0", "0 10 70 0", "0 10 50 0", ".END_PLACE_KEEPOUT"))
+        Main.OpenECADFile(Path.Combine(Folder, "revised.emn"))
+        Click("btnToCAD")
+        Assert.Equal(Before, SavedBoardPart())
     End Sub
 
     <Fact>
@@ -240,16 +256,25 @@ Public Class HostJobsTests
         Main.mnuRes2.PerformClick()
         Assert.Equal({"Non-plated holes 1 deleted in HolesModel", "Non-plated holes 1 added in HolesModel", "Plated holes 1 added in HolesModel", "C1 deleted in HolesBoard"}, ListedDifferences())
         Main.mnuRes1.PerformClick()
-        ' The board part has the revised board's holes.
-        Dim BoardPart As String = Records(SaveAssembly("HolesModel"), "COMPONENT").Single(Function(r) r(4) = "")(1)
-        Assert.Equal({"0.005,0.005,0", "0.02,0.06,0", "0.1,0.02,0", "0.115,0.065,0"}, Records(BoardPart, "SEG").Where(Function(r) r(5).StartsWith("C;")).Select(Function(r) r(5).Split(";"c)(1)).OrderBy(Function(c) c))
+        ' The board part has the revised board's holes, and its outline and cut-out: an extrusion and three cuts.
+        Dim Before As List(Of String) = SavedBoardPart()
+        Dim Listed = Function(Kind As String) Before.Select(Function(l) l.Split(ControlChars.Tab)).Where(Function(r) r(0) = Kind)
+        Assert.Equal({"0.005,0.005,0", "0.02,0.06,0", "0.1,0.02,0", "0.115,0.065,0"}, Listed("SEG").Where(Function(r) r(5).StartsWith("C;")).Select(Function(r) r(5).Split(";"c)(1)).OrderBy(Function(c) c))
+        Assert.Equal({"0", "1", "1", "1"}, Listed("EXTRUDE").Select(Function(r) r(6)))
         ' The same board again: nothing listed, and the board part is left as it was.
-        Dim Before As String = File.ReadAllText(BoardPart)
         Revise("HolesBoardC", True)
         Click("btnToCAD")
         Assert.Empty(Rows)
-        SaveAssembly("HolesModel")
-        Assert.Equal(Before, File.ReadAllText(BoardPart))
+        Assert.Equal(Before, SavedBoardPart())
+        ' Import Model, of the assembly saved under the board's name, stores the model as the board's revision, its holes with it:
+        ' Build Model then lists nothing and leaves the part as it was.
+        SaveAssembly("HolesBoard")
+        clsOptions.Instance.EDMDSharedFolder = Idx & Path.DirectorySeparatorChar
+        Click("btnFromCAD")
+        Click("btnSync")
+        Click("btnToCAD")
+        Assert.Empty(Rows)
+        Assert.Equal(Before, SavedBoardPart())
     End Sub
 
     ''' <summary>The compare list's rows that name a difference: their second and third columns.</summary>

@@ -54,7 +54,7 @@ Public Class CompareAndFilesTests
         Assert.NotEqual("", errorMessage)
 
         ' As an update compares the model with the board file: holes pair by place, whatever type the readers give
-        ' them; the board stays in the result when its holes changed; the file, where added marks what it alone has, is named first.
+        ' them, the unchanged one kept too; the board stays in the result when its holes changed; the file, where added marks what it alone has, is named first.
         Dim objModel As clsRevision = NewRevision("R1", 0.0, 0.0)
         Dim objFile As clsRevision = NewRevision("R1", 0.0, 0.0)
         For Each x As Double In {5.0, 60.0}
@@ -64,15 +64,15 @@ Public Class CompareAndFilesTests
         objFile.objECAD.Boards(0).NonPlatedHoles(0).Type = clsBaseComponent.ComponentType.CutOut
         Assert.True(objCompare.Compare(objModel, "Model", objFile, "File", "", "", True, False, False, errorMessage, True, True, False, "", False))
         Dim objHoles As clsBoard = objCompare.objResults.objECAD.Boards(0)
-        Assert.Equal({20.0, 60.0}, objHoles.NonPlatedHoles.Select(Function(h) h.Xpos))
-        Assert.Equal(CW_CH_ADDED, objHoles.NonPlatedHoles(0).Changed)
-        Assert.Equal(CW_CH_DELETED, objHoles.NonPlatedHoles(1).Changed)
+        Assert.Equal({5.0, 20.0, 60.0}, objHoles.NonPlatedHoles.Select(Function(h) h.Xpos))
+        Assert.Equal({CInt(clsInstance.InstanceChanged.NoChange), CW_CH_ADDED, CW_CH_DELETED}, objHoles.NonPlatedHoles.Select(Function(h) CInt(h.Changed)))
         Assert.Equal(1, objHoles.nInstances)
         Assert.Equal({"File", "Model"}, {objCompare.GetobjAName(), objCompare.GetobjBName()})
-        ' Nothing changed: no hole and no board.
+        ' Nothing changed but a keep-out, which the model's read-back lacks: the holes unchanged, and no board.
         objModel.objECAD.Boards(0).NonPlatedHoles(1).Xpos = 20.0
+        objFile.objECAD.Boards(0).AddKeepout(clsBaseComponent.ComponentType.CompKeepOut).Name = "KO1"
         Assert.True(objCompare.Compare(objModel, "Model", objFile, "File", "", "", True, False, False, errorMessage, True, True, False, "", False))
-        Assert.Equal(0, objCompare.objResults.objECAD.Boards(0).nNonPlatedHoles)
+        Assert.Equal(2, objCompare.objResults.objECAD.Boards(0).NonPlatedHoles.Count(Function(h) h.Changed = clsInstance.InstanceChanged.NoChange))
         Assert.Equal(0, objCompare.objResults.objECAD.Boards(0).nInstances)
     End Sub
 

@@ -472,6 +472,9 @@ namespace EDMD
                                     
                                         udtextrusion.Name = clsOptions.Instance.GetCADFeatureName(ref bctp) 
                                             + " " + udtlayer.name;
+                                        // The board's outline and cut-outs are named as the other readers name them, so that
+                                        // their features in the model read back as the board's.
+                                        if (onTop) udtextrusion.Name = clearExtrusions ? "Board_Outline" : cwLanguage.clsLanguage.langStr(940) + " " + (numExtrusion - 1);
                                         // Curves whose id contains CUTOUT are always voids.
                                         if ((onTop && !clearExtrusions) || curve.ContainsId("CUTOUT", false))
                                         {
