@@ -85,7 +85,7 @@ namespace SolidWorks.Interop.sldworks
                     foreach (var r in s.Relations) lines.Add(Line("RELATION", r));
                 }
                 if (f.Definition is IExtrudeFeatureData2 e)
-                    lines.Add(Line("EXTRUDE", e.Forward ? 1 : 0, e.Depth, e.Offset, e.Thin ? 1 : 0, e.ThinWall, e.Cut ? 1 : 0));
+                    lines.Add(Line("EXTRUDE", e.Forward ? 1 : 0, e.Depth, e.Offset, e.Thin ? 1 : 0, e.ThinWall, e.Cut ? 1 : 0, e.ThroughAll ? 1 : 0));
                 if (f.Definition is CoordinateSystemFeatureData cs) lines.Add(Line("CSYS", Nums(cs.Data)));
                 if (f.Definition is double[] plane) lines.Add(Line("PLANE", Nums(plane)));
                 if (f.Definition is WizardHoleFeatureData2 h)
@@ -217,7 +217,7 @@ namespace SolidWorks.Interop.sldworks
                     }
                     case "RELATION": ((Sketch)feat.Specific).Relations.Add(r[1]); break;
                     case "EXTRUDE":
-                        feat.Definition = new IExtrudeFeatureData2 { Forward = r[1] == "1", Depth = P(r[2]), Offset = P(r[3]), Thin = r[4] == "1", ThinWall = P(r[5]), Cut = r[6] == "1" };
+                        feat.Definition = new IExtrudeFeatureData2 { Forward = r[1] == "1", Depth = P(r[2]), Offset = P(r[3]), Thin = r[4] == "1", ThinWall = P(r[5]), Cut = r[6] == "1", ThroughAll = r[7] == "1" };
                         break;
                     case "CSYS": feat.Definition = new CoordinateSystemFeatureData { Data = ParseNums(r[1]) }; break;
                     case "PLANE": feat.Definition = ParseNums(r[1]); break;
@@ -284,7 +284,6 @@ namespace SolidWorks.Interop.sldworks
                     var parent = doc.FindFeature(n);
                     if (parent != null) p.Key.Parents.Add(parent);
                 }
-            foreach (var f in doc.Features.Where(f => f.Definition is IExtrudeFeatureData2)) FeatureManager.Build(doc, f);
             doc.RebuildBodies();
             doc.Dirty = false;
         }

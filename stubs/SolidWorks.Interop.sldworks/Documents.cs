@@ -51,8 +51,8 @@ namespace SolidWorks.Interop.sldworks
         internal readonly List<Decal> Decals = new List<Decal>();
         internal readonly Dictionary<int, bool> Toggles = new Dictionary<int, bool>();
         internal readonly List<Body2> Bodies = new List<Body2>();
-        internal readonly SelectionMgr Selection;
-        internal Sketch ActiveSketch;
+        private readonly SelectionMgr selection;
+        private Sketch activeSketch;
         internal bool Dirty;
         internal bool ReadOnly;
         internal bool ViewOnly;
@@ -75,7 +75,7 @@ namespace SolidWorks.Interop.sldworks
         internal ModelDoc2(SldWorks app, int docType, string title)
         {
             App = app; DocType = docType; Title = title;
-            Selection = new SelectionMgr(this);
+            selection = new SelectionMgr(this);
             extension = new ModelDocExtension(this);
             featureManager = new FeatureManager(this);
             sketchManager = new SketchManager(this);
@@ -130,18 +130,14 @@ namespace SolidWorks.Interop.sldworks
             return AllFeatures().FirstOrDefault(f => string.Equals(f.Name, name, StringComparison.OrdinalIgnoreCase));
         }
 
-        internal void RebuildFeature(Feature f)
-        {
-            FeatureManager.Build(this, f);
-            RebuildBodies();
-        }
-
-        /// <summary>The solid and sheet bodies after each feature, in order: bosses add, cuts subtract.</summary>
+        /// <summary>The solid and sheet bodies after each feature, in order: each extrusion made again from its sketch, bosses add, cuts subtract.</summary>
         internal void RebuildBodies()
         {
             Bodies.Clear();
-            foreach (var f in Features.Where(x => !x.Suppressed && x.Body != null))
+            foreach (var f in Features.Where(x => !x.Suppressed))
             {
+                if (f.Definition is IExtrudeFeatureData2) FeatureManager.Build(this, f);
+                if (f.Body == null) continue;
                 var def = f.Definition as IExtrudeFeatureData2;
                 if (def != null && def.Cut)
                 {
@@ -163,13 +159,27 @@ namespace SolidWorks.Interop.sldworks
             RegenPostNotify?.Invoke();
         }
 
+        /// <summary>The active assembly that has this document as a component: what is selected in this document is selected there.</summary>
+        private AssemblyDoc Context
+        {
+            get { var a = App.ActiveDoc as AssemblyDoc; return a != null && a != this && a.Components.Any(c => !c.Removed && c.Model == this) ? a : null; }
+        }
+
+        internal SelectionMgr Selection { get { return Context?.Selection ?? selection; } }
+
+        /// <summary>The document that takes new sketches and features: the part of the component an assembly edits (EditPart2), else this one.</summary>
+        private ModelDoc2 EditTarget { get { return (this as AssemblyDoc)?.EditedPart ?? this; } }
+
+        /// <summary>The open sketch, which may be a component's (EditSketch in the assembly).</summary>
+        internal Sketch ActiveSketch { get { return EditTarget.activeSketch; } set { EditTarget.activeSketch = value; } }
+
         internal void RaiseNewSelection() { NewSelectionNotify?.Invoke(); }
         internal void RaiseDestroy() { DestroyNotify?.Invoke(); View.RaiseDestroy(); }
         internal void RaiseSaveAs(string file) { FileSaveAsNotify?.Invoke(file); }
 
         public ModelDocExtension Extension { get { return extension; } }
-        public FeatureManager FeatureManager { get { return featureManager; } }
-        public SketchManager SketchManager { get { return sketchManager; } }
+        public FeatureManager FeatureManager { get { return EditTarget.featureManager; } }
+        public SketchManager SketchManager { get { return EditTarget.sketchManager; } }
         public SelectionMgr SelectionManager { get { return Selection; } }
         public ConfigurationManager ConfigurationManager { get { return new ConfigurationManager(this); } }
         public ModelViewManager ModelViewManager { get { return new ModelViewManager(this); } }
@@ -260,8 +270,16 @@ namespace SolidWorks.Interop.sldworks
         public void ViewZoomtofit2() { }
         public void ViewZoomToSelection() { }
         public void ShowNamedView2(string name, int view) { View.Orientation = view; }
-        public void EditAssembly() { }
-        public int EditPart2(bool silent, bool allowReadOnly, ref int info) { info = 0; return 0; }
+        public void EditAssembly() { if (this is AssemblyDoc a) a.EditedPart = null; }
+
+        /// <summary>Edits the selected component's part in the assembly: it takes the new sketches and features until EditAssembly.</summary>
+        public int EditPart2(bool silent, bool allowReadOnly, ref int info)
+        {
+            var c = Selection.Items.Select(i => i.Object).OfType<Component2>().FirstOrDefault();
+            if (this is AssemblyDoc a && c != null) a.EditedPart = c.Model;
+            info = 0;
+            return 0;
+        }
 
         // Sketches
         public void InsertSketch2(bool updateEditRebuild) { SketchManager.InsertSketch(updateEditRebuild); }
@@ -426,6 +444,7 @@ namespace SolidWorks.Interop.sldworks
     public class AssemblyDoc : ModelDoc2
     {
         internal readonly List<Component2> Components = new List<Component2>();
+        internal ModelDoc2 EditedPart;
 
         internal AssemblyDoc(SldWorks app, string title) : base(app, (int)swDocumentTypes_e.swDocASSEMBLY, title) { }
 

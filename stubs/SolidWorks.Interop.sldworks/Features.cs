@@ -26,6 +26,8 @@ namespace SolidWorks.Interop.sldworks
         internal Body2 Body;
         internal double[] Color;
         internal bool RolledBack;
+        /// <summary>Once deleted, the feature that followed it: a walk of the features goes on there.</summary>
+        internal Feature Follower;
         private int subCursor;
 
         internal Feature(ModelDoc2 owner, string name, string typeName)
@@ -43,7 +45,7 @@ namespace SolidWorks.Interop.sldworks
         {
             if (definition == null) return false;
             Definition = definition;
-            Owner?.RebuildFeature(this);
+            Owner?.RebuildBodies();
             return true;
         }
 
@@ -55,7 +57,8 @@ namespace SolidWorks.Interop.sldworks
             if (Owner == null) return null;
             var list = OwnerFeature != null ? OwnerFeature.Subs : Owner.Features;
             int i = list.IndexOf(this);
-            return i >= 0 && i + 1 < list.Count ? list[i + 1] : null;
+            if (i < 0) return Follower == null || list.Contains(Follower) ? Follower : Follower.GetNextFeature();
+            return i + 1 < list.Count ? list[i + 1] : null;
         }
 
         public object GetOwnerFeature() { return OwnerFeature; }
@@ -181,6 +184,7 @@ namespace SolidWorks.Interop.sldworks
     {
         internal bool Forward = true;
         internal double Depth;
+        internal bool ThroughAll;
         internal double Offset;
         internal bool Thin;
         internal double ThinWall;

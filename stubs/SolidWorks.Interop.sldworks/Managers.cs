@@ -98,14 +98,15 @@ namespace SolidWorks.Interop.sldworks
             }
             else
             {
-                var feat = doc.FindFeature(shortName);
-                if (feat == null && name != null && name.Contains("@") && doc is AssemblyDoc asm)
+                Feature feat = null;
+                if (name != null && name.Contains("@") && doc is AssemblyDoc asm)
                 {
                     // "feature@component@assembly": a feature of an inserted component.
                     var parts = name.Split('@');
                     var comp = parts.Length > 1 ? asm.Components.FirstOrDefault(c => string.Equals(c.Name2, parts[1], StringComparison.OrdinalIgnoreCase)) : null;
                     feat = comp?.Model.FindFeature(parts[0]);
                 }
+                feat = feat ?? doc.FindFeature(shortName);
                 found = feat;
                 if (feat != null) selType = feat.SelectionType();
                 if (t == "PLANE") selType = swSelectType_e.swSelDATUMPLANES;
@@ -130,27 +131,37 @@ namespace SolidWorks.Interop.sldworks
             return best;
         }
 
-        /// <summary>Deletes the selected features (with the features made from them), sketch segments, notes and components.</summary>
+        /// <summary>Deletes the selected features (with the features made from them), sketch segments, notes and components;
+        /// a component's feature or sketch segment selected in an assembly goes from its part.</summary>
         public bool DeleteSelection2(int options)
         {
             bool any = false;
+            var changed = new HashSet<ModelDoc2> { doc };
             foreach (var item in doc.Selection.Items.Select(i => i.Object).ToList())
             {
                 if (item is Feature f)
                 {
+                    var owner = f.Owner;
                     var gone = new List<Feature> { f };
                     if ((options & (int)swDeleteSelectionOptions_e.swDelete_Children) != 0 || (options & (int)swDeleteSelectionOptions_e.swDelete_Absorbed) != 0)
-                        gone.AddRange(doc.AllFeatures().Where(x => x.Parents.Contains(f)));
-                    foreach (var g in gone) { doc.Features.Remove(g); foreach (var p in doc.Features) p.Subs.Remove(g); }
+                        gone.AddRange(owner.AllFeatures().Where(x => x.Parents.Contains(f)));
+                    foreach (var g in gone)
+                    {
+                        var list = g.OwnerFeature?.Subs ?? owner.Features;
+                        int i = list.IndexOf(g);
+                        if (i >= 0) g.Follower = i + 1 < list.Count ? list[i + 1] : null;
+                        owner.Features.Remove(g); foreach (var p in owner.Features) p.Subs.Remove(g);
+                    }
                     if (f.Specific is Sketch s && doc.ActiveSketch == s) doc.ActiveSketch = null;
+                    changed.Add(owner);
                     any = true;
                 }
-                else if (item is SketchSegment seg && seg.Sketch != null) any |= seg.Sketch.Segments.Remove(seg);
+                else if (item is SketchSegment seg && seg.Sketch != null && seg.Sketch.Segments.Remove(seg)) { changed.Add(seg.Sketch.Owner); any = true; }
                 else if (item is Note n) any |= doc.Notes.Remove(n);
                 else if (item is Component2 c) { c.Removed = true; any = true; }
             }
             doc.Selection.Clear();
-            if (any) { doc.Dirty = true; doc.RebuildBodies(); }
+            if (any) foreach (var d in changed) { d.Dirty = true; d.RebuildBodies(); }
             return any;
         }
 
@@ -245,8 +256,7 @@ namespace SolidWorks.Interop.sldworks
         {
             var sketchFeat = TakeSketch();
             if (sketchFeat == null) return null;
-            var def = new IExtrudeFeatureData2 { Forward = forward, Depth = depth, Offset = startCondition == 3 ? startOffset : 0, Thin = thin, ThinWall = wall, Cut = cut };
-            if (throughAll) def.Depth = ThroughAll((Sketch)sketchFeat.Specific, forward);
+            var def = new IExtrudeFeatureData2 { Forward = forward, Depth = depth, Offset = startCondition == 3 ? startOffset : 0, Thin = thin, ThinWall = wall, Cut = cut, ThroughAll = throughAll };
             var f = doc.AddFeature(doc.NextName(stem), typeName);
             f.Definition = def;
             // The sketch becomes the feature's sub-feature and its parent.
@@ -254,15 +264,15 @@ namespace SolidWorks.Interop.sldworks
             sketchFeat.OwnerFeature = f;
             f.Subs.Add(sketchFeat);
             f.Parents.Add(sketchFeat);
-            doc.RebuildFeature(f);
+            doc.RebuildBodies();
             if (f.Body == null) { doc.Selection.Clear(); return null; }
             // The new feature is left selected.
             doc.Selection.Add(f, false, f.SelectionType());
             return f;
         }
 
-        /// <summary>The depth of a cut through all: as far as the document's bodies reach beyond the sketch plane.</summary>
-        private double ThroughAll(Sketch sketch, bool forward)
+        /// <summary>The depth of a cut through all: as far as the document's bodies (those before it, in a rebuild) reach beyond the sketch plane.</summary>
+        private static double ThroughAll(ModelDoc2 doc, Sketch sketch, bool forward)
         {
             var normal = MathHelp.Mul(new[] { sketch.Plane[6], sketch.Plane[7], sketch.Plane[8] }, forward ? 1 : -1);
             var origin = new[] { sketch.Plane[9], sketch.Plane[10], sketch.Plane[11] };
@@ -275,6 +285,7 @@ namespace SolidWorks.Interop.sldworks
             var def = f.Definition as IExtrudeFeatureData2;
             var sketch = f.Subs.Select(s => s.Specific).OfType<Sketch>().FirstOrDefault();
             if (def == null || sketch == null) return;
+            if (def.ThroughAll) def.Depth = ThroughAll(doc, sketch, def.Forward);
             var normal = new[] { sketch.Plane[6], sketch.Plane[7], sketch.Plane[8] };
             var profile = sketch.Profile();
             if (profile.Count == 0) { f.Body = null; return; }
@@ -444,10 +455,12 @@ namespace SolidWorks.Interop.sldworks
         /// <summary>Opens a sketch on the selected plane (or the front plane), or closes the open one.</summary>
         public void InsertSketch(bool updateEditRebuild)
         {
-            if (doc.ActiveSketch != null)
+            var open = doc.ActiveSketch;
+            if (open != null)
             {
+                // Closing a sketch rebuilds the document it belongs to (a component's part, when edited in its assembly).
                 doc.ActiveSketch = null;
-                if (updateEditRebuild) doc.RebuildBodies();
+                if (updateEditRebuild) open.Owner.RebuildBodies();
                 return;
             }
             var plane = doc.Selection.Items.Select(i => i.Object).OfType<Feature>().FirstOrDefault();
@@ -497,11 +510,11 @@ namespace SolidWorks.Interop.sldworks
         {
             var s = doc.ActiveSketch;
             seg.Sketch = s;
-            seg.Owner = doc;
+            seg.Owner = s.Owner;
             seg.Id = s.Segments.Count == 0 ? 1 : s.Segments.Max(x => x.Id) + 1;
             seg.SegmentName = stem + seg.Id;
             s.Segments.Add(seg);
-            doc.Dirty = true;
+            s.Owner.Dirty = true;
             return seg;
         }
 
@@ -545,9 +558,9 @@ namespace SolidWorks.Interop.sldworks
             var s = doc.ActiveSketch;
             if (s == null) return null;
             var p = ToModel(x, y, z);
-            var pt = new SketchPoint { X = p[0], Y = p[1], Z = p[2], Sketch = s, Owner = doc };
+            var pt = new SketchPoint { X = p[0], Y = p[1], Z = p[2], Sketch = s, Owner = s.Owner };
             s.Points.Add(pt);
-            doc.Dirty = true;
+            s.Owner.Dirty = true;
             return pt;
         }
     }

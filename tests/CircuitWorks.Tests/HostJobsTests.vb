@@ -67,16 +67,18 @@ Public Class HostJobsTests
     ''' Writes the IDF pair of a 120 x 80 mm board 1.6 mm thick with a 20 x 15 mm cut-out at (50, 30), 3.2 mm
     ''' NPTH holes at (5, 5) and (115, 75) and a PTH at (100, 10): U1 at (20, 20) and U2 at (20, 60) turned 90
     ''' degrees on top, C1 at (80, 20) turned 45 and J1 at (90, 60) turned 180 underneath. Revised, U1 is at
-    ''' (30, 25), C1 is gone and R1, of a package only the revised library has, is at (70, 60) on top.
+    ''' (30, 25), C1 is gone and R1, of a package only the revised library has, is at (70, 60) on top. Wider, the
+    ''' board is 130 mm wide and its cut-out 10 mm further on.
     ''' </summary>
-    Private Shared Function WriteCutoutBoard(ByVal Name As String, Optional ByVal Revised As Boolean = False) As String
+    Private Shared Function WriteCutoutBoard(ByVal Name As String, Optional ByVal Revised As Boolean = False, Optional ByVal Wider As Boolean = False) As String
+        Dim W As Integer = If(Wider, 130, 120), X As Integer = If(Wider, 60, 50)
         Return WriteIdf(Folder, Name, {
             ".ELECTRICAL", "SOIC8 SO8-PN MM 1.5", "0 -2.5 -2 0", "0 2.5 -2 0", "0 2.5 2 0", "0 -2.5 2 0", "0 -2.5 -2 0", ".END_ELECTRICAL",
             ".ELECTRICAL", "CAP0805 C-100N MM 1.2", "0 -1 -0.6 0", "0 1 -0.6 0", "0 1 0.6 0", "0 -1 0.6 0", "0 -1 -0.6 0", ".END_ELECTRICAL",
             ".MECHANICAL", "HDR HDR-4 MM 8", "0 -5 -1.3 0", "0 5 -1.3 0", "0 5 1.3 0", "0 -5 1.3 0", "0 -5 -1.3 0", ".END_MECHANICAL"}.Concat(
             If(Revised, {".ELECTRICAL", "RES R-10K MM 1", "0 -1 -0.5 0", "0 1 -0.5 0", "0 1 0.5 0", "0 -1 0.5 0", "0 -1 -0.5 0", ".END_ELECTRICAL"}, New String() {})),
-            {".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 120 0 0", "0 120 80 0", "0 0 80 0", "0 0 0 0",
-            "1 50 30 0", "1 70 30 0", "1 70 45 0", "1 50 45 0", "1 50 30 0", ".END_BOARD_OUTLINE",
+            {".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", $"0 {W} 0 0", $"0 {W} 80 0", "0 0 80 0", "0 0 0 0",
+            $"1 {X} 30 0", $"1 {X + 20} 30 0", $"1 {X + 20} 45 0", $"1 {X} 45 0", $"1 {X} 30 0", ".END_BOARD_OUTLINE",
             ".DRILLED_HOLES", "3.2 5 5 NPTH BOARD OTHER UNOWNED", "3.2 115 75 NPTH BOARD OTHER UNOWNED", "1 100 10 PTH BOARD VIA ECAD", ".END_DRILLED_HOLES",
             ".PLACEMENT", "SOIC8 SO8-PN U1", If(Revised, "30 25 0 0 TOP PLACED", "20 20 0 0 TOP PLACED"), "SOIC8 SO8-PN U2", "20 60 0 90 TOP PLACED",
             If(Revised, "RES R-10K R1", "CAP0805 C-100N C1"), If(Revised, "70 60 0 0 TOP PLACED", "80 20 0 45 BOTTOM PLACED"),
@@ -223,6 +225,18 @@ Public Class HostJobsTests
         Main.OpenECADFile(Path.Combine(Folder, "revised.emn"))
         Click("btnToCAD")
         Assert.Equal(Before, SavedBoardPart())
+        ' The revised board 10 mm wider, its cut-out 10 mm further on, updated with nothing selected in the host: the board part is
+        ' extruded from the new outline with the cut-out in it and its holes are cut through it again; the assembly gains no feature.
+        Dim Assembly As String = SaveAssembly("revised")
+        CType(Host.ActiveDoc, ModelDoc2).ClearSelection2(True)
+        Main.OpenECADFile(WriteCutoutBoard("revised", True, True))
+        Click("btnToCAD")
+        Dim Listed As List(Of String()) = SavedBoardPart().Select(Function(l) l.Split(ControlChars.Tab)).ToList()
+        Assert.Equal({"0,0,0", "0.13,0,0", "0.13,0.08,0", "0,0.08,0", "0.06,0.03,0", "0.08,0.03,0", "0.08,0.045,0", "0.06,0.045,0"},
+                     Listed.Where(Function(r) r(0) = "SEG" AndAlso r(5).StartsWith("L;")).Select(Function(r) r(5).Split(";"c)(1)))
+        Assert.Equal(3, Listed.Where(Function(r) r(0) = "SEG" AndAlso r(5).StartsWith("C;")).Count())
+        Assert.Equal({"0 0.0016", "1 0.0016", "1 0.0016"}, Listed.Where(Function(r) r(0) = "EXTRUDE").Select(Function(r) $"{r(6)} {r(2)}"))
+        Assert.Equal(Records(Assembly, "FEATURE").Select(Function(r) r(1)), Records(SaveAssembly("revised"), "FEATURE").Select(Function(r) r(1)))
     End Sub
 
     <Fact>
