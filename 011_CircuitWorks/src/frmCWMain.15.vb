@@ -348,6 +348,11 @@ Partial Public Class frmCWMain
 								objRev.objECAD = objCompare.objResults.objECAD.CopyOf
 								ImportedObjECAD.AcceptRejectRevision(ImportedObjECAD.GetRevisionPosition(objRev), True, True, False, False, clsOptions.Instance.UseNewIDX3Project, False, "")
 							End If
+							' The compare leaves an unchanged board without its instance, as the updates of the model need; the revision
+							' keeps it, so that the file Sync writes holds the board and its thickness.
+							With ImportedObjECAD.Revisions(ImportedObjECAD.nRevisions - 1).objECAD.Boards(0)
+								If .nInstances = 0 Then .AddInstance()
+							End With
 							childFormWithAssemblyName.SetobjRevisions(ImportedObjECAD)
 							childFormWithAssemblyName.DisplayData(False)
 							SetToolbars(ImportedObjECAD)

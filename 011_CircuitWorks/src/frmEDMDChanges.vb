@@ -586,6 +586,8 @@ Public Class frmEDMDChanges
                 If Not IsNothing(mEDMDRevs) Then
                     ProcessNode(revNode, changes, tickedInstances, untickedInstances)
                     EDMDRev = CType(revNode.Tag, EDMDRevTag).EDMDRev
+                    ' The list shows the parts' changes only: the others (the board and its holes) are sent as they are.
+                    If changes IsNot Nothing AndAlso EDMDRev.changes.AbstractChanges IsNot Nothing Then changes = changes.Concat(EDMDRev.changes.AbstractChanges.Cast(Of EDMD.EDMDAbstractChange)().Where(Function(c) Not revNode.Nodes.Cast(Of AdvTree.Node)().Any(Function(n) CType(n.Tag, EDMDChangeTag).EDMDChange Is c))).ToArray()
                 ElseIf clsOptions.Instance.NewIDX3ECADPARTNER = "MENTOR" Then
                     ProcessNode(revNode, changes3X, tickedInstances, untickedInstances)
                     EDMD3XRev = CType(revNode.Tag, EDMDRevTag).EDMD3XRev

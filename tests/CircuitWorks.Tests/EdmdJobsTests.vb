@@ -54,13 +54,13 @@ Public Class EdmdJobsTests
         Return Main.MdiChildren.OfType(Of frmCWChild)().Last()
     End Function
 
-    ''' <summary>Opens the board, saves it as an IDX 2.0 baseline in the shared folder and opens that.</summary>
-    Private Function OpenBaseline(ByVal Name As String) As clsECADRevisions
+    ''' <summary>Opens the board, with the board file's lines given (its drilled holes), saves it as an IDX 2.0 baseline in the shared folder and opens that.</summary>
+    Private Function OpenBaseline(ByVal Name As String, ParamArray Holes() As String) As clsECADRevisions
         Assert.True(Main.OpenECADFile(WriteIdf(Folder, Name, {
             ".ELECTRICAL", "RES R-10K MM 1", "0 0 0 0", "0 2.5 0 0", "0 2.5 1.3 0", "0 0 1.3 0", "0 0 0 0", ".END_ELECTRICAL",
             ".ELECTRICAL", "CONN J-2 MM 8", "0 0 0 0", "0 5 0 0", "0 5 2.5 0", "0 0 2.5 0", "0 0 0 0", ".END_ELECTRICAL"},
-            {".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 100 0 0", "0 100 50 0", "0 0 50 0", "0 0 0 0", ".END_BOARD_OUTLINE",
-            ".PLACEMENT", "RES R-10K R1", "20 20 0 0 TOP PLACED", "CONN J-2 J1", "70 30 0 0 TOP PLACED", ".END_PLACEMENT"})))
+            {".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 100 0 0", "0 100 50 0", "0 0 50 0", "0 0 0 0", ".END_BOARD_OUTLINE"}.Concat(Holes).Concat({
+            ".PLACEMENT", "RES R-10K R1", "20 20 0 0 TOP PLACED", "CONN J-2 J1", "70 30 0 0 TOP PLACED", ".END_PLACEMENT"}))))
         Dim idx As String = Path.Combine(Shared_, Name & ".idx")
         Child().GetobjRevisions().ECADFilePath = idx
         Child().GetobjRevisions().SourceFormat = clsECADRevisions.eSourceFormat.EDMD_2_0
@@ -378,12 +378,19 @@ Public Class EdmdJobsTests
         clsOptions.Instance.EDMDCommunication = clsOptions.enumEDMDCommunication.ecMail
         Dim outbox As String = Directory.CreateDirectory(Path.Combine(Folder, "outbox")).FullName
         Environment.SetEnvironmentVariable("MAPI_OUTBOX", outbox)
-        Dim revs As clsECADRevisions = OpenBaseline("round")
+        Dim revs As clsECADRevisions = OpenBaseline("round", ".DRILLED_HOLES", "3 5 5 NPTH BOARD MTG MCAD", "3 95 45 NPTH BOARD MTG MCAD", ".END_DRILLED_HOLES")
         ' 1. Build Model: the board part and both components.
         CloseDialogs(Sub() Click("btnToCAD"))
         Dim asm As SolidWorks.Interop.sldworks.AssemblyDoc = CType(App.ActiveDoc, SolidWorks.Interop.sldworks.AssemblyDoc)
         Dim comps As Object() = CType(asm.GetComponents(True), Object())
         Assert.Equal(3, comps.Length)
+        ' The board part as saved, but for its save history.
+        Dim boardPart = Function()
+                            Dim part As Object = CType(CType(App.ActiveDoc, SolidWorks.Interop.sldworks.AssemblyDoc).GetComponents(True), Object()).Single(Function(c) c.ComponentReference = "").GetModelDoc2()
+                            part.Save3(0, 0, 0)
+                            Return File.ReadAllLines(part.GetPathName()).Where(Function(l) Not l.StartsWith("HISTORY")).ToArray()
+                        End Function
+        Dim built As String() = boardPart()
         ' 2. J1 moved in the host, then Import Model.
         Dim j1 As Object = comps.Single(Function(c) c.ComponentReference = "J1")
         Dim d As Double() = CType(j1.Transform2.ArrayData, Double())
@@ -404,8 +411,12 @@ Public Class EdmdJobsTests
         Assert.Equal(revs.Revisions(0).objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID), revs.Revisions(1).objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID))
         Assert.True(RibbonItem(Main.RibbonMain, "btnSync").Enabled)
         Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes), Function(n) n.Text.StartsWith(cwLanguage.clsLanguage.langStr(1313) & " 1"))
-        ' 3. Sync: the change file in the shared folder, under Sent items and mailed.
-        CloseDialogs(Sub() Click("btnSync"))
+        ' 3. Sync, OK in its list of changes: the change file in the shared folder, under Sent items and mailed.
+        Using ok As New Timer With {.Interval = 100}
+            AddHandler ok.Tick, Sub() Application.OpenForms.OfType(Of frmEDMDChanges)().ToList().ForEach(Sub(f) f.btnOK.PerformClick())
+            ok.Start()
+            Click("btnSync")
+        End Using
         Dim change As String = revs.Revisions(1).EDMDChangeFile
         Assert.True(File.Exists(Path.Combine(Shared_, change)))
         Assert.True(revs.Revisions.All(Function(r) r.synchronised))
@@ -415,17 +426,21 @@ Public Class EdmdJobsTests
         Click("btnSentItems")
         Dim sent As DevComponents.AdvTree.AdvTree = GetType(frmCWMain).GetField("_tvProgress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Main)
         Assert.Contains(sent.Nodes.Cast(Of DevComponents.AdvTree.Node)(), Function(n) n.Cells.Cast(Of DevComponents.AdvTree.Cell)().Any(Function(c) c.Text.EndsWith(change)))
-        ' Closed and opened again from its files, the board reads the synchronised change as the MCAD side's: J1 moved.
+        ' Closed and opened again from its files, the board reads the synchronised change as the MCAD side's: J1 moved,
+        ' both holes where they were, under the revision in the tree.
         CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
         CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(Shared_, "round.idx"))))
         AssertJ1Moved(Child().GetobjRevisions().Revisions(1), 10, clsInstance.InstanceChanged.MOVED)
-        ' 4. Build Model marks the synchronised change modelled; Revert MCAD Changes deletes its file, opens revision 0 and builds it.
+        Assert.Equal({"5,5", "95,45"}, Child().GetobjRevisions().Revisions(1).objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos))
+        Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes).Single(Function(n) n.Text.StartsWith(cwLanguage.clsLanguage.langStr(1313) & " 1")).Nodes.Cast(Of TreeNode)(), Function(n) Convert.ToString(n.Tag).EndsWith(",NH,0,0"))
+        ' 4. Build Model marks the synchronised change modelled and leaves the board part, its holes with it, as it was; Revert MCAD Changes deletes its file, opens revision 0 and builds it.
         CloseDialogs(Sub() Click("btnToCAD"))
         Dim J1X = Function() CType(CType(CType(App.ActiveDoc, SolidWorks.Interop.sldworks.AssemblyDoc).GetComponents(True), Object()).Single(Function(c) c.ComponentReference = "J1").Transform2.ArrayData, Double())(9)
         Assert.Equal(0.06, J1X(), 6)
+        Assert.Equal(built, boardPart())
         Assert.True(RibbonItem(Main.RibbonMain, "btnRevertMCADChanges").Enabled)
-        ' It asks whether to revert, and, the build having changed the reopened board, whether to close it.
-        Assert.Equal(2, CloseDialogs(Sub() Click("btnRevertMCADChanges"), Nothing, DialogResult.Yes).Count)
+        ' It asks whether to revert (the build left the reopened board as it was, so it is closed unasked).
+        Assert.Single(CloseDialogs(Sub() Click("btnRevertMCADChanges"), Nothing, DialogResult.Yes))
         Assert.Equal({Path.Combine(Shared_, "round.idx")}, SharedFiles())
         Assert.Equal(1, Child().GetobjRevisions().nRevisions)
         Assert.Equal(0.07, J1X(), 6)

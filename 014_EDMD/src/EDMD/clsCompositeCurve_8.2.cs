@@ -146,14 +146,14 @@ namespace EDMD
             EDMDCartesianPoint[] pts = new EDMDCartesianPoint[1];
             pts[0] = new EDMDCartesianPoint(EDMDBase.ConvertUnits(seg.x1, EDMDBase.UnitsEnum.Metric, units),
                                             EDMDBase.ConvertUnits(seg.y1, EDMDBase.UnitsEnum.Metric, units), units);
-            if (seg.segType != clsLineSegment.enumsegType.SEG_CIRCLE)
+            if (!seg.IsCircle)
             {
                 System.Array.Resize(ref pts, 2);
                 pts[1] = new EDMDCartesianPoint(EDMDBase.ConvertUnits(seg.x2, EDMDBase.UnitsEnum.Metric, units),
                                                 EDMDBase.ConvertUnits(seg.y2, EDMDBase.UnitsEnum.Metric, units), units);
             }
 
-            switch (seg.segType)
+            switch (seg.IsCircle ? clsLineSegment.enumsegType.SEG_CIRCLE : seg.segType)
             {
                 case clsLineSegment.enumsegType.SEG_LINE:
                     break;
