@@ -90,8 +90,8 @@ End Enum
 
 ''' <summary>File format of an EDMD export.</summary>
 Public Enum FileFormatOption
-    eXML = 0
-    eIDX = 1
+    eIDX = 0
+    eXML = 1
 End Enum
 
 Public Enum eProStepFileFormat

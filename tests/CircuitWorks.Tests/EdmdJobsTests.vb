@@ -184,6 +184,8 @@ Public Class EdmdJobsTests
         clsOptions.Instance.EDMDChangeFiles = HandleChangeOption.eUpdate
         Try
             Dim revs As clsECADRevisions = OpenBaseline("onefile")
+            ' The changes are stamped (to the second) later than the baseline.
+            Threading.Thread.Sleep(1000)
             clsOptions.Instance.EDMDCommunication = clsOptions.enumEDMDCommunication.ecMail
             Dim outbox As String = Directory.CreateDirectory(Path.Combine(Folder, "outbox-" & Guid.NewGuid().ToString("N"))).FullName
             Environment.SetEnvironmentVariable("MAPI_OUTBOX", outbox)
@@ -208,6 +210,18 @@ Public Class EdmdJobsTests
             Assert.Equal(text, File.ReadAllText(mailed.Max()))
             Assert.Equal({"MCAD_change.idx PCB Design", "onefile.idx PCB Design"}, Mailbox(1))
             Assert.Equal({"ECAD_change2.idx PCB Design"}, Mailbox(0))
+            ' Opened anew, as after a restart (no IDX file read yet), the file gives a revision for each change, with
+            ' the board's outline and each part once, J1 where that change put it.
+            Child().ResetDirtyFlag()
+            CloseDialogs(Sub() Child().Close())
+            EDMD.EDMDMain.HasIDXFile = False
+            CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(Shared_, "onefile.idx"))))
+            Dim changes As List(Of clsBoard) = Child().GetobjRevisions().Revisions.Where(Function(r) r.EDMDChangeFile = "MCAD_change.idx").Select(Function(r) r.objECAD.Boards(0)).ToList()
+            Assert.Equal({60.0, 50.0}, changes.Select(Function(b) b.Components.SelectMany(Function(c) c.Instances).Single(Function(i) i.RefDes = "J1").Xpos))
+            For Each b As clsBoard In changes
+                Assert.Equal({"J1", "R1"}, b.Components.SelectMany(Function(c) c.Instances).Select(Function(i) i.RefDes).OrderBy(Function(r) r))
+                Assert.Equal(1, b.Shape.nExtrusions)
+            Next
         Finally
             clsOptions.Instance.EDMDChangeFiles = HandleChangeOption.eCreateNew
         End Try

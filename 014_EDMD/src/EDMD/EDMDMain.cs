@@ -215,8 +215,10 @@ namespace EDMD
 
 		/// <summary>
 		/// A grouped file holding several transaction-id prefixes is split into one revision per
-		/// prefix. Each new revision gets a fresh body built from this one's body plus the complete
-		/// items its changes refer to. With one group or none, this object is returned unchanged.
+		/// prefix. The file holds the whole board as its first change left it, then, for each later
+		/// change, copies of the items it changed; so each new revision's body is this one's with the
+		/// items up to its own change's copies, each part as last copied. With one group or none,
+		/// this object is returned unchanged.
 		/// </summary>
 		public EDMDMain[] GetSplitRevisions()
 		{
@@ -230,8 +232,13 @@ namespace EDMD
 				{
 					return new EDMDMain[1] {this};
 				}
-				foreach(EDMDChanges chg in changesArr)
+				EDMDItem[] items = this.dataset.Body.Items();
+				EDMDTransaction[] txs = this.changes.AbstractChanges;
+				Array.Sort(changesArr, (a, b) => Array.IndexOf(txs, a.AbstractChanges[0]) - Array.IndexOf(txs, b.AbstractChanges[0]));
+				int end = items.Length;
+				for (int k = changesArr.Length - 1; k >= 0; k--)
 				{
+					EDMDChanges chg = changesArr[k];
 					newRev = new EDMDMain();
 					newRev.boardInfo = new EDMDBoardInfo(this.boardInfo.prefix + "::" + this.boardInfo.boardName + "::0");
 
@@ -246,14 +253,43 @@ namespace EDMD
 					newRev.changes = chg;
 					newRev.dataset = new EDMDDataSet();
 					newRev.dataset.Body = new EDMDDataSetBody(this.dataset.Body);
+					// It shares this body's objects, its items chosen below.
+					foreach (System.Reflection.FieldInfo f in typeof(EDMDDataSetBody).GetFields())
+						f.SetValue(newRev.dataset.Body, f.GetValue(this.dataset.Body));
 					newRev.dataset.ProcessInstruction = new EDMDProcessInstructionSendChanges(chg.AbstractChanges[0].Actor, chg.AbstractChanges);
 					newRev.dataset.Header = this.dataset.Header;
 
+					// The items before the next change's copies; of the copies of one placed part, the last.
+					Hashtable kept = new Hashtable();
+					Hashtable names = new Hashtable();
+					for (int i = end - 1; i >= 0; i--)
+					{
+						EDMDItemInstance ii = items[i].ItemInstance;
+						if (ii == null || ii.InstanceName == null || ii.InstanceName.ObjectName == null || !names.ContainsKey(ii.InstanceName.ObjectName))
+							kept[items[i]] = true;
+						if (ii != null && ii.InstanceName != null && ii.InstanceName.ObjectName != null)
+							names[ii.InstanceName.ObjectName] = true;
+					}
+					newRev.dataset.Body.Item5 = Array.FindAll(this.dataset.Body.Item5 ?? new EDMDItem[0], it => kept.ContainsKey(it));
+					newRev.dataset.Body.Item9 = Array.FindAll(this.dataset.Body.Item9 ?? new EDMDItem[0], it => kept.ContainsKey(it));
+
+					// This change's copies, found as the change writer finds them among the items before
+					// the next change's, start where the change before it ends.
+					EDMDItem[] before = new EDMDItem[end];
+					Array.Copy(items, before, end);
+					Array.Reverse(before);
 					foreach(EDMDTransaction tx in chg.AbstractChanges)
 					{
 						foreach(EDMDChange c in tx.Change)
 						{
-							this.dataset.Body.CopyCompleteItemTo(c, ref newRev.dataset.Body, true);
+							string refDes = c.GetRefDes();
+							string itemId = c.GetItemId();
+							EDMDDataSetBody b = this.dataset.Body;
+							EDMDItem item = !string.IsNullOrEmpty(refDes) ? b.GetItemByRefDes(refDes, before)
+								: (string.IsNullOrEmpty(itemId) || c.DeletedInstanceName != null) ? null
+								: (b.GetItemById(itemId, before) ?? b.GetItemByInstanceName(itemId, before) ?? b.GetItemByIdentifierNumber(itemId, before));
+							if (item != null)
+								end = Math.Min(end, Array.IndexOf(items, item));
 						}
 					}
 
