@@ -1405,8 +1405,8 @@ Public Class frmCWChild
    Public Function SavePlatformProSTEPIDXFile() As String
       Dim SaveFile As String
       ' Folder and name are joined directly, so EDMDSharedFolder must end with a separator.
-      ' "C:\Shared\" and "Board" give "C:\Shared\Board.idx".
-      SaveFile = clsOptions.Instance.EDMDSharedFolder & objRevisions.objECAD.Boards(0).Name & ".idx"
+      ' "C:\Shared\" and "Board" give "C:\Shared\Board.idx" (Board.idz with the IDZ format chosen).
+      SaveFile = clsOptions.Instance.EDMDSharedFolder & objRevisions.objECAD.Boards(0).Name & EDMD.EDMDMain.GetFileExtensionFromOptions()
       If IO.File.Exists(SaveFile) Then
          ' A read-only copy is made writable before deletion. A failed deletion is ignored.
          Try

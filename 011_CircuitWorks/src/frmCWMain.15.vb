@@ -290,11 +290,11 @@ Partial Public Class frmCWMain
 						For count As Integer = 1 To ImportedObjECAD.nRevisions - 1
 							' The shared folder and the file name are joined by plain
 							' concatenation, so EDMDSharedFolder must end with a path separator
-							' for File.Exists to find the file.
-							If (Not String.IsNullOrEmpty(ImportedObjECAD.Revisions(count).EDMDChangeFile)) And File.Exists(clsOptions.Instance.EDMDSharedFolder & ImportedObjECAD.Revisions(count).EDMDChangeFile) Then
+							' for the file to be found (in its archive, with the IDZ format chosen).
+							If (Not String.IsNullOrEmpty(ImportedObjECAD.Revisions(count).EDMDChangeFile)) And EDMD.EDMDMain.CheckFileExists(clsOptions.Instance.EDMDSharedFolder & ImportedObjECAD.Revisions(count).EDMDChangeFile, ImportedObjECAD.Revisions(count).ECADLibraryFilePath) Then
 								boardnumber += 1
 							End If
-							If (Not String.IsNullOrEmpty(ImportedObjECAD.Revisions(count).EDMDResponseFile)) And File.Exists(clsOptions.Instance.EDMDSharedFolder & ImportedObjECAD.Revisions(count).EDMDResponseFile) Then
+							If (Not String.IsNullOrEmpty(ImportedObjECAD.Revisions(count).EDMDResponseFile)) And EDMD.EDMDMain.CheckFileExists(clsOptions.Instance.EDMDSharedFolder & ImportedObjECAD.Revisions(count).EDMDResponseFile, ImportedObjECAD.Revisions(count).ECADLibraryFilePath) Then
 								boardnumber += 1
 							End If
 						Next

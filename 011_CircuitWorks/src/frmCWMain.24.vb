@@ -36,9 +36,9 @@ Partial Public Class frmCWMain
     Dim EDMDIDXFile As String = String.Empty
 
     'Find the correct idx file
-    Dim files As String() = System.IO.Directory.GetFiles(cwOPTDEF.clsOptions.Instance.EDMDSharedFolder, "*.idx")
-    ' With no .idx in the shared folder, the child form saves one. With no child form, EDMDIDXFile
-    ' stays empty.
+    Dim files As String() = System.IO.Directory.GetFiles(cwOPTDEF.clsOptions.Instance.EDMDSharedFolder, "*" & EDMD.EDMDMain.GetFileExtensionFromOptions())
+    ' With no .idx (.idz with the IDZ format chosen) in the shared folder, the child form saves one. With no
+    ' child form, EDMDIDXFile stays empty.
     If files.Length = 0 Then
       If Not IsNothing(objChildForm) Then
         EDMDIDXFile = objChildForm.SavePlatformProSTEPIDXFile  ' SWX-2005
@@ -156,7 +156,9 @@ Partial Public Class frmCWMain
       Dim idxFile As System.IO.StreamWriter
       idxFile = System.IO.File.CreateText(tmpIdxFilePath)
       Dim orgFile As System.IO.StreamReader
-      orgFile = System.IO.File.OpenText(IdxFileFullPath)
+      ' An archive (.idz) is rewritten in its first .idx entry, which keeps its time.
+      Dim dates() As DateTime = Nothing, names() As String = Nothing
+      orgFile = If(EDMD.EDMDMain.IsIDZFile(IdxFileFullPath), New IO.StreamReader(EDMD.Zip.ExtractZipToStreams(IdxFileFullPath, "idx", True, dates, names)(0)), System.IO.File.OpenText(IdxFileFullPath))
       Dim fileLine As String = orgFile.ReadLine
       Dim found As Boolean = False
       While Not IsNothing(fileLine)
@@ -173,7 +175,13 @@ Partial Public Class frmCWMain
       ' reading until then.
       orgFile.Close()
       idxFile.Close()
-      System.IO.File.Copy(tmpIdxFilePath, IdxFileFullPath, True)
+      If names IsNot Nothing Then
+        Using tmp As IO.Stream = IO.File.OpenRead(tmpIdxFilePath)
+          EDMD.Zip.CreateZipFromStream(names(0), IdxFileFullPath, True, tmp, dates(0))
+        End Using
+      Else
+        System.IO.File.Copy(tmpIdxFilePath, IdxFileFullPath, True)
+      End If
       System.IO.File.Delete(tmpIdxFilePath)
       cwEDMDUDT.Messaging.DescribeSent(IdxFileFullPath)
     End If

@@ -110,9 +110,10 @@ Public Class clsEdmdUDT
         ''' <summary>
         ''' Writes the whole of data as entry entryName of the archive zipFileName, creating the archive
         ''' when it does not exist. An entry of the same name is replaced when replace is True, otherwise
-        ''' the new entry is added beside it.
+        ''' the new entry is added beside it. An entry rewritten in place keeps its time when it is given
+        ''' (entryTime), so the entries stay in the order they were written.
         ''' </summary>
-        Public Shared Sub CreateZipFromStream(ByVal entryName As String, ByVal zipFileName As String, ByVal replace As Boolean, ByVal data As Stream)
+        Public Shared Sub CreateZipFromStream(ByVal entryName As String, ByVal zipFileName As String, ByVal replace As Boolean, ByVal data As Stream, Optional ByVal entryTime As DateTime? = Nothing)
             Dim mode As ZipArchiveMode = If(File.Exists(zipFileName), ZipArchiveMode.Update, ZipArchiveMode.Create)
             Dim name As String = Path.GetFileName(entryName)
             Using fs As New FileStream(zipFileName, If(mode = ZipArchiveMode.Update, FileMode.Open, FileMode.Create))
@@ -123,6 +124,7 @@ Public Class clsEdmdUDT
                         Next
                     End If
                     Dim entry As ZipArchiveEntry = archive.CreateEntry(name)
+                    If entryTime.HasValue Then entry.LastWriteTime = entryTime.Value
                     Using es As Stream = entry.Open()
                         data.Flush()
                         If data.CanSeek Then data.Position = 0

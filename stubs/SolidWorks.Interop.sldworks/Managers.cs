@@ -452,6 +452,9 @@ namespace SolidWorks.Interop.sldworks
 
         public object ActiveSketch { get { return doc.ActiveSketch; } }
 
+        /// <summary>The same as InsertSketch.</summary>
+        public void InsertSketch2(bool updateEditRebuild) { InsertSketch(updateEditRebuild); }
+
         /// <summary>Opens a sketch on the selected plane (or the front plane), or closes the open one.</summary>
         public void InsertSketch(bool updateEditRebuild)
         {

@@ -54,14 +54,15 @@ Public Class EdmdJobsTests
         Return Main.MdiChildren.OfType(Of frmCWChild)().Last()
     End Function
 
-    ''' <summary>Opens the board, with the board file's lines given (its drilled holes), saves it as an IDX 2.0 baseline in the shared folder and opens that.</summary>
+    ''' <summary>Opens the board, with the board file's lines given (its drilled holes), saves it as an IDX 2.0 baseline in the shared folder
+    ''' (an archive with the IDZ format chosen) and opens that.</summary>
     Private Function OpenBaseline(ByVal Name As String, ParamArray Holes() As String) As clsECADRevisions
         Assert.True(Main.OpenECADFile(WriteIdf(Folder, Name, {
             ".ELECTRICAL", "RES R-10K MM 1", "0 0 0 0", "0 2.5 0 0", "0 2.5 1.3 0", "0 0 1.3 0", "0 0 0 0", ".END_ELECTRICAL",
             ".ELECTRICAL", "CONN J-2 MM 8", "0 0 0 0", "0 5 0 0", "0 5 2.5 0", "0 0 2.5 0", "0 0 0 0", ".END_ELECTRICAL"},
             {".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 100 0 0", "0 100 50 0", "0 0 50 0", "0 0 0 0", ".END_BOARD_OUTLINE"}.Concat(Holes).Concat({
             ".PLACEMENT", "RES R-10K R1", "20 20 0 0 TOP PLACED", "CONN J-2 J1", "70 30 0 0 TOP PLACED", ".END_PLACEMENT"}))))
-        Dim idx As String = Path.Combine(Shared_, Name & ".idx")
+        Dim idx As String = Path.Combine(clsOptions.Instance.EDMDSharedFolder, Name & If(clsOptions.Instance.EDMDFileFormat = FileFormatOption.eXML, ".idz", ".idx"))
         Child().GetobjRevisions().ECADFilePath = idx
         Child().GetobjRevisions().SourceFormat = clsECADRevisions.eSourceFormat.EDMD_2_0
         Assert.True(Child().SaveECADFile(False))
@@ -71,14 +72,15 @@ Public Class EdmdJobsTests
         Return Child().GetobjRevisions()
     End Function
 
-    ''' <summary>A new revision of the MCAD side, as Import Model makes it (no change list or review status read from a
-    ''' file), in which J1 is moved to (X, 30).</summary>
+    ''' <summary>A new revision of the MCAD side, as Import Model makes it (no change list, review status or board id read
+    ''' from a file), in which J1 is moved to (X, 30).</summary>
     Private Shared Sub MoveJ1(ByVal Revs As clsECADRevisions, ByVal X As Double)
         Dim rev As clsRevision = Revs.Revisions(Revs.nRevisions - 1).CopyOf()
         rev.RevisionID = 0
         rev.Owner = clsRevision.RevisionOwner.MCAD
         rev.EDMDChangeObject = Nothing
         rev.synchronised = False
+        rev.objECAD.Boards(0).ID = ""
         For Each i As clsInstance In rev.objECAD.Boards(0).Components.SelectMany(Function(c) c.Instances)
             i.Status = clsInstance.RevisionStatus.None
         Next
@@ -177,6 +179,34 @@ Public Class EdmdJobsTests
                      End Sub)
         Assert.Equal(sent, Mailbox(1))
         Assert.Empty(Mailbox(0))
+        ' With the IDZ format chosen and the baseline an archive, the change goes into an archive of its own, or into the
+        ' baseline's when changes are added to a file (the baseline is not written again), and is the program's own; opened
+        ' anew, J1 is where it was moved.
+        CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
+        clsOptions.Instance.EDMDFileFormat = FileFormatOption.eXML
+        Try
+            For Each mode As HandleChangeOption In {HandleChangeOption.eCreateNew, HandleChangeOption.eUpdate}
+                clsOptions.Instance.EDMDChangeFiles = mode
+                clsOptions.Instance.EDMDSharedFolder = Directory.CreateDirectory(Path.Combine(Shared_, mode.ToString())).FullName
+                revs = OpenBaseline("zipped")
+                ' The change is stamped (to the second) later than the baseline.
+                Threading.Thread.Sleep(1000)
+                MoveJ1(revs, 60)
+                CloseDialogs(Sub() Main.SyncToECAD(False))
+                Assert.Equal("zipped.idx", revs.Revisions(0).EDMDChangeFile)
+                Dim archives As String() = Directory.GetFiles(clsOptions.Instance.EDMDSharedFolder).Select(Function(f) Path.GetFileName(f) & ":" & String.Join("+", EDMD.Zip.GetFilesInZip(f, "*.idx").OrderBy(Function(e) e))).OrderBy(Function(f) f).ToArray()
+                Assert.Equal(If(mode = HandleChangeOption.eCreateNew, {"MCAD_response1.idz:MCAD_response1.idx", "zipped.idz:zipped.idx"}, {"zipped.idz:MCAD_response1.idx+zipped.idx"}), archives)
+                CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
+                CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(clsOptions.Instance.EDMDSharedFolder, "zipped.idz"))))
+                Assert.Equal(60.0, Child().GetobjRevisions().Revisions(1).objECAD.Boards(0).Components.SelectMany(Function(c) c.Instances).Single(Function(i) i.RefDes = "J1").Xpos)
+                CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
+            Next
+            Assert.Contains("MCAD_response1.idz PCB Design", Mailbox(1))
+            Assert.Empty(Mailbox(0))
+        Finally
+            clsOptions.Instance.EDMDFileFormat = FileFormatOption.eIDX
+            clsOptions.Instance.EDMDChangeFiles = HandleChangeOption.eCreateNew
+        End Try
     End Sub
 
     <Fact>
@@ -242,13 +272,16 @@ Public Class EdmdJobsTests
         Using server As New PlatformServer.PlatformServer(PlatformServer.PlatformServer.FreePort(), users)
             server.Start()
             Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", server.Port.ToString())
+            ' With the IDZ format chosen (no IDX file read yet), the board is pushed as an archive.
+            clsOptions.Instance.EDMDFileFormat = FileFormatOption.eXML
+            EDMD.EDMDMain.HasIDXFile = False
             Try
                 ' The board's assembly, open in the host, is on the platform.
                 Dim asm As String = Path.Combine(Folder, "board.sldasm")
                 File.WriteAllText(asm, "# CAD document" & vbLf & "TYPE" & vbTab & "2" & vbLf & "PLMID" & vbTab & "ASM-0001" & vbLf)
                 App.OpenDoc6(asm, 2, 0, "", 0, 0)
                 OpenBaseline("pushed")
-                Dim pushed As String = Path.Combine(Shared_, "pushed.idx")
+                Dim pushed As String = Path.Combine(Shared_, "pushed.idz")
                 SignIn("mcad", "ticket-m")
                 CloseDialogs(Sub() Main.TriggerBtnPushClick())
                 Dim received As String = Path.Combine(Folder, "received-" & Guid.NewGuid().ToString("N"))
@@ -256,18 +289,20 @@ Public Class EdmdJobsTests
                 clsOptions.Instance.EDMDSharedFolder = received
                 SignIn("ecad", "ticket-e")
                 CloseDialogs(Sub() Main.TriggerBtnPullClick())
-                Assert.Equal(File.ReadAllText(pushed), File.ReadAllText(Path.Combine(received, "pushed.idx")))
+                Assert.Equal(File.ReadAllBytes(pushed), File.ReadAllBytes(Path.Combine(received, "pushed.idz")))
+                CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(received, "pushed.idz"))))
                 ' A new PCB assembly gets a shared folder of its own, named after its item number, where the next Push writes the board.
                 clsOptions.Instance.EDMDSharedBaseFolder = Folder
                 CloseDialogs(Sub() Main.CreateAndOpenNewPCBAssembly())
                 CloseDialogs(Sub() Main.TriggerBtnPushClick())
-                Assert.True(File.Exists(Path.Combine(Folder, "EIN-0001", "pushed.idx")))
+                Assert.True(File.Exists(Path.Combine(Folder, "EIN-0001", "pushed.idz")))
                 ' Push records the board it writes in the sent box before writing it, so the folder's watcher, which runs, leaves it
                 ' alone; the row shows the comment the board was pushed with.
                 Dim sent As belbeLor.clsDatabase.Message = belbeLor.clsDatabase.Message.FromDatabase(Path.Combine(Folder, "EIN-0001"), True, True, 1).Single()
-                Assert.Equal(Path.Combine(Folder, "EIN-0001", "pushed.idx"), sent.Filename)
+                Assert.Equal(Path.Combine(Folder, "EIN-0001", "pushed.idz"), sent.Filename)
                 Assert.Equal("Board for review", sent.Description)
             Finally
+                clsOptions.Instance.EDMDFileFormat = FileFormatOption.eIDX
                 Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", Nothing)
             End Try
         End Using

@@ -499,6 +499,13 @@ namespace EDMD.Tests
             clsBoard board = LoadedBoard(Load2x(file));
             AssertOutline(board);
             Assert.Equal("R1", board.Components.Single().Instances.Single().RefDes);
+            // Saving the assembly built from it under a new name rewrites the archive's idx (its external location) in place.
+            EDMD3X.EDMDMain.SetExternalLocation2(file, Path.Combine(folder, "BRD1.SLDASM"), true, ".");
+            using (ZipArchive zip = ZipFile.OpenRead(file))
+            {
+                Assert.Equal("BRD1.idx", zip.Entries.Single().FullName);
+            }
+            AssertOutline(LoadedBoard(Load2x(file)));
         }
 
         [Fact]

@@ -506,9 +506,10 @@ namespace EDMD
 		}
 
         /// <summary>
-        /// Which file counts depends on the options. In append mode with zips, the entry is
-        /// searched for inside the zip. Otherwise the grouped idx file, the separate zip or the
-        /// plain file is checked on disk.
+        /// Which file counts depends on the options. With zips, the entry is searched for inside
+        /// the zip (an archive's own name stands for its .idx entry: board.idz holds board.idx),
+        /// as a revision may carry the zip of the one before. Otherwise the grouped idx file or
+        /// the plain file is checked on disk.
         /// </summary>
         public static bool CheckFileExists(string fileName, string zipfileName)
         {
@@ -521,7 +522,7 @@ namespace EDMD
             {
                 if (SaveAsIDZ())
                 {
-                    return Zip.FileExistsInZip(zipfileName, fileName);
+                    return Zip.FileExistsInZip(zipfileName, System.IO.Path.ChangeExtension(fileName, ".idx"));
                 }
                 else
                 {
@@ -532,7 +533,7 @@ namespace EDMD
             {
                 if (SaveAsIDZ())
                 {
-                    return System.IO.File.Exists(zipfileName);
+                    return Zip.FileExistsInZip(zipfileName, System.IO.Path.ChangeExtension(fileName, ".idx"));
                 }
                 else
                 {

@@ -959,8 +959,8 @@ namespace EDMD
                     }
                     catch
                     {
-                        //Set show to 1.2 since it is easier to read into pre-existing code
-                        Namespaces.SwapVersion(Namespaces.EDMDSchemaVersion.v12);
+                        //Swap to the other of 2.0 and 3.0, as the namespaces in the stream are swapped below
+                        Namespaces.SwapVersion(Namespaces.EDMDSchemaVersion.v20);
 
                         dataIn = new EDMDDataSet();
                         xmlS = new XmlSerializer(dataIn.GetType());

@@ -958,7 +958,9 @@ namespace EDMD3X
             {
                 string fname = fileName.Substring(0, index) + Path.DirectorySeparatorChar + "TempIDX.txt";
                 System.IO.StreamWriter sw = File.CreateText(fname);
-                System.IO.StreamReader sr = File.OpenText(fileName);
+                // An archive (.idz) is rewritten in its first .idx entry, which keeps its time.
+                DateTime[] dates = null; string[] names = null;
+                System.IO.StreamReader sr = IsIDZFile(fileName) ? new StreamReader(EDMD.Zip.ExtractZipToStreams(fileName, "idx", true, ref dates, ref names)[0]) : File.OpenText(fileName);
                 string rLine = sr.ReadLine();
                 if (null != rLine)
                 {
@@ -988,7 +990,10 @@ namespace EDMD3X
                 }
                 sr.Close();
                 sw.Close();
-                System.IO.File.Copy(fname, fileName, true);
+                if (names != null)
+                    using (Stream s = File.OpenRead(fname)) EDMD.Zip.CreateZipFromStream(names[0], fileName, true, s, dates[0]);
+                else
+                    System.IO.File.Copy(fname, fileName, true);
                 System.IO.File.Delete(fname);
             }
         }
