@@ -234,6 +234,9 @@ namespace DevComponents.DotNetBar
         internal void AttachView(ToolStripItem v)
         {
             m_Views.Add(v);
+            // Mono's control host disposes its control when it is finalized, laying out its strip on the finalizer
+            // thread, where measuring text fails and ends the program: a view goes with its strip instead.
+            if (v is ToolStripControlHost) GC.SuppressFinalize(v);
             v.Disposed += (s, e) => m_Views.Remove(v);
             v.MouseEnter += (s, e) => RaiseMouseEnter();
             v.MouseLeave += (s, e) => RaiseMouseLeave();
