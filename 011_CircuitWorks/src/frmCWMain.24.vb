@@ -157,8 +157,8 @@ Partial Public Class frmCWMain
       idxFile = System.IO.File.CreateText(tmpIdxFilePath)
       Dim orgFile As System.IO.StreamReader
       ' An archive (.idz) is rewritten in its first .idx entry, which keeps its time.
-      Dim dates() As DateTime = Nothing, names() As String = Nothing
-      orgFile = If(EDMD.EDMDMain.IsIDZFile(IdxFileFullPath), New IO.StreamReader(EDMD.Zip.ExtractZipToStreams(IdxFileFullPath, "idx", True, dates, names)(0)), System.IO.File.OpenText(IdxFileFullPath))
+      Dim entryName As String = Nothing, entryTime As DateTime
+      orgFile = EDMD.EDMDMain.OpenIdxText(IdxFileFullPath, entryName, entryTime)
       Dim fileLine As String = orgFile.ReadLine
       Dim found As Boolean = False
       While Not IsNothing(fileLine)
@@ -175,13 +175,7 @@ Partial Public Class frmCWMain
       ' reading until then.
       orgFile.Close()
       idxFile.Close()
-      If names IsNot Nothing Then
-        Using tmp As IO.Stream = IO.File.OpenRead(tmpIdxFilePath)
-          EDMD.Zip.CreateZipFromStream(names(0), IdxFileFullPath, True, tmp, dates(0))
-        End Using
-      Else
-        System.IO.File.Copy(tmpIdxFilePath, IdxFileFullPath, True)
-      End If
+      EDMD.EDMDMain.PutBackIdxText(tmpIdxFilePath, IdxFileFullPath, entryName, entryTime)
       System.IO.File.Delete(tmpIdxFilePath)
       cwEDMDUDT.Messaging.DescribeSent(IdxFileFullPath)
     End If

@@ -780,6 +780,36 @@ namespace EDMD
 			return (fileName.ToUpper().EndsWith(".IDZ"));
 		}
 
+		/// <summary>
+		/// Opens an IDX file as text; of an archive (.idz), its first .idx entry, whose name and time come
+		/// back for PutBackIdxText (entryName null for a plain file).
+		/// </summary>
+		public static System.IO.StreamReader OpenIdxText(string fileName, out string entryName, out DateTime entryTime)
+		{
+			entryName = null; entryTime = DateTime.MinValue;
+			if (!IsIDZFile(fileName))
+				return System.IO.File.OpenText(fileName);
+			DateTime[] dates = null; string[] names = null;
+			System.IO.Stream entry = Zip.ExtractZipToStreams(fileName, "idx", true, ref dates, ref names)[0];
+			entryName = names[0]; entryTime = dates[0];
+			return new System.IO.StreamReader(entry);
+		}
+
+		/// <summary>
+		/// Puts the text of textFile back where OpenIdxText read it: into the archive's entry, which keeps
+		/// its time, or over the plain file.
+		/// </summary>
+		public static void PutBackIdxText(string textFile, string fileName, string entryName, DateTime entryTime)
+		{
+			if (entryName == null)
+			{
+				System.IO.File.Copy(textFile, fileName, true);
+				return;
+			}
+			using (System.IO.Stream s = System.IO.File.OpenRead(textFile))
+				Zip.CreateZipFromStream(entryName, fileName, true, s, entryTime);
+		}
+
 		public static bool Save(string folderName, string extName, clsECADRevisions objRevs, EDMDBase.UnitsEnum units, EDMDBase.AngularUnitsEnum angUnits
 								, Namespaces.EDMDSchemaVersion version, string decimalDelimiter, bool rotateBottomComponents
                                 , bool ignoreOptions, out string outFolderName)

@@ -959,8 +959,8 @@ namespace EDMD3X
                 string fname = fileName.Substring(0, index) + Path.DirectorySeparatorChar + "TempIDX.txt";
                 System.IO.StreamWriter sw = File.CreateText(fname);
                 // An archive (.idz) is rewritten in its first .idx entry, which keeps its time.
-                DateTime[] dates = null; string[] names = null;
-                System.IO.StreamReader sr = IsIDZFile(fileName) ? new StreamReader(EDMD.Zip.ExtractZipToStreams(fileName, "idx", true, ref dates, ref names)[0]) : File.OpenText(fileName);
+                string entryName; DateTime entryTime;
+                System.IO.StreamReader sr = EDMD.EDMDMain.OpenIdxText(fileName, out entryName, out entryTime);
                 string rLine = sr.ReadLine();
                 if (null != rLine)
                 {
@@ -990,10 +990,7 @@ namespace EDMD3X
                 }
                 sr.Close();
                 sw.Close();
-                if (names != null)
-                    using (Stream s = File.OpenRead(fname)) EDMD.Zip.CreateZipFromStream(names[0], fileName, true, s, dates[0]);
-                else
-                    System.IO.File.Copy(fname, fileName, true);
+                EDMD.EDMDMain.PutBackIdxText(fname, fileName, entryName, entryTime);
                 System.IO.File.Delete(fname);
             }
         }

@@ -878,8 +878,8 @@ namespace LORRELIO
                 string tempFileName = directory + Path.DirectorySeparatorChar + "TempIDX.txt";//new file to copy idx over
                 StreamWriter writer = File.CreateText(tempFileName);
                 // An archive (.idz) is rewritten in its first .idx entry, which keeps its time.
-                DateTime[] dates = null; string[] names = null;
-                StreamReader idxreader = IsIDZFile(fileName) ? new StreamReader(EDMD.Zip.ExtractZipToStreams(fileName, "idx", true, ref dates, ref names)[0]) : File.OpenText(fileName);  // open old idx file to read line by line
+                string entryName; DateTime entryTime;
+                StreamReader idxreader = EDMD.EDMDMain.OpenIdxText(fileName, out entryName, out entryTime);  // open old idx file to read line by line
                 string readString = idxreader.ReadLine();  // read from original idx file
                 if (readString != null)
                 {
@@ -908,10 +908,7 @@ namespace LORRELIO
                     idxreader.Close();
                     writer.Close();
                 }
-                if (names != null)
-                    using (Stream s = File.OpenRead(tempFileName)) EDMD.Zip.CreateZipFromStream(names[0], fileName, true, s, dates[0]);
-                else
-                    File.Copy(tempFileName, fileName, true);
+                EDMD.EDMDMain.PutBackIdxText(tempFileName, fileName, entryName, entryTime);
                 File.Delete(tempFileName);
             }
         }
