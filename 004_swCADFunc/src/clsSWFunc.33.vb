@@ -63,8 +63,7 @@ Partial Public Class clsSWFunc
         ' With more than one layer, the bounds come from index 1 and index nLayers - 2, so the
         ' first and last entries of the layer arrays are skipped. With 6 layers, zMin comes
         ' from layer 1 and zMax from layer 4. With one layer or none, the board Z range is
-        ' used instead. These bounds decide below whether a hole is full-span or keeps its own
-        ' heights.
+        ' used instead. These bounds decide below whether a hole is full-span.
         If objECAD.nLayers > 1 Then
             LayerZMin = objECAD.LayerZmin(1)
             LayerZMax = objECAD.LayerZmax(objECAD.nLayers - 2)
@@ -173,14 +172,14 @@ Partial Public Class clsSWFunc
                     ZMaxEpsilon = Math.Round(ZMaxEpsilon, 4)
                     ZMinEpsilon = Math.Round(ZMinEpsilon, 4)
                     ' Type 2 is used only when both ends sit on the layer bounds. Any other
-                    ' hole is written as type 1 with its own zMin and zMax.
+                    ' hole is written as type 1. Either way the hole keeps its own zMin and zMax.
                     If ZMaxEpsilon <= zTolerance And ZMinEpsilon <= zTolerance Then
                         newExtrusion.ExtrudeType = 2
                     Else
                         newExtrusion.ExtrudeType = 1
-                        newExtrusion.zMin = objGeometryIn.Shape.Extrusions(extLoop%).zMin
-                        newExtrusion.zMax = objGeometryIn.Shape.Extrusions(extLoop%).zMax
                     End If
+                    newExtrusion.zMin = objGeometryIn.Shape.Extrusions(extLoop%).zMin
+                    newExtrusion.zMax = objGeometryIn.Shape.Extrusions(extLoop%).zMax
 
                     If objGeometryIn.Shape.Extrusions(extLoop%).nLineSegments = 1 And
                        objGeometryIn.Shape.Extrusions(extLoop%).LineSegments(0).segType = cwUDTDEF.clsLineSegment.enumsegType.ArcSegment Then

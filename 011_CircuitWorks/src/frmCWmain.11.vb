@@ -271,7 +271,8 @@ L:
                 For i = 0 To objRevisions.latest.objECAD.Boards(0).nNonPlatedHoles - 1
                     OrgNPHolesProp.Add(New KeyValuePair(Of String, String)(objRevisions.latest.objECAD.Boards(0).NonPlatedHoles(i).ID, objRevisions.latest.objECAD.Boards(0).NonPlatedHoles(i).SWSketchId))
                 Next
-                bstatus = ModelBaseComponent(objRevisions.objECAD.Boards(0).NonPlatedHoles, 1, orientation,
+                ' A hole the revision marks deleted only carries the deletion, so it is not cut.
+                bstatus = ModelBaseComponent(objRevisions.objECAD.Boards(0).NonPlatedHoles.Where(Function(h) h.Instances(0).Changed <> cwUDTDEF.clsInstance.InstanceChanged.Deleted).ToArray(), 1, orientation,
                                              holeName, red, green, blue, transparency, True, False)
 
                 ' Every non-plated hole, filtered or not, gets the feature name as its parent,

@@ -476,11 +476,11 @@ Public Class EdmdJobsTests
         Dim sent As DevComponents.AdvTree.AdvTree = GetType(frmCWMain).GetField("_tvProgress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Main)
         Assert.Contains(sent.Nodes.Cast(Of DevComponents.AdvTree.Node)(), Function(n) n.Cells.Cast(Of DevComponents.AdvTree.Cell)().Any(Function(c) c.Text.EndsWith(change)))
         ' Closed and opened again from its files, the board reads the synchronised change as the MCAD side's: J1 moved,
-        ' both holes where they were, under the revision in the tree.
+        ' both holes where they were, through the board, under the revision in the tree.
         CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
         CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(Shared_, "round.idx"))))
         AssertJ1Moved(Child().GetobjRevisions().Revisions(1), 10, clsInstance.InstanceChanged.MOVED)
-        Assert.Equal({"5,5", "95,45"}, Child().GetobjRevisions().Revisions(1).objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos))
+        Assert.Equal({"5,5,1.6", "95,45,1.6"}, Child().GetobjRevisions().Revisions(1).objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos & "," & Math.Round(h.Shape.Extrusions(0).Height(), 6)))
         Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes).Single(Function(n) n.Text.StartsWith(cwLanguage.clsLanguage.langStr(1313) & " 1")).Nodes.Cast(Of TreeNode)(), Function(n) Convert.ToString(n.Tag).EndsWith(",NH,0,0"))
         ' 4. Build Model marks the synchronised change modelled and leaves the board part, its holes with it, as it was; Revert MCAD Changes deletes its file, opens revision 0 and builds it.
         CloseDialogs(Sub() Click("btnToCAD"))
@@ -495,11 +495,19 @@ Public Class EdmdJobsTests
         Assert.Equal(0.07, J1X(), 6)
         ' 5. A change of the other side: reloaded, reviewed in the tree and reported.
         ReviewsAnEcadChange(Child().GetobjRevisions())
-        ' Opened again from its files, the board shows the change as received, its decision not yet sent.
+        ' Opened again from its files, the board shows the change as received, its decision not yet sent, and the hole
+        ' it deleted as deleted.
         CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
         CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(Shared_, "round.idx"))))
         AssertJ1Moved(Child().GetobjRevisions().Revisions(1), 15, clsInstance.InstanceChanged.MOVED)
         Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes), Function(n) n.Text = cwLanguage.clsLanguage.langStr(1313) & " 1 (" & cwLanguage.clsLanguage.langStr(1350) & ")")
+        Assert.Equal({"5,5,False", "95,45,True"}, Child().GetobjRevisions().Revisions(1).objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos & "," & (h.Instances(0).Changed = clsInstance.InstanceChanged.Deleted)))
+        ' 6. Build Model builds the change: J1 moved, the board outline extruded 1.6 mm and the hole at (5, 5) alone cut through it.
+        CloseDialogs(Sub() Click("btnToCAD"))
+        Assert.Equal(0.055, J1X(), 6)
+        Dim records As String()() = boardPart().Select(Function(l) l.Split(vbTab(0))).ToArray()
+        Assert.Equal({"0 0.0016", "1 0.0016"}, records.Where(Function(r) r(0) = "EXTRUDE").Select(Function(r) r(6) & " " & r(2)))
+        Assert.Equal({"C;0.005,0.005,0"}, records.Where(Function(r) r(0) = "SEG" AndAlso r(5).StartsWith("C;")).Select(Function(r) String.Join(";", r(5).Split(";"c).Take(2))))
     End Sub
 
     ''' <summary>
@@ -519,6 +527,10 @@ Public Class EdmdJobsTests
             .Owner = clsRevision.RevisionOwner.ECAD
             .ECADFilePath = ""
             .objECAD.Boards(0).ID = ""
+            ' It also deletes the board's hole at (95, 45), where it has one.
+            For Each h As clsHole In .objECAD.Boards(0).NonPlatedHoles.Where(Function(x) x.Xpos = 95)
+                h.Instances(0).Changed = clsInstance.InstanceChanged.Deleted
+            Next
         End With
         Threading.Thread.Sleep(1000)
         Dim version As EDMD.Namespaces.EDMDSchemaVersion = CType(clsOptions.Instance.EDMDExportVersion, EDMD.Namespaces.EDMDSchemaVersion)

@@ -310,6 +310,7 @@ namespace EDMD
                                 cCurves = null;
                                 ctr = null;
                                 geom = null;
+                                prevInst = null;
                                 if (mChanges != null)
                                     revStatus = ii.GetParent().GetRevisionStatus(Items());
 
