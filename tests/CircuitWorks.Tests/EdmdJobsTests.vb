@@ -493,8 +493,17 @@ Public Class EdmdJobsTests
         Assert.Equal({Path.Combine(Shared_, "round.idx")}, SharedFiles())
         Assert.Equal(1, Child().GetobjRevisions().nRevisions)
         Assert.Equal(0.07, J1X(), 6)
-        ' 5. A change of the other side: reloaded, reviewed in the tree and reported.
+        ' 5. A change of the other side: reloaded, reviewed in the tree, reported and accepted. Build Model builds it: J1 moved,
+        ' the board outline extruded 1.6 mm and the hole at (5, 5) alone cut through it.
         ReviewsAnEcadChange(Child().GetobjRevisions())
+        Dim buildsTheChange = Sub()
+                                  CloseDialogs(Sub() Click("btnToCAD"))
+                                  Assert.Equal(0.055, J1X(), 6)
+                                  Dim records As String()() = boardPart().Select(Function(l) l.Split(vbTab(0))).ToArray()
+                                  Assert.Equal({"0 0.0016", "1 0.0016"}, records.Where(Function(r) r(0) = "EXTRUDE").Select(Function(r) r(6) & " " & r(2)))
+                                  Assert.Equal({"C;0.005,0.005,0"}, records.Where(Function(r) r(0) = "SEG" AndAlso r(5).StartsWith("C;")).Select(Function(r) String.Join(";", r(5).Split(";"c).Take(2))))
+                              End Sub
+        buildsTheChange()
         ' Opened again from its files, the board shows the change as received, its decision not yet sent, and the hole
         ' it deleted as deleted.
         CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
@@ -502,12 +511,8 @@ Public Class EdmdJobsTests
         AssertJ1Moved(Child().GetobjRevisions().Revisions(1), 15, clsInstance.InstanceChanged.MOVED)
         Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes), Function(n) n.Text = cwLanguage.clsLanguage.langStr(1313) & " 1 (" & cwLanguage.clsLanguage.langStr(1350) & ")")
         Assert.Equal({"5,5,False", "95,45,True"}, Child().GetobjRevisions().Revisions(1).objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos & "," & (h.Instances(0).Changed = clsInstance.InstanceChanged.Deleted)))
-        ' 6. Build Model builds the change: J1 moved, the board outline extruded 1.6 mm and the hole at (5, 5) alone cut through it.
-        CloseDialogs(Sub() Click("btnToCAD"))
-        Assert.Equal(0.055, J1X(), 6)
-        Dim records As String()() = boardPart().Select(Function(l) l.Split(vbTab(0))).ToArray()
-        Assert.Equal({"0 0.0016", "1 0.0016"}, records.Where(Function(r) r(0) = "EXTRUDE").Select(Function(r) r(6) & " " & r(2)))
-        Assert.Equal({"C;0.005,0.005,0"}, records.Where(Function(r) r(0) = "SEG" AndAlso r(5).StartsWith("C;")).Select(Function(r) String.Join(";", r(5).Split(";"c).Take(2))))
+        ' 6. Build Model builds the change so again.
+        buildsTheChange()
     End Sub
 
     ''' <summary>
@@ -556,7 +561,7 @@ Public Class EdmdJobsTests
 
     ''' <summary>
     ''' A change of the electrical side (DropEcadChange) shows its revision in the board's tree, where it is accepted,
-    ''' undone and rejected; the report saved as CSV gives the revision's status and date, and J1's status, as the tree does.
+    ''' undone, rejected and accepted again; the report saved as CSV gives the revision's status and date, and J1's status, as the tree does.
     ''' </summary>
     Private Sub ReviewsAnEcadChange(ByVal Revs As clsECADRevisions)
         Dim n As Integer = DropEcadChange(Revs)
@@ -584,6 +589,7 @@ Public Class EdmdJobsTests
         Assert.Contains("""" & changed.ToShortDateString() & " " & changed.ToShortTimeString() & """", line)
         Assert.Contains("""Rejected""", line)
         Assert.Contains("""Rejected""", File.ReadAllLines(csv).Single(Function(l) l.StartsWith(""""",""J1""")))
+        menu("mnuAcceptChange")
     End Sub
 
     ''' <summary>In the revision J1 reads as moved by DX in X (previous less current), no other part moved, and no part

@@ -702,8 +702,9 @@ namespace LORRELIO {
                             }
 
                             // The outline type needs at least one extrusion already on the board;
-                            // since AddExtrusion has run, this counts the new one.
-                            if (tempExt.Name == "Board_Outline" || tempExt.Identifier == "Board_Outline")
+                            // since AddExtrusion has run, this counts the new one. The identifier is
+                            // the file's instance name, which the writers give the board as "BoardOutline".
+                            if (tempExt.Name == "Board_Outline" || tempExt.Identifier == "BoardOutline")
                             {
                                 if (brd.Shape.nExtrusions >=1)
                                 {
