@@ -258,10 +258,10 @@ Partial Public Class frmCWMain
 									And objECADFromNewEngRelAssem.latest.objECAD.Boards(0).nComponents > 0) Then
 						ImportedObjECAD.AddParentChildRelationshipToImportedRevision(objECADFromNewEngRelAssem.latest)
 					End If
-					' EndsWith is case-sensitive here. Only a path ending in lower-case ".idx" is
-					' compared with the IDX3 project and partner settings, and every other path
-					' uses the defaults.
-					If Not ImportedObjECAD.latest.ECADFilePath = "" And ImportedObjECAD.latest.ECADFilePath.EndsWith(".idx") Then
+					' EndsWith is case-sensitive here. Only a path ending in lower-case ".idx" or
+					' ".idz" (its archive) is compared with the IDX3 project and partner settings,
+					' and every other path uses the defaults.
+					If Not ImportedObjECAD.latest.ECADFilePath = "" And (ImportedObjECAD.latest.ECADFilePath.EndsWith(".idx") Or ImportedObjECAD.latest.ECADFilePath.EndsWith(".idz")) Then
 						Success = objCompare.Compare(ImportedObjECAD.latest,
 						  ImportedObjECAD.SourceAppVersion,
 						  objECADFromNewEngRelAssem.latest,

@@ -193,9 +193,9 @@ Partial Public Class frmCWMain
                     objUDTRev.EDMDChangeFile = System.IO.Path.GetFileName(objEDMD.fileName)
 
                     ' Full paths joined with ";" form the mail attachment list, e.g.
-                    ' "a.idx;b.idx".
+                    ' "a.idx;b.idx" (the archive written, with the IDZ format chosen).
                     If sFilesString <> "" Then sFilesString += ";"
-                    sFilesString += objEDMD.fileName
+                    sFilesString += If(objEDMD.idzFileName = "" Or Not EDMD.EDMDMain.SaveAsIDZ(), objEDMD.fileName, objEDMD.idzFileName)
                 Next
 
                 If clsOptions.Instance.EDMDCommunication = clsOptions.enumEDMDCommunication.ecMail Then

@@ -153,11 +153,11 @@ Partial Public Class frmCWMain
     End Function
 
     ''' <summary>
-    ''' Sets NewIDX3ECADPARTNER to CADENCE or MENTOR by scanning the IDX file line by line, in
-    ''' lower case.
+    ''' Sets NewIDX3ECADPARTNER to CADENCE or MENTOR by scanning the IDX file (an archive's first
+    ''' .idx entry) line by line, in lower case.
     ''' </summary>
     Private Sub DetermineECADPartnerFromIDXFile(ByVal BoardFile As String)
-        Dim idxFile As System.IO.StreamReader = IO.File.OpenText(BoardFile)
+        Dim idxFile As System.IO.StreamReader = EDMD.EDMDMain.OpenIdxText(BoardFile, Nothing, Nothing)
         Dim lineIn As String = idxFile.ReadLine
         While IsNothing(lineIn) = False
             If lineIn.Length > 0 Then

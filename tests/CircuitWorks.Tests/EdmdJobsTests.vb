@@ -179,33 +179,83 @@ Public Class EdmdJobsTests
                      End Sub)
         Assert.Equal(sent, Mailbox(1))
         Assert.Empty(Mailbox(0))
-        ' With the IDZ format chosen and the baseline an archive, the change goes into an archive of its own, or into the
-        ' baseline's when changes are added to a file (the baseline is not written again), and is the program's own; opened
-        ' anew, J1 is where it was moved.
+        ' With the IDZ format chosen and the baseline an archive, built, with J1 moved in the host, imported and synced, the
+        ' change goes into an archive of its own, or into the baseline's when changes are added to a file (the baseline is
+        ' not written again), is the program's own and is mailed; opened anew, J1 is where it was moved.
         CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
         clsOptions.Instance.EDMDFileFormat = FileFormatOption.eXML
+        clsOptions.Instance.EDMDCommunication = clsOptions.enumEDMDCommunication.ecMail
+        Dim Assembly = Function() CType(CType(App.ActiveDoc, SolidWorks.Interop.sldworks.AssemblyDoc).GetComponents(True), Object())
+        ' J1 moved by DX (m) in the host, then Import Model (its parts keep the package's ids) and Sync.
+        Dim MoveJ1InHost = Sub(DX As Double)
+                               Dim part As Object = Assembly().Single(Function(c) c.ComponentReference = "J1")
+                               Dim d As Double() = CType(part.Transform2.ArrayData, Double())
+                               d(9) += DX
+                               part.Transform2 = App.GetMathUtility().CreateTransform(d)
+                               Click("btnFromCAD")
+                               Dim wizard As Control = GetType(swCADFunc.clsSWFunc).GetField("_objExpWizard", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(swCADFunc.clsSWFunc.Instance())
+                               Dim press = Sub(Id As Integer) Descendants(wizard).OfType(Of Button)().Single(Function(b) b.Text = cwLanguage.clsLanguage.langStr(Id)).PerformClick()
+                               press(1258)
+                               press(1258)
+                               CloseDialogs(Sub() press(1763))
+                               Dim imported As clsECADRevisions = Child().GetobjRevisions()
+                               Assert.Equal(imported.Revisions(0).objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID), imported.latest.objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID))
+                               CloseDialogs(Sub() Main.SyncToECAD(False))
+                           End Sub
         Try
             For Each mode As HandleChangeOption In {HandleChangeOption.eCreateNew, HandleChangeOption.eUpdate}
                 clsOptions.Instance.EDMDChangeFiles = mode
                 clsOptions.Instance.EDMDSharedFolder = Directory.CreateDirectory(Path.Combine(Shared_, mode.ToString())).FullName
+                Dim outbox As String = Directory.CreateDirectory(Path.Combine(Folder, "outbox-" & Guid.NewGuid().ToString("N"))).FullName
+                Environment.SetEnvironmentVariable("MAPI_OUTBOX", outbox)
+                For Each p As String In {"BoardPath", "OutlinePath", "ComponentPath", "AssyModelsPath"}
+                    GetType(clsLocalOptions).GetProperty(p).SetValue(clsLocalOptions.Instance, Directory.CreateDirectory(Path.Combine(Folder, "models-" & mode.ToString())).FullName & Path.DirectorySeparatorChar)
+                Next
+                ' No ECAD partner yet, as on a fresh install: the archive tells it.
+                clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
                 revs = OpenBaseline("zipped")
+                App.CloseAllDocuments(True)
+                CloseDialogs(Sub() Click("btnToCAD"))
                 ' The change is stamped (to the second) later than the baseline.
                 Threading.Thread.Sleep(1000)
-                MoveJ1(revs, 60)
-                CloseDialogs(Sub() Main.SyncToECAD(False))
+                MoveJ1InHost(-0.01)
+                revs = Child().GetobjRevisions()
                 Assert.Equal("zipped.idx", revs.Revisions(0).EDMDChangeFile)
                 Dim archives As String() = Directory.GetFiles(clsOptions.Instance.EDMDSharedFolder).Select(Function(f) Path.GetFileName(f) & ":" & String.Join("+", EDMD.Zip.GetFilesInZip(f, "*.idx").OrderBy(Function(e) e))).OrderBy(Function(f) f).ToArray()
                 Assert.Equal(If(mode = HandleChangeOption.eCreateNew, {"MCAD_response1.idz:MCAD_response1.idx", "zipped.idz:zipped.idx"}, {"zipped.idz:MCAD_response1.idx+zipped.idx"}), archives)
+                ' The ECAD side's answer (J1 at 55; an archive, or a plain file when changes are added to a file) waits for
+                ' Accept; then Build Model moves J1 and keeps R1 and the board, and the next change (J1 5 mm more) is synced.
+                Dim n As Integer = DropEcadChange(revs, mode = HandleChangeOption.eCreateNew)
+                Assert.False(RibbonItem(Main.RibbonMain, "btnToCAD").Enabled)
+                Dim tree As TreeView = Child().ctlUDTTree2.GetECADTreeView()
+                tree.SelectedNode = AllNodes(tree.Nodes).Single(Function(x) Convert.ToString(x.Tag) = (n + 2) & ",RV,0,0")
+                tree.ContextMenuStrip.Show(tree, Point.Empty)
+                Assert.True(tree.ContextMenuStrip.Items("mnuAcceptChange").Enabled)
+                tree.ContextMenuStrip.Items("mnuAcceptChange").PerformClick()
+                tree.ContextMenuStrip.Close()
+                CloseDialogs(Sub() Click("btnToCAD"))
+                Assert.Equal({"", "J1", "R1"}, Assembly().Select(Function(c) CStr(c.ComponentReference)).OrderBy(Function(r) r))
+                Assert.Equal(0.055, CType(Assembly().Single(Function(c) c.ComponentReference = "J1").Transform2.ArrayData, Double())(9), 6)
+                ' Stamped (to the second) later than the answer.
+                Threading.Thread.Sleep(1000)
+                MoveJ1InHost(-0.005)
+                Assert.Equal(If(mode = HandleChangeOption.eCreateNew, {"MCAD_response1.idz", "MCAD_response3.idz"}, {"zipped.idz", "zipped.idz"}), Directory.GetFiles(outbox, "*.idz", SearchOption.AllDirectories).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
                 CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
                 CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(clsOptions.Instance.EDMDSharedFolder, "zipped.idz"))))
                 Assert.Equal(60.0, Child().GetobjRevisions().Revisions(1).objECAD.Boards(0).Components.SelectMany(Function(c) c.Instances).Single(Function(i) i.RefDes = "J1").Xpos)
+                ' Each revision is named after its own entry: J1 where that one put it.
+                Dim j1s As New Dictionary(Of String, Double) From {{"zipped.idx", 70}, {"MCAD_response1.idx", 60}, {"ECAD_change2.idx", 55}, {"MCAD_response3.idx", 50}}
+                Assert.All(Child().GetobjRevisions().Revisions, Sub(r) Assert.Equal(j1s(r.EDMDChangeFile), r.objECAD.Boards(0).Components.SelectMany(Function(c) c.Instances).Single(Function(i) i.RefDes = "J1").Xpos))
+                Assert.Equal("MCAD_response3.idx", Child().GetobjRevisions().latest.EDMDChangeFile)
                 CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
             Next
             Assert.Contains("MCAD_response1.idz PCB Design", Mailbox(1))
-            Assert.Empty(Mailbox(0))
+            Assert.Equal({"ECAD_change2.idx PCB Design", "ECAD_change2.idz PCB Design"}, Mailbox(0))
         Finally
             clsOptions.Instance.EDMDFileFormat = FileFormatOption.eIDX
             clsOptions.Instance.EDMDChangeFiles = HandleChangeOption.eCreateNew
+            ' The host as it was, with no assembly open.
+            App.CloseAllDocuments(True)
         End Try
     End Sub
 
@@ -504,10 +554,10 @@ Public Class EdmdJobsTests
 
     ''' <summary>
     ''' The electrical side moves J1 in a second copy of the board and the program writes that change file; dropped
-    ''' in the shared folder, Yes at the reload prompt adds its revision to the open board. Returns the number of
-    ''' revisions before it.
+    ''' in the shared folder (as an archive with AsArchive), Yes at the reload prompt adds its revision to the open
+    ''' board. Returns the number of revisions before it.
     ''' </summary>
-    Private Function DropEcadChange(ByVal Revs As clsECADRevisions) As Integer
+    Private Function DropEcadChange(ByVal Revs As clsECADRevisions, Optional ByVal AsArchive As Boolean = False) As Integer
         Dim other As String = Directory.CreateDirectory(Path.Combine(Folder, "ecad-" & Guid.NewGuid().ToString("N"))).FullName
         Dim copy As String = Path.Combine(other, Path.GetFileName(Revs.Revisions(0).ECADFilePath))
         File.Copy(Revs.Revisions(0).ECADFilePath, copy)
@@ -523,15 +573,24 @@ Public Class EdmdJobsTests
         Threading.Thread.Sleep(1000)
         Dim version As EDMD.Namespaces.EDMDSchemaVersion = CType(clsOptions.Instance.EDMDExportVersion, EDMD.Namespaces.EDMDSchemaVersion)
         Dim written As EDMD.EDMDMain() = Nothing
+        ' Written as a plain file of its own, whichever format and change-file mode are chosen.
+        Dim format As FileFormatOption = clsOptions.Instance.EDMDFileFormat
+        Dim mode As HandleChangeOption = clsOptions.Instance.EDMDChangeFiles
+        clsOptions.Instance.EDMDFileFormat = FileFormatOption.eIDX
+        clsOptions.Instance.EDMDChangeFiles = HandleChangeOption.eCreateNew
         EDMD.EDMDMain.GetRevisionsToBeSaved(other, ".idx", ecad, EDMD.EDMDBase.UnitsEnumFromExportUnits(clsOptions.Instance.EDMDExportUnits), EDMD.EDMDBase.AngularUnitsEnum.euDegrees,
                                             version, clsOptions.Instance.GetEDMDDecimalDelimiter(), clsOptions.Instance.EDMDRotate, written)
         written.Last().Save(written.Last().fileName, False, False, version, clsOptions.Instance.GetEDMDDecimalDelimiter(), False)
+        clsOptions.Instance.EDMDFileFormat = format
+        clsOptions.Instance.EDMDChangeFiles = mode
         Child().ResetDirtyFlag()
         Child().Close()
         Dim text As String = System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(written.Last().fileName), "<foundation:CreatorSystem>[^<]*<", "<foundation:CreatorSystem>ECAD<")
         Dim n As Integer = Revs.nRevisions
+        Dim archive As String = Path.Combine(other, "ECAD_change" & n & ".idz")
+        If AsArchive Then EDMD.Zip.CreateZipFromStream("ECAD_change" & n & ".idx", archive, True, New MemoryStream(System.Text.Encoding.UTF8.GetBytes(text)))
         Dim captions As List(Of String) = CloseDialogs(Sub()
-                                                           File.WriteAllText(Path.Combine(Shared_, "ECAD_change" & n & ".idx"), text)
+                                                           If AsArchive Then File.Copy(archive, Path.Combine(clsOptions.Instance.EDMDSharedFolder, Path.GetFileName(archive))) Else File.WriteAllText(Path.Combine(clsOptions.Instance.EDMDSharedFolder, "ECAD_change" & n & ".idx"), text)
                                                            Dim t As DateTime = DateTime.Now
                                                            While DateTime.Now < t.AddSeconds(10) AndAlso Child().GetobjRevisions().nRevisions = n
                                                                Application.DoEvents()

@@ -508,8 +508,8 @@ namespace EDMD
         /// <summary>
         /// Which file counts depends on the options. With zips, the entry is searched for inside
         /// the zip (an archive's own name stands for its .idx entry: board.idz holds board.idx),
-        /// as a revision may carry the zip of the one before. Otherwise the grouped idx file or
-        /// the plain file is checked on disk.
+        /// as a revision may carry the zip of the one before, or the file is on disk as it is (a
+        /// plain .idx received). Otherwise the grouped idx file or the plain file is checked on disk.
         /// </summary>
         public static bool CheckFileExists(string fileName, string zipfileName)
         {
@@ -522,7 +522,7 @@ namespace EDMD
             {
                 if (SaveAsIDZ())
                 {
-                    return Zip.FileExistsInZip(zipfileName, System.IO.Path.ChangeExtension(fileName, ".idx"));
+                    return Zip.FileExistsInZip(zipfileName, System.IO.Path.ChangeExtension(fileName, ".idx")) || System.IO.File.Exists(fileName);
                 }
                 else
                 {
@@ -533,7 +533,7 @@ namespace EDMD
             {
                 if (SaveAsIDZ())
                 {
-                    return Zip.FileExistsInZip(zipfileName, System.IO.Path.ChangeExtension(fileName, ".idx"));
+                    return Zip.FileExistsInZip(zipfileName, System.IO.Path.ChangeExtension(fileName, ".idx")) || System.IO.File.Exists(fileName);
                 }
                 else
                 {
@@ -1164,7 +1164,9 @@ namespace EDMD
                     }
 				}
                 
-                if (!hasBaseline)
+                // Revisions added to an open board have its baseline (which may sit in an archive
+                // the folder's files omit); others need one of their own.
+                if (!hasBaseline && curRevisions == null)
 				{	
 					clsImportError[] tempErrors = errors;
 					errCnt = EDMDBase.GetArrayCount(tempErrors);
@@ -1430,9 +1432,8 @@ namespace EDMD
             }
 
 			// Both sorts use the same date keys, so the streams and their entry names stay paired
-			// by index. Sorting streams first and zipFiles second is only valid while zipDates
-			// holds the same values for both calls.
-			Array.Sort(zipDates, streams);
+			// by index. A sort puts its keys in order too, so the first sorts a copy of them.
+			Array.Sort((DateTime[])zipDates.Clone(), streams);
 			Array.Sort(zipDates, zipFiles);
 
 			foreach(System.IO.Stream stream in streams)

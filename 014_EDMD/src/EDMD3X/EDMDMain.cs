@@ -1484,11 +1484,9 @@ namespace EDMD3X
                     return null;
                 }
                 // Both sorts use the same timestamp keys, so streams and names end up in the same
-                // order: oldest entry first. stampsIdx itself is reordered by the first sort, so
-                // the second sort sees already sorted keys. It only leaves names aligned with
-                // streams if the first sort did not move anything; when the timestamps are
-                // distinct, the first sort's reordering of the keys is not applied to allFiles.
-                Array.Sort(stampsIdx, idzStreams);
+                // order: oldest entry first. A sort puts its keys in order too, so the first sorts
+                // a copy of them.
+                Array.Sort((DateTime[])stampsIdx.Clone(), idzStreams);
                 Array.Sort(stampsIdx, allFiles);
                 clsImportError err;
                 int i = 0;

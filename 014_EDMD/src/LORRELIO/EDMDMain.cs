@@ -1195,8 +1195,9 @@ namespace LORRELIO
                 }
                 ReloadIDX = false;
 
-                // Revisions without any baseline are reported as a fatal error.
-                if (!hasBaseline)
+                // Revisions without any baseline are reported as a fatal error, unless they are
+                // added to an open board, which has one (maybe in an archive the folder's files omit).
+                if (!hasBaseline && curRevisions == null)
                 {
                     // we need to target this board before adding it...
                     errorCounter = EDMDBase.GetArrayCount(errors);
@@ -1429,6 +1430,9 @@ namespace LORRELIO
                             retVal = true;
                         else if (this.fileName.ToUpper().Contains(rev.ECADFilePath.ToUpper()))
                             retVal = true;
+                        // An archive read stands for its .idx entry (board.idz holds board.idx).
+                        else if (IsIDZFile(rev.ECADFilePath) && this.fileName.ToUpper() == Path.ChangeExtension(rev.ECADFilePath, ".idx").ToUpper())
+                            retVal = true;
                         if (retVal)
                             break;
                     }
@@ -1496,8 +1500,8 @@ namespace LORRELIO
 
             // Both arrays are sorted by the same timestamp keys so that streams and their file
             // names stay paired by index; sorting only one of them would load a stream under
-            // another file's name.
-            Array.Sort(fileTimeStamps, streams);
+            // another file's name. A sort puts its keys in order too, so the first sorts a copy of them.
+            Array.Sort((DateTime[])fileTimeStamps.Clone(), streams);
             Array.Sort(fileTimeStamps, idzFiles);
 
             foreach (Stream st in streams)
