@@ -337,6 +337,10 @@ Partial Public Class clsSWFunc
 
             EndSWProgressBar()
 
+            ' The components were selected one by one to fix them: the selection is cleared, so the
+            ' next command works on the assembly, not on the last component fixed.
+            CType(objSWAssy, ModelDoc2).ClearSelection2(True)
+
             ' The assembly alignment is set back to the configured orientation. The value read at
             ' the start is not the one restored.
             SetCurrentAssyAlignment(CByte(CStr(cwOPTDEF.clsOptions.Instance.Orientation)))

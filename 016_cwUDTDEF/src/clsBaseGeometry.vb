@@ -77,7 +77,7 @@ Public Class clsBaseGeometry
     ''' <summary>Turns loose segments (e.g. from a sketch) into outlines: each closed chain of segments
     ''' (end point of one = start point of the next, segments turned round where needed) becomes one new
     ''' extrusion, of type Cut when CutExtruded is True. With KeepOrder True the segments are taken as they
-    ''' come, all into one extrusion.</summary>
+    ''' come, a new extrusion starting after each that closes its loop or is a full circle.</summary>
     Public Sub AddAndSortLineSegments(ByVal SegmentsIn As clsLineSegment(), ByVal CutExtruded As Boolean, ByVal KeepOrder As Boolean)
         If SegmentsIn Is Nothing Then Exit Sub
         Const Tolerance As Double = 0.0001
@@ -89,11 +89,14 @@ Public Class clsBaseGeometry
             Dim objExtrusion As clsExtrusion = AddExtrusion()
             If CutExtruded Then objExtrusion.ExtrudeType = clsExtrusion.enmExtrudeType.Cut
             If KeepOrder Then
+                Dim Taken As Integer = 0
                 For Each objSegment As clsLineSegment In Remaining
                     objExtrusion.AddExistingLineSegment(objSegment)
+                    Taken += 1
+                    If objSegment.IsCircle OrElse (Math.Abs(objSegment.x2 - Remaining(0).x1) < Tolerance AndAlso Math.Abs(objSegment.y2 - Remaining(0).y1) < Tolerance) Then Exit For
                 Next
-                Remaining.Clear()
-                Exit While
+                Remaining.RemoveRange(0, Taken)
+                Continue While
             End If
             Dim objLast As clsLineSegment = objExtrusion.AddExistingLineSegment(Remaining(0))
             Remaining.RemoveAt(0)

@@ -225,10 +225,9 @@ Public Class HostJobsTests
         Main.OpenECADFile(Path.Combine(Folder, "revised.emn"))
         Click("btnToCAD")
         Assert.Equal(Before, SavedBoardPart())
-        ' The revised board 10 mm wider, its cut-out 10 mm further on, updated with nothing selected in the host: the board part is
+        ' The revised board 10 mm wider, its cut-out 10 mm further on, updated straight after that build: the board part is
         ' extruded from the new outline with the cut-out in it and its holes are cut through it again; the assembly gains no feature.
         Dim Assembly As String = SaveAssembly("revised")
-        CType(Host.ActiveDoc, ModelDoc2).ClearSelection2(True)
         Main.OpenECADFile(WriteCutoutBoard("revised", True, True))
         Click("btnToCAD")
         Dim Listed As List(Of String()) = SavedBoardPart().Select(Function(l) l.Split(ControlChars.Tab)).ToList()
@@ -237,6 +236,11 @@ Public Class HostJobsTests
         Assert.Equal(3, Listed.Where(Function(r) r(0) = "SEG" AndAlso r(5).StartsWith("C;")).Count())
         Assert.Equal({"0 0.0016", "1 0.0016", "1 0.0016"}, Listed.Where(Function(r) r(0) = "EXTRUDE").Select(Function(r) $"{r(6)} {r(2)}"))
         Assert.Equal(Records(Assembly, "FEATURE").Select(Function(r) r(1)), Records(SaveAssembly("revised"), "FEATURE").Select(Function(r) r(1)))
+        ' Import Model, straight after the build, reads the board back 1.6 mm thick with the outline and the cut-out as loops of their own, each closed.
+        Click("btnFromCAD")
+        Dim Board As clsBoard = Main.MdiChildren.OfType(Of frmCWChild)().Last().GetobjRevisions().objECAD.Boards(0)
+        Assert.Equal(1.6, Board.BoardZMax - Board.BoardZMin, 6)
+        Assert.Equal({"0,0 130,0 130,80 0,80 0,0", "60,30 80,30 80,45 60,45 60,30"}, Board.Shape.Extrusions.Select(Function(e) String.Join(" ", {$"{Math.Round(e.LineSegments(0).x1, 6)},{Math.Round(e.LineSegments(0).y1, 6)}"}.Concat(e.LineSegments.Select(Function(l) $"{Math.Round(l.x2, 6)},{Math.Round(l.y2, 6)}")))))
     End Sub
 
     <Fact>
