@@ -186,18 +186,13 @@ Public Class EdmdJobsTests
         clsOptions.Instance.EDMDFileFormat = FileFormatOption.eXML
         clsOptions.Instance.EDMDCommunication = clsOptions.enumEDMDCommunication.ecMail
         Dim Assembly = Function() CType(CType(App.ActiveDoc, SolidWorks.Interop.sldworks.AssemblyDoc).GetComponents(True), Object())
-        ' J1 moved by DX (m) in the host, then Import Model (its parts keep the package's ids) and Sync.
+        ' J1 moved by DX (m) in the host, then Import Model (of the built assembly: no wizard; its parts keep the package's ids) and Sync.
         Dim MoveJ1InHost = Sub(DX As Double)
                                Dim part As Object = Assembly().Single(Function(c) c.ComponentReference = "J1")
                                Dim d As Double() = CType(part.Transform2.ArrayData, Double())
                                d(9) += DX
                                part.Transform2 = App.GetMathUtility().CreateTransform(d)
-                               Click("btnFromCAD")
-                               Dim wizard As Control = GetType(swCADFunc.clsSWFunc).GetField("_objExpWizard", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(swCADFunc.clsSWFunc.Instance())
-                               Dim press = Sub(Id As Integer) Descendants(wizard).OfType(Of Button)().Single(Function(b) b.Text = cwLanguage.clsLanguage.langStr(Id)).PerformClick()
-                               press(1258)
-                               press(1258)
-                               CloseDialogs(Sub() press(1763))
+                               CloseDialogs(Sub() Click("btnFromCAD"))
                                Dim imported As clsECADRevisions = Child().GetobjRevisions()
                                Assert.Equal(imported.Revisions(0).objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID), imported.latest.objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID))
                                CloseDialogs(Sub() Main.SyncToECAD(False))
