@@ -187,8 +187,8 @@ Public Class clsCWCompare
     End Function
 
     ''' <summary>Marks the entities of a list of the result against those of A, matched as
-    ''' <see cref="SameEntity"/> does: added or moved (other position or side); the entities only in A are appended
-    ''' marked deleted. Returns the new list, its unchanged entities kept and marked so.</summary>
+    ''' <see cref="SameEntity"/> does: added or moved (other position or side); the entities only in A, unless A marks
+    ''' them deleted already, are appended marked deleted. Returns the new list, its unchanged entities kept and marked so.</summary>
     Private Shared Function CompareEntities(Of T As clsBaseComponent)(ByVal ListA As T(), ByVal ListR As T(), ByVal IgnoreFiltered As Boolean) As T()
         Dim result As New List(Of T)(If(ListR, New T() {}))
         Dim used As New HashSet(Of T)
@@ -218,7 +218,8 @@ Public Class clsCWCompare
         Next
         If ListA IsNot Nothing Then
             For Each objOld As T In ListA
-                If objOld Is Nothing OrElse used.Contains(objOld) OrElse (IgnoreFiltered AndAlso objOld.IsFilteredOut) Then Continue For
+                If objOld Is Nothing OrElse used.Contains(objOld) OrElse (IgnoreFiltered AndAlso objOld.IsFilteredOut) OrElse
+                   (objOld.nInstances > 0 AndAlso objOld.Instances(0).Changed = CW_CH_DELETED) Then Continue For
                 Dim objDeleted As T = CType(objOld.CopyOf(), T)
                 objDeleted.Changed = CW_CH_DELETED
                 result.Add(objDeleted)

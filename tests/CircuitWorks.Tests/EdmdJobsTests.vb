@@ -490,13 +490,17 @@ Public Class EdmdJobsTests
         Dim d As Double() = CType(j1.Transform2.ArrayData, Double())
         d(9) -= 0.01
         j1.Transform2 = App.GetMathUtility().CreateTransform(d)
-        Click("btnFromCAD")
-        ' The export wizard in the host's task pane: Next, Next, Finish.
-        Dim wizard As Control = GetType(swCADFunc.clsSWFunc).GetField("_objExpWizard", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(swCADFunc.clsSWFunc.Instance())
-        Dim press = Sub(Id As Integer) Descendants(wizard).OfType(Of Button)().Single(Function(b) b.Text = cwLanguage.clsLanguage.langStr(Id)).PerformClick()
-        press(1258)
-        press(1258)
-        CloseDialogs(Sub() press(1763))
+        ' The export wizard, where the host's task pane shows it (not for an assembly built here, set up as it was built): Next, Next, Finish.
+        Dim importModel = Sub()
+                              Click("btnFromCAD")
+                              Dim pane = Function(f As String) GetType(swCADFunc.clsSWFunc).GetField(f, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(swCADFunc.clsSWFunc.Instance())
+                              If pane("swTaskPane") Is Nothing Then Return
+                              Dim press = Sub(Id As Integer) Descendants(pane("_objExpWizard")).OfType(Of Button)().Single(Function(b) b.Text = cwLanguage.clsLanguage.langStr(Id)).PerformClick()
+                              press(1258)
+                              press(1258)
+                              CloseDialogs(Sub() press(1763))
+                          End Sub
+        importModel()
         revs = Child().GetobjRevisions()
         Assert.Equal(2, revs.nRevisions)
         Assert.Equal(clsRevision.RevisionOwner.MCAD, revs.Revisions(1).Owner)
@@ -556,8 +560,10 @@ Public Class EdmdJobsTests
         AssertJ1Moved(Child().GetobjRevisions().Revisions(1), 15, clsInstance.InstanceChanged.MOVED)
         Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes), Function(n) n.Text = cwLanguage.clsLanguage.langStr(1313) & " 1 (" & cwLanguage.clsLanguage.langStr(1350) & ")")
         Assert.Equal({"5,5,False", "95,45,True"}, Child().GetobjRevisions().Revisions(1).objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos & "," & (h.Instances(0).Changed = clsInstance.InstanceChanged.Deleted)))
-        ' 6. Build Model builds the change so again.
+        ' 6. Build Model builds the change so again; Import Model then reads the one hole left, and no deleted one.
         buildsTheChange()
+        CloseDialogs(importModel)
+        Assert.Equal({"5,5,False"}, Child().GetobjRevisions().latest.objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos & "," & (h.Instances(0).Changed = clsInstance.InstanceChanged.Deleted)))
     End Sub
 
     ''' <summary>
