@@ -195,7 +195,7 @@ Partial Public Class frmCWMain
                     ' Full paths joined with ";" form the mail attachment list, e.g.
                     ' "a.idx;b.idx" (the archive written, with the IDZ format chosen).
                     If sFilesString <> "" Then sFilesString += ";"
-                    sFilesString += If(objEDMD.idzFileName = "" Or Not EDMD.EDMDMain.SaveAsIDZ(), objEDMD.fileName, objEDMD.idzFileName)
+                    sFilesString += objEDMD.SavedFileName
                 Next
 
                 If clsOptions.Instance.EDMDCommunication = clsOptions.enumEDMDCommunication.ecMail Then

@@ -160,6 +160,12 @@ namespace EDMD
 
         public string fileName = "";
 		public string idzFileName = "";
+
+		/// <summary>The file the change is saved in on disk: its archive with the IDZ format chosen, otherwise fileName.</summary>
+		public string SavedFileName
+		{
+			get { return string.IsNullOrEmpty(idzFileName) || !SaveAsIDZ() ? fileName : idzFileName; }
+		}
 		public string MessageType = MessageTypes.Baseline;
 		public string id = "";
 

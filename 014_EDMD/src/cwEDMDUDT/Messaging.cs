@@ -206,7 +206,7 @@ namespace cwEDMDUDT
         public static bool CreateMessage(EDMD.EDMDMain edmd, bool isRead, int mailBox, out clsDatabase.Message msg)
         {
             // A change saved into an archive is entered under the archive, the file on disk.
-            msg = NewMessage(string.IsNullOrEmpty(edmd.idzFileName) || !EDMD.EDMDMain.SaveAsIDZ() ? edmd.fileName : edmd.idzFileName, edmd.MessageType,
+            msg = NewMessage(edmd.SavedFileName, edmd.MessageType,
                 edmd.dataset != null && edmd.dataset.Header != null ? edmd.dataset.Header.Description : "",
                 edmd.dataset != null && edmd.dataset.Header != null ? edmd.dataset.Header.Creator : "",
                 isRead, mailBox);
