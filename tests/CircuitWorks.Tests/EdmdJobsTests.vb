@@ -186,13 +186,13 @@ Public Class EdmdJobsTests
         clsOptions.Instance.EDMDFileFormat = FileFormatOption.eXML
         clsOptions.Instance.EDMDCommunication = clsOptions.enumEDMDCommunication.ecMail
         Dim Assembly = Function() CType(CType(App.ActiveDoc, SolidWorks.Interop.sldworks.AssemblyDoc).GetComponents(True), Object())
-        ' J1 moved by DX (m) in the host, then Import Model (of the built assembly: no wizard; its parts keep the package's ids) and Sync.
+        ' J1 moved by DX (m) in the host, then Import Model (its parts keep the package's ids) and Sync.
         Dim MoveJ1InHost = Sub(DX As Double)
                                Dim part As Object = Assembly().Single(Function(c) c.ComponentReference = "J1")
                                Dim d As Double() = CType(part.Transform2.ArrayData, Double())
                                d(9) += DX
                                part.Transform2 = App.GetMathUtility().CreateTransform(d)
-                               CloseDialogs(Sub() Click("btnFromCAD"))
+                               ImportModel()
                                Dim imported As clsECADRevisions = Child().GetobjRevisions()
                                Assert.Equal(imported.Revisions(0).objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID), imported.latest.objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID))
                                CloseDialogs(Sub() Main.SyncToECAD(False))
@@ -490,17 +490,7 @@ Public Class EdmdJobsTests
         Dim d As Double() = CType(j1.Transform2.ArrayData, Double())
         d(9) -= 0.01
         j1.Transform2 = App.GetMathUtility().CreateTransform(d)
-        ' The export wizard, where the host's task pane shows it (not for an assembly built here, set up as it was built): Next, Next, Finish.
-        Dim importModel = Sub()
-                              Click("btnFromCAD")
-                              Dim pane = Function(f As String) GetType(swCADFunc.clsSWFunc).GetField(f, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(swCADFunc.clsSWFunc.Instance())
-                              If pane("swTaskPane") Is Nothing Then Return
-                              Dim press = Sub(Id As Integer) Descendants(pane("_objExpWizard")).OfType(Of Button)().Single(Function(b) b.Text = cwLanguage.clsLanguage.langStr(Id)).PerformClick()
-                              press(1258)
-                              press(1258)
-                              CloseDialogs(Sub() press(1763))
-                          End Sub
-        importModel()
+        ImportModel()
         revs = Child().GetobjRevisions()
         Assert.Equal(2, revs.nRevisions)
         Assert.Equal(clsRevision.RevisionOwner.MCAD, revs.Revisions(1).Owner)
@@ -562,7 +552,7 @@ Public Class EdmdJobsTests
         Assert.Equal({"5,5,False", "95,45,True"}, Child().GetobjRevisions().Revisions(1).objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos & "," & (h.Instances(0).Changed = clsInstance.InstanceChanged.Deleted)))
         ' 6. Build Model builds the change so again; Import Model then reads the one hole left, and no deleted one.
         buildsTheChange()
-        CloseDialogs(importModel)
+        ImportModel()
         Assert.Equal({"5,5,False"}, Child().GetobjRevisions().latest.objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos & "," & (h.Instances(0).Changed = clsInstance.InstanceChanged.Deleted)))
     End Sub
 
@@ -666,6 +656,18 @@ Public Class EdmdJobsTests
 
     Private Sub Click(ByVal Name As String)
         RibbonItem(Main.RibbonMain, Name).RaiseClick()
+    End Sub
+
+    ''' <summary>Import Model; the export wizard, where the host's task pane shows it (not for an assembly built here, set up
+    ''' as it was built): Next, Next, Finish.</summary>
+    Private Sub ImportModel()
+        CloseDialogs(Sub() Click("btnFromCAD"))
+        Dim pane = Function(f As String) GetType(swCADFunc.clsSWFunc).GetField(f, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(swCADFunc.clsSWFunc.Instance())
+        If pane("swTaskPane") Is Nothing Then Return
+        Dim press = Sub(Id As Integer) Descendants(pane("_objExpWizard")).OfType(Of Button)().Single(Function(b) b.Text = cwLanguage.clsLanguage.langStr(Id)).PerformClick()
+        press(1258)
+        press(1258)
+        CloseDialogs(Sub() press(1763))
     End Sub
 
     ''' <summary>The host's platform session becomes this user's; the window signs in again.</summary>
