@@ -188,7 +188,7 @@ Partial Public Class frmCWMain
 
                     objUDTRev.EDMDChangedBy = objEDMD.dataset.Header.Creator
                     ' The date is read after Save so it matches the file on disk.
-                    objUDTRev.EDMDChangedDate = New System.IO.FileInfo(objEDMD.fileName).LastWriteTime
+                    objUDTRev.EDMDChangedDate = New System.IO.FileInfo(objEDMD.SavedFileName).LastWriteTime
                     objUDTRev.EDMDChangeSystem = objEDMD.dataset.Header.CreatorSystem
                     objUDTRev.EDMDChangeFile = System.IO.Path.GetFileName(objEDMD.fileName)
 

@@ -171,12 +171,13 @@ Public Class EdmdJobsTests
         Dim sent As String() = {"MCAD_response1.idx PCB Design", "moved.idx PCB Design"}
         Assert.Equal(sent, Mailbox(1))
         Assert.Empty(Mailbox(0))
-        CloseDialogs(Sub()
-                         Using again As New frmCWMain()
-                             again.Show()
-                             again.Close()
-                         End Using
-                     End Sub)
+        Dim Restart = Sub() CloseDialogs(Sub()
+                                             Using again As New frmCWMain()
+                                                 again.Show()
+                                                 again.Close()
+                                             End Using
+                                         End Sub)
+        Restart()
         Assert.Equal(sent, Mailbox(1))
         Assert.Empty(Mailbox(0))
         ' With the IDZ format chosen and the baseline an archive, built, with J1 moved in the host, imported and synced, the
@@ -208,6 +209,7 @@ Public Class EdmdJobsTests
                 Next
                 ' No ECAD partner yet, as on a fresh install: the archive tells it.
                 clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
+                Dim Started As DateTime = DateTime.Now
                 revs = OpenBaseline("zipped")
                 App.CloseAllDocuments(True)
                 CloseDialogs(Sub() Click("btnToCAD"))
@@ -234,6 +236,9 @@ Public Class EdmdJobsTests
                 ' Stamped (to the second) later than the answer.
                 Threading.Thread.Sleep(1000)
                 MoveJ1InHost(-0.005)
+                ' Each revision's change date is the time of the file that holds it on disk (an archive's entry's, to 2 s).
+                Assert.All(Child().GetobjRevisions().Revisions, Sub(r) Assert.InRange(r.EDMDChangedDate, Started.AddSeconds(-2), DateTime.Now))
+                Assert.Equal(File.GetLastWriteTime(Path.Combine(clsOptions.Instance.EDMDSharedFolder, If(mode = HandleChangeOption.eCreateNew, "MCAD_response3.idz", "zipped.idz"))), Child().GetobjRevisions().latest.EDMDChangedDate)
                 Assert.Equal(If(mode = HandleChangeOption.eCreateNew, {"MCAD_response1.idz", "MCAD_response3.idz"}, {"zipped.idz", "zipped.idz"}), Directory.GetFiles(outbox, "*.idz", SearchOption.AllDirectories).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
                 CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
                 CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(clsOptions.Instance.EDMDSharedFolder, "zipped.idz"))))
@@ -245,6 +250,12 @@ Public Class EdmdJobsTests
                 CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
             Next
             Assert.Contains("MCAD_response1.idz PCB Design", Mailbox(1))
+            Assert.Equal({"ECAD_change2.idx PCB Design", "ECAD_change2.idz PCB Design"}, Mailbox(0))
+            ' Started anew on the folder of both, the table is rebuilt: the program's own archives under Sent items, the answers in the Inbox.
+            sent = Mailbox(1)
+            clsOptions.Instance.EDMDSharedFolder = Shared_
+            Restart()
+            Assert.Equal(sent, Mailbox(1))
             Assert.Equal({"ECAD_change2.idx PCB Design", "ECAD_change2.idz PCB Design"}, Mailbox(0))
         Finally
             clsOptions.Instance.EDMDFileFormat = FileFormatOption.eIDX

@@ -514,7 +514,7 @@ namespace EDMD {
         /// is updated in place and the method returns early, skipping the layer, via, status and
         /// native-path steps below.
         /// </summary>
-        public cwUDTDEF.clsECADRevisions ToUDT(string fileName, EDMDChanges changes, ref cwUDTDEF.clsECADRevisions revs, EDMDMain.EDMDBoardInfo boardInfo, ref cwUDTDEF.clsImportError[] importErrs)
+        public cwUDTDEF.clsECADRevisions ToUDT(string fileName, EDMDChanges changes, ref cwUDTDEF.clsECADRevisions revs, EDMDMain.EDMDBoardInfo boardInfo, ref cwUDTDEF.clsImportError[] importErrs, DateTime fileTime)
         {
             double thickness = 0;
             DateTime updatedDate = DateTime.MinValue;
@@ -523,6 +523,11 @@ namespace EDMD {
             cwUDTDEF.clsRevision existingRev = null;
 
             mChanges = changes;
+            // The time of the file on disk, or else of the archive's entry it was read from (fileTime).
+            if (global::System.IO.File.Exists(fileName))
+            {
+                fileTime = new System.IO.FileInfo(fileName).LastWriteTime;
+            }
 
             SetItemInstanceParents();
 
@@ -553,7 +558,7 @@ namespace EDMD {
                     revs.Units = cwUDTDEF.clsECADRevisions.IDFUnits.IDF_MM;
                     rev = revs.Revisions[0];
                     rev.EDMDChangedBy = GetCreator();
-                    rev.EDMDChangedDate = new System.IO.FileInfo(fileName).LastWriteTime;
+                    rev.EDMDChangedDate = fileTime;
                     rev.EDMDChangeSystem = parent.Header.CreatorSystem;
                     
                     if(rev.EDMDChangeSystem == "SOLIDWORKS")
@@ -627,9 +632,9 @@ namespace EDMD {
                             // the changed date is left as it was.
                             retrieved = changes.GetTimeStamp(out updatedDate);
 
-                            if ((!retrieved || updatedDate == default(DateTime)) && global::System.IO.File.Exists(fileName))
+                            if ((!retrieved || updatedDate == default(DateTime)) && fileTime != default(DateTime))
                             {
-                                updatedDate = new System.IO.FileInfo(fileName).LastWriteTime;
+                                updatedDate = fileTime;
                                 retrieved = true;
                             }
 
@@ -665,9 +670,9 @@ namespace EDMD {
                 {
                     retrieved = changes.GetTimeStamp(out updatedDate);
 
-                    if ((!retrieved || updatedDate == default(DateTime)) && global::System.IO.File.Exists(fileName))
+                    if ((!retrieved || updatedDate == default(DateTime)) && fileTime != default(DateTime))
                     {
-                        updatedDate = new System.IO.FileInfo(fileName).LastWriteTime;
+                        updatedDate = fileTime;
                         retrieved = true;
                     }
 

@@ -345,13 +345,13 @@ namespace EDMD
             return dataSet;
         }
 
-        public cwUDTDEF.clsECADRevisions ToUDT(string fileName, EDMDChanges changes, ref cwUDTDEF.clsECADRevisions currentVer, ref cwUDTDEF.clsImportError[] objErrs, EDMDMain.EDMDBoardInfo boardInfo)
+        public cwUDTDEF.clsECADRevisions ToUDT(string fileName, EDMDChanges changes, ref cwUDTDEF.clsECADRevisions currentVer, ref cwUDTDEF.clsImportError[] objErrs, EDMDMain.EDMDBoardInfo boardInfo, DateTime fileTime)
         {
             // Units are resolved and the parent link is set before conversion, so the body
             // conversion sees this dataset's units.
             this.Body.SetUnits(this.GetUnits());
             this.Body.parent = this;
-            currentVer = this.Body.ToUDT(fileName, changes, ref currentVer, boardInfo, ref objErrs);
+            currentVer = this.Body.ToUDT(fileName, changes, ref currentVer, boardInfo, ref objErrs, fileTime);
 
             return currentVer;
         }

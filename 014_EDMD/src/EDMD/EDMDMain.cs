@@ -160,6 +160,8 @@ namespace EDMD
 
         public string fileName = "";
 		public string idzFileName = "";
+		/// <summary>The time of the archive's entry the file was read from (LoadAllFromZip), as fileName is not on disk.</summary>
+		public DateTime entryTime;
 
 		/// <summary>The file the change is saved in on disk: its archive with the IDZ format chosen, otherwise fileName.</summary>
 		public string SavedFileName
@@ -1198,7 +1200,7 @@ namespace EDMD
 		{
 			if (this.dataset != null)
 			{
-				clsECADRevisions rev = this.dataset.ToUDT(fileName, this.changes, ref curVer, ref errors, this.boardInfo);
+				clsECADRevisions rev = this.dataset.ToUDT(fileName, this.changes, ref curVer, ref errors, this.boardInfo, this.entryTime);
 				rev.ECADLibraryFilePath = this.idzFileName;
 				return rev;
 			}
@@ -1459,6 +1461,7 @@ namespace EDMD
 				else 
 				{
 					curRev.idzFileName = fileName;
+					curRev.entryTime = zipDates[i];
 					if (hasBaseline && (curRev.changes == null))
 					{
 						if (curRev.GetEDMDFileType() == EDMDHeader.EDMDFFileType.Customized)

@@ -395,13 +395,13 @@ namespace LORRELIO
          return returnObject;
       }
 
-      public clsECADRevisions ToUDT(string fileName, EDMDChanges changes, ref clsECADRevisions currentVer, ref clsImportError[] objErrs, EDMDMain.EDMDBoardInfo boardInfo, string msgType = "")
+      public clsECADRevisions ToUDT(string fileName, EDMDChanges changes, ref clsECADRevisions currentVer, ref clsImportError[] objErrs, EDMDMain.EDMDBoardInfo boardInfo, string msgType = "", DateTime fileTime = default(DateTime))
       {
          // Units are pushed into the body before conversion, so that body coordinates are read in
          // the file's units.
          Body.SetUnits(GetUnits());
          Body.parent = this;
-         currentVer = Body.ToUDT(fileName, changes, ref currentVer, boardInfo, ref objErrs, msgType);
+         currentVer = Body.ToUDT(fileName, changes, ref currentVer, boardInfo, ref objErrs, msgType, fileTime);
          return currentVer;
       }
 

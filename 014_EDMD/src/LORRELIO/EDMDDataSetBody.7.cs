@@ -19,13 +19,19 @@ namespace LORRELIO
         /// <param name="boardInfo">Information about the board being imported.</param>
         /// <param name="importErrs">Errors collected during the import.</param>
         /// <param name="msgType">The type of the message, e.g. Change or Response.</param>
+        /// <param name="fileTime">The time of the archive's entry it was read from, when fileName is not on disk.</param>
         /// <returns>The <see cref="clsECADRevisions"/> persisted as a Universal Data Transform (UDT) <see cref="clsECADRevisions"/>.</returns>
-        public clsECADRevisions ToUDT(string fileName, EDMDChanges changes, ref clsECADRevisions revs, EDMDMain.EDMDBoardInfo boardInfo, ref clsImportError[] importErrs, string msgType = "")
+        public clsECADRevisions ToUDT(string fileName, EDMDChanges changes, ref clsECADRevisions revs, EDMDMain.EDMDBoardInfo boardInfo, ref clsImportError[] importErrs, string msgType = "", DateTime fileTime = default(DateTime))
         {
             double boardThickness = 0;
             DateTime revTime = DateTime.MinValue;
             bool useNewObjectModel = false;
             bool createPOResp = false;
+            // The time of the file on disk, or else of the archive's entry it was read from (fileTime).
+            if (global::System.IO.File.Exists(fileName))
+            {
+                fileTime = (new FileInfo(fileName)).LastWriteTime;
+            }
 
             // The new object model is used only when the option is on and a change set was
             // supplied. The Response check below can still turn it off.
@@ -109,10 +115,7 @@ namespace LORRELIO
 
                     rev = revs.Revisions[0];
                     rev.EDMDChangedBy = GetCreator();
-                    // This stamp comes from the file's last write time, so the file must exist
-                    // here. FileInfo does not throw for a missing file, but the reported time is
-                    // then not a real write time.
-                    rev.EDMDChangedDate = (new FileInfo(fileName)).LastWriteTime;
+                    rev.EDMDChangedDate = fileTime;
                     rev.EDMDChangeSystem = parent.Header.CreatorSystem;
                     if (rev.EDMDChangeSystem == "SOLIDWORKS")
                     {
@@ -210,9 +213,9 @@ namespace LORRELIO
                             if (!gotDate)
                             {
                                 //The change object didn't have the time from the stack.
-                                if (global::System.IO.File.Exists(fileName))
+                                if (fileTime != default(DateTime))
                                 {
-                                    revTime = (new FileInfo(fileName)).LastWriteTime;
+                                    revTime = fileTime;
                                     gotDate = true;
                                 }
                             }
@@ -251,9 +254,9 @@ namespace LORRELIO
                     if (!gotDate)
                     {
                         //The change object didn't have the time from the stack.
-                        if (global::System.IO.File.Exists(fileName))
+                        if (fileTime != default(DateTime))
                         {
-                            revTime = (new FileInfo(fileName)).LastWriteTime;
+                            revTime = fileTime;
                             gotDate = true;
                         }
                     }

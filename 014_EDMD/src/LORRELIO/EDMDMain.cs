@@ -18,6 +18,8 @@ namespace LORRELIO
     {
         public string fileName = ""; //Transient the location of the EDMD file on disk
         public string idzFileName = "";
+        /// <summary>The time of the archive's entry the file was read from (LoadAllFromZip), as fileName is not on disk.</summary>
+        public DateTime entryTime;
         public EDMDChanges changes;
         public EDMDDataSet dataset;
         public EDMDMain.EDMDBoardInfo boardInfo;
@@ -1241,7 +1243,7 @@ namespace LORRELIO
                 //
                 // Convert our members to a UDT Revision
                 //
-                cwUDTDEF.clsECADRevisions rv = dataset.ToUDT(fileName, changes, ref curVer, ref errors, boardInfo, externalSourceType);
+                cwUDTDEF.clsECADRevisions rv = dataset.ToUDT(fileName, changes, ref curVer, ref errors, boardInfo, externalSourceType, entryTime);
 
                 rv.ECADLibraryFilePath = idzFileName;
                 //
@@ -1520,6 +1522,7 @@ namespace LORRELIO
                 else
                 {
                     rev.idzFileName = fileName;
+                    rev.entryTime = fileTimeStamps[ctr];
 
                     // if it's baseline with no changes, there's NOT much to do except store it as a baseline
                     // however if it's a customized baseline, we need to include the layers..
@@ -1559,7 +1562,9 @@ namespace LORRELIO
             {
                 if (!String.IsNullOrWhiteSpace(boardFile) && File.Exists(boardFile))
                 {
-                    using (StreamReader idxreader = new StreamReader(boardFile))
+                    string entryName; DateTime entryTime;
+                    // Of an archive (.idz), its first .idx entry is read.
+                    using (StreamReader idxreader = EDMD.EDMDMain.OpenIdxText(boardFile, out entryName, out entryTime))
                     {
                         string readString = idxreader.ReadLine();
                         while (readString != null)
