@@ -669,7 +669,7 @@ Public Class clsUDTIDF
             ' ExtrudeNo 0 writes every unfiltered extrusion. Any other value writes only extrusion
             ' ExtrudeNo-1, whether or not it is filtered. Callers pass j+1 for a 0-based j.
             If i = ExtrudeNo - 1 Or (ExtrudeNo = 0 And Not ShapeIn.Extrusions(i).IsFilteredOut) Then
-                If ShapeIn.Extrusions(i).nLineSegments = 1 And ShapeIn.Extrusions(i).LineSegments(0).segType = cwUDTDEF.clsLineSegment.enumsegType.Circle Then
+                If ShapeIn.Extrusions(i).nLineSegments = 1 And ShapeIn.Extrusions(i).LineSegments(0).IsCircle Then
                     ' 360 degree circle...
                     If ZeroLoopLabel Then
                         tmpStr = "0"

@@ -304,7 +304,10 @@ Public Class HostJobsTests
     Public Sub ImportModelReadsTheAssemblyBackIntoANewBoardWindow()
         ' No IDX 3.0 ECAD partner, as on a fresh install (an IDX 3.0 save in another test picks one).
         clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
-        Main.OpenECADFile(WriteCutoutBoard("imported"))
+        ' The board with a circular cut-out too, 8 mm across at (35, 40).
+        Dim Emn As String = WriteCutoutBoard("imported")
+        File.WriteAllText(Emn, File.ReadAllText(Emn).Replace(".END_BOARD_OUTLINE", "2 35 40 0" & vbLf & "2 39 40 360" & vbLf & ".END_BOARD_OUTLINE"))
+        Main.OpenECADFile(Emn)
         Click("btnToCAD")
         ' With nothing selected in the host: the active assembly is read, through the export wizard when the
         ' options ask for the board face; its holes page lists the board's holes (built with the default feature
@@ -341,9 +344,30 @@ Public Class HostJobsTests
         ' Each part read back is on the board, as an IDF file saves it (PLACED).
         Assert.All(Boards(1).Components.SelectMany(Function(c) c.Instances), Sub(i) Assert.Equal(clsInstance.InstancePlacement.Placed, i.Placement))
         Assert.Equal(1.6, Boards(1).BoardZMax - Boards(1).BoardZMin, 6)
-        Assert.Equal(2, Boards(1).Shape.nExtrusions)
+        Assert.Equal(3, Boards(1).Shape.nExtrusions)
         Assert.Equal({5.0, 5.0, 3.2}, {Boards(1).NonPlatedHoles(0).Xpos, Boards(1).NonPlatedHoles(0).Ypos, Math.Round(Boards(1).NonPlatedHoles(0).Shape.Extrusions(0).LineSegments(0).Diameter, 6)})
         Assert.Equal({"MountNP 5 5", "ViaP 100 10"}, Boards(1).NonPlatedHoles.Concat(Boards(1).PlatedHoles).Select(Function(h) $"{h.customName} {Math.Round(h.Xpos, 6)} {Math.Round(h.Ypos, 6)}"))
+        ' Saved as IDF 3.0, the circle is its centre and a point on its edge.
+        Dim Imported As frmCWChild = Main.MdiChildren.OfType(Of frmCWChild)().Last()
+        Dim SaveAs = Function(Name As String, Format As clsECADRevisions.eSourceFormat)
+                         Imported.GetobjRevisions().ECADFilePath = Path.Combine(Directory.CreateDirectory(Path.Combine(Folder, Name)).FullName, "imported." & Name)
+                         Imported.GetobjRevisions().SourceFormat = Format
+                         Assert.True(Imported.SaveECADFile(False))
+                         Return Imported.GetobjRevisions().ECADFilePath
+                     End Function
+        Assert.Equal({"2 35.0 40.0 0.0", "2 39.0 40.0 360.0"}, File.ReadAllLines(SaveAs("emn", clsECADRevisions.eSourceFormat.IDF3)).Where(Function(l) l.StartsWith("2 ")))
+        ' Saved as IDX 3.0 for either partner, each hole is its centre and diameter, as the file opened again reads it.
+        Dim Saved As List(Of String) = {"CADENCE", "MENTOR"}.Select(Function(Partner)
+                                                                    clsOptions.Instance.NewIDX3ECADPARTNER = Partner
+                                                                    Return SaveAs(Partner & ".idx", clsECADRevisions.eSourceFormat.EDMD_3_0)
+                                                                End Function).ToList()
+        Imported.ResetDirtyFlag()
+        Imported.Close()
+        For Each Idx As String In Saved
+            Assert.True(Main.OpenECADFile(Idx))
+            Dim Reopened As clsBoard = Main.MdiChildren.OfType(Of frmCWChild)().Last().GetobjRevisions().objECAD.Boards(0)
+            Assert.Equal({"5 5 3.2", "100 10 1"}, Reopened.NonPlatedHoles.Concat(Reopened.PlatedHoles).Select(Function(h) $"{Math.Round(h.Xpos, 6)} {Math.Round(h.Ypos, 6)} {Math.Round(h.Shape.Extrusions(0).LineSegments(0).Diameter, 6)}"))
+        Next
     End Sub
 
     <Fact>

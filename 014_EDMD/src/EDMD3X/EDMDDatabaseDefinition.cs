@@ -450,12 +450,12 @@ namespace EDMD3X
         {
             EDMDCartesianPoint[] pts = new EDMDCartesianPoint[1];
             pts[0] = new EDMDCartesianPoint(EDMDLengthProperty.ConvertUnits(seg.x1, EDMDLengthProperty.UnitsEnum.Metric, units), EDMDLengthProperty.ConvertUnits(seg.y1, EDMDLengthProperty.UnitsEnum.Metric, units), units);
-            if (seg.segType != cwUDTDEF.clsLineSegment.enumsegType.stCirle)
+            if (!seg.IsCircle)
             {
                 Array.Resize(ref pts, 2);
                 pts[1] = new EDMDCartesianPoint(EDMDLengthProperty.ConvertUnits(seg.x2, EDMDLengthProperty.UnitsEnum.Metric, units), EDMDLengthProperty.ConvertUnits(seg.y2, EDMDLengthProperty.UnitsEnum.Metric, units), units);
             }
-            switch (seg.segType)
+            switch (seg.IsCircle ? cwUDTDEF.clsLineSegment.enumsegType.stCirle : seg.segType)
             {
                 // The circle and arc objects are reachable only through the back-links they set on
                 // pts. Each point then carries its circle or arc.

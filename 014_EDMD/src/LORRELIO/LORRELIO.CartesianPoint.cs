@@ -169,13 +169,13 @@ namespace LORRELIO {
 
             result[0] = new EDMDCartesianPoint(EDMDBase.ConvertUnits(seg.x1, EDMDBase.UnitsEnum.Metric, units), EDMDBase.ConvertUnits(seg.y1, EDMDBase.UnitsEnum.Metric, units), units); //startpoint
             
-            if(seg.segType != cwUDTDEF.clsLineSegment.enumsegType.senBall) //endpoint
+            if(!seg.IsCircle) //endpoint
             {
                 Array.Resize(ref result, 2);
                 result[1] = new EDMDCartesianPoint(EDMDBase.ConvertUnits(seg.x2, EDMDBase.UnitsEnum.Metric, units), EDMDBase.ConvertUnits(seg.y2, EDMDBase.UnitsEnum.Metric, units), units);
             }
 
-            switch (seg.segType)
+            switch (seg.IsCircle ? cwUDTDEF.clsLineSegment.enumsegType.senBall : seg.segType)
             {
                 case cwUDTDEF.clsLineSegment.enumsegType.senBall:
                     // The circle is built for its side effect of linking itself to result[0].
