@@ -290,6 +290,7 @@ namespace cwUDTTree
                         {
                             case clsRevision.RevisionStatus.REVISIONSTATUS_APPROVED:
                             case clsRevision.RevisionStatus.Synchronised:
+                            case clsRevision.RevisionStatus.eDFMMade:
                                 if (objCurrentRevision.synchronised)
                                     childnode.Text = clsLanguage.langStr(1313) + " " + (rev - 2).ToString() + " (" + clsLanguage.langStr(1371) + ")";
                                 else

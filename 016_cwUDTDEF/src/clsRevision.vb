@@ -13,6 +13,9 @@ Public Class clsRevision
         Synchronised = 4
         Imported = 5
         Deleted = 6
+        ''' <summary>A synchronised MCAD change that Build Model has put into the CAD model (design modelled,
+        ''' checked in): decided, and open to Revert MCAD Changes.</summary>
+        eDFMMade = 7
 
         notdefined = NOT_DEFINED
         RS_NONE = NOT_DEFINED
@@ -33,8 +36,6 @@ Public Class clsRevision
         PendingSync = Pending
         RS_REV_CREATED = Pending
         stRevised = Pending
-        CW_CKIN = Pending
-        eDFMMade = Pending
 
         REVISIONSTATUS_APPROVED = Accepted
         ENT_ACCEPTED = Accepted
@@ -50,6 +51,8 @@ Public Class clsRevision
         L_OK = Synchronised
 
         added = Imported
+
+        CW_CKIN = eDFMMade
 
     End Enum
 

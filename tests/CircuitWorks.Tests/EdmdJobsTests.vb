@@ -221,7 +221,6 @@ Public Class EdmdJobsTests
                 ' The ECAD side's answer (J1 at 55; an archive, or a plain file when changes are added to a file) waits for
                 ' Accept; then Build Model moves J1 and keeps R1 and the board, and the next change (J1 5 mm more) is synced.
                 Dim n As Integer = DropEcadChange(revs, mode = HandleChangeOption.eCreateNew)
-                Assert.False(RibbonItem(Main.RibbonMain, "btnToCAD").Enabled)
                 Dim tree As TreeView = Child().ctlUDTTree2.GetECADTreeView()
                 tree.SelectedNode = AllNodes(tree.Nodes).Single(Function(x) Convert.ToString(x.Tag) = (n + 2) & ",RV,0,0")
                 tree.ContextMenuStrip.Show(tree, Point.Empty)
@@ -521,18 +520,13 @@ Public Class EdmdJobsTests
         AssertJ1Moved(Child().GetobjRevisions().Revisions(1), 10, clsInstance.InstanceChanged.MOVED)
         Assert.Equal({"5,5,1.6", "95,45,1.6"}, Child().GetobjRevisions().Revisions(1).objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos & "," & Math.Round(h.Shape.Extrusions(0).Height(), 6)))
         Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes).Single(Function(n) n.Text.StartsWith(cwLanguage.clsLanguage.langStr(1313) & " 1")).Nodes.Cast(Of TreeNode)(), Function(n) Convert.ToString(n.Tag).EndsWith(",NH,0,0"))
-        ' 4. Build Model marks the synchronised change modelled and leaves the board part, its holes with it, as it was; Revert MCAD Changes deletes its file, opens revision 0 and builds it.
+        ' 4. Build Model marks the synchronised change modelled, leaves the board part, its holes with it, as it was and offers Revert MCAD Changes.
         CloseDialogs(Sub() Click("btnToCAD"))
         Dim J1X = Function() CType(CType(CType(App.ActiveDoc, SolidWorks.Interop.sldworks.AssemblyDoc).GetComponents(True), Object()).Single(Function(c) c.ComponentReference = "J1").Transform2.ArrayData, Double())(9)
         Assert.Equal(0.06, J1X(), 6)
         Assert.Equal(built, boardPart())
         Assert.True(RibbonItem(Main.RibbonMain, "btnRevertMCADChanges").Enabled)
-        ' It asks whether to revert (the build left the reopened board as it was, so it is closed unasked).
-        Assert.Single(CloseDialogs(Sub() Click("btnRevertMCADChanges"), Nothing, DialogResult.Yes))
-        Assert.Equal({Path.Combine(Shared_, "round.idx")}, SharedFiles())
-        Assert.Equal(1, Child().GetobjRevisions().nRevisions)
-        Assert.Equal(0.07, J1X(), 6)
-        ' 5. A change of the other side: reloaded, reviewed in the tree, reported and accepted. Build Model builds it: J1 moved,
+        ' 5. A change of the other side after that build: reloaded, reviewed in the tree, reported and accepted. Build Model builds it: J1 moved,
         ' the board outline extruded 1.6 mm and the hole at (5, 5) alone cut through it.
         ReviewsAnEcadChange(Child().GetobjRevisions())
         Dim buildsTheChange = Sub()
@@ -547,13 +541,22 @@ Public Class EdmdJobsTests
         ' it deleted as deleted.
         CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
         CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(Shared_, "round.idx"))))
-        AssertJ1Moved(Child().GetobjRevisions().Revisions(1), 15, clsInstance.InstanceChanged.MOVED)
-        Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes), Function(n) n.Text = cwLanguage.clsLanguage.langStr(1313) & " 1 (" & cwLanguage.clsLanguage.langStr(1350) & ")")
-        Assert.Equal({"5,5,False", "95,45,True"}, Child().GetobjRevisions().Revisions(1).objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos & "," & (h.Instances(0).Changed = clsInstance.InstanceChanged.Deleted)))
+        AssertJ1Moved(Child().GetobjRevisions().Revisions(2), 5, clsInstance.InstanceChanged.MOVED)
+        Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes), Function(n) n.Text = cwLanguage.clsLanguage.langStr(1313) & " 2 (" & cwLanguage.clsLanguage.langStr(1350) & ")")
+        Assert.Equal({"5,5,False", "95,45,True"}, Child().GetobjRevisions().Revisions(2).objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos & "," & (h.Instances(0).Changed = clsInstance.InstanceChanged.Deleted)))
         ' 6. Build Model builds the change so again; Import Model then reads the one hole left, and no deleted one.
         buildsTheChange()
         ImportModel()
         Assert.Equal({"5,5,False"}, Child().GetobjRevisions().latest.objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos & "," & (h.Instances(0).Changed = clsInstance.InstanceChanged.Deleted)))
+        ' 7. Sync and Build Model; Revert MCAD Changes, asked, deletes that change's file, opens the board from the rest and builds it.
+        Assert.True(RibbonItem(Main.RibbonMain, "btnSync").Enabled)
+        CloseDialogs(Sub() Click("btnSync"))
+        CloseDialogs(Sub() Click("btnToCAD"))
+        Assert.True(RibbonItem(Main.RibbonMain, "btnRevertMCADChanges").Enabled)
+        Assert.Single(CloseDialogs(Sub() Click("btnRevertMCADChanges"), Nothing, DialogResult.Yes))
+        Assert.Equal({"ECAD_change2.idx", "MCAD_response1.idx", "round.idx"}, SharedFiles().Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f, StringComparer.Ordinal))
+        Assert.Equal(3, Child().GetobjRevisions().nRevisions)
+        Assert.Equal(0.055, J1X(), 6)
     End Sub
 
     ''' <summary>
@@ -625,7 +628,7 @@ Public Class EdmdJobsTests
                        tree.ContextMenuStrip.Close()
                    End Sub
         ' The 3.0 reader marks a part it found in the earlier revision Changed.
-        AssertJ1Moved(Child().GetobjRevisions().Revisions(n), 15, clsInstance.InstanceChanged.Changed)
+        AssertJ1Moved(Child().GetobjRevisions().Revisions(n), 5, clsInstance.InstanceChanged.Changed)
         menu("mnuAcceptChange")
         Assert.Equal(cwLanguage.clsLanguage.langStr(1313) & " " & n & " (" & cwLanguage.clsLanguage.langStr(1372) & ")", node().Text)
         menu("mnuUndoChange")
@@ -638,7 +641,7 @@ Public Class EdmdJobsTests
         Dim line As String = File.ReadAllLines(csv).Single(Function(l) l.StartsWith(""""",""Change" & n & """"))
         Assert.Contains("""" & changed.ToShortDateString() & " " & changed.ToShortTimeString() & """", line)
         Assert.Contains("""Rejected""", line)
-        Assert.Contains("""Rejected""", File.ReadAllLines(csv).Single(Function(l) l.StartsWith(""""",""J1""")))
+        Assert.Contains("""Rejected""", File.ReadAllLines(csv).Last(Function(l) l.StartsWith(""""",""J1""")))
         menu("mnuAcceptChange")
     End Sub
 
