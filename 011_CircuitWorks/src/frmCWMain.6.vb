@@ -210,7 +210,7 @@ Partial Public Class frmCWMain
 				' When this is True, the per-type edit buttons, btnToCAD, the build button on the
 				' 3DEXPERIENCE panel and filter import/export are disabled further down. The show
 				' toggles stay usable.
-				boNoChanges = objRevisions.AnyChangesOfType(cwUDTDEF.clsRevision.RevisionStatus.CW_CKIN, cwUDTDEF.clsRevision.RevisionOwner.ECAD, cwOPTDEF.clsOptions.Instance.UseNewIDX3Project)
+				boNoChanges = objRevisions.AnyChangesOfType(cwUDTDEF.clsRevision.RevisionStatus.CW_CKIN, cwUDTDEF.clsRevision.RevisionOwner.ECAD, cwOPTDEF.clsOptions.Instance.UseNewIDX3Project) Or objRevisions.AnyChangesOfType(cwUDTDEF.clsRevision.RevisionStatus.Pending, cwUDTDEF.clsRevision.RevisionOwner.ECAD, cwOPTDEF.clsOptions.Instance.UseNewIDX3Project)
 
 				'set the toolbars for the check-in part
 				If objRevisions.objECAD.nBoards > 0 Then

@@ -541,6 +541,7 @@ Public Class EdmdJobsTests
         ' the board outline extruded 1.6 mm and the hole at (5, 5) alone cut through it.
         ReviewsAnEcadChange(Child().GetobjRevisions())
         Dim buildsTheChange = Sub()
+                                  Assert.True(RibbonItem(Main.RibbonMain, "btnToCAD").Enabled)
                                   CloseDialogs(Sub() Click("btnToCAD"))
                                   Assert.Equal(0.055, J1X(), 6)
                                   Dim records As String()() = boardPart().Select(Function(l) l.Split(vbTab(0))).ToArray()
@@ -555,7 +556,12 @@ Public Class EdmdJobsTests
         AssertJ1Moved(Child().GetobjRevisions().Revisions(2), 5, clsInstance.InstanceChanged.MOVED)
         Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes), Function(n) n.Text = cwLanguage.clsLanguage.langStr(1313) & " 2 (" & cwLanguage.clsLanguage.langStr(1350) & ")")
         Assert.Equal({"5,5,False", "95,45,True"}, Child().GetobjRevisions().Revisions(2).objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos & "," & (h.Instances(0).Changed = clsInstance.InstanceChanged.Deleted)))
-        ' 6. Build Model builds the change so again; Import Model then reads the one hole left, and no deleted one.
+        ' 6. Accepted in the tree, Build Model builds the change so again; Import Model then reads the one hole left, and no deleted one.
+        Dim tree As TreeView = Child().ctlUDTTree2.GetECADTreeView()
+        tree.SelectedNode = AllNodes(tree.Nodes).Single(Function(x) Convert.ToString(x.Tag) = "4,RV,0,0")
+        tree.ContextMenuStrip.Show(tree, Point.Empty)
+        tree.ContextMenuStrip.Items("mnuAcceptChange").PerformClick()
+        tree.ContextMenuStrip.Close()
         buildsTheChange()
         ImportModel()
         Assert.Equal({"5,5,False"}, Child().GetobjRevisions().latest.objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos & "," & (h.Instances(0).Changed = clsInstance.InstanceChanged.Deleted)))
@@ -624,7 +630,7 @@ Public Class EdmdJobsTests
     End Function
 
     ''' <summary>
-    ''' A change of the electrical side (DropEcadChange) shows its revision in the board's tree, where it is accepted,
+    ''' A change of the electrical side (DropEcadChange) keeps Build Model off while it waits and shows its revision in the board's tree, where it is accepted,
     ''' undone, rejected and accepted again; the report saved as CSV gives the revision's status and date, and J1's status, as the tree does.
     ''' </summary>
     Private Sub ReviewsAnEcadChange(ByVal Revs As clsECADRevisions)
@@ -640,6 +646,8 @@ Public Class EdmdJobsTests
                    End Sub
         ' The 3.0 reader marks a part it found in the earlier revision Changed.
         AssertJ1Moved(Child().GetobjRevisions().Revisions(n), 5, clsInstance.InstanceChanged.Changed)
+        ' Build Model stays off while the change waits for review.
+        Assert.False(RibbonItem(Main.RibbonMain, "btnToCAD").Enabled)
         menu("mnuAcceptChange")
         Assert.Equal(cwLanguage.clsLanguage.langStr(1313) & " " & n & " (" & cwLanguage.clsLanguage.langStr(1372) & ")", node().Text)
         menu("mnuUndoChange")
