@@ -237,7 +237,10 @@ Public Class EdmdJobsTests
                 MoveJ1InHost(-0.005)
                 ' Each revision's change date is the time of the file that holds it on disk (an archive's entry's, to 2 s).
                 Assert.All(Child().GetobjRevisions().Revisions, Sub(r) Assert.InRange(r.EDMDChangedDate, Started.AddSeconds(-2), DateTime.Now))
-                Assert.Equal(File.GetLastWriteTime(Path.Combine(clsOptions.Instance.EDMDSharedFolder, If(mode = HandleChangeOption.eCreateNew, "MCAD_response3.idz", "zipped.idz"))), Child().GetobjRevisions().latest.EDMDChangedDate)
+                Dim written As String = Path.Combine(clsOptions.Instance.EDMDSharedFolder, If(mode = HandleChangeOption.eCreateNew, "MCAD_response3.idz", "zipped.idz"))
+                Assert.Equal(File.GetLastWriteTime(written), Child().GetobjRevisions().latest.EDMDChangedDate)
+                ' Its row under Sent items bears the time of that write, also when the change is added to the board's archive.
+                Assert.Equal(File.GetLastWriteTime(written).Ticks.ToString(), belbeLor.clsDatabase.Message.FromDatabase(written, True, True, 1).Single(Function(m) m.Filename = written).Timestamp)
                 Assert.Equal(If(mode = HandleChangeOption.eCreateNew, {"MCAD_response1.idz", "MCAD_response3.idz"}, {"zipped.idz", "zipped.idz"}), Directory.GetFiles(outbox, "*.idz", SearchOption.AllDirectories).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
                 CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
                 CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(clsOptions.Instance.EDMDSharedFolder, "zipped.idz"))))
@@ -256,6 +259,37 @@ Public Class EdmdJobsTests
             Restart()
             Assert.Equal(sent, Mailbox(1))
             Assert.Equal({"ECAD_change2.idx PCB Design", "ECAD_change2.idz PCB Design"}, Mailbox(0))
+            ' A MENTOR partner's archive (3.0, one .idx entry), opened, built, J1 moved in the host, imported and synced: each
+            ' revision is dated by its archive's entry, as again when the board is opened anew.
+            clsOptions.Instance.EDMDChangeFiles = HandleChangeOption.eCreateNew
+            clsOptions.Instance.EDMDFileFormat = FileFormatOption.eIDX
+            clsOptions.Instance.EDMDSharedFolder = Directory.CreateDirectory(Path.Combine(Folder, "mentor-" & Guid.NewGuid().ToString("N"))).FullName
+            OpenBaseline("mentor")
+            clsOptions.Instance.NewIDX3ECADPARTNER = "MENTOR"
+            Child().GetobjRevisions().SourceFormat = clsECADRevisions.eSourceFormat.EDMD_3_0
+            Assert.True(Child().SaveECADFile(False))
+            Dim mentor As String = Child().GetobjRevisions().ECADFilePath
+            Child().ResetDirtyFlag()
+            Child().Close()
+            clsOptions.Instance.EDMDFileFormat = FileFormatOption.eXML
+            clsOptions.Instance.EDMDSharedFolder = Directory.CreateDirectory(Path.Combine(Shared_, "mentor")).FullName
+            clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
+            Dim opened As DateTime = DateTime.Now
+            EDMD.Zip.CreateZipFromStream("Mentor Board.idx", Path.Combine(clsOptions.Instance.EDMDSharedFolder, "Mentor Board.idz"), True, New MemoryStream(System.Text.Encoding.UTF8.GetBytes(System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(mentor), "<foundation:CreatorSystem>[^<]*<", "<foundation:CreatorSystem>Mentor Graphics Xpedition Enterprise<"))))
+            Dim OpenMentor = Sub() CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(clsOptions.Instance.EDMDSharedFolder, "Mentor Board.idz"))))
+            OpenMentor()
+            Assert.Equal("MENTOR", clsOptions.Instance.NewIDX3ECADPARTNER)
+            App.CloseAllDocuments(True)
+            CloseDialogs(Sub() Click("btnToCAD"))
+            ' The change is stamped (to the second) later than the baseline.
+            Threading.Thread.Sleep(1000)
+            MoveJ1InHost(-0.01)
+            For Each again As Boolean In {False, True}
+                Assert.Equal({"Mentor Board.idx", "MCAD_response1.idx"}, Child().GetobjRevisions().Revisions.Select(Function(r) r.EDMDChangeFile))
+                Assert.All(Child().GetobjRevisions().Revisions, Sub(r) Assert.InRange(r.EDMDChangedDate, opened.AddSeconds(-2), DateTime.Now))
+                CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
+                If Not again Then OpenMentor()
+            Next
         Finally
             clsOptions.Instance.EDMDFileFormat = FileFormatOption.eIDX
             clsOptions.Instance.EDMDChangeFiles = HandleChangeOption.eCreateNew

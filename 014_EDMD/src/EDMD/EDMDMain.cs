@@ -1305,6 +1305,11 @@ namespace EDMD
                 }
 				bSaved = sc.Save(fileName, version, ignoreOptions, this.idzFileName);
 			}
+            // Entered again once written, so that its row bears the time of this write, not of the file it replaces.
+            if (updateDatabase)
+            {
+                cwEDMDUDT.Messaging.CreateMessage( this, false, 1, out msg );
+            }
 
             SetDecimalDelimiter("");
 			return bSaved;

@@ -424,14 +424,14 @@ namespace EDMD3X
         /// <param name="objErrs"></param>
         /// <param name="boardInfo"></param>
         /// <returns></returns>
-        public clsECADRevisions ToUDT(string fileName, EDMDChanges changes, ref clsECADRevisions currentVer, ref clsImportError[] objErrs, EDMDMain.EDMDBoardInfo boardInfo)
+        public clsECADRevisions ToUDT(string fileName, EDMDChanges changes, ref clsECADRevisions currentVer, ref clsImportError[] objErrs, EDMDMain.EDMDBoardInfo boardInfo, DateTime fileTime)
         {
             // Units and the parent link must be set on the body before it converts, since
             // conversion reads them.
             this.Body.SetUnits(GetUnits());
             this.Body.parent = this;
 
-            currentVer = this.Body.ToUDT(fileName, changes, ref currentVer, boardInfo, ref objErrs);
+            currentVer = this.Body.ToUDT(fileName, changes, ref currentVer, boardInfo, ref objErrs, fileTime);
 
             return currentVer;
         }

@@ -21,7 +21,7 @@ namespace EDMD3X
 		private EDMDBase.UnitsEnum mUnits = EDMDBase.UnitsEnum.Metric;
 		private int hasResponses = -1;
 
-		public cwUDTDEF.clsECADRevisions ToUDT(string fileName,EDMDChanges changes,ref cwUDTDEF.clsECADRevisions revs,EDMDMain.EDMDBoardInfo boardInfo,ref cwUDTDEF.clsImportError[] importErrs)
+		public cwUDTDEF.clsECADRevisions ToUDT(string fileName,EDMDChanges changes,ref cwUDTDEF.clsECADRevisions revs,EDMDMain.EDMDBoardInfo boardInfo,ref cwUDTDEF.clsImportError[] importErrs,DateTime fileTime)
 		{			
 			cwUDTDEF.clsBoard brd = null;
 			double boardThick = 0;
@@ -39,6 +39,11 @@ namespace EDMD3X
 		    // This is stored before any conversion runs. The layer branch further down tests
 		    // mChanges, not the parameter.
 		    mChanges = changes;
+		    // The time of the file on disk, or else of the archive's entry it was read from (fileTime).
+		    if (File.Exists(fileName))
+		    {
+		        fileTime = new FileInfo(fileName).LastWriteTime;
+		    }
 
 			// Parents are linked first because the board, keep-out and part conversions below work
 			// through the item instances.
@@ -70,7 +75,7 @@ namespace EDMD3X
 
 					rev = revs.Revisions[0];			
 					rev.EDMDChangedBy = GetCreator();
-					rev.EDMDChangedDate = new FileInfo(fileName).LastWriteTime;
+					rev.EDMDChangedDate = fileTime;
 					rev.EDMDChangeSystem = parent.Header.CreatorSystem;
 
 				    if (rev.EDMDChangeSystem == "SOLIDWORKS")
@@ -123,14 +128,14 @@ namespace EDMD3X
 					            ((cwUDTDEF.clsRevision) currRev).objECAD.Boards[0].Instances = brd.Instances;
 
 					        ((cwUDTDEF.clsRevision) currRev).EDMDChangedBy = GetCreator();
-					        // The change set's timestamp is preferred. The file's last write time
-					        // is used only when the set has none and the file exists. If neither
-					        // is available, the stored date is left untouched.
+					        // The change set's timestamp is preferred. The file's time, or its
+					        // archive entry's, is used only when the set has none. If neither is
+					        // available, the stored date is left untouched.
 					        hasTimestamp = changes.GetTimeStamp(out dt);
 
-					        if (!hasTimestamp && File.Exists(fileName))
+					        if (!hasTimestamp && fileTime != default(DateTime))
 					        {
-					            dt = new FileInfo(fileName).LastWriteTime;
+					            dt = fileTime;
 					            hasTimestamp = true;
 					        }
 
@@ -160,12 +165,12 @@ namespace EDMD3X
 				if (changes != null)
 				{
 				    // This uses the same timestamp rule as above: the change set first, then the
-				    // file's write time, otherwise no date.
+				    // file's (or its archive entry's) time, otherwise no date.
 				    hasTimestamp = changes.GetTimeStamp(out dt);
 
-				    if (!hasTimestamp && File.Exists(fileName))
+				    if (!hasTimestamp && fileTime != default(DateTime))
 				    {
-				        dt = new FileInfo(fileName).LastWriteTime;
+				        dt = fileTime;
 				        hasTimestamp = true;
 				    }
 

@@ -16,6 +16,8 @@ namespace EDMD3X
         public static bool HasIDXFile = false;
         public String fileName = "";
         public String idzFileName = "";
+        /// <summary>The time of the archive's entry the file was read from (LoadAllFromZip), as fileName is not on disk.</summary>
+        public DateTime entryTime;
         public class MessageTypes
         {
             public const string Baseline = "New";
@@ -1233,7 +1235,7 @@ namespace EDMD3X
         {
             if (dataset != null)
             {
-                clsECADRevisions retVal = dataset.ToUDT(fileName, this.changes, ref curVer, ref errors, this.boardInfo);
+                clsECADRevisions retVal = dataset.ToUDT(fileName, this.changes, ref curVer, ref errors, this.boardInfo, this.entryTime);
                 retVal.ECADLibraryFilePath = this.idzFileName;
                 return retVal;
             }
@@ -1505,6 +1507,7 @@ namespace EDMD3X
                         // Every revision remembers the archive it was read from, so ToUDT can
                         // store it as the library file path.
                         revision.idzFileName = fileName;
+                        revision.entryTime = stampsIdx[i];
                         // After the baseline, further baseline-shaped entries count only when they
                         // are customised. Their body is merged straight into the baseline, and
                         // they are not listed as revisions.
