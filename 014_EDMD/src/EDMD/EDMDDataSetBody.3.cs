@@ -523,11 +523,7 @@ namespace EDMD {
             cwUDTDEF.clsRevision existingRev = null;
 
             mChanges = changes;
-            // The time of the file on disk, or else of the archive's entry it was read from (fileTime).
-            if (global::System.IO.File.Exists(fileName))
-            {
-                fileTime = new System.IO.FileInfo(fileName).LastWriteTime;
-            }
+            fileTime = EDMDMain.FileTime(fileName, fileTime);
 
             SetItemInstanceParents();
 

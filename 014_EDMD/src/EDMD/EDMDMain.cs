@@ -788,6 +788,12 @@ namespace EDMD
 			return (fileName.ToUpper().EndsWith(".IDZ"));
 		}
 
+		/// <summary>The time of a read file: its time on disk, or else entryTime, of the archive's entry it was read from.</summary>
+		public static DateTime FileTime(string fileName, DateTime entryTime)
+		{
+			return System.IO.File.Exists(fileName) ? new System.IO.FileInfo(fileName).LastWriteTime : entryTime;
+		}
+
 		/// <summary>
 		/// Opens an IDX file as text; of an archive (.idz), its first .idx entry, whose name and time come
 		/// back for PutBackIdxText (entryName null for a plain file).

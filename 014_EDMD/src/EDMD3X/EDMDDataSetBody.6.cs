@@ -39,11 +39,7 @@ namespace EDMD3X
 		    // This is stored before any conversion runs. The layer branch further down tests
 		    // mChanges, not the parameter.
 		    mChanges = changes;
-		    // The time of the file on disk, or else of the archive's entry it was read from (fileTime).
-		    if (File.Exists(fileName))
-		    {
-		        fileTime = new FileInfo(fileName).LastWriteTime;
-		    }
+		    fileTime = EDMD.EDMDMain.FileTime(fileName, fileTime);
 
 			// Parents are linked first because the board, keep-out and part conversions below work
 			// through the item instances.

@@ -27,11 +27,7 @@ namespace LORRELIO
             DateTime revTime = DateTime.MinValue;
             bool useNewObjectModel = false;
             bool createPOResp = false;
-            // The time of the file on disk, or else of the archive's entry it was read from (fileTime).
-            if (global::System.IO.File.Exists(fileName))
-            {
-                fileTime = (new FileInfo(fileName)).LastWriteTime;
-            }
+            fileTime = EDMD.EDMDMain.FileTime(fileName, fileTime);
 
             // The new object model is used only when the option is on and a change set was
             // supplied. The Response check below can still turn it off.
