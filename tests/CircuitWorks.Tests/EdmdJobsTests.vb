@@ -159,16 +159,20 @@ Public Class EdmdJobsTests
     <Fact>
     Public Sub SyncWritesTheMovedComponentToAChangeFileInTheSharedFolder()
         Dim revs As clsECADRevisions = OpenBaseline("moved")
-        MoveJ1(revs, 60)
-        CloseDialogs(Sub() Main.SyncToECAD(False))
-        Dim text As String = File.ReadAllText(Path.Combine(Shared_, revs.Revisions(1).EDMDChangeFile))
-        Dim j1 As Integer = text.IndexOf("<foundation:Name>J1</foundation:Name>")
-        Assert.True(j1 > 0)
-        Assert.Contains("<property:Value>60</property:Value>", text.Substring(j1, 400))
+        ' Two changes in a row, each synced before the ECAD side answers: each in a change file of its own, J1 where it put it.
+        For Each x As Integer In {60, 50}
+            MoveJ1(revs, x)
+            CloseDialogs(Sub() Main.SyncToECAD(False))
+            Assert.Equal("MCAD_response" & (revs.nRevisions - 1) & ".idx", revs.latest.EDMDChangeFile)
+            Dim text As String = File.ReadAllText(Path.Combine(Shared_, revs.latest.EDMDChangeFile))
+            Dim j1 As Integer = text.IndexOf("<foundation:Name>J1</foundation:Name>")
+            Assert.True(j1 > 0)
+            Assert.Contains("<property:Value>" & x & "</property:Value>", text.Substring(j1, 400))
+        Next
         Assert.True(revs.Revisions.All(Function(r) r.synchronised))
-        ' The saved baseline and the change file are the program's own: under Sent items with their files' descriptions,
+        ' The saved baseline and the change files are the program's own: under Sent items with their files' descriptions,
         ' none in the Inbox; so again after the program is started anew.
-        Dim sent As String() = {"MCAD_response1.idx PCB Design", "moved.idx PCB Design"}
+        Dim sent As String() = {"MCAD_response1.idx PCB Design", "MCAD_response2.idx PCB Design", "moved.idx PCB Design"}
         Assert.Equal(sent, Mailbox(1))
         Assert.Empty(Mailbox(0))
         Dim Restart = Sub() CloseDialogs(Sub()
@@ -235,20 +239,24 @@ Public Class EdmdJobsTests
                 ' Stamped (to the second) later than the answer.
                 Threading.Thread.Sleep(1000)
                 MoveJ1InHost(-0.005)
+                ' And one more before the ECAD side answers (J1 5 mm more again), into an archive of its own, or the board's,
+                ' stamped later than that one (an archive's entry's time is to 2 s).
+                Threading.Thread.Sleep(2000)
+                MoveJ1InHost(-0.005)
                 ' Each revision's change date is the time of the file that holds it on disk (an archive's entry's, to 2 s).
                 Assert.All(Child().GetobjRevisions().Revisions, Sub(r) Assert.InRange(r.EDMDChangedDate, Started.AddSeconds(-2), DateTime.Now))
-                Dim written As String = Path.Combine(clsOptions.Instance.EDMDSharedFolder, If(mode = HandleChangeOption.eCreateNew, "MCAD_response3.idz", "zipped.idz"))
+                Dim written As String = Path.Combine(clsOptions.Instance.EDMDSharedFolder, If(mode = HandleChangeOption.eCreateNew, "MCAD_response4.idz", "zipped.idz"))
                 Assert.Equal(File.GetLastWriteTime(written), Child().GetobjRevisions().latest.EDMDChangedDate)
                 ' Its row under Sent items bears the time of that write, also when the change is added to the board's archive.
                 Assert.Equal(File.GetLastWriteTime(written).Ticks.ToString(), belbeLor.clsDatabase.Message.FromDatabase(written, True, True, 1).Single(Function(m) m.Filename = written).Timestamp)
-                Assert.Equal(If(mode = HandleChangeOption.eCreateNew, {"MCAD_response1.idz", "MCAD_response3.idz"}, {"zipped.idz", "zipped.idz"}), Directory.GetFiles(outbox, "*.idz", SearchOption.AllDirectories).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+                Assert.Equal(If(mode = HandleChangeOption.eCreateNew, {"MCAD_response1.idz", "MCAD_response3.idz", "MCAD_response4.idz"}, {"zipped.idz", "zipped.idz", "zipped.idz"}), Directory.GetFiles(outbox, "*.idz", SearchOption.AllDirectories).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
                 CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
                 CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(clsOptions.Instance.EDMDSharedFolder, "zipped.idz"))))
                 Assert.Equal(60.0, Child().GetobjRevisions().Revisions(1).objECAD.Boards(0).Components.SelectMany(Function(c) c.Instances).Single(Function(i) i.RefDes = "J1").Xpos)
                 ' Each revision is named after its own entry: J1 where that one put it.
-                Dim j1s As New Dictionary(Of String, Double) From {{"zipped.idx", 70}, {"MCAD_response1.idx", 60}, {"ECAD_change2.idx", 55}, {"MCAD_response3.idx", 50}}
+                Dim j1s As New Dictionary(Of String, Double) From {{"zipped.idx", 70}, {"MCAD_response1.idx", 60}, {"ECAD_change2.idx", 55}, {"MCAD_response3.idx", 50}, {"MCAD_response4.idx", 45}}
                 Assert.All(Child().GetobjRevisions().Revisions, Sub(r) Assert.Equal(j1s(r.EDMDChangeFile), r.objECAD.Boards(0).Components.SelectMany(Function(c) c.Instances).Single(Function(i) i.RefDes = "J1").Xpos))
-                Assert.Equal("MCAD_response3.idx", Child().GetobjRevisions().latest.EDMDChangeFile)
+                Assert.Equal("MCAD_response4.idx", Child().GetobjRevisions().latest.EDMDChangeFile)
                 CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
             Next
             Assert.Contains("MCAD_response1.idz PCB Design", Mailbox(1))

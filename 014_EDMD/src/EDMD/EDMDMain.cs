@@ -485,7 +485,8 @@ namespace EDMD
                 }
             }
 
-			if (revPath != "" && revPath.ToUpper().Contains("RESPONSE"))
+			// A response file is the revision's own only under its name: a new change carries the path of the one before.
+			if (revPath != "" && revPath.ToUpper().Contains("RESPONSE") && System.IO.Path.GetFileNameWithoutExtension(revPath).Equals(System.IO.Path.GetFileNameWithoutExtension(MCADfilename), StringComparison.OrdinalIgnoreCase))
 			{
 				return CheckFileExists(revPath, rev.ECADLibraryFilePath);
 			}
