@@ -198,6 +198,8 @@ Public Class EdmdJobsTests
                                Assert.Equal(imported.Revisions(0).objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID), imported.latest.objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID))
                                CloseDialogs(Sub() Main.SyncToECAD(False))
                            End Sub
+        ' The shared folder's archives, each with its .idx entries.
+        Dim Archives = Function() Directory.GetFiles(clsOptions.Instance.EDMDSharedFolder).Select(Function(f) Path.GetFileName(f) & ":" & String.Join("+", EDMD.Zip.GetFilesInZip(f, "*.idx").OrderBy(Function(e) e))).OrderBy(Function(f) f).ToArray()
         Try
             For Each mode As HandleChangeOption In {HandleChangeOption.eCreateNew, HandleChangeOption.eUpdate}
                 clsOptions.Instance.EDMDChangeFiles = mode
@@ -218,8 +220,7 @@ Public Class EdmdJobsTests
                 MoveJ1InHost(-0.01)
                 revs = Child().GetobjRevisions()
                 Assert.Equal("zipped.idx", revs.Revisions(0).EDMDChangeFile)
-                Dim archives As String() = Directory.GetFiles(clsOptions.Instance.EDMDSharedFolder).Select(Function(f) Path.GetFileName(f) & ":" & String.Join("+", EDMD.Zip.GetFilesInZip(f, "*.idx").OrderBy(Function(e) e))).OrderBy(Function(f) f).ToArray()
-                Assert.Equal(If(mode = HandleChangeOption.eCreateNew, {"MCAD_response1.idz:MCAD_response1.idx", "zipped.idz:zipped.idx"}, {"zipped.idz:MCAD_response1.idx+zipped.idx"}), archives)
+                Assert.Equal(If(mode = HandleChangeOption.eCreateNew, {"MCAD_response1.idz:MCAD_response1.idx", "zipped.idz:zipped.idx"}, {"zipped.idz:MCAD_response1.idx+zipped.idx"}), Archives())
                 ' The ECAD side's answer (J1 at 55; an archive, or a plain file when changes are added to a file) waits for
                 ' Accept; then Build Model moves J1 and keeps R1 and the board, and the next change (J1 5 mm more) is synced.
                 Dim n As Integer = DropEcadChange(revs, mode = HandleChangeOption.eCreateNew)
@@ -259,12 +260,22 @@ Public Class EdmdJobsTests
             Restart()
             Assert.Equal(sent, Mailbox(1))
             Assert.Equal({"ECAD_change2.idx PCB Design", "ECAD_change2.idz PCB Design"}, Mailbox(0))
-            ' A MENTOR partner's archive (3.0, one .idx entry), opened, built, J1 moved in the host, imported and synced: each
-            ' revision is dated by its archive's entry, as again when the board is opened anew.
-            clsOptions.Instance.EDMDChangeFiles = HandleChangeOption.eCreateNew
+            ' A MENTOR partner's archive (3.0, one .idx entry; a trace on the board's layer), opened: its layer and trace are
+            ' read; built, J1 moved in the host, imported and synced with changes added to a file: the change goes into that
+            ' archive, and each revision is dated by its archive's entry, as again when the board is opened anew.
+            clsOptions.Instance.EDMDChangeFiles = HandleChangeOption.eUpdate
             clsOptions.Instance.EDMDFileFormat = FileFormatOption.eIDX
             clsOptions.Instance.EDMDSharedFolder = Directory.CreateDirectory(Path.Combine(Folder, "mentor-" & Guid.NewGuid().ToString("N"))).FullName
             OpenBaseline("mentor")
+            Dim trace As clsTrace = Child().GetobjRevisions().objECAD.Boards(0).AddTrace()
+            trace.Name = "GND"
+            With trace.Shape.AddExtrusion()
+                .ExtrudeType = clsExtrusion.enmExtrudeType.ePadstackVertical
+                With .AddLineSegment()
+                    .x1 = 10 : .y1 = 10 : .x2 = 40 : .y2 = 10
+                End With
+            End With
+            Child().GetobjRevisions().objECAD.Layers(0).AddExistingTrace(trace)
             clsOptions.Instance.NewIDX3ECADPARTNER = "MENTOR"
             Child().GetobjRevisions().SourceFormat = clsECADRevisions.eSourceFormat.EDMD_3_0
             Assert.True(Child().SaveECADFile(False))
@@ -279,11 +290,15 @@ Public Class EdmdJobsTests
             Dim OpenMentor = Sub() CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(clsOptions.Instance.EDMDSharedFolder, "Mentor Board.idz"))))
             OpenMentor()
             Assert.Equal("MENTOR", clsOptions.Instance.NewIDX3ECADPARTNER)
+            Dim read As clsUDTDEF = Child().GetobjRevisions().objECAD
+            Assert.Equal(1.6, read.Layers.Single().height, 6)
+            Assert.Equal({40.0}, read.Layers(0).Traces.Select(Function(t) t.Shape.Extrusions(0).LineSegments(0).x2))
             App.CloseAllDocuments(True)
             CloseDialogs(Sub() Click("btnToCAD"))
             ' The change is stamped (to the second) later than the baseline.
             Threading.Thread.Sleep(1000)
             MoveJ1InHost(-0.01)
+            Assert.Equal({"Mentor Board.idz:MCAD_response1.idx+Mentor Board.idx"}, Archives())
             For Each again As Boolean In {False, True}
                 Assert.Equal({"Mentor Board.idx", "MCAD_response1.idx"}, Child().GetobjRevisions().Revisions.Select(Function(r) r.EDMDChangeFile))
                 Assert.All(Child().GetobjRevisions().Revisions, Sub(r) Assert.InRange(r.EDMDChangedDate, opened.AddSeconds(-2), DateTime.Now))

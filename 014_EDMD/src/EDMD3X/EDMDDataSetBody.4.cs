@@ -261,7 +261,11 @@ namespace EDMD3X
             // With the resolver set to null, external entities and DTDs in the baseline file are
             // not fetched.
             xmlDoc.XmlResolver = null;
-            xmlDoc.Load(this.iBaselineFile);
+            // A baseline read from an archive (.idz) has no file of its own: its entry's text is read.
+            if (this.iBaselineFile != "")
+                xmlDoc.Load(this.iBaselineFile);
+            else
+                xmlDoc.LoadXml(this.iBaselineXml);
             XmlNodeList foundationNodes = xmlDoc.GetElementsByTagName("foundation:Item");
             bool emptyBoardItem = false;
             bool itemTypeSingle = false;

@@ -17,6 +17,9 @@ namespace EDMD3X
 	{       
 		[System.Xml.Serialization.XmlIgnore]
 		public string iBaselineFile = "";
+		// The text of the archive's entry the body was read from, which has no file of its own.
+		[System.Xml.Serialization.XmlIgnore]
+		public string iBaselineXml = "";
 
 		private EDMDBase.UnitsEnum mUnits = EDMDBase.UnitsEnum.Metric;
 		private int hasResponses = -1;

@@ -794,6 +794,10 @@ namespace EDMD3X
                     }
 
                     retInfo.DataSet = dataset;
+                    // The entry's text is recorded on the loaded body, as the file overload records its path.
+                    streamIn.Seek(0, SeekOrigin.Begin);
+                    if (retInfo.DataSet.Body != null)
+                        retInfo.DataSet.Body.iBaselineXml = new StreamReader(streamIn).ReadToEnd();
                 }
                 if (retInfo.DataSet != null)
                 {
