@@ -185,11 +185,14 @@ Public Class clsECADRevisions
         End Get
     End Property
 
-    ''' <summary>The newest revision's design.</summary>
+    ''' <summary>The newest revision's design; a rejected change of the ECAD side is passed over (it never reaches the model).</summary>
     Public Property objECAD() As clsUDTDEF
         Get
             SyncLatest()
-            Return If(latest Is Nothing, Nothing, latest.objECAD)
+            For i As Integer = nRevisions - 1 To 1 Step -1
+                If Revisions(i).GetRevisionStatus() <> clsRevision.RevisionStatus.Rejected OrElse Revisions(i).Owner = clsRevision.RevisionOwner.MCAD Then Return Revisions(i).objECAD
+            Next
+            Return If(latest Is Nothing, Nothing, Revisions(0).objECAD)
         End Get
         Set(ByVal value As clsUDTDEF)
             SyncLatest()

@@ -571,9 +571,24 @@ Public Class EdmdJobsTests
         Assert.Equal(0.06, J1X(), 6)
         Assert.Equal(built, boardPart())
         Assert.True(RibbonItem(Main.RibbonMain, "btnRevertMCADChanges").Enabled)
-        ' 5. A change of the other side after that build: reloaded, reviewed in the tree, reported and accepted. Build Model builds it: J1 moved,
-        ' the board outline extruded 1.6 mm and the hole at (5, 5) alone cut through it.
+        ' 5. A change of the other side after that build: reloaded, reviewed in the tree, reported and rejected. Build Model leaves it out: J1 and
+        ' the board part, both holes cut, as they were. Undone, the change waits again; accepted, Build Model builds it: J1 moved, the board
+        ' outline extruded 1.6 mm and the hole at (5, 5) alone cut through it.
         ReviewsAnEcadChange(Child().GetobjRevisions())
+        Assert.True(RibbonItem(Main.RibbonMain, "btnToCAD").Enabled)
+        CloseDialogs(Sub() Click("btnToCAD"))
+        Assert.Equal(0.06, J1X(), 6)
+        Assert.Equal(built, boardPart())
+        Dim decide = Sub(Item As String)
+                         Dim tree As TreeView = Child().ctlUDTTree2.GetECADTreeView()
+                         tree.SelectedNode = AllNodes(tree.Nodes).Single(Function(x) Convert.ToString(x.Tag) = "4,RV,0,0")
+                         tree.ContextMenuStrip.Show(tree, Point.Empty)
+                         tree.ContextMenuStrip.Items(Item).PerformClick()
+                         tree.ContextMenuStrip.Close()
+                     End Sub
+        decide("mnuUndoChange")
+        Assert.False(RibbonItem(Main.RibbonMain, "btnToCAD").Enabled)
+        decide("mnuAcceptChange")
         Dim buildsTheChange = Sub()
                                   Assert.True(RibbonItem(Main.RibbonMain, "btnToCAD").Enabled)
                                   CloseDialogs(Sub() Click("btnToCAD"))
@@ -591,11 +606,7 @@ Public Class EdmdJobsTests
         Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes), Function(n) n.Text = cwLanguage.clsLanguage.langStr(1313) & " 2 (" & cwLanguage.clsLanguage.langStr(1350) & ")")
         Assert.Equal({"5,5,False", "95,45,True"}, Child().GetobjRevisions().Revisions(2).objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos & "," & (h.Instances(0).Changed = clsInstance.InstanceChanged.Deleted)))
         ' 6. Accepted in the tree, Build Model builds the change so again; Import Model then reads the one hole left, and no deleted one.
-        Dim tree As TreeView = Child().ctlUDTTree2.GetECADTreeView()
-        tree.SelectedNode = AllNodes(tree.Nodes).Single(Function(x) Convert.ToString(x.Tag) = "4,RV,0,0")
-        tree.ContextMenuStrip.Show(tree, Point.Empty)
-        tree.ContextMenuStrip.Items("mnuAcceptChange").PerformClick()
-        tree.ContextMenuStrip.Close()
+        decide("mnuAcceptChange")
         buildsTheChange()
         ImportModel()
         Assert.Equal({"5,5,False"}, Child().GetobjRevisions().latest.objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos & "," & (h.Instances(0).Changed = clsInstance.InstanceChanged.Deleted)))
@@ -665,7 +676,7 @@ Public Class EdmdJobsTests
 
     ''' <summary>
     ''' A change of the electrical side (DropEcadChange) keeps Build Model off while it waits and shows its revision in the board's tree, where it is accepted,
-    ''' undone, rejected and accepted again; the report saved as CSV gives the revision's status and date, and J1's status, as the tree does.
+    ''' undone and rejected; the report saved as CSV gives the revision's status and date, and J1's status, as the tree does.
     ''' </summary>
     Private Sub ReviewsAnEcadChange(ByVal Revs As clsECADRevisions)
         Dim n As Integer = DropEcadChange(Revs)
@@ -695,7 +706,6 @@ Public Class EdmdJobsTests
         Assert.Contains("""" & changed.ToShortDateString() & " " & changed.ToShortTimeString() & """", line)
         Assert.Contains("""Rejected""", line)
         Assert.Contains("""Rejected""", File.ReadAllLines(csv).Last(Function(l) l.StartsWith(""""",""J1""")))
-        menu("mnuAcceptChange")
     End Sub
 
     ''' <summary>In the revision J1 reads as moved by DX in X (previous less current), no other part moved, and no part
