@@ -377,7 +377,7 @@ Partial Public Class clsSWFunc
                             hy2 = (oExtrusion.LineSegments(nSegment).y2 + yOffset + CType(GeometryIn.Shape, clsLocation).Ypos) / 1000
                             hy2 = System.Math.Round(hy2, 8)
 
-                            Select Case oExtrusion.LineSegments(nSegment).segType
+                            Select Case If(oExtrusion.LineSegments(nSegment).IsCircle, cwUDTDEF.clsLineSegment.enumsegType.Circle, oExtrusion.LineSegments(nSegment).segType)
 
                                 Case 0
                                     DrawLine(hx1, hy1, hx2, hy2, useConstrainedGeometry, sketch, out_sName)
@@ -581,7 +581,7 @@ Partial Public Class clsSWFunc
                             hx2 = (oExtrusion.LineSegments(nSegment).x2 + xOffset + CType(GeometryIn.Shape, clsLocation).Xpos) / 1000
                             hy2 = (oExtrusion.LineSegments(nSegment).y2 + yOffset + CType(GeometryIn.Shape, clsLocation).Ypos) / 1000
 
-                            Select Case oExtrusion.LineSegments(nSegment).segType
+                            Select Case If(oExtrusion.LineSegments(nSegment).IsCircle, cwUDTDEF.clsLineSegment.enumsegType.Circle, oExtrusion.LineSegments(nSegment).segType)
 
                                 Case 0
                                     ' Each line or arc gets a fresh object, so each segment stores

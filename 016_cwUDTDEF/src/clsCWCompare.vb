@@ -68,6 +68,8 @@ Public Class clsCWCompare
 
         ' The board: outline and thickness.
         If boardR.nInstances = 0 Then boardR.AddInstance()
+        ' With KeepIDs the board keeps A's name, as its parts keep A's ids (the model's export names it after its part's path).
+        If KeepIDs Then boardR.Name = boardA.Name
         Dim boardChange As clsInstance.InstanceChanged = clsInstance.InstanceChanged.NoChange
         If Math.Abs(boardA.Height - boardR.Height) > Tolerance Then boardChange = boardChange Or CW_CH_HEIGHT
         If Not SameShape(boardA.Shape, boardR.Shape) Then boardChange = boardChange Or CW_CH_SHAPE

@@ -566,6 +566,9 @@ Public Class EdmdJobsTests
         Assert.Equal(revs.Revisions(0).objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID), revs.Revisions(1).objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID))
         Assert.True(RibbonItem(Main.RibbonMain, "btnSync").Enabled)
         Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes), Function(n) n.Text.StartsWith(cwLanguage.clsLanguage.langStr(1313) & " 1"))
+        ' Build Model builds that change anew: the board part named, extruded and cut as built first.
+        CloseDialogs(Sub() Click("btnToCAD"))
+        Assert.Equal(built, boardPart())
         ' 3. Sync, OK in its list of changes: the change file in the shared folder, under Sent items and mailed.
         Using ok As New Timer With {.Interval = 100}
             AddHandler ok.Tick, Sub() Application.OpenForms.OfType(Of frmEDMDChanges)().ToList().ForEach(Sub(f) f.btnOK.PerformClick())
