@@ -605,16 +605,9 @@ Public Class EdmdJobsTests
         CloseDialogs(Sub() Click("btnToCAD"))
         Assert.Equal(0.06, J1X(), 6)
         Assert.Equal(built, boardPart())
-        Dim decide = Sub(Item As String)
-                         Dim tree As TreeView = Child().ctlUDTTree2.GetECADTreeView()
-                         tree.SelectedNode = AllNodes(tree.Nodes).Single(Function(x) Convert.ToString(x.Tag) = "4,RV,0,0")
-                         tree.ContextMenuStrip.Show(tree, Point.Empty)
-                         tree.ContextMenuStrip.Items(Item).PerformClick()
-                         tree.ContextMenuStrip.Close()
-                     End Sub
-        decide("mnuUndoChange")
+        RevisionMenu(2, "mnuUndoChange")
         Assert.False(RibbonItem(Main.RibbonMain, "btnToCAD").Enabled)
-        decide("mnuAcceptChange")
+        RevisionMenu(2, "mnuAcceptChange")
         Dim buildsTheChange = Sub()
                                   Assert.True(RibbonItem(Main.RibbonMain, "btnToCAD").Enabled)
                                   CloseDialogs(Sub() Click("btnToCAD"))
@@ -632,7 +625,7 @@ Public Class EdmdJobsTests
         Assert.Contains(AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes), Function(n) n.Text = cwLanguage.clsLanguage.langStr(1313) & " 2 (" & cwLanguage.clsLanguage.langStr(1350) & ")")
         Assert.Equal({"5,5,False", "95,45,True"}, Child().GetobjRevisions().Revisions(2).objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos & "," & (h.Instances(0).Changed = clsInstance.InstanceChanged.Deleted)))
         ' 6. Accepted in the tree, Build Model builds the change so again; Import Model then reads the one hole left, and no deleted one.
-        decide("mnuAcceptChange")
+        RevisionMenu(2, "mnuAcceptChange")
         buildsTheChange()
         ImportModel()
         Assert.Equal({"5,5,False"}, Child().GetobjRevisions().latest.objECAD.Boards(0).NonPlatedHoles.Select(Function(h) h.Xpos & "," & h.Ypos & "," & (h.Instances(0).Changed = clsInstance.InstanceChanged.Deleted)))
@@ -706,32 +699,35 @@ Public Class EdmdJobsTests
     ''' </summary>
     Private Sub ReviewsAnEcadChange(ByVal Revs As clsECADRevisions)
         Dim n As Integer = DropEcadChange(Revs)
-        ' The new revision's node in the board window's revision tree, and its context menu.
+        ' The new revision's node in the board window's revision tree.
         Dim tree As TreeView = Child().ctlUDTTree2.GetECADTreeView()
         Dim node = Function() AllNodes(tree.Nodes).Single(Function(x) Convert.ToString(x.Tag) = (n + 2) & ",RV,0,0")
-        Dim menu = Sub(Name As String)
-                       tree.SelectedNode = node()
-                       tree.ContextMenuStrip.Show(tree, Point.Empty)
-                       tree.ContextMenuStrip.Items.Find(Name, False)(0).PerformClick()
-                       tree.ContextMenuStrip.Close()
-                   End Sub
         ' The 3.0 reader marks a part it found in the earlier revision Changed.
         AssertJ1Moved(Child().GetobjRevisions().Revisions(n), 5, clsInstance.InstanceChanged.Changed)
         ' Build Model stays off while the change waits for review.
         Assert.False(RibbonItem(Main.RibbonMain, "btnToCAD").Enabled)
-        menu("mnuAcceptChange")
+        RevisionMenu(n, "mnuAcceptChange")
         Assert.Equal(cwLanguage.clsLanguage.langStr(1313) & " " & n & " (" & cwLanguage.clsLanguage.langStr(1372) & ")", node().Text)
-        menu("mnuUndoChange")
+        RevisionMenu(n, "mnuUndoChange")
         Assert.Equal(cwLanguage.clsLanguage.langStr(1313) & " " & n & " (" & cwLanguage.clsLanguage.langStr(1350) & ")", node().Text)
-        menu("mnuRejectChange")
+        RevisionMenu(n, "mnuRejectChange")
         Assert.Equal(cwLanguage.clsLanguage.langStr(1313) & " " & n & " (" & cwLanguage.clsLanguage.langStr(1338) & ")", node().Text)
         Dim csv As String = Path.Combine(Folder, "review-" & Guid.NewGuid().ToString("N") & ".csv")
-        CloseDialogs(Sub() menu("mnuShowReport"), csv)
+        CloseDialogs(Sub() RevisionMenu(n, "mnuShowReport"), csv)
         Dim changed As DateTime = DateTime.Parse(node().ToolTipText.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Single(Function(l) l.StartsWith("Change Date: ")).Substring(13))
         Dim line As String = File.ReadAllLines(csv).Single(Function(l) l.StartsWith(""""",""Change" & n & """"))
         Assert.Contains("""" & changed.ToShortDateString() & " " & changed.ToShortTimeString() & """", line)
         Assert.Contains("""Rejected""", line)
         Assert.Contains("""Rejected""", File.ReadAllLines(csv).Last(Function(l) l.StartsWith(""""",""J1""")))
+    End Sub
+
+    ''' <summary>Clicks an item of the context menu of revision N's node in the board window's revision tree.</summary>
+    Private Sub RevisionMenu(ByVal N As Integer, ByVal Item As String)
+        Dim tree As TreeView = Child().ctlUDTTree2.GetECADTreeView()
+        tree.SelectedNode = AllNodes(tree.Nodes).Single(Function(x) Convert.ToString(x.Tag) = (N + 2) & ",RV,0,0")
+        tree.ContextMenuStrip.Show(tree, Point.Empty)
+        tree.ContextMenuStrip.Items(Item).PerformClick()
+        tree.ContextMenuStrip.Close()
     End Sub
 
     ''' <summary>In the revision J1 reads as moved by DX in X (previous less current), no other part moved, and no part
