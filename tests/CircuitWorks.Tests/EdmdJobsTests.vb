@@ -258,6 +258,16 @@ Public Class EdmdJobsTests
                 Dim j1s As New Dictionary(Of String, Double) From {{"zipped.idx", 70}, {"MCAD_response1.idx", 60}, {"ECAD_change2.idx", 55}, {"MCAD_response3.idx", 50}, {"MCAD_response4.idx", 45}}
                 Assert.All(Child().GetobjRevisions().Revisions, Sub(r) Assert.Equal(j1s(r.EDMDChangeFile), r.objECAD.Boards(0).Components.SelectMany(Function(c) c.Instances).Single(Function(i) i.RefDes = "J1").Xpos))
                 Assert.Equal("MCAD_response4.idx", Child().GetobjRevisions().latest.EDMDChangeFile)
+                ' Then J1 moved 5 mm more and synced: only that change is written and mailed, the archives of the earlier ones
+                ' stay as they were.
+                Dim alone As String = If(mode = HandleChangeOption.eCreateNew, "MCAD_response5.idz", "zipped.idz")
+                Dim Times = Function() Directory.GetFiles(clsOptions.Instance.EDMDSharedFolder, "*.idz").Where(Function(f) Path.GetFileName(f) <> alone).Select(Function(f) f & File.GetLastWriteTime(f).Ticks).OrderBy(Function(f) f).ToArray()
+                Dim kept As String() = Times()
+                Environment.SetEnvironmentVariable("MAPI_OUTBOX", Directory.CreateDirectory(outbox & "-again").FullName)
+                MoveJ1(Child().GetobjRevisions(), 40)
+                CloseDialogs(Sub() Main.SyncToECAD(False))
+                Assert.Equal({alone}, Directory.GetFiles(outbox & "-again", "*.idz", SearchOption.AllDirectories).Select(Function(f) Path.GetFileName(f)))
+                Assert.Equal(kept, Times())
                 CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
             Next
             Assert.Contains("MCAD_response1.idz PCB Design", Mailbox(1))

@@ -1398,6 +1398,7 @@ namespace EDMD
 			string folderName = System.IO.Path.GetDirectoryName(fileName);
 			string[] extFiles = null;
 			string[] zipFiles = null;
+			Hashtable archives = new Hashtable();
 
 			if (!fileName.ToUpper().EndsWith("IDZ"))
 			{
@@ -1418,7 +1419,7 @@ namespace EDMD
 
             // When the archive holds a single idx entry, the idx entries of every other .idz in
             // the same folder are appended as well. This lets the baseline and change archives
-            // saved as separate zips be read back together.
+            // saved as separate zips be read back together; each entry keeps the archive it is read from.
             if (streamCount == 1)
 			{
                 files = System.IO.Directory.GetFiles(folderName, "*.idz");
@@ -1445,6 +1446,8 @@ namespace EDMD
 
                                 tempDates = null;
                                 streamCount = streamCount + newStreams.Length;
+                                foreach (System.IO.Stream s in newStreams)
+                                    archives[s] = f;
                             }
                         }
                     }
@@ -1472,7 +1475,7 @@ namespace EDMD
 				}
 				else 
 				{
-					curRev.idzFileName = fileName;
+					curRev.idzFileName = (string)archives[stream] ?? fileName;
 					curRev.entryTime = zipDates[i];
 					if (hasBaseline && (curRev.changes == null))
 					{
