@@ -39,7 +39,7 @@ Public Class MainWindowTests
             ".PLACEMENT", "RES R-10K R1", "20 20 0 0 TOP PLACED", "CONN J-2 J1", "70 30 0 0 TOP PLACED", ".END_PLACEMENT"})
     End Function
 
-    ''' <summary>The IDF 3.0 pair of the IDX tests: a 120 x 70 mm board 1.6 mm thick with a 20 x 10 mm cut-out, R1 and
+    ''' <summary>The IDF 3.0 pair of the IDX tests: a 120 x 70 mm board 1.6 mm thick with a 20 x 10 mm cut-out and a round one 8 mm across at (90, 55), R1 and
     ''' R2 (RES0805), C1 (CAP0603), U1 (SOIC8) on the bottom, J1 mechanical, two non-plated holes and a plated one, a
     ''' note and a placement keep-out.</summary>
     Private Shared Function WriteIdxBoard(ByVal Name As String) As String
@@ -49,7 +49,7 @@ Public Class MainWindowTests
             ".ELECTRICAL", "SOIC8 LM358 MM 1.75", "0 -2.5 -2 0", "0 2.5 -2 0", "0 2.5 2 0", "0 -2.5 2 0", "0 -2.5 -2 0", ".END_ELECTRICAL",
             ".MECHANICAL", "CONN2 J-2 MM 8", "0 0 0 0", "0 5 0 0", "0 5 2.5 0", "0 0 2.5 0", "0 0 0 0", ".END_MECHANICAL"},
             {".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 120 0 0", "0 120 70 0", "0 0 70 0", "0 0 0 0",
-            "1 50 30 0", "1 70 30 0", "1 70 40 0", "1 50 40 0", "1 50 30 0", ".END_BOARD_OUTLINE",
+            "1 50 30 0", "1 70 30 0", "1 70 40 0", "1 50 40 0", "1 50 30 0", "2 90 55 0", "2 94 55 360", ".END_BOARD_OUTLINE",
             ".DRILLED_HOLES", "3 5 5 NPTH BOARD MTG MCAD", "3 115 65 NPTH BOARD MTG MCAD", "1.2 60 60 PTH BOARD VIA ECAD", ".END_DRILLED_HOLES",
             ".NOTES", "10 62 2 20 ""Board note""", ".END_NOTES",
             ".PLACE_KEEPOUT MCAD", "BOTH 0", "0 85 10 0", "0 105 10 0", "0 105 25 0", "0 85 25 0", "0 85 10 0", ".END_PLACE_KEEPOUT",
@@ -205,6 +205,19 @@ Public Class MainWindowTests
     <Fact>
     Public Sub SavedAsIdx30TheBoardOpensAgain()
         SavesAsIdxAndOpensTheSameBoard(clsECADRevisions.eSourceFormat.EDMD_3_0)
+        ' Built, with its parts and a library in a folder of the test's own, the board opened last has the outline extruded 1.6 mm and each cut-out,
+        ' the round one too (a circle 8 mm across at (90, 55)), and both kinds of hole cut through it.
+        Dim Library As String = clsLocalOptions.Instance.DatabasePath, Models As String = Directory.CreateDirectory(Path.Combine(Folder, "models")).FullName & Path.DirectorySeparatorChar
+        clsLocalOptions.Instance.OutlinePath = Models
+        clsLocalOptions.Instance.ComponentPath = Models
+        clsLocalOptions.Instance.DatabasePath = Models
+        belbeLor.clsLibrary.Instance().SetupCWLibrary()
+        CloseDialogs(Sub() RibbonItem(Main.RibbonMain, "btnToCAD").RaiseClick())
+        clsLocalOptions.Instance.DatabasePath = Library
+        belbeLor.clsLibrary.Instance().SetupCWLibrary()
+        Dim Part As String() = File.ReadAllLines(Directory.GetFiles(Models, "PCB*").Single())
+        Assert.Equal({"0 0.0016", "1 0.0016", "1 0.0016", "1 0.0016", "1 0.0016"}, Part.Where(Function(l) l.StartsWith("EXTRUDE")).Select(Function(l) l.Split(ControlChars.Tab)(6) & " " & l.Split(ControlChars.Tab)(2)))
+        Assert.Contains(Part, Function(l) l.Contains(vbTab & "C;0.09,0.055,0;0,0,1;0.004;"))
     End Sub
 
     <Fact>

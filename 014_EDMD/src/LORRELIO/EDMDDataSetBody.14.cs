@@ -509,7 +509,12 @@ namespace LORRELIO
             {
                 if (objPoints[0].GetCircle() != null)
                 {
-                    if (!shapeFound)
+                    // A round board shape takes lBound and uBound as a board shape of curves does below.
+                    if (!shapeFound && clsOptions.Instance.UseNewIDX3Project && shapeType == "BOARD")
+                    {
+                        pCurveSet = new EDMDCurveSet2d5(prefix + "CURVESET", "GeometricModel", lBound, uBound, units, new String[1] { objPoints[0].GetCircle().id });
+                    }
+                    else if (!shapeFound)
                     {
                         pCurveSet = new EDMDCurveSet2d5(prefix + "CURVESET", "GeometricModel", ConvertUnits(ext.zMin, UnitsEnum.Metric, units), ConvertUnits(ext.zMax, UnitsEnum.Metric, units), units, new String[1] { objPoints[0].GetCircle().id });
                     }
