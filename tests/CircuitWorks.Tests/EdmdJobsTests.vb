@@ -274,7 +274,7 @@ Public Class EdmdJobsTests
             clsOptions.Instance.EDMDChangeFiles = HandleChangeOption.eUpdate
             clsOptions.Instance.EDMDFileFormat = FileFormatOption.eIDX
             clsOptions.Instance.EDMDSharedFolder = Directory.CreateDirectory(Path.Combine(Folder, "mentor-" & Guid.NewGuid().ToString("N"))).FullName
-            OpenBaseline("mentor")
+            OpenBaseline("mentor", ".PLACEMENT", "RES R-10K R2", "30 20 0 0 TOP PLACED", ".END_PLACEMENT")
             Dim trace As clsTrace = Child().GetobjRevisions().objECAD.Boards(0).AddTrace()
             trace.Name = "GND"
             With trace.Shape.AddExtrusion()
@@ -310,6 +310,11 @@ Public Class EdmdJobsTests
             For Each again As Boolean In {False, True}
                 Assert.Equal({"Mentor Board.idx", "MCAD_response1.idx"}, Child().GetobjRevisions().Revisions.Select(Function(r) r.EDMDChangeFile))
                 Assert.All(Child().GetobjRevisions().Revisions, Sub(r) Assert.InRange(r.EDMDChangedDate, opened.AddSeconds(-2), DateTime.Now))
+                ' The change holds what it was sent with: every part (R2, a second of R1's package) with its package's height, the
+                ' layer and the board outline's extrusion.
+                With Child().GetobjRevisions().Revisions(1).objECAD
+                    Assert.Equal({"J1 8", "R1 1", "R2 1", "1.6", "1.6"}, .Boards(0).Components.SelectMany(Function(c) c.Instances.Select(Function(i) i.RefDes & " " & c.Height)).OrderBy(Function(r) r).Concat(.Layers.Select(Function(l) l.height).Concat({.Boards(0).Shape.Extrusions(0).Height()}).Select(Function(h) CStr(Math.Round(h, 6)))))
+                End With
                 CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
                 If Not again Then OpenMentor()
             Next

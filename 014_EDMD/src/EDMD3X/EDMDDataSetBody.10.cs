@@ -771,9 +771,9 @@ namespace EDMD3X
                    (geometry.Type == cwUDTDEF.clsBaseComponent.ComponentType.Package))
                 {
                     // The board-level component item is identified by "SW::" plus the geometry ID
-                    // and the first instance ID, and is placed on inner layer index + 1. For
+                    // and the instance's own ID, and is placed on inner layer index + 1. For
                     // example, layer 0 gives INNER_LAYER_1.
-                    string pdid = "SW::" + geometry.ID + "::" + component.Instances[0].ID;
+                    string pdid = "SW::" + geometry.ID + "::" + objArgInst.ID;
 
                     EDMDItem item2 = new EDMDItem("", "PCB", "NEW BOARD DESCRIPTION", "assembly", new EDMDIdentifier(scope, pdid, 1, 0, 1), designId, baseLine);
                     string itemId = "";

@@ -733,7 +733,7 @@ namespace EDMD3X
                             // A height of zero, whether missing or unparsable, is taken from the
                             // profile bounds. For example, a LowerBound of 0.2 and an UpperBound
                             // of 1.7 give 1.5 in file units. Here the value is converted to metric
-                            // at once, because the conversion below is skipped in this mode.
+                            // at once; the conversion below gives a HEIGHT read from the item too.
                             if (0 == height)
                             {
                                 if (mShapes != null)
@@ -790,8 +790,7 @@ namespace EDMD3X
                         }
                     bottom: ;
 
-                        if (!clsOptions.Instance.UseNewIDX3Project)
-                            outPart.Height = ConvertUnits(height, mUnits, UnitsEnum.Metric);
+                        outPart.Height = ConvertUnits(height, mUnits, UnitsEnum.Metric);
 
                         outPart.ID = ac.id;
                         shapeProf = GetDefiningShape(GetShapeById(ac.ShapeElement));

@@ -100,7 +100,19 @@ namespace EDMD3X
 
 					if (currRev == null)
 					{
+						// A change file carries no layer stack-up of its own: the new revision takes
+						// that of the newest one before it, as a replaced revision keeps its own.
+						cwUDTDEF.clsRevision prevRev = revs.latest;
 						rev = revs.AddRevision() as cwUDTDEF.clsRevision;				
+						if (changes != null)
+						{
+						    rev.objECAD.Layers = prevRev.objECAD.Layers;
+						    rev.objECAD.nLayers = prevRev.objECAD.nLayers;
+						    // Its board outline is extruded through the board's thickness, as the
+						    // layers extrude a baseline's.
+						    for (int i = 0; i < brd.Shape.nExtrusions; i++)
+						        brd.Shape.Extrusions[i].zMax = brd.Shape.Extrusions[i].zMin + brd.Height;
+						}
 					}
 					else
 					{

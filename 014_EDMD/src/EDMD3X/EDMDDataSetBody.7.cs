@@ -589,11 +589,11 @@ namespace EDMD3X
             // "SW::G1::I7". The same id is used in every item and in the change below.
             if (msgType == "Response" || (msgType == "Change" && scope == "ECADSYSTEM"))
             {
-                fullAssyId = component.Instances[0].ID;
+                fullAssyId = objArgInst.ID;
             }
             else
             {
-                fullAssyId = "SW::" + geometry.ID + "::" + component.Instances[0].ID;
+                fullAssyId = "SW::" + geometry.ID + "::" + objArgInst.ID;
             }
             
 
