@@ -479,6 +479,7 @@ Public Class clsBoard
 
     Public Function AddTrace() As clsTrace
         Dim objTrace As New clsTrace
+        objTrace.AddInstance()
         Append(Traces, objTrace)
         Return objTrace
     End Function
@@ -489,6 +490,7 @@ Public Class clsBoard
 
     Public Function AddPad() As clsPad
         Dim objPad As New clsPad
+        objPad.AddInstance()
         Append(Pads, objPad)
         Return objPad
     End Function
@@ -499,6 +501,7 @@ Public Class clsBoard
 
     Public Function AddVia() As clsVia
         Dim objVia As New clsVia
+        objVia.AddInstance()
         Append(Vias, objVia)
         Return objVia
     End Function
@@ -509,6 +512,7 @@ Public Class clsBoard
 
     Public Function AddFilledArea() As clsFilledArea
         Dim objArea As New clsFilledArea
+        objArea.AddInstance()
         Append(FilledAreas, objArea)
         Return objArea
     End Function

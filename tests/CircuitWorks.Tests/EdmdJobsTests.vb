@@ -200,7 +200,7 @@ Public Class EdmdJobsTests
                                ImportModel()
                                Dim imported As clsECADRevisions = Child().GetobjRevisions()
                                Assert.Equal(imported.Revisions(0).objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID), imported.latest.objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.ID))
-                               CloseDialogs(Sub() Main.SyncToECAD(False))
+                               Assert.Single(CloseDialogs(Sub() Main.SyncToECAD(False)))
                            End Sub
         ' The shared folder's archives, each with its .idx entries.
         Dim Archives = Function() Directory.GetFiles(clsOptions.Instance.EDMDSharedFolder).Select(Function(f) Path.GetFileName(f) & ":" & String.Join("+", EDMD.Zip.GetFilesInZip(f, "*.idx").OrderBy(Function(e) e))).OrderBy(Function(f) f).ToArray()
@@ -295,8 +295,13 @@ Public Class EdmdJobsTests
             clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
             Dim opened As DateTime = DateTime.Now
             EDMD.Zip.CreateZipFromStream("Mentor Board.idx", Path.Combine(clsOptions.Instance.EDMDSharedFolder, "Mentor Board.idz"), True, New MemoryStream(System.Text.Encoding.UTF8.GetBytes(System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(mentor), "<foundation:CreatorSystem>[^<]*<", "<foundation:CreatorSystem>Mentor Graphics Xpedition Enterprise<"))))
-            Dim OpenMentor = Sub() CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(clsOptions.Instance.EDMDSharedFolder, "Mentor Board.idz"))))
-            OpenMentor()
+            Dim OpenMentor = Function() CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(clsOptions.Instance.EDMDSharedFolder, "Mentor Board.idz"))))
+            ' It opens with no message box, its revision tree showing the trace and the Components node (Import Model and Sync show none either).
+            Assert.Empty(OpenMentor())
+            Child().ShowSplitTree()
+            Dim nodes As TreeNode() = AllNodes(Child().ctlUDTTree2.GetECADTreeView().Nodes).ToArray()
+            Assert.Equal("GND", nodes.Single(Function(n) CStr(n.Tag).EndsWith(",TR,1,0")).Text)
+            Assert.Single(nodes, Function(n) CStr(n.Tag).EndsWith(",CO,0,0"))
             Assert.Equal("MENTOR", clsOptions.Instance.NewIDX3ECADPARTNER)
             Dim read As clsUDTDEF = Child().GetobjRevisions().objECAD
             Assert.Equal(1.6, read.Layers.Single().height, 6)
@@ -749,7 +754,7 @@ Public Class EdmdJobsTests
     ''' <summary>Import Model; the export wizard, where the host's task pane shows it (not for an assembly built here, set up
     ''' as it was built): Next, Next, Finish.</summary>
     Private Sub ImportModel()
-        CloseDialogs(Sub() Click("btnFromCAD"))
+        Assert.Empty(CloseDialogs(Sub() Click("btnFromCAD")))
         Dim pane = Function(f As String) GetType(swCADFunc.clsSWFunc).GetField(f, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(swCADFunc.clsSWFunc.Instance())
         If pane("swTaskPane") Is Nothing Then Return
         Dim press = Sub(Id As Integer) Descendants(pane("_objExpWizard")).OfType(Of Button)().Single(Function(b) b.Text = cwLanguage.clsLanguage.langStr(Id)).PerformClick()
