@@ -260,6 +260,7 @@ namespace EDMD3X {
                                                 EDMDCompositeCurve[] compositeCurves = GetCompositeCurves(cs2dObj);
                                                 if ((compositeCurves != null)) {
                                                     cwUDTDEF.clsFilledArea filledArea = new cwUDTDEF.clsFilledArea();
+                                                    filledArea.AddInstance();
                                                     filledArea.Name = staeObj.Description;
                                                     filledArea.OnTop = true;
                                                     filledArea.Shape.OnTop = true;
