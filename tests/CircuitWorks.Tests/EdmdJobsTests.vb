@@ -751,7 +751,7 @@ Public Class EdmdJobsTests
         RibbonItem(Main.RibbonMain, Name).RaiseClick()
     End Sub
 
-    ''' <summary>Import Model; the export wizard, where the host's task pane shows it (not for an assembly built here, set up
+    ''' <summary>Import Model, which brings up no dialog; the export wizard, where the host's task pane shows it (not for an assembly built here, set up
     ''' as it was built): Next, Next, Finish.</summary>
     Private Sub ImportModel()
         Assert.Empty(CloseDialogs(Sub() Click("btnFromCAD")))
