@@ -732,8 +732,8 @@ namespace EDMD3X
                         {
                             // A height of zero, whether missing or unparsable, is taken from the
                             // profile bounds. For example, a LowerBound of 0.2 and an UpperBound
-                            // of 1.7 give 1.5 in file units. Here the value is converted to metric
-                            // at once; the conversion below gives a HEIGHT read from the item too.
+                            // of 1.7 give 1.5 in file units, converted to metric below as a HEIGHT
+                            // read from the item is.
                             if (0 == height)
                             {
                                 if (mShapes != null)
@@ -748,7 +748,6 @@ namespace EDMD3X
                                                     minZ = StringToDouble(shapeProf2d.LowerBound.Value);
                                                     maxZ = StringToDouble(shapeProf2d.UpperBound.Value);
                                                     height = maxZ - minZ;
-                                                    outPart.Height = ConvertUnits(height, mUnits, UnitsEnum.Metric);
                                                     // The goto jumps past the break of the outer loop.
                                                     // The first matching profile wins, and minZ and maxZ
                                                     // stay set for the extrusion bounds further down.
