@@ -399,6 +399,23 @@ Public Class EdmdJobsTests
     End Sub
 
     <Fact>
+    Public Sub AFileThatIsNotIdxOpenedWhileABoardIsOpenIsReportedAndTheBoardKeepsItsFile()
+        Dim revs As clsECADRevisions = OpenBaseline("kept")
+        Dim other As String = Path.Combine(Directory.CreateDirectory(Path.Combine(Folder, "Other")).FullName, "Not An Answer.idx")
+        File.WriteAllText(other, "this is not an IDX file")
+        ' The load-errors window names the file as a bad EDMD file; no window opens and the board's file stays its own.
+        Dim shown As New List(Of String)
+        Using t As New Timer With {.Interval = 50}
+            AddHandler t.Tick, Sub() Application.OpenForms.OfType(Of frmLoadErrors)().ToList().ForEach(Sub(f) shown.AddRange(Descendants(f).OfType(Of ListView)().Single().Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(2).Text)))
+            t.Start()
+            Assert.Single(CloseDialogs(Sub() Assert.False(Main.OpenECADFile(other))))
+        End Using
+        Assert.Equal({"FATAL: BadEDMDFile " & other}, shown.Distinct())
+        Assert.Single(Main.MdiChildren)
+        Assert.Equal(Path.Combine(Shared_, "kept.idx"), revs.ECADFilePath)
+    End Sub
+
+    <Fact>
     Public Sub ThePushedBaselineIsPulledByTheCollaboratorFromThePlatform()
         Dim users As New Dictionary(Of String, String) From {{"mcad", "ticket-m"}, {"ecad", "ticket-e"}}
         Using server As New PlatformServer.PlatformServer(PlatformServer.PlatformServer.FreePort(), users)

@@ -1840,6 +1840,10 @@ namespace EDMD
 
 					    newRev = rev;
 				    }
+				    else
+				    {
+					    Common.AddItem<clsImportError>(ref errors, clsImportError.GetBadEDMDFileError(fileName, true));
+				    }
                 }
                 SetDecimalDelimiter("");
 			}

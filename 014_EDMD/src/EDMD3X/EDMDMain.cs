@@ -1894,6 +1894,10 @@ namespace EDMD3X
                         }
                         ret = edmComb;
                     }
+                    else
+                    {
+                        EDMD.Common.AddItem<clsImportError>(ref errors, cwUDTDEF.clsImportError.GetBadEDMDFileError(fileName, true), "", false);
+                    }
                 }
                 SetDecimalDelimiter("");
             }

@@ -1997,6 +1997,10 @@ namespace LORRELIO
 
                         retObjFinal = retObj;
                     }
+                    else
+                    {
+                        EDMD.Common.AddItem<cwUDTDEF.clsImportError>(ref errors, cwUDTDEF.clsImportError.GetBadEDMDFileError(fileName, true));
+                    }
                 }
                 SetDecimalDelimiter("");
 
