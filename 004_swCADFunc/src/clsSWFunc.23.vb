@@ -375,7 +375,7 @@ Partial Public Class clsSWFunc
                     objCOMPONENTS(count).Type = featType
                     objCOMPONENTS(count).Shape.Source = clsBaseGeometry.SourceType.Silhouette
                     obLineSegments = item.Value
-                    objCOMPONENTS(count).Shape.AddAndSortLineSegments(obLineSegments, False, False)
+                    objCOMPONENTS(count).Shape.AddAndSortLineSegments(obLineSegments, True, False)
                     objCOMPONENTS(count).Shape.AddZHeightData(componentName, ZMin, ZMax)
                     totalRotation = ModeltoAssyRotation2(objCurrentComponent)
                     If objCurrentComponent Is Nothing Then

@@ -205,19 +205,26 @@ Public Class MainWindowTests
     <Fact>
     Public Sub SavedAsIdx30TheBoardOpensAgain()
         SavesAsIdxAndOpensTheSameBoard(clsECADRevisions.eSourceFormat.EDMD_3_0)
-        ' Built, with its parts and a library in a folder of the test's own, the board opened last has the outline extruded 1.6 mm and each cut-out,
-        ' the round one too (a circle 8 mm across at (90, 55)), and both kinds of hole cut through it.
+        ' Built, with its parts and a library in a folder of the test's own, the board opened last (the other of its name closed, so that Import Model adds its revision to this one) has the outline extruded 1.6 mm and each cut-out,
+        ' the round one too (a circle 8 mm across at (90, 55)), and both kinds of hole cut through it; so again when built after Import Model, whose revision holds the cut-outs as cuts.
         Dim Library As String = clsLocalOptions.Instance.DatabasePath, Models As String = Directory.CreateDirectory(Path.Combine(Folder, "models")).FullName & Path.DirectorySeparatorChar
         clsLocalOptions.Instance.OutlinePath = Models
         clsLocalOptions.Instance.ComponentPath = Models
         clsLocalOptions.Instance.DatabasePath = Models
         belbeLor.clsLibrary.Instance().SetupCWLibrary()
-        CloseDialogs(Sub() RibbonItem(Main.RibbonMain, "btnToCAD").RaiseClick())
+        Main.MdiChildren.First().Close()
+        Dim Parts As New List(Of String())
+        For Each Job As String In {"btnToCAD", "btnFromCAD", "btnToCAD"}
+            CloseDialogs(Sub() RibbonItem(Main.RibbonMain, Job).RaiseClick())
+            If Job = "btnToCAD" Then Parts.Add(File.ReadAllLines(Directory.GetFiles(Models, "PCB*").Single()))
+        Next
         clsLocalOptions.Instance.DatabasePath = Library
         belbeLor.clsLibrary.Instance().SetupCWLibrary()
-        Dim Part As String() = File.ReadAllLines(Directory.GetFiles(Models, "PCB*").Single())
-        Assert.Equal({"0 0.0016", "1 0.0016", "1 0.0016", "1 0.0016", "1 0.0016"}, Part.Where(Function(l) l.StartsWith("EXTRUDE")).Select(Function(l) l.Split(ControlChars.Tab)(6) & " " & l.Split(ControlChars.Tab)(2)))
-        Assert.Contains(Part, Function(l) l.Contains(vbTab & "C;0.09,0.055,0;0,0,1;0.004;"))
+        Assert.Equal({True, True}, Child().GetobjRevisions().objECAD.Boards(0).Shape.Extrusions.Skip(1).Select(Function(e) e.ExtrudeType = clsExtrusion.enmExtrudeType.Cut))
+        For Each Part As String() In Parts
+            Assert.Equal({"0 0.0016", "1 0.0016", "1 0.0016", "1 0.0016", "1 0.0016"}, Part.Where(Function(l) l.StartsWith("EXTRUDE")).Select(Function(l) l.Split(ControlChars.Tab)(6) & " " & l.Split(ControlChars.Tab)(2)))
+            Assert.Contains(Part, Function(l) l.Contains(vbTab & "C;0.09,0.055,0;0,0,1;0.004;"))
+        Next
     End Sub
 
     <Fact>
