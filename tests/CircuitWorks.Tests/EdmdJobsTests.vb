@@ -304,7 +304,9 @@ Public Class EdmdJobsTests
             clsOptions.Instance.EDMDSharedFolder = Directory.CreateDirectory(Path.Combine(Shared_, "mentor")).FullName
             clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
             Dim opened As DateTime = DateTime.Now
-            EDMD.Zip.CreateZipFromStream("Mentor Board.idx", Path.Combine(clsOptions.Instance.EDMDSharedFolder, "Mentor Board.idz"), True, New MemoryStream(System.Text.Encoding.UTF8.GetBytes(System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(mentor), "<foundation:CreatorSystem>[^<]*<", "<foundation:CreatorSystem>Mentor Graphics Xpedition Enterprise<"))))
+            ' The board's archive, arriving in the shared folder, written by the creator system given.
+            Dim Arrives = Sub(Creator As String) EDMD.Zip.CreateZipFromStream("Mentor Board.idx", Path.Combine(clsOptions.Instance.EDMDSharedFolder, "Mentor Board.idz"), True, New MemoryStream(System.Text.Encoding.UTF8.GetBytes(System.Text.RegularExpressions.Regex.Replace(File.ReadAllText(mentor), "<foundation:CreatorSystem>[^<]*<", "<foundation:CreatorSystem>" & Creator & "<"))))
+            Arrives("Mentor Graphics Xpedition Enterprise")
             Dim OpenMentor = Function() CloseDialogs(Sub() Assert.True(Main.OpenECADFile(Path.Combine(clsOptions.Instance.EDMDSharedFolder, "Mentor Board.idz"))))
             ' It opens with no message box, its revision tree showing the trace and the Components node (Import Model and Sync show none either).
             Assert.Empty(OpenMentor())
@@ -332,6 +334,27 @@ Public Class EdmdJobsTests
                 End With
                 CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
                 If Not again Then OpenMentor()
+            Next
+            ' With a new file for each change and either partner (the MENTOR partner's archive, or the program's own, read as
+            ' CADENCE's): each change synced after the board is opened anew is the only one written and mailed, and opened
+            ' anew, the board reads every revision back.
+            clsOptions.Instance.EDMDChangeFiles = HandleChangeOption.eCreateNew
+            For Each creator As String In {"Mentor Graphics Xpedition Enterprise", "SOLIDWORKS"}
+                clsOptions.Instance.EDMDSharedFolder = Directory.CreateDirectory(Path.Combine(Shared_, creator)).FullName
+                clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
+                Arrives(creator)
+                For Each x As Integer In {60, 50}
+                    OpenMentor()
+                    Dim outbox As String = Directory.CreateDirectory(Path.Combine(clsOptions.Instance.EDMDSharedFolder & "-outbox", CStr(x))).FullName
+                    Environment.SetEnvironmentVariable("MAPI_OUTBOX", outbox)
+                    MoveJ1(Child().GetobjRevisions(), x)
+                    CloseDialogs(Sub() Main.SyncToECAD(False))
+                    Assert.Equal({"MCAD_response" & (Child().GetobjRevisions().nRevisions - 1) & ".idz"}, Directory.GetFiles(outbox, "*.idz", SearchOption.AllDirectories).Select(Function(f) Path.GetFileName(f)))
+                    CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
+                Next
+                OpenMentor()
+                Assert.Equal({70.0, 60.0, 50.0}, Child().GetobjRevisions().Revisions.Select(Function(r) r.objECAD.Boards(0).Components.SelectMany(Function(c) c.Instances).Single(Function(i) i.RefDes = "J1").Xpos))
+                CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
             Next
         Finally
             clsOptions.Instance.EDMDFileFormat = FileFormatOption.eIDX

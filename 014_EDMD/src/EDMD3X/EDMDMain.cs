@@ -1441,6 +1441,7 @@ namespace EDMD3X
             string folderName = Path.GetDirectoryName(fileName);
             string[] otherIDZFiles = null;
             string[] allFiles = null, idzFiles = null;
+            Hashtable archives = new Hashtable();
             if (fileName.ToUpper().EndsWith("IDZ") == false)
             {
                 return LoadAll(fileName, edmdFile, curRevs, decimalDelimiter, ref hasBaseline, ref errors);
@@ -1475,6 +1476,8 @@ namespace EDMD3X
                                         Array.Copy(newIdzFiles, 0, idzStreams, noExtractedFiles, newIdzFiles.Length);
                                         stampsIdz = null;
                                         noExtractedFiles += newIdzFiles.Length;
+                                        foreach (System.IO.Stream s in newIdzFiles)
+                                            archives[s] = f;
                                     }
                                 }
                             }
@@ -1506,7 +1509,7 @@ namespace EDMD3X
                     {
                         // Every revision remembers the archive it was read from, so ToUDT can
                         // store it as the library file path.
-                        revision.idzFileName = fileName;
+                        revision.idzFileName = (string)archives[strm] ?? fileName;
                         revision.entryTime = stampsIdx[i];
                         // After the baseline, further baseline-shaped entries count only when they
                         // are customised. Their body is merged straight into the baseline, and

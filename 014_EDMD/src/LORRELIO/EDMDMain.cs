@@ -1457,6 +1457,7 @@ namespace LORRELIO
             string[] idzFiles = null;
             string[] idzFiles2 = null;
             string tmpString = "";
+            Hashtable archives = new Hashtable();
 
             if (!fileName.ToUpper().EndsWith("IDZ"))
                 return LoadAll(fileName, edmdFile, curRevs, decimalDelimiter, ref hasBaseline, ref errors, ref tmpString);
@@ -1494,6 +1495,8 @@ namespace LORRELIO
                                 Array.Copy(tmpStreams, 0, streams, length, tmpStreams.Length);
                                 fileTimeStamps2 = null;
                                 length = length + tmpStreams.Length;
+                                foreach (Stream s in tmpStreams)
+                                    archives[s] = lname;
                             }
                         }
                     }
@@ -1521,7 +1524,7 @@ namespace LORRELIO
                 }
                 else
                 {
-                    rev.idzFileName = fileName;
+                    rev.idzFileName = (string)archives[st] ?? fileName;
                     rev.entryTime = fileTimeStamps[ctr];
 
                     // if it's baseline with no changes, there's NOT much to do except store it as a baseline
