@@ -71,7 +71,8 @@ Public Class clsEdmdUDT
         ''' Reads the entries whose extension is extension (e.g. "idx") into memory streams, oldest first.
         ''' fileDates and fileNames receive each entry's time and path (the entry's name in the archive's
         ''' folder, where the readers look for its sibling files) in the same order. With
-        ''' includeFolders False only entries at the top of the archive count. Nothing when no entry fits.
+        ''' includeFolders False only entries at the top of the archive count. Nothing when no entry fits
+        ''' or the file is not an archive.
         ''' </summary>
         Public Shared Function ExtractZipToStreams(ByVal zipFileName As String, ByVal extension As String, ByVal includeFolders As Boolean,
                                                    ByRef fileDates() As DateTime, ByRef fileNames() As String) As Stream()
@@ -81,7 +82,13 @@ Public Class clsEdmdUDT
             fileNames = Nothing
             If Not File.Exists(zipFileName) Then Return Nothing
 
-            Using archive As ZipArchive = ZipFile.OpenRead(zipFileName)
+            Dim archive As ZipArchive
+            Try
+                archive = ZipFile.OpenRead(zipFileName)
+            Catch ex As InvalidDataException
+                Return Nothing
+            End Try
+            Using archive
                 For Each entry As ZipArchiveEntry In archive.Entries
                     If entry.Name = "" Then Continue For
                     If Not includeFolders AndAlso entry.FullName <> entry.Name Then Continue For

@@ -401,18 +401,23 @@ Public Class EdmdJobsTests
     <Fact>
     Public Sub AFileThatIsNotIdxOpenedWhileABoardIsOpenIsReportedAndTheBoardKeepsItsFile()
         Dim revs As clsECADRevisions = OpenBaseline("kept")
-        Dim other As String = Path.Combine(Directory.CreateDirectory(Path.Combine(Folder, "Other")).FullName, "Not An Answer.idx")
-        File.WriteAllText(other, "this is not an IDX file")
-        ' The load-errors window names the file as a bad EDMD file; no window opens and the board's file stays its own.
-        Dim shown As New List(Of String)
-        Using t As New Timer With {.Interval = 50}
-            AddHandler t.Tick, Sub() Application.OpenForms.OfType(Of frmLoadErrors)().ToList().ForEach(Sub(f) shown.AddRange(Descendants(f).OfType(Of ListView)().Single().Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(2).Text)))
-            t.Start()
-            Assert.Single(CloseDialogs(Sub() Assert.False(Main.OpenECADFile(other))))
-        End Using
-        Assert.Equal({"FATAL: BadEDMDFile " & other}, shown.Distinct())
-        Assert.Single(Main.MdiChildren)
-        Assert.Equal(Path.Combine(Shared_, "kept.idx"), revs.ECADFilePath)
+        Dim dir As String = Directory.CreateDirectory(Path.Combine(Folder, "Other")).FullName
+        EDMD.Zip.CreateZipFromStream("readme.txt", Path.Combine(dir, "No Answer.idz"), True, New MemoryStream())
+        ' A text named .idx or .idz, or an archive with no .idx, read first for its partner (none stored): the load-errors
+        ' window names the file as a bad EDMD file; no window opens and the board's file stays its own.
+        For Each other As String In {"Not An Answer.idx", "Not An Answer.idz", "No Answer.idz"}.Select(Function(n) Path.Combine(dir, n))
+            If Not File.Exists(other) Then File.WriteAllText(other, "this is not an IDX file")
+            clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
+            Dim shown As New List(Of String)
+            Using t As New Timer With {.Interval = 50}
+                AddHandler t.Tick, Sub() Application.OpenForms.OfType(Of frmLoadErrors)().ToList().ForEach(Sub(f) shown.AddRange(Descendants(f).OfType(Of ListView)().Single().Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(2).Text)))
+                t.Start()
+                Assert.Single(CloseDialogs(Sub() Assert.False(Main.OpenECADFile(other))))
+            End Using
+            Assert.Equal({"FATAL: BadEDMDFile " & other}, shown.Distinct())
+            Assert.Single(Main.MdiChildren)
+            Assert.Equal(Path.Combine(Shared_, "kept.idx"), revs.ECADFilePath)
+        Next
     End Sub
 
     <Fact>

@@ -797,17 +797,17 @@ namespace EDMD
 
 		/// <summary>
 		/// Opens an IDX file as text; of an archive (.idz), its first .idx entry, whose name and time come
-		/// back for PutBackIdxText (entryName null for a plain file).
+		/// back for PutBackIdxText (entryName null for a plain file, or an .idz that holds no .idx entry).
 		/// </summary>
 		public static System.IO.StreamReader OpenIdxText(string fileName, out string entryName, out DateTime entryTime)
 		{
 			entryName = null; entryTime = DateTime.MinValue;
-			if (!IsIDZFile(fileName))
-				return System.IO.File.OpenText(fileName);
 			DateTime[] dates = null; string[] names = null;
-			System.IO.Stream entry = Zip.ExtractZipToStreams(fileName, "idx", true, ref dates, ref names)[0];
+			System.IO.Stream[] entries = IsIDZFile(fileName) ? Zip.ExtractZipToStreams(fileName, "idx", true, ref dates, ref names) : null;
+			if (entries == null)
+				return System.IO.File.OpenText(fileName);
 			entryName = names[0]; entryTime = dates[0];
-			return new System.IO.StreamReader(entry);
+			return new System.IO.StreamReader(entries[0]);
 		}
 
 		/// <summary>
