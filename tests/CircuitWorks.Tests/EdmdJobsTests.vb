@@ -344,6 +344,8 @@ Public Class EdmdJobsTests
                 clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
                 Arrives(creator)
                 For Each x As Integer In {60, 50}
+                    ' Each change is stamped later than the archive before it (an archive's entry's time is to 2 s).
+                    Threading.Thread.Sleep(2000)
                     OpenMentor()
                     Dim outbox As String = Directory.CreateDirectory(Path.Combine(clsOptions.Instance.EDMDSharedFolder & "-outbox", CStr(x))).FullName
                     Environment.SetEnvironmentVariable("MAPI_OUTBOX", outbox)
