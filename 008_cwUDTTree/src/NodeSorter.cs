@@ -54,6 +54,21 @@ public class NodeSorter : IComparer
         switch (CompareType)
         {
             case CompareTypeEnum.Name:
+                if (ByNumber)
+                {
+                    string prefix = "";
+                    string prefix2 = "";
+                    int number = 0;
+                    int number2 = 0;
+                    SplitRefDes(treeNode.Text, ref prefix, ref number);
+                    SplitRefDes(treeNode2.Text, ref prefix2, ref number2);
+                    num = prefix.CompareTo(prefix2);
+                    if (num == 0)
+                    {
+                        num = number.CompareTo(number2);
+                    }
+                    break;
+                }
                 // CompareTo is culture-sensitive text order, so "R10" sorts before "R2".
                 num = treeNode.Text.CompareTo(treeNode2.Text);
                 break;
