@@ -92,7 +92,7 @@ namespace cwUDTTree
                         }
                         if (parent)
                         {
-                            for (TreeNode temp = lastNode; temp != firstNode.Parent; temp = temp.Parent)
+                            for (TreeNode temp = firstNode; temp != lastNode.Parent; temp = temp.Parent)
                             {
                                 if (!m_coll.Contains(temp))
                                 {
@@ -326,10 +326,10 @@ namespace cwUDTTree
                 if (tvECAD.Nodes.Count != 0)
                 {
                     // The filter root is the node frmFind.GetParentNode returns for the selection,
-                    // or TopNode, the first visible node of tvECAD, when nothing is selected. Only
+                    // or the first root node of tvECAD when nothing is selected. Only
                     // that subtree is searched.
                     if (tvECAD.SelectedNode == null)
-                        topMostParentNode = tvECAD.TopNode;
+                        topMostParentNode = tvECAD.Nodes[0];
                     else
                         topMostParentNode = frmFind.GetParentNode(tvECAD.SelectedNode);
                     if (tvECADFiltered != null)
@@ -738,7 +738,7 @@ namespace cwUDTTree
                         }
                         if (parent)
                         {
-                            for (TreeNode temp = lastNode; temp != firstNode.Parent; temp = temp.Parent)
+                            for (TreeNode temp = firstNode; temp != lastNode.Parent; temp = temp.Parent)
                             {
                                 if (!m_coll.Contains(temp))
                                 {
