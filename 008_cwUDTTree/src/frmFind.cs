@@ -103,8 +103,8 @@ namespace cwUDTTree
 			{
 				return null;
 			}
-			// Index starts at 0 after a rebuild and is incremented first, so the first Find lands
-			// on the second match; with 3 matches the order is 1, 2, 0, 1.
+			// Index starts at -1 after a rebuild and is incremented first, so the first Find lands
+			// on the first match; with 3 matches the order is 0, 1, 2, 0.
 			LastTreeNodeIndex++;
 			if (LastTreeNodeIndex >= LastFindResults.Count)
 			{
@@ -123,7 +123,7 @@ namespace cwUDTTree
 			{
 				return null;
 			}
-			// From a fresh list (index 0) the first step back wraps to Count - 1, the last match
+			// From a fresh list (index -1) the first step back wraps to Count - 1, the last match
 			// in tree order.
 			LastTreeNodeIndex--;
 			if (LastTreeNodeIndex < 0)
@@ -145,7 +145,7 @@ namespace cwUDTTree
 			if (level == 0)
 			{
 				LastFindResults = new ArrayList();
-				LastTreeNodeIndex = 0;
+				LastTreeNodeIndex = -1;
 			}
 			if (CaseSensitive)
 			{
@@ -203,10 +203,9 @@ namespace cwUDTTree
 				}
 				int num = 0;
 				CaseSensitive = chkCase.Checked;
-				// Searches start from the root of the selected node's tree, or from TopNode, the
-				// first visible node, when nothing is selected; without a selection, nodes above
-				// the scroll position are never searched.
-				topMostParentNode = ((refTreeView.SelectedNode == null) ? refTreeView.TopNode : GetParentNode(refTreeView.SelectedNode));
+				// Searches start from the root of the selected node's tree, or from the first root
+				// node when nothing is selected.
+				topMostParentNode = ((refTreeView.SelectedNode == null) ? refTreeView.Nodes[0] : GetParentNode(refTreeView.SelectedNode));
 				if (cbFindWhat.Items.Count != 0)
 				{
 					// Clearing the items can also clear the typed text, so it is written back and
@@ -337,7 +336,7 @@ namespace cwUDTTree
 					FindInList();
 					return;
 				}
-				topMostParentNode = ((refTreeView.SelectedNode == null) ? refTreeView.TopNode : GetParentNode(refTreeView.SelectedNode));
+				topMostParentNode = ((refTreeView.SelectedNode == null) ? refTreeView.Nodes[0] : GetParentNode(refTreeView.SelectedNode));
 				TreeNode treeNode = null;
 				CaseSensitive = chkCase.Checked;
 				// Rebuild the match list only when the text differs from the last search;
