@@ -149,7 +149,14 @@ namespace cwCustomControls
             // shares, read through WMI.
             if (sel.Tag is String)
             {
-                GetShares(sel.Tag.ToString(), sel);
+                // A host that cannot be queried is left with no children.
+                try
+                {
+                    GetShares(sel.Tag.ToString(), sel);
+                }
+                catch
+                {
+                }
                 return;
             }
 
