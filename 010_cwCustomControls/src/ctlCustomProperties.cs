@@ -40,7 +40,7 @@ namespace cwCustomControls
 				double ratio = 0;
 				try
 				{
-					ratio = double.Parse(ratios[i]);
+					ratio = double.Parse(ratios[i], System.Globalization.NumberStyles.Float);
 				}
 				catch
 				{
