@@ -10,9 +10,9 @@ namespace EDMD
 	public partial class EDMDDataSetBody : EDMDBase
 	{
         /// <summary>
-        /// Links a via to each trace whose first or last segment starts at the via's centre. Only
-        /// the layers named by the via's first extrusion are searched: its top layer, and its
-        /// bottom layer when that differs.
+        /// Links a via to each trace whose first segment starts or last segment ends at the via's
+        /// centre. Only the layers named by the via's first extrusion are searched: its top layer,
+        /// and its bottom layer when that differs.
         /// </summary>
         public void AddViaToTraces(clsLayer[] layers, clsVia via)
         {
@@ -47,8 +47,9 @@ namespace EDMD
                             // segments is skipped.
                             if (trace.Shape.Extrusions != null && trace.Shape.Extrusions[0].nLineSegments > 0)
                             {
-                                // For a trace, only the start point (x1, y1) of its first and last
-                                // segments is compared with the via.
+                                // For a trace, only the start point (x1, y1) of its first segment
+                                // and the end point (x2, y2) of its last segment are compared with
+                                // the via.
                                 lineSegment1 = trace.Shape.Extrusions[0].LineSegments[0];
                                 lineSegment2 = trace.Shape.Extrusions[0].LineSegments[trace.Shape.Extrusions[0].nLineSegments - 1];
                                 // Both sides are rounded to four decimals so small floating-point
@@ -62,8 +63,8 @@ namespace EDMD
                                     trace.AddVia(via, false, 4);
                                     break;
                                 }
-                                else if (lineSegment1!=lineSegment2 && Math.Round(lineSegment2.x1, 4) == Math.Round(via.Xpos, 4)
-                                    && Math.Round(lineSegment2.y1,4)==Math.Round(via.Ypos,4))
+                                else if (lineSegment1!=lineSegment2 && Math.Round(lineSegment2.x2, 4) == Math.Round(via.Xpos, 4)
+                                    && Math.Round(lineSegment2.y2,4)==Math.Round(via.Ypos,4))
                                 {
                                     trace.AddVia(via, false, 4);
                                     break;
@@ -219,15 +220,15 @@ namespace EDMD
             }
             if (dStrats != null)
             {
-                // Each pass adds the unused dielectric stratum whose lower bound is lowest but not
-                // above the last one taken. If no stratum qualifies, a null is added.
+                // Each pass adds the unused dielectric stratum whose lower bound is lowest.
                 while (procStrats.Count < dStrats.Length)
                 {
                     addstrat = null;
+                    lowestLayer = double.MaxValue;
                     foreach (EDMDStratum s in dStrats)
                     {
-                        // lowestLayer starts at 0, so a stratum whose lower bound is positive is
-                        // picked on the first pass only if nothing lies at or below 0.
+                        // lowestLayer starts each pass above every bound, so the unused stratum
+                        // with the lowest lower bound is picked.
                         if (!procStrats.Contains(s) && s.GetLowerBound() <= lowestLayer)
                         {
                             addstrat = s;
@@ -246,6 +247,7 @@ namespace EDMD
                 {
                     addstrat = null;
                     addstratbomod = null;
+                    lowestLayer = double.MaxValue;
                     foreach (EDMDStratum s in cStrats)
                     {
                         if (!procStrats.Contains(s) && s.GetLowerBound() <= lowestLayer)
@@ -295,21 +297,24 @@ namespace EDMD
                     }                    
                 }
             }
-            // The dielectric is moved to start at objectsUpper, keeping its thickness. For
+            // Each dielectric is moved to start at objectsUpper, keeping its thickness. For
             // example, bounds 0 to 1.6 with objectsUpper 0.035 become 0.035 to 1.635.
-            if (dStrats != null && dStrats.Length == 1)
+            if (dStrats != null)
             {
-                Common.AddItem<EDMDStratum>(ref newStrats, dStrats[0], "LAYER_", true);
-                layerHeight = objectsUpper - dStrats[0].GetLowerBound();
-                dStrats[0].SetLowerBound(objectsUpper);
-                // When the dielectric has no upper bound, the board height is used as its
-                // thickness.
-                if (dStrats[0].GetUpperBound() == 0)
+                for (int i = 0; i < dStrats.Length; i++)
                 {
-                    dStrats[0].SetUpperBound(GetBoardHeight());
+                    Common.AddItem<EDMDStratum>(ref newStrats, dStrats[i], "LAYER_", true);
+                    layerHeight = objectsUpper - dStrats[i].GetLowerBound();
+                    dStrats[i].SetLowerBound(objectsUpper);
+                    // When the dielectric has no upper bound, the board height is used as its
+                    // thickness.
+                    if (dStrats[i].GetUpperBound() == 0)
+                    {
+                        dStrats[i].SetUpperBound(GetBoardHeight());
+                    }
+                    dStrats[i].SetUpperBound(dStrats[i].GetUpperBound() + layerHeight);
+                    objectsUpper = dStrats[i].GetUpperBound();
                 }
-                dStrats[0].SetUpperBound(dStrats[0].GetUpperBound() + layerHeight);
-                objectsUpper = dStrats[0].GetUpperBound();
             }
             if (cStrats != null)
             {
@@ -391,6 +396,10 @@ namespace EDMD
                             udtObj.Layers[layersa] = udtlayer;
                             procStrats.Add(stratum.GetLowerBound());
                             layersa++;
+                        }
+                        else
+                        {
+                            udtlayer = udtObj.Layers[procStrats.IndexOf(stratum.GetLowerBound())];
                         }
 
                         // If the first stratum has no shape element, udtlayer is still null at
@@ -655,8 +664,9 @@ namespace EDMD
                     // removed. The part before the last dot is used as the component instance
                     // name.
                     udtpad.AssPinID = udtpad.Name.Substring(udtpad.Name.IndexOf("PIN_NUMBER") + 11).Replace("\"", "");
-                    EDMDItemInstance compInstance = GetItemInstanceByName(udtpad.AssPinID.Substring(0, 
-                        udtpad.AssPinID.LastIndexOf(".")),Items());
+                    int dotPos = udtpad.AssPinID.LastIndexOf(".");
+                    EDMDItemInstance compInstance = dotPos < 0 ? null : GetItemInstanceByName(udtpad.AssPinID.Substring(0, 
+                        dotPos),Items());
                     if (compInstance != null)
                     {
                         udtpad.Shape.Rotation = compInstance.GetRotation(EDMDBase.AngularUnitsEnum.Degs);
