@@ -13,7 +13,7 @@ namespace EDMD {
             string[] result = null;
             string transactionId = "";
 
-            if(changes != null)
+            if(changes != null && changes.AbstractChanges != null)
             {
                 foreach(EDMDTransaction t in changes.AbstractChanges)
                 {
@@ -626,7 +626,7 @@ namespace EDMD {
                             // The file's last write time is used when the change set gives no
                             // timestamp or gives the default value; if the file is missing too,
                             // the changed date is left as it was.
-                            retrieved = changes.GetTimeStamp(out updatedDate);
+                            retrieved = changes != null && changes.GetTimeStamp(out updatedDate);
 
                             if ((!retrieved || updatedDate == default(DateTime)) && fileTime != default(DateTime))
                             {
@@ -787,6 +787,11 @@ namespace EDMD {
                         }
                     }
                 }
+            }
+
+            if (rev == null)
+            {
+                return revs;
             }
 
             //if this is missed during the multitude of ToUDTxxxx calls then set it again after all other checks are made in ToUDT
