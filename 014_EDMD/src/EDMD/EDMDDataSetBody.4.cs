@@ -300,8 +300,8 @@ namespace EDMD
 				}
 			}
 			
-			// The shift worked out from the first point is applied only when both xOff and yOff
-			// are non-zero.
+			// The shift worked out from the first point is applied when either xOff or yOff
+			// is non-zero.
 			if (zeroPoints && points != null)
 			{
 				if (double.Parse(points[0].X.Value) > 0)
@@ -310,7 +310,7 @@ namespace EDMD
 				}
 				else
 				{
-					xOff = double.Parse(points[0].X.Value);
+					xOff = -double.Parse(points[0].X.Value);
 				}
 				
 				if (double.Parse(points[0].Y.Value) > 0)
@@ -319,10 +319,10 @@ namespace EDMD
 				}
 				else
 				{
-					yOff = double.Parse(points[0].Y.Value);
+					yOff = -double.Parse(points[0].Y.Value);
 				}
 				
-				if (xOff != 0 && yOff != 0)
+				if (xOff != 0 || yOff != 0)
 				{
 					for (int p=0; p < points.Length; p++)
 					{
@@ -646,6 +646,11 @@ namespace EDMD
 				if (aStratum == null)
 				{
 					aStratum = GetStratumByLowerBound(ext.zMin);
+				}
+				if (aStratum == null)
+				{
+					aStratum = new EDMDStratum("BOARDSTM", shapeId, "DesignLayerStratum", "PrimarySurface");
+					Common.AddItem<EDMDStratum>(ref Stratum5, aStratum, "BOARDSTM", true);
 				}
 				
 				// A shape id is attached to a stratum only once.
