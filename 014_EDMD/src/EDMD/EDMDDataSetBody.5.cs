@@ -64,7 +64,7 @@ namespace EDMD
             {
                 // The placed item points through ItemInstance.Item to the item that carries the
                 // Shape reference.
-                shapeItem = GetItemById(item.ItemInstance.Item, Items());
+                shapeItem = item.ItemInstance != null ? GetItemById(item.ItemInstance.Item, Items()) : null;
 
                 if (shapeItem != null)
                 {
@@ -413,7 +413,7 @@ namespace EDMD
             // count is taken over the whole list before anything is removed.
             global::System.Collections.Hashtable tbl = new global::System.Collections.Hashtable();
 
-            foreach (EDMDItem item in Item5)
+            foreach (EDMDItem item in Item5 ?? new EDMDItem[0])
             {
                 if (item.ItemInstance != null)
                 {
@@ -480,6 +480,10 @@ namespace EDMD
             // The buffer starts at full length and loses one slot per match. Its final length
             // equals the number of kept entries only while each removed entry occupies a single
             // slot.
+            if (CurveSet2d5 == null)
+            {
+                return;
+            }
             Array.Resize(ref curveSets, CurveSet2d5.Length);
             foreach (EDMDCurveSet2d curveSet1 in CurveSet2d5)
             {
@@ -545,7 +549,7 @@ namespace EDMD
 
             if (PolyLine5 != null)
             {
-                if (PolyLine5.Length > 1)
+                if (PolyLine5.Length > 0)
                 {
                     Array.Resize(ref polylines, PolyLine5.Length);
                     foreach (EDMDPolyLine pline1 in PolyLine5)
@@ -587,7 +591,7 @@ namespace EDMD
             {
                 if (AssemblyComponent5 != null)
                 {
-                    if (AssemblyComponent5.Length > 1)
+                    if (AssemblyComponent5.Length > 0)
                     {
                         Array.Resize(ref assy, AssemblyComponent5.Length);
                         foreach (EDMDAssemblyComponent cmp in AssemblyComponent5)
@@ -622,7 +626,7 @@ namespace EDMD
             {
                 if (CartesianPoint5 != null)
                 {
-                    if (CartesianPoint5.Length > 1)
+                    if (CartesianPoint5.Length > 0)
                     {
                         Array.Resize(ref pnts, CartesianPoint5.Length);
                         foreach (EDMDCartesianPoint pnt in CartesianPoint5)
@@ -655,7 +659,7 @@ namespace EDMD
 
             if (Arc != null)
             {
-                if (Arc.Length > 1)
+                if (Arc.Length > 0)
                 {
                     Array.Resize(ref angles, Arc.Length);
                     foreach (EDMDAngleProperty ang in Arc)
@@ -689,7 +693,7 @@ namespace EDMD
 
             if (CircleCentre5 != null)
             {
-                if (CircleCentre5.Length > 1)
+                if (CircleCentre5.Length > 0)
                 {
                     Array.Resize(ref circles, CircleCentre5.Length);
                     foreach (EDMDCircleCenter circle1 in CircleCentre5)
