@@ -160,7 +160,7 @@ namespace EDMD
                             keepout.Shape.Xpos = 0;
                             keepout.Shape.Ypos = 0;
                         }
-                        if (bIns)
+                        if (bIns && cCurves != null)
                         {
                             cnt += 1;
                             Array.Resize(ref keepouts, cnt);
@@ -295,6 +295,7 @@ namespace EDMD
                             compType = clsBaseComponent.ComponentType.PlatedCutOut;
                         else
                             continue;
+                        insts = null;
                         item = GetItemByShapeId(isf.id, Items());
                         if (item != null)
                         {
@@ -387,8 +388,8 @@ namespace EDMD
                                     if (prevInst != null)
                                     {
                                         holeComps.Instances[0].Changed = clsInstance.InstanceChanged.Revised;
-                                        holeComps.Instances[0].dLocation.Xpos = prevInst.Xpos - EDMDBase.ConvertUnits(xpos, mUnits, EDMDBase.UnitsEnum.Metric);
-                                        holeComps.Instances[0].dLocation.Ypos = prevInst.Ypos - EDMDBase.ConvertUnits(ypos, mUnits, EDMDBase.UnitsEnum.Metric);
+                                        holeComps.Instances[0].dLocation.Xpos = prevInst.Xpos - xpos;
+                                        holeComps.Instances[0].dLocation.Ypos = prevInst.Ypos - ypos;
                                     }
                                     holeComps.Instances[0].Xpos = xpos;
                                     holeComps.Instances[0].Ypos = ypos;
