@@ -165,7 +165,8 @@ namespace EDMD
                     strat.GetItemInstanceObj(bodyToMerge.Items());
                     newID = (strat.id);
                     // From here on, StratumTechnology holds this body's id for the technology.
-                    strat.StratumTechnology = (string)sourceDestLookup[strat.StratumTechnology];
+                    if (strat.StratumTechnology != null)
+                        strat.StratumTechnology = (string)sourceDestLookup[strat.StratumTechnology];
                     if (strat.ShapeElement != null)
                     {
                         for (int i = 0; i < strat.ShapeElement.Length; i++)
@@ -621,6 +622,7 @@ namespace EDMD
 
                         if (via.Shape.Extrusions != null)
                         {
+                            cs = null;
                             hole = via.GetViaHole(true);
                             foreach (uddt.clsExtrusion extrusion in via.Shape.Extrusions)
                             {
@@ -705,15 +707,14 @@ namespace EDMD
                                 { shapeId = ""; }
                             }
                             else
-                            { key = ""; }
+                            { key = ""; shapeId = ""; }
 
                             foreach (uddt.clsExtrusion extrusion in udtComp.Shape.Extrusions)
                             {
                                 strat = this.GetStratumFromLayerNo(extrusion.zMinLayer);
 
-                                // strat is not checked for null here. A layer number with no
-                                // matching "LAYER_n" stratum fails at this point.
-                                if (!strat.IsDielectric())
+                                // A layer number with no matching "LAYER_n" stratum is skipped.
+                                if (strat != null && !strat.IsDielectric())
                                 {
                                     if (extrusion.ExtrudeType == uddt.clsExtrusion.enmExtrudeType.Add_Material || extrusion.ExtrudeType == uddt.clsExtrusion.enmExtrudeType.Remove_Material)
                                     {
@@ -781,6 +782,7 @@ namespace EDMD
                                         // offset plus the first point of the first extrusion,
                                         // converted from metric to the output units with no
                                         // rotation. The flag is true for any layer other than 0.
+                                        if (strat.ShapeElementObj != null)
                                         strat.ShapeElementObj.ShapeDescriptionTransformation = new EDMDTransformation(
                                                         (extrusion.zMinLayer != 0),
                                                         ConvertUnits(udtComp.Xpos + udtComp.Shape.Xpos + udtComp.Shape.Extrusions[0].LineSegments[0].x1, UnitsEnum.Metric, units),
