@@ -48,7 +48,7 @@ public class EDMDExternalSource : EDMDExtensibleObject {
     public bool IsMCAD() {
         if (this.UserProperty != null) {
             foreach (EDMDUserProperty prop in this.UserProperty) {
-                if (prop.Key.SystemScope != "") {
+                if (!string.IsNullOrEmpty(prop.Key.SystemScope)) {
                     return prop.Key.SystemScope.ToUpper().StartsWith("MCAD");
                 }
             }
