@@ -106,7 +106,7 @@ namespace EDMD
                 }
             }
 
-            if (this.ProcessInstruction != null)
+            if (this.ProcessInstruction != null && sendChangesPI != null)
             {
                 // sendChangesPI is only set when the destination is non-null and its instruction
                 // is exactly EDMDProcessInstructionSendChanges (or was just created here), so the
@@ -174,7 +174,7 @@ namespace EDMD
                         // yields no ProE board name.
                         boardName = item.Identifier.Number;
                     }
-                    if (item.ItemInstance != null)
+                    if (item.ItemInstance != null && item.Identifier != null)
                     {
                         if (item.ItemInstance.InstanceName != null)
                         {
@@ -266,7 +266,7 @@ namespace EDMD
             if(GetGlobalUnits(ref units))
                 return units;
 
-            if (this.Body != null)
+            if (this.Body != null && this.Body.ExternalSources() != null)
             {
                 for (int i = 0; i < this.Body.ExternalSources().Length; i++)
                 {
