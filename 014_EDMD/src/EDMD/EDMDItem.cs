@@ -62,15 +62,15 @@ public class EDMDItem : EDMDExtensibleObject {
     }
 
 	public void SetAccept(cwUDTDEF.clsInstance.RevisionStatus status, cwUDTDEF.clsRevision.RevisionStatus revStatus) {
-		// A newly created property stores revStatus, but an existing one is overwritten with
-		// status instead, so the two paths write different enums.
+		// A newly created property stores revStatus, and an existing one is overwritten with
+		// revStatus too, so both paths write the same enum.
 		EDMDUserProperty prop = GetPropertyByName("SolidWorksRevisionStatus", this.UserProperty);
 		if (prop == null) {
 			prop = new EDMDUserSimpleProperty10(false, false, new EDMDName("MCADSYSTEM", "SolidWorksRevisionStatus"), ((byte)revStatus).ToString());
 			Common.AddItem(ref this.UserProperty, prop);
 		}
         else {
-            prop.SetValue(((byte)status).ToString());
+            prop.SetValue(((byte)revStatus).ToString());
         }
 
         // NoChange leaves Accept as it was. Only Added accepts; every other status rejects.
