@@ -262,12 +262,12 @@ namespace EDMD
 
 		public double CalculateX()
 		{
-			return double.Parse(xx) * double.Parse(dx.Value) + double.Parse(xy) * double.Parse(dx.Value);
+			return double.Parse(xx) * double.Parse(dx.Value) + double.Parse(xy) * double.Parse(dy.Value);
 		}
 
 		public double CalculateY()
 		{
-			return double.Parse(yx) * double.Parse(dy.Value) + double.Parse(yy) * double.Parse(dy.Value);
+			return double.Parse(yx) * double.Parse(dx.Value) + double.Parse(yy) * double.Parse(dy.Value);
 		}
 	}
 }
