@@ -275,9 +275,8 @@ namespace EDMD
             {
                 foreach (XmlNode n in Nodes)
                 {
-                    // Every matched node must carry an xsi:type attribute; a missing one gives a
-                    // null and throws here.
-                    if (n.Attributes["xsi:type"].Value == "property:EDMDUserAnyProperty")
+                    // A matched node without an xsi:type attribute is left as it is.
+                    if ((n.Attributes["xsi:type"] != null) && (n.Attributes["xsi:type"].Value == "property:EDMDUserAnyProperty"))
                     {
                         replaceNodes.Add(n);
                     }
