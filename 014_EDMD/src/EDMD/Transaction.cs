@@ -57,7 +57,8 @@ namespace EDMD
             {
                 //split the name: "usr 08/15/1990 15:30:05"
                 seps = Name.Split(new string[] { "::" }, StringSplitOptions.None);
-                // No "::" in the name: the last three space-separated words form the timestamp and
+                // No "::" in the name: the last two space-separated words (three when an AM/PM
+                // marker follows the time) form the timestamp and
                 // every word before them joins the login. For example, "jo ann 08/15/1990 15:30:05
                 // PM" gives login "jo ann" and timestamp "08/15/1990 15:30:05 PM".
                 if (seps.Length == 1)
@@ -65,11 +66,14 @@ namespace EDMD
                     // Splitting on single spaces means two spaces in a row produce empty words,
                     // and those shift which words end up in the timestamp.
                     seps = Name.Split(" ".ToCharArray());
-                    if (seps.Length >= 3)
+                    int n = seps[seps.Length - 1].Contains(":") ? 2 : 3;
+                    if (seps.Length >= n)
                     {
-                        ts = seps[seps.Length - 3] + " " + seps[seps.Length - 2] + " " + seps[seps.Length - 1];
+                        ts = seps[seps.Length - n];
+                        for (int k = seps.Length - n + 1; k < seps.Length; k++)
+                            ts += " " + seps[k];
 
-                        for (int i = 0; i < seps.Length - 3; i++)
+                        for (int i = 0; i < seps.Length - n; i++)
                         {
                             if (string.IsNullOrEmpty(login) == false)
                                 login += " ";
@@ -85,7 +89,7 @@ namespace EDMD
             }
 
             // Succeeds only when the collected text parses as a date under the current culture.
-            // When Name is empty, or has no "::" and fewer than three space-separated words, ts
+            // When Name is empty, or has no "::" and fewer space-separated words than the timestamp needs, ts
             // stays empty, parsing fails, and tStamp comes back as DateTime.MinValue.
             return DateTime.TryParse(ts, out tStamp);
         }
