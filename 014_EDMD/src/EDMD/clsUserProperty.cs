@@ -81,7 +81,7 @@ namespace EDMD
         }
     }
     [EDMDType("foundation", "EDMDUserSimpleProperty")]
-    public abstract class EDMDUserSimpleProperty5 : EDMDUserSimpleProperty
+    public class EDMDUserSimpleProperty5 : EDMDUserSimpleProperty
     {
         public EDMDUserSimpleProperty5(bool isChanged, bool isNew,
                                 EDMDName key, string value) :
