@@ -654,6 +654,8 @@ namespace EDMD30
                     return EDMDBase.UnitsEnum.Basic;
                 case "IDX_DESIGN_SUMMARY_UNITS_INCHES":
                     return EDMDBase.UnitsEnum.Inches;
+                case "IDX_DESIGN_SUMMARY_UNITS_INCH":
+                    return EDMDBase.UnitsEnum.Inches;
                 case "INCHES":
                     return EDMDBase.UnitsEnum.Inches;
                 case "inches":
@@ -669,6 +671,8 @@ namespace EDMD30
                 case "mm":
                     return EDMDBase.UnitsEnum.Metric;
                 case "IDX_DESIGN_SUMMARY_UNITS_MILS":
+                    return EDMDBase.UnitsEnum.Mils;
+                case "IDX_DESIGN_SUMMARY_UNITS_MIL":
                     return EDMDBase.UnitsEnum.Mils;
                 case "MILS":
                     return EDMDBase.UnitsEnum.Mils;
