@@ -222,10 +222,10 @@ namespace EDMD30
 
             }
 
-            if (ProcessInstruction != null)
+            if ((ProcessInstruction != null) && (changeInstruction != null))
             {
                 // changeInstruction stays null when destDataSet is null or already holds another
-                // kind of instruction, and this line then throws.
+                // kind of instruction, and nothing is copied then.
                 if (changeInstruction.id == "")
                 {
                     // The destination keeps its own change id; it only takes this dataset's id
@@ -298,13 +298,13 @@ namespace EDMD30
                     {
                         if (item.ItemInstance.InstanceName != null)
                         {
-                            if ((item.ItemInstance.InstanceName.ObjectName != "") && item.ItemInstance.InstanceName.ObjectName.ToUpper() == "BOARDOUTLINE")
+                            if ((item.Identifier != null) && (item.ItemInstance.InstanceName.ObjectName != "") && item.ItemInstance.InstanceName.ObjectName.ToUpper() == "BOARDOUTLINE")
                             {
                                 boardInfo = new EDMDMain.EDMDBoardInfo(item.Identifier.Number);
                             }
                         }
 
-                        if (item.ItemInstance.UserProperty != null)
+                        if ((item.Identifier != null) && (item.ItemInstance.UserProperty != null))
                         {
                             foreach (EDMDUserProperty prop in item.ItemInstance.UserProperty)
                             {
@@ -405,7 +405,7 @@ namespace EDMD30
             if (GetGlobalUnits(ref units))
                 return units;
 
-            if (Body != null)
+            if ((Body != null) && (Body.ExternalSources() != null))
             {
 
                 foreach (EDMDExternalSource extSrc in Body.ExternalSources())
