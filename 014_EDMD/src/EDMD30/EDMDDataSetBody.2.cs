@@ -25,6 +25,7 @@ namespace EDMD30
             string layerName = "";
 
             Hashtable htVia = null;
+            ArrayList compStrata = null;
 
             
             double x = 0,y = 0,dx = 0,dy = 0;
@@ -38,6 +39,7 @@ namespace EDMD30
                 foreach (cwUDTDEF.clsBaseComponent udtComp in udtComps)
                 {
                     iPlcmntIndex++;
+                    compStrata = new ArrayList();
                     htKey = "";
 
                     multiPartOutline = false;
@@ -73,7 +75,10 @@ namespace EDMD30
                                 }
                             }
                             else
+                            {
                                 htKey = "";
+                                outputcord = "";
+                            }
 
                                 // The foreach is not part of the else above. It runs for every
                                 // component that has extrusions, whether or not the envelope was
@@ -83,9 +88,9 @@ namespace EDMD30
 
                                 stratumObj = GetStratumFromLayerNo(udtExt.zMinLayer);
 
-                                // This dereferences stratumObj before the null check further down,
-                                // so a layer number with no stratum throws here.
-                                if (stratumObj.IsDielectric())
+                                // Extrusions on a layer with no stratum, or on a dielectric layer,
+                                // are skipped.
+                                if (stratumObj == null || stratumObj.IsDielectric())
                                     continue;
 
                                 if (udtExt.ExtrudeType == cwUDTDEF.clsExtrusion.enmExtrudeType.etNormal ||
@@ -109,11 +114,14 @@ namespace EDMD30
 
                                     if (stratumObj != null)
                                     {
-                                        // AddShapeElement is called once per component, on its
-                                        // first extrusion. Later extrusions add curves to the same
-                                        // element.
-                                        if (udtExt == udtComp.Shape.Extrusions[0])   // only need one ShapeElement per component
+                                        // AddShapeElement is called once per component on each
+                                        // stratum. Later extrusions on that stratum add curves to
+                                        // the same element.
+                                        if (!compStrata.Contains(stratumObj))   // only need one ShapeElement per component per stratum
+                                        {
                                             stratumObj.AddShapeElement(this, units, udtComp, String.IsNullOrEmpty(outputcord));
+                                            compStrata.Add(stratumObj);
+                                        }
                                     }
 
                                     if (stratumObj.ShapeElementObj != null)
@@ -195,9 +203,8 @@ namespace EDMD30
                                 stratumObj.AddShapeElement(this, units, comp, true);
                             }
 
-                            // This dereferences stratumObj even when the lookup above returned
-                            // null.
-                            if (stratumObj.ShapeElementObj != null)
+                            // A layer with no stratum gets no curves.
+                            if (stratumObj != null && stratumObj.ShapeElementObj != null)
                             {
                                 if (stratumObj.ShapeElementObj.DefiningShapeCurveSetObj != null)
                                 {
@@ -288,7 +295,7 @@ namespace EDMD30
         }
         /// <summary>
         /// Attaches the via to the first trace on its top layer and the first on its bottom layer
-        /// whose first or last segment starts at the via position. Coordinates are compared rounded
+        /// whose first segment starts or last segment ends at the via position. Coordinates are compared rounded
         /// to four decimals.
         /// </summary>
         public void AddViaToTraces(global::cwUDTDEF.clsLayer[] layers, global::cwUDTDEF.clsVia via)
@@ -329,7 +336,7 @@ namespace EDMD30
                                     trace.AddVia(via, false, 4);
                                     break;
                                 }
-                                else if(segment1 != segment2 && Math.Round(segment2.x1, 4) == Math.Round(via.Xpos, 4) && Math.Round(segment2.y1, 4) == Math.Round(via.Ypos, 4))
+                                else if(Math.Round(segment2.x2, 4) == Math.Round(via.Xpos, 4) && Math.Round(segment2.y2, 4) == Math.Round(via.Ypos, 4))
                                 {
                                     trace.AddVia(via, false, 4);
                                     break;
@@ -454,7 +461,7 @@ namespace EDMD30
 
         /// <summary>
         /// Rebuilds the stratum list in stacking order. Bottom-surface conductive layers come
-        /// first, then a single dielectric, then the remaining conductive layers. Bounds are made
+        /// first, then the dielectrics, then the remaining conductive layers. Bounds are made
         /// contiguous along the way.
         /// </summary>
         private void OrderAndMergeStratums()
@@ -484,10 +491,9 @@ namespace EDMD30
                     lowestLBStratum = null;
                     foreach (EDMDStratum stratum in dielectricStratums)
                     {
-                        // The selection takes the last unselected stratum whose lower bound is at
-                        // or below the running value. If none qualifies, null is added, and null
-                        // then counts as a selection.
-                        if (!selectedStratums.Contains(stratum) && stratum.GetLowerBound() <= lastLB)
+                        // The selection takes the first unselected stratum, then any later one
+                        // whose lower bound is at or below the running value.
+                        if (!selectedStratums.Contains(stratum) && (lowestLBStratum == null || stratum.GetLowerBound() <= lastLB))
                         {
                             lowestLBStratum = stratum;
                             lastLB = stratum.GetLowerBound();
@@ -512,7 +518,7 @@ namespace EDMD30
 
                     foreach (EDMDStratum stratum in conductiveStratums)
                     {
-                        if (!selectedStratums.Contains(stratum) && stratum.GetLowerBound() <= lastLB)
+                        if (!selectedStratums.Contains(stratum) && ((lowestLBStratum == null && bottomSurfaceLowestLBStratum == null) || stratum.GetLowerBound() <= lastLB))
                         {
                             // This branch is taken for bottom-surface strata. Top or inner ones
                             // are kept as a fallback, and each branch overwrites the other's
@@ -566,22 +572,25 @@ namespace EDMD30
                 }
             }
 
-            // Stacking applies only when there is exactly one dielectric. It is moved to sit on
-            // top of the bottom layers and keeps its thickness. If its upper bound was zero, the
-            // board height is used as that bound first.
-            if (dielectricStratums != null && dielectricStratums.Length == 1)
+            // Each dielectric in turn is moved to sit on top of the layers below it and keeps its
+            // thickness. If its upper bound was zero, the board height is used as that bound
+            // first.
+            if (dielectricStratums != null)
             {
-                EDMD.Common.AddItem<EDMDStratum>(ref stratumObjs, dielectricStratums[0], "LAYER_", true);
-                // For example, with a bottom upper bound of 0.035, a dielectric spanning 0 to 1.6
-                // becomes 0.035 to 1.635.
-                newInitialThickness = lastUB2 - dielectricStratums[0].GetLowerBound();
-                dielectricStratums[0].SetLowerBound(lastUB2);
-                if (dielectricStratums[0].GetUpperBound() == 0)
+                foreach (EDMDStratum dielectric in dielectricStratums)
                 {
-                    dielectricStratums[0].SetUpperBound(GetBoardHeight());
+                    EDMD.Common.AddItem<EDMDStratum>(ref stratumObjs, dielectric, "LAYER_", true);
+                    // For example, with a bottom upper bound of 0.035, a dielectric spanning 0 to 1.6
+                    // becomes 0.035 to 1.635.
+                    newInitialThickness = lastUB2 - dielectric.GetLowerBound();
+                    dielectric.SetLowerBound(lastUB2);
+                    if (dielectric.GetUpperBound() == 0)
+                    {
+                        dielectric.SetUpperBound(GetBoardHeight());
+                    }
+                    dielectric.SetUpperBound(dielectric.GetUpperBound() + newInitialThickness);
+                    lastUB2 = dielectric.GetUpperBound();
                 }
-                dielectricStratums[0].SetUpperBound(dielectricStratums[0].GetUpperBound() + newInitialThickness);
-                lastUB2 = dielectricStratums[0].GetUpperBound();
             }
 
             if (conductiveStratums != null)
@@ -681,6 +690,10 @@ namespace EDMD30
                                 addedToUDTLayer.Add(stratumObj.GetLowerBound());
                                 udtLayerCount++;
                             }
+                        }
+                        else
+                        {
+                            udtLayer = udtObj.Layers[addedToUDTLayer.IndexOf(stratumObj.GetLowerBound())];
                         }
 
                         // This only chooses the feature-name type. A dielectric layer is given the
@@ -936,10 +949,10 @@ namespace EDMD30
                 {
                     // The pin id is taken from the text after "PIN_NUMBER" plus one more
                     // character, with quotes removed. The part before its last dot names the item
-                    // instance that gives the pad's rotation and centre. An id without a dot makes
-                    // Substring throw.
+                    // instance that gives the pad's rotation and centre. An id without a dot names
+                    // no item instance.
                     udtPadObj.AssPinID = udtPadObj.Name.Substring(udtPadObj.Name.IndexOf("PIN_NUMBER") + 11).Replace("\"", "");
-                    EDMDItemInstance item = GetItemInstanceByName(udtPadObj.AssPinID.Substring(0, udtPadObj.AssPinID.LastIndexOf(".")), this.Items());
+                    EDMDItemInstance item = udtPadObj.AssPinID.LastIndexOf(".") < 0 ? null : GetItemInstanceByName(udtPadObj.AssPinID.Substring(0, udtPadObj.AssPinID.LastIndexOf(".")), this.Items());
 
                     if (item != null)
                     {
