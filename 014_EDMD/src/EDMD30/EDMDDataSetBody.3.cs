@@ -405,7 +405,7 @@ namespace EDMD30
             string[] transIds = null;
             string transId = "";
 
-            if (changes == null)
+            if (changes == null || changes.AbstractChanges == null)
             {
                 return null;
             }
@@ -575,7 +575,7 @@ namespace EDMD30
                     arrBaseComps = rev.objECAD.Boards[0].RouteKeepIns;
                     break;
                 case clsBaseComponent.ComponentType.ROUTE_BOARD_BODY_KEEPOUT:
-                    arrBaseComps = rev.objECAD.Boards[0].CompKeepOuts;
+                    arrBaseComps = rev.objECAD.Boards[0].RouteKeepOuts;
                     break;
                 case clsBaseComponent.ComponentType.SILKSCREEN_OUTLINE:
                     arrBaseComps = rev.objECAD.Boards[0].SilkKeepOuts;
@@ -875,7 +875,7 @@ namespace EDMD30
                         existingRev2.EDMDChangedBy = GetCreator();
                         // The transaction timestamp is preferred; the file's last write time is
                         // used only when the changes carry none and the file exists.
-                        isDateDefined = changes.GetTimeStamp(out myDate);
+                        if (changes != null) isDateDefined = changes.GetTimeStamp(out myDate);
                         if (!isDateDefined)
                         {
                             // try to get it from the file.
@@ -1006,6 +1006,10 @@ namespace EDMD30
                         }
                     }
                 }
+            }
+            if (rev == null)
+            {
+                return revs;
             }
             // The default 26 applies to every creator except SOLIDWORKS. For SOLIDWORKS only the
             // integer part of the post-processor version is used, e.g. "27.3" gives 27.
