@@ -567,8 +567,8 @@ namespace EDMD30
                     }
                 }
             }
-            // The shift below is applied only when both offsets taken from the first point are
-            // non-zero. A first point lying on either axis leaves every point unchanged.
+            // The shift below is applied when either offset taken from the first point is
+            // non-zero. A first point at the origin leaves every point unchanged.
             if (zeroPoints)
             {
                 if (points != null)
@@ -576,12 +576,12 @@ namespace EDMD30
                     if (double.Parse(points[0].X.Value) > 0)
                         ifXOffset = -double.Parse(points[0].X.Value);
                     else
-                        ifXOffset = double.Parse(points[0].X.Value);
+                        ifXOffset = -double.Parse(points[0].X.Value);
                     if (double.Parse(points[0].Y.Value) > 0)
                         ifYOffset = -double.Parse(points[0].Y.Value);
                     else
-                        ifYOffset = double.Parse(points[0].Y.Value);
-                    if (ifXOffset != 0 && ifYOffset != 0)
+                        ifYOffset = -double.Parse(points[0].Y.Value);
+                    if (ifXOffset != 0 || ifYOffset != 0)
                     {
                         for (int i = 0; i < points.Length; i++)
                         {
@@ -738,12 +738,12 @@ namespace EDMD30
                     if (double.Parse(points[0].X.Value) > 0)
                         ifXOffset = -double.Parse(points[0].X.Value);
                     else
-                        ifXOffset = double.Parse(points[0].X.Value);
+                        ifXOffset = -double.Parse(points[0].X.Value);
                     if (double.Parse(points[0].Y.Value) > 0)
                         ifYOffset = -double.Parse(points[0].Y.Value);
                     else
-                        ifYOffset = double.Parse(points[0].Y.Value);
-                    if (ifXOffset != 0 && ifYOffset != 0)
+                        ifYOffset = -double.Parse(points[0].Y.Value);
+                    if (ifXOffset != 0 || ifYOffset != 0)
                     {
                         for (int i = 0; i < points.Length; i++)
                         {
@@ -1019,6 +1019,11 @@ namespace EDMD30
                 if (stm == null)
                 {
                     stm = GetStratumByLowerBound(ext.zMin);
+                }
+                if (stm == null)
+                {
+                    stm = new EDMDStratum("BOARDSTM", shapeId, "DesignLayerStratum", "PrimarySurface");
+                    EDMD.Common.AddItem<EDMDStratum>(ref Stratum5, stm, "BOARDSTM", true);
                 }
                 for (int i = 0; i < stm.ShapeElement.GetLength(0); i++)
                 {
