@@ -725,6 +725,7 @@ namespace EDMD30
             EDMDCartesianPoint6[] pts = PointArrayFromUDTLineSegments30(ext, units, angUnits, xOffset, yOffset, prefix, false);
             EDMDShapeElement9 shape = null;
             EDMDCurveSet2d6 curveSet = null;
+            EDMDCurveSet2d storedSet = null;
             EDMDCompositeCurve[] compCrvs = null;
             EDMDStratum stratum = null;
 
@@ -761,11 +762,12 @@ namespace EDMD30
                         double upper;
                         double.TryParse(c.UpperBound.Value, out upper);
                         curveSet = new EDMDCurveSet2d6(c.id, c.ShapeDescriptionType, lower, upper, EDMDBase.UnitsEnum.Metric, c.DetailedGeometricModelElement);
-                    }
+                        storedSet = c;
 
-                    // This runs even when s is null, and it wraps the stratum shape's ids in new
-                    // objects instead of reusing the existing ones.
-                    shape = new EDMDShapeElement9(s.id, s.ShapeElementType, s.DefiningShape);
+                        // This wraps the stratum shape's ids in new objects instead of reusing
+                        // the existing ones.
+                        shape = new EDMDShapeElement9(s.id, s.ShapeElementType, s.DefiningShape);
+                    }
 
                 }
             }
@@ -793,7 +795,7 @@ namespace EDMD30
                     }
                     else
                     {
-                        curveSet.AddCompositeCurves(new string[] { pts[0].GetCircle().id });
+                        storedSet.AddCompositeCurves(new string[] { pts[0].GetCircle().id });
                     }
                 }
                 else if (!shapeExists)
@@ -802,7 +804,7 @@ namespace EDMD30
                 }
                 else
                 {
-                    curveSet.AddCompositeCurves(new string[] { pts[0].id });
+                    storedSet.AddCompositeCurves(new string[] { pts[0].id });
                 }
 
             }
@@ -817,7 +819,7 @@ namespace EDMD30
                 }
                 else
                 {
-                    curveSet.AddCompositeCurves(compCrvs, useCompositeCurves);
+                    storedSet.AddCompositeCurves(compCrvs, useCompositeCurves);
                 }
 
             }
