@@ -324,7 +324,8 @@ namespace EDMD30
 					//make sure instaces have their components set
 					stratum.GetItemInstanceObj(bodyToMerge.Items());
 					oldId = stratum.id;
-					stratum.StratumTechnology = (string)nameReferences[stratum.StratumTechnology];
+					if (stratum.StratumTechnology != null)
+						stratum.StratumTechnology = (string)nameReferences[stratum.StratumTechnology];
 					if (stratum.ShapeElement != null)
 					{
 						for (int i = 0; i < stratum.ShapeElement.Length; i++)
@@ -912,6 +913,7 @@ namespace EDMD30
 						if ( objVia.Shape.Extrusions != null )
 						{
 							//There may be >1 extrusion -Find the hole one
+							edmdCurveSet = null;
 							viaHole = objVia.GetViaHole(true);
 
 							//Find any non-UDT extrusions
