@@ -52,8 +52,8 @@ namespace EDMD30
         }
 
         /// <summary>
-        /// A new SolidWorksRevisionStatus property stores revStatus, but an existing one is
-        /// overwritten with the instance status. Both are stored as the enum's byte value in
+        /// A new SolidWorksRevisionStatus property stores revStatus, and an existing one is
+        /// overwritten with revStatus. Both are stored as the enum's byte value in
         /// decimal.
         /// </summary>
         public void SetAccept(cwUDTDEF.clsInstance.RevisionStatus status, cwUDTDEF.clsRevision.RevisionStatus revStatus)
@@ -67,7 +67,7 @@ namespace EDMD30
             }
             else
             {
-                prop.SetValue(((byte)status).ToString());
+                prop.SetValue(((byte)revStatus).ToString());
             }
 
             // Pending writes no Accept element, so a previously set Accept stays as it was.
