@@ -980,13 +980,22 @@ namespace EDMD30
                     catch (Exception ex)
                     {
                         // A format error triggers one retry with the other decimal separator. The
-                        // delimiter is not switched back before the next file, and any other
-                        // exception is dropped.
+                        // delimiter is switched back before the next file, and any other
+                        // exception is reported as a bad file.
                         if (typeof(System.FormatException) == ex.GetType())  //#1730914: Wrong Data display in on Part in importing IDX from HyperLynx
                         {
                             SetDecimalDelimiter(GetOtherDelimiter(decimalDelimiter));
-                            aFile.ToUDT(aFile.fileName, ref retVal, ref errors);
+                            try
+                            {
+                                aFile.ToUDT(aFile.fileName, ref retVal, ref errors);
+                            }
+                            finally
+                            {
+                                SetDecimalDelimiter(decimalDelimiter);
+                            }
                         }
+                        else
+                            EDMD.Common.AddItem(ref errors, cwUDTDEF.clsImportError.GetBadEDMDFileError(aFile.fileName, false));
                     }
                 }
                 if (hasBaseline == false)
@@ -1234,10 +1243,11 @@ namespace EDMD30
             }
             else return null;
 
-            // Sorting the names with the same times only keeps them paired with the streams if
-            // equal times keep one order; Array.Sort is not stable.
+            // The names are sorted with an unsorted copy of the same times, so both sorts apply
+            // the same reordering and the names stay paired with the streams.
+            DateTime[] nameTimes = (DateTime[])times.Clone();
             Array.Sort(times, streams);
-            Array.Sort(times, extrInfoNames);
+            Array.Sort(nameTimes, extrInfoNames);
             foreach (Stream stream in streams)
             {
                 newSet = Load(extrInfoNames[num], decimalDelimiter, ref errors, stream);
