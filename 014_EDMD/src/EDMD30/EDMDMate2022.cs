@@ -320,7 +320,7 @@ namespace EDMD30
             }
             if (mEndArc != null)
             {
-                mEndArc.StartPoint = id;
+                mEndArc.EndPoint = id;
 
             }
             if (mCirc != null)
@@ -820,7 +820,7 @@ namespace EDMD30
     }
 
     [EDMDType("foundation", "EDMDUserSimpleProperty")]
-    public abstract class EDMDUserSimpleProperty5 : EDMDUserSimpleProperty
+    public class EDMDUserSimpleProperty5 : EDMDUserSimpleProperty
     {
         public EDMDUserSimpleProperty5(bool isChanged, bool isNew, EDMDName key, string value) : base(isChanged, isNew, key, value)
         {
