@@ -242,16 +242,16 @@ namespace EDMD30
 		}
 
 		/// <summary>
-		/// Both terms multiply by dx, and dx must be set; the Y version likewise uses dy twice.
+		/// Multiplies the first matrix row by the offsets; dx and dy must be set, as in the Y version.
 		/// </summary>
 		public double CalculateX()
         {
-            return double.Parse(xx)*double.Parse(dx.Value)+double.Parse(xy)*double.Parse(dx.Value);
+            return double.Parse(xx)*double.Parse(dx.Value)+double.Parse(xy)*double.Parse(dy.Value);
 		}
 
         public double CalculateY()
         {
-            return double.Parse(yx)*double.Parse(dy.Value)+double.Parse(yy)*double.Parse(dy.Value);
+            return double.Parse(yx)*double.Parse(dx.Value)+double.Parse(yy)*double.Parse(dy.Value);
         }
     }
 
