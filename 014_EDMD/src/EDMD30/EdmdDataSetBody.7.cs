@@ -515,8 +515,8 @@ namespace EDMD30
 
                         }// end if compCurves <> 0
 
-                        // Keepin records are appended here, outside the curve check.
-                        if (instanceDeleted) // record must be added to the udt
+                        // Keepin records are appended here, only when curves were found.
+                        if (instanceDeleted && compCurves != null) // record must be added to the udt
                         {
                             cnt += 1;
                             // The array grows by one per record, so its length always equals cnt.
@@ -696,14 +696,14 @@ namespace EDMD30
                             continue;
                         }
                         item = GetItemByShapeId(isf.id, this.Items());
+                        itemInstances = null;
 
                         if (item != null) {
                             itemInstances = GetItemInstancesByItemName(item.id, this.Items());
                             itemInstances = GetLatestInstances(itemInstances);
                         }
 
-                        // This can be the instance list left over from an earlier feature when the
-                        // current feature has no item.
+                        // This is null when the current feature has no item.
                         if (itemInstances != null) {
                             foreach (EDMDItemInstance itemInstance in itemInstances) {
                                 // Read in metric. These values are also stored as the hole
@@ -771,6 +771,7 @@ namespace EDMD30
                                     hole.Instances[0].EDMDAssemblyID = GetItemByInstance(itemInstance, this.Items()).Identifier.Number;
                                     hole.Instances[0].Owner = GetUDTOwner(itemInstance.InstanceName.SystemScope);
                                     hole.HoleOwner = hole.Instances[0].Owner;
+                                    prevInstance = null;
 
                                     if (prevRevs == null) {
                                         hole.Instances[0].Changed = cwUDTDEF.clsInstance.InstanceChanged.chgNoChanged;
@@ -786,14 +787,14 @@ namespace EDMD30
                                         }
                                     }
 
-                                    // prevInstance is declared outside the loops and is only
+                                    // prevInstance is reset for each hole and is only
                                     // assigned in the branch above.
                                     if (prevInstance != null) {
                                         hole.Instances[0].Changed = cwUDTDEF.clsInstance.InstanceChanged.chgModified;
                                         // The offset is the previous position minus the current
                                         // position.
-                                        hole.Instances[0].dLocation.Xpos = prevInstance.Xpos - EDMDBase.ConvertUnits(flocX, mUnits, UnitsEnum.Metric);
-                                        hole.Instances[0].dLocation.Ypos = prevInstance.Ypos - EDMDBase.ConvertUnits(flocY, mUnits, UnitsEnum.Metric);
+                                        hole.Instances[0].dLocation.Xpos = prevInstance.Xpos - flocX;
+                                        hole.Instances[0].dLocation.Ypos = prevInstance.Ypos - flocY;
                                     }
 
                                     hole.Instances[0].Xpos = flocX;
