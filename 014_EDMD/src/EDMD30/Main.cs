@@ -538,17 +538,17 @@ namespace EDMD30
             };
         }
         /// <summary>
-        /// maxLayerNo is tested first, so with maxLayerNo 0 a single layer 0 becomes Secondary.
-        /// Otherwise layer 0 is Primary and any other layer Internal.
+        /// Layer 0 is tested first and becomes Secondary, so a single layer 0 is Secondary too.
+        /// Otherwise layer maxLayerNo is Primary and any other layer Internal.
         /// </summary>
         public static EDMDStratumTechnology CreateConductive(string id, int layerNo, int maxLayerNo)
         {
             EDMDStratumTechnology ret = new EDMDStratumTechnology();
             ret.id = id;
             ret.TechnologyType = StringEnum.GetStringValue(TechnologyTypeEnum.Design);
-            if (layerNo == maxLayerNo)
+            if (layerNo == 0)
                 ret.LayerPositionType = StringEnum.GetStringValue(LayerPositionTypeEnum.Secondary);
-            else if (layerNo == 0)
+            else if (layerNo == maxLayerNo)
                 ret.LayerPositionType = StringEnum.GetStringValue(LayerPositionTypeEnum.Primary);
             else
                 ret.LayerPositionType = StringEnum.GetStringValue(LayerPositionTypeEnum.Internal);
