@@ -74,7 +74,7 @@ namespace EDMD30
         /// <summary> 
         /// Saves the xml contents of this (the current instance of the class) to a stream. 
         /// </summary> 
-        /// <returns>Always true; errors are shown in a message box.</returns> 
+        /// <returns>False when an error occurred; it is shown in a message box.</returns> 
         /// ***************************************************** 
         public bool Save(string FilenameIn, Namespaces.EDMDSchemaVersion version, bool ignoreOptions)
 
@@ -177,9 +177,8 @@ namespace EDMD30
             }
             catch (Exception ex) {
                 MessageBox.Show("Save error: " + ex.ToString());
+                return false;
             }
-            // The result is true even when saving failed. Failure is only reported through the
-            // message box.
             return true;
         }
 
@@ -193,7 +192,7 @@ namespace EDMD30
 
             if (nodeList != null) {
                 foreach (XmlNode userNode in nodeList) {
-                    if (userNode.Attributes["xsi:type"].Value == "property:EDMDUserAnyProperty") {
+                    if (userNode.Attributes["xsi:type"] != null && userNode.Attributes["xsi:type"].Value == "property:EDMDUserAnyProperty") {
                         rem.Add(userNode);
                     }
                 }
