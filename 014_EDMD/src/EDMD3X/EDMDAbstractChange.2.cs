@@ -1076,6 +1076,7 @@ namespace EDMD3X
                 case "BASIC": return UnitsEnum.Basic;
                 case "basic": return UnitsEnum.Basic;
                 case "IDX_DESIGN_SUMMARY_UNITS_INCHES": return UnitsEnum.Inches;
+                case "IDX_DESIGN_SUMMARY_UNITS_INCH": return UnitsEnum.Inches;
                 case "INCHES": return UnitsEnum.Inches;
                 case "inches": return UnitsEnum.Inches;
                 case "IN": return UnitsEnum.Inches;
@@ -1084,6 +1085,7 @@ namespace EDMD3X
                 case "MM": return UnitsEnum.Metric;
                 case "mm": return UnitsEnum.Metric;
                 case "IDX_DESIGN_SUMMARY_UNITS_MILS": return UnitsEnum.Mils;
+                case "IDX_DESIGN_SUMMARY_UNITS_MIL": return UnitsEnum.Mils;
                 case "MILS": return UnitsEnum.Mils;
                 case "mils": return UnitsEnum.Mils;
                 case "MIL": return UnitsEnum.Mils;
