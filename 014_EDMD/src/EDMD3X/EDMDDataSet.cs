@@ -135,8 +135,7 @@ namespace EDMD3X
                 if (destDataSet.ProcessInstruction != null)
                 {
                     // An existing destination instruction that is not a send-changes instruction
-                    // leaves dstProcIns null, so the later dereferences rely on the destination
-                    // being null-free and of the changes kind.
+                    // leaves dstProcIns null, so nothing is copied.
                     if (destDataSet.ProcessInstruction.GetType() == typeof(EDMDProcessInstructionSendChanges))
                     {
                         dstProcIns = (EDMDProcessInstructionSendChanges)destDataSet.ProcessInstruction;
@@ -152,7 +151,7 @@ namespace EDMD3X
 
             }
 
-            if (this.ProcessInstruction != null)
+            if ((this.ProcessInstruction != null) && (dstProcIns != null))
             {
                 // Copy Change Header
                 if (dstProcIns.id == "") destDataSet.SetChangeId(this.ProcessInstruction.id);
