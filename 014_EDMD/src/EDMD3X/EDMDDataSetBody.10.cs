@@ -630,8 +630,8 @@ namespace EDMD3X
                                     // the first layer's lower bound to the last layer's upper
                                     // bound, minus outer dielectric layers when there are at least
                                     // two layers. For example, a span of 1.8 with 0.1 dielectric
-                                    // on each side gives 1.6. The value is not unit-converted on
-                                    // this path.
+                                    // on each side gives 1.6. The value is then converted to the
+                                    // export units.
                                     if (cwOPTDEF.clsOptions.Instance.UseNewIDX3Project)
                                     {
                                         // The span is read before the null and length check that
@@ -648,7 +648,7 @@ namespace EDMD3X
                                                 boardHeight -= geometry.parentobjECAD.Layers[geometry.parentobjECAD.Layers.Length - 1].height;
                                             }
                                         }
-                                        asyItem.ItemInstance = EDMDItemInstance.GetDefaultBoardInstance(boardHeight, bi, item.id, scope, version);
+                                        asyItem.ItemInstance = EDMDItemInstance.GetDefaultBoardInstance(ConvertUnits(boardHeight, UnitsEnum.Metric, units), bi, item.id, scope, version);
                                     } else
                                     {
                                         asyItem.ItemInstance = EDMDItemInstance.GetDefaultBoardInstance(ConvertUnits(geometry.Height, UnitsEnum.Metric, units), bi, item.id, scope, version);
@@ -758,8 +758,8 @@ namespace EDMD3X
                             }
                         }
 
-                        // Type cannot equal both values at once, so this break never fires.
-                        if ((geometry.Type == cwUDTDEF.clsBaseComponent.ComponentType.Component) && (geometry.Type == cwUDTDEF.clsBaseComponent.ComponentType.Package))
+                        // A component or package is placed once, so the loop stops here.
+                        if ((geometry.Type == cwUDTDEF.clsBaseComponent.ComponentType.Component) || (geometry.Type == cwUDTDEF.clsBaseComponent.ComponentType.Package))
                         {
                             break;
                         }
