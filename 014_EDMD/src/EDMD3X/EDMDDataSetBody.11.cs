@@ -123,7 +123,7 @@ namespace EDMD3X
                                 else
                                 {
                                     objLayers[loop].lowerBound = objExtrusions[extCount].zMax;
-                                    objLayers[loop].upperBound = objExtrusions[extCount+1].zMin;
+                                    objLayers[loop].upperBound = (extCount + 1 < objExtrusions.Length) ? objExtrusions[extCount+1].zMin : objLayers[loop].lowerBound + objLayers[loop].height;
                                     extCount ++;
                                 }
                             }
