@@ -220,9 +220,9 @@ namespace EDMD3X
                             keepOut.Shape.Ypos = 0;
                         }
                         // Unlike the keep-out and room passes, this add sits outside the curve
-                        // check. When a shape had no curves, keepOut still holds whatever record
-                        // was built last.
-                        if (continueLoop)
+                        // block, so the curve check is repeated here. A shape with no curves adds
+                        // nothing.
+                        if (continueLoop && comps != null)
                         {
                             i++;
                             Array.Resize(ref keepOuts, i);
@@ -544,7 +544,7 @@ namespace EDMD3X
                         {
                             if (isChangeFile)   //if its a change file make sure there is data in the file, otherwise skip
                             {
-                                if (item.Identifier.Sequence == 0)
+                                if (item != null && item.Identifier.Sequence == 0)
                                 {
                                     bool foundchange = false;
                                     if (mChanges != null)
@@ -581,13 +581,14 @@ namespace EDMD3X
                             }
                         }
 
+                        insts = null;
                         if (item != null)
                         {
                             insts = GetItemInstancesByItemName(item.id, Items());
                             insts = GetLatestInstances(insts);
                         }
-                        // insts keeps its value from the previous feature when item is null, so it
-                        // is not cleared here per feature.
+                        // insts is cleared per feature, so a feature without an item adds no
+                        // holes.
                         if (insts != null)
                         {
                             foreach (EDMDItemInstance inst in insts)
@@ -623,12 +624,11 @@ namespace EDMD3X
 
                                     if (cwOPTDEF.clsOptions.Instance.UseNewIDX3Project)
                                     {
-                                        // These bounds are parsed directly, without unit
-                                        // conversion or the tolerant string conversion used for
-                                        // keepouts. They stay in file units and need a number the
-                                        // current culture can parse.
-                                        ext.zMax = double.Parse(def.UpperBound.Value);
-                                        ext.zMin = double.Parse(def.LowerBound.Value);
+                                        // These bounds are parsed directly, without the tolerant
+                                        // string conversion used for keepouts, and converted to
+                                        // metric. They need a number the current culture can parse.
+                                        ext.zMax = EDMDBase.ConvertUnits(double.Parse(def.UpperBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
+                                        ext.zMin = EDMDBase.ConvertUnits(double.Parse(def.LowerBound.Value), mUnits, EDMDBase.UnitsEnum.Metric);
                                     }
 
                                     if (inst.UserProperty != null)
@@ -690,8 +690,8 @@ namespace EDMD3X
                                                     hole.Instances[0].Changed = clsInstance.InstanceChanged.ICModified;
                                                 // Here the delta is previous minus current, the same
                                                 // convention as for keepouts.
-                                                hole.Instances[0].dLocation.Xpos = prevIns.Xpos - EDMDBase.ConvertUnits(x, mUnits, EDMDBase.UnitsEnum.Metric);
-                                                hole.Instances[0].dLocation.Ypos = prevIns.Ypos - EDMDBase.ConvertUnits(y, mUnits, EDMDBase.UnitsEnum.Metric);
+                                                hole.Instances[0].dLocation.Xpos = prevIns.Xpos - x;
+                                                hole.Instances[0].dLocation.Ypos = prevIns.Ypos - y;
                                             }
                                         }
                                     }
@@ -903,10 +903,9 @@ namespace EDMD3X
             if (boardItem != null)
             {
                 sVal = GetPropertyValueByName("THICKNESS", boardItem.ItemInstance.UserProperty);
-                // double.Parse follows the current culture, so a decimal point can fail under a
-                // comma culture.
+                // Either decimal mark is read, whatever the current culture.
                 if (sVal != "")
-                    height = double.Parse(sVal);
+                    height = double.Parse(sVal.Replace(',', '.'), global::System.Globalization.CultureInfo.InvariantCulture);
             }
             return height;
         }
