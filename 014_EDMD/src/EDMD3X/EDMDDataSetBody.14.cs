@@ -722,6 +722,8 @@ namespace EDMD3X
                             }
                         }
                         outPart = new clsComponent();
+                        minZ = 0;
+                        maxZ = 0;
 
                         heightStr = GetPropertyValueByName("HEIGHT", item.UserProperty);
 
@@ -808,8 +810,7 @@ namespace EDMD3X
 
                                 ShapeFromCompositeCurves(curves, partExt);
                                 // The z bounds are copied only onto an ADD extrusion. minZ and
-                                // maxZ keep whatever was set for an earlier component when the
-                                // current one had a non-zero height.
+                                // maxZ are 0 when the current component had a non-zero height.
                                 if (clsOptions.Instance.UseNewIDX3Project &&
                                     partExt.ExtrudeType == clsExtrusion.enmExtrudeType.ADD)
                                 {
