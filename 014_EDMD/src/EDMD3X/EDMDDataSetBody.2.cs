@@ -52,6 +52,7 @@ namespace EDMD3X
                     continue;
 
                 objBarrel = objVia.GetViaHole(true);
+                objCurveSet = null;
 
                 foreach (clsExtrusion objEx in objVia.Shape.Extrusions)
                 {
@@ -77,7 +78,7 @@ namespace EDMD3X
                     }
                 }
 
-                if ((objBarrel != null))
+                if ((objBarrel != null) && (objCurveSet != null))
                 {
                     UDTExtrusionToCurveSet(objBarrel.Shape.Extrusions[0], ref objCurveSet, units, angUnits, objVia.Xpos, objVia.Ypos, "VIACURVE_", false,true,objVia.Name);
                 }
@@ -143,6 +144,8 @@ namespace EDMD3X
                     objPartItem.PackageName.SystemScope = "ECADSYSTEM";
                     objPartItem.PackageName.ObjectName = objVia.Name;
 
+                    EDMD.Common.AddItem<EDMDItem>(ref Item5, objPartItem, "VIAITEM", true);
+
                     EDMDItem objAssemblyItem = new EDMDItem("ITEM", "PCB", "NEW VIA DESCRIPTION", "assembly", new EDMDIdentifier("ECADSYSTEM", objVia.ID, 1, 0, 1), "", true);
                     objAssemblyItem.BaseLine = new EDMDLogicProperty();     
                     objAssemblyItem.BaseLine.Value = "true";
@@ -170,6 +173,8 @@ namespace EDMD3X
                                                                                          zxPos, //xpos
                                                                                          zyPos,  //ypos
                                                                                          zzPos); //zpos
+
+                    EDMD.Common.AddItem<EDMDItem>(ref Item5, objAssemblyItem, "ITEM", true);
                 }
             }
         }
@@ -244,13 +249,14 @@ namespace EDMD3X
                 else
                 {
                     sKey = "";
+                    sData = "";
                 }
 
                 foreach (clsExtrusion objEx in objComp.Shape.Extrusions)
                 {
                     objEDMDStratum = this.GetStratumFromLayerNo(objEx.zMinLayer);
 
-                    if (objEDMDStratum.IsDielectric())
+                    if (objEDMDStratum == null || objEDMDStratum.IsDielectric())
                         continue;
 
                     if (objEx.ExtrudeType == clsExtrusion.enmExtrudeType.eFilledArea || objEx.ExtrudeType == clsExtrusion.enmExtrudeType.eCutOut)
@@ -310,7 +316,8 @@ namespace EDMD3X
                         }
 
 
-                        objEDMDStratum.ShapeElementObj.ShapeDescriptionTransformation = new EDMDTransformation(objEx.zMinLayer != 0, ConvertUnits(objComp.Xpos + objComp.Shape.Xpos + objComp.Shape.Extrusions[0].LineSegments[0].x1, UnitsEnum.Metric, units), ConvertUnits(objComp.Ypos + objComp.Shape.Ypos + objComp.Shape.Extrusions[0].LineSegments[0].y1, UnitsEnum.Metric, units));
+                        if (objEDMDStratum.ShapeElementObj is object)
+                            objEDMDStratum.ShapeElementObj.ShapeDescriptionTransformation = new EDMDTransformation(objEx.zMinLayer != 0, ConvertUnits(objComp.Xpos + objComp.Shape.Xpos + objComp.Shape.Extrusions[0].LineSegments[0].x1, UnitsEnum.Metric, units), ConvertUnits(objComp.Ypos + objComp.Shape.Ypos + objComp.Shape.Extrusions[0].LineSegments[0].y1, UnitsEnum.Metric, units));
 
                     }
                     else
@@ -353,7 +360,7 @@ namespace EDMD3X
                         objEDMDStratum.AddShapeElement(this, units, objTrace);
                     }
 
-                    if (objEDMDStratum.ShapeElementObj is object && objEDMDStratum.ShapeElementObj.DefiningShapeCurveSetObj is object)
+                    if (objEDMDStratum is object && objEDMDStratum.ShapeElementObj is object && objEDMDStratum.ShapeElementObj.DefiningShapeCurveSetObj is object)
                     {
                         UDTExtrusionToCurveSet(objEx, ref objEDMDStratum.ShapeElementObj.DefiningShapeCurveSetObj, units, angUnits, objTrace.Xpos, objTrace.Ypos, "TRACE_", false,false,objTrace.Name);
                     }
