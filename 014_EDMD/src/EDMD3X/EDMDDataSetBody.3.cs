@@ -35,8 +35,8 @@ namespace EDMD3X {
                                 if (trc.Shape.Extrusions[0].nLineSegments > 0) {
                                     // The option picks the matching rule. When it is set, every
                                     // segment end point is tested against a tolerance. Otherwise
-                                    // only the start of the first and last segments are compared
-                                    // after rounding.
+                                    // only the start of the first segment and the end of the last
+                                    // segment are compared after rounding.
                                     if (cwOPTDEF.clsOptions.Instance.UseNewIDX3Project) {
                                         // The tolerance applies to X and Y separately, so it
                                         // defines a square, not a circle. For example, a segment
@@ -63,16 +63,16 @@ namespace EDMD3X {
                                         // equal, but 1.00005 and 1.0 do not.
                                         if ((global::System.Math.Round(ln1.x1, 4) == global::System.Math.Round(via.Xpos, 4)) && (global::System.Math.Round(ln1.y1, 4) == global::System.Math.Round(via.Ypos, 4))) {
                                             trc.AddVia(via, false);
-                                            // This break leaves the trace loop, so no further
-                                            // trace on this layer is checked once one matches.
-                                            break;
+                                            // This moves on to the next trace, so the remaining
+                                            // traces on this layer are still checked.
+                                            continue;
                                         }
-                                        // The reference check keeps a single-segment trace from
-                                        // being tested twice. Only the start point (x1, y1) of the
-                                        // last segment is compared.
-                                        if ((ln1 != ln2) && (global::System.Math.Round(ln2.x1, 4) == global::System.Math.Round(via.Xpos, 4)) && (global::System.Math.Round(ln2.y1, 4) == global::System.Math.Round(via.Ypos, 4))) {
+                                        // Only the end point (x2, y2) of the last segment is
+                                        // compared; for a single-segment trace that is the end
+                                        // of its only segment.
+                                        if ((global::System.Math.Round(ln2.x2, 4) == global::System.Math.Round(via.Xpos, 4)) && (global::System.Math.Round(ln2.y2, 4) == global::System.Math.Round(via.Ypos, 4))) {
                                             trc.AddVia(via, false);
-                                            break;
+                                            continue;
                                         }
                                     }
                                 }
@@ -275,11 +275,12 @@ namespace EDMD3X {
                                                     ext.zMaxDef = cwUDTDEF.clsExtrusion.enmZdefinition.Z_DEFINITION_LAYER;
                                                     ext.zMinDef = cwUDTDEF.clsExtrusion.enmZdefinition.Z_DEFINITION_NEXT_LAYER;
                                                     // Every filled area goes on the first board. It is
-                                                    // added to its bottom layer only when it spans two
-                                                    // different layers.
+                                                    // added to its bottom layer, and also to its top
+                                                    // layer when they differ.
                                                     udtObj.Boards[0].AddExistingFilledArea(ref filledArea);
+                                                    udtObj.Layers[zMinLayer].AddExistingFilledArea(filledArea);
                                                     if (zMinLayer != zMaxLayer) {
-                                                        udtObj.Layers[zMinLayer].AddExistingFilledArea(filledArea);
+                                                        udtObj.Layers[zMaxLayer].AddExistingFilledArea(filledArea);
                                                     }
                                                 }
                                                 break;
@@ -677,7 +678,7 @@ namespace EDMD3X {
 
         /// <summary>
         /// Reorders the strata from bottom to top and rewrites their bounds so they stack one above
-        /// another. Bottom-surface strata come first, then a single dielectric, then the rest.
+        /// another. Bottom-surface strata come first, then the dielectrics, then the rest.
         /// Stratum5 and mStratums are both replaced.
         /// </summary>
         private void OrderAndMergeStratums() {
@@ -701,10 +702,11 @@ namespace EDMD3X {
             }
             // step1 order into bottom->top layers
             if (dieStratums != null) {
-                // Each pass picks a not-yet-placed stratum whose lower bound is at or below the
-                // running value. That running value only decreases, starting from 0.
+                // Each pass picks the not-yet-placed stratum with the lowest lower bound. The
+                // running value is reset at the start of every pass.
                 while (ordered.Count < dieStratums.Length) {
                     currentStratum = null;
+                    CurrentLowerBound = double.MaxValue;
                     foreach (EDMDStratum sObj in dieStratums) {
                         if (!ordered.Contains(sObj)) {
                             if (sObj.GetLowerBound() <= CurrentLowerBound) {
@@ -713,8 +715,6 @@ namespace EDMD3X {
                             }
                         }
                     }
-                    // If no stratum qualifies on a pass, null is added so the loop still ends.
-                    // Positive lower bounds after the first pick therefore leave null entries.
                     ordered.Add(currentStratum);
                 }
             }
@@ -725,6 +725,7 @@ namespace EDMD3X {
                 while (ordered.Count < otherStratums.Length) {
                     currentStratum = null;
                     currentStratum2 = null;
+                    CurrentLowerBound = double.MaxValue;
                     foreach (EDMDStratum sObj in otherStratums) {
                         if (!ordered.Contains(sObj)) {
                             // Among candidates, a bottom-surface stratum is preferred over others
@@ -768,21 +769,22 @@ namespace EDMD3X {
                     }
                 }
             }
-            // The dielectric is restacked only when there is exactly one. With several, none is
-            // added to the result.
-            if (dieStratums != null && dieStratums.Length == 1) {
-                EDMD.Common.AddItem(ref finalStratums, dieStratums[0], "LAYER_", true);
-                // The dielectric is shifted up by the gap, keeping its thickness. For example,
-                // with a board start of 0.035 and a dielectric from 0 to 1.6, it becomes 0.035 to
-                // 1.635.
-                lastUpperBound = nextBoardHeight - dieStratums[0].GetLowerBound();
-                dieStratums[0].SetLowerBound(nextBoardHeight);
-                if (dieStratums[0].GetUpperBound() == 0) {
-                    // A zero top is replaced by the board height before the shift.
-                    dieStratums[0].SetUpperBound(GetBoardHeight());
+            // Each dielectric is restacked in turn, starting on the running height.
+            if (dieStratums != null) {
+                foreach (EDMDStratum dObj in dieStratums) {
+                    EDMD.Common.AddItem(ref finalStratums, dObj, "LAYER_", true);
+                    // The dielectric is shifted up by the gap, keeping its thickness. For example,
+                    // with a board start of 0.035 and a dielectric from 0 to 1.6, it becomes 0.035 to
+                    // 1.635.
+                    lastUpperBound = nextBoardHeight - dObj.GetLowerBound();
+                    dObj.SetLowerBound(nextBoardHeight);
+                    if (dObj.GetUpperBound() == 0) {
+                        // A zero top is replaced by the board height before the shift.
+                        dObj.SetUpperBound(GetBoardHeight());
+                    }
+                    dObj.SetUpperBound(dObj.GetUpperBound() + lastUpperBound);
+                    nextBoardHeight = dObj.GetUpperBound();
                 }
-                dieStratums[0].SetUpperBound(dieStratums[0].GetUpperBound() + lastUpperBound);
-                nextBoardHeight = dieStratums[0].GetUpperBound();
             }
             if (otherStratums != null) {
                 foreach (EDMDStratum sObj in otherStratums) {
