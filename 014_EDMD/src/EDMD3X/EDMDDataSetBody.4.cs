@@ -59,8 +59,7 @@ namespace EDMD3X
 			            selectedCurveSet2d = st.ShapeElementObj.GetDefiningShapeCurveSet(CurveSet2ds());
   
 			            // Layers are keyed by lower bound. A later stratum with the same lower
-			            // bound adds its geometry to the current layer, which is the one created
-			            // most recently, not necessarily the one with that bound.
+			            // bound adds its geometry to the layer created for that bound.
 			            if (!iLowerBounds.Contains(st.GetLowerBound())) //New layer colour layer & board layer to add
 			            {
 				            layer = st.ToUDTLayer(layerCount, mUnits);
@@ -70,10 +69,11 @@ namespace EDMD3X
 
 				            layerCount += 1;
 			            }
+			            else
+			            {
+				            layer = udtObj.Layers[iLowerBounds.IndexOf(st.GetLowerBound())];
+			            }
 
-			            // If the first stratum has a shape but its lower bound is already in the
-			            // list, layer is still null and this line throws. The first stratum always
-			            // creates a layer because the list starts empty.
 			            if (layer.type == cwUDTDEF.clsLayer.layerType.LAYERTYPE_ROUTING)
 				            lastType = clsBaseComponent.ComponentType.TRACE;
 			            else
@@ -184,18 +184,18 @@ namespace EDMD3X
 							            //Needs to be done at the end - as curve segments to rotate
 							            if (comp.Shape.Rotation != 0)
 							            {
-								            // The rotation is negated in place on the shape. If
-								            // another extrusion of the same bottom-side component
-								            // reaches this point, the sign flips again.
+								            // The rotation is negated for a bottom-side component
+								            // without changing the value stored on the shape.
+								            var extrusionRotation = comp.Shape.Rotation;
 								            if (!comp.Shape.OnTop)
-									            comp.Shape.Rotation = -comp.Shape.Rotation;
+									            extrusionRotation = -extrusionRotation;
 
 								            // Rotation has to come after ShapeFromCompositeCurve
 								            // because it turns the segments just added. It is done
 								            // about the extrusion's own centre, which overwrites
 								            // any centre taken from an item instance.
 								            extrusion.GetCentre(ref centreX, ref centreY);
-								            extrusion.Rotate(comp.Shape.Rotation, centreX, centreY);
+								            extrusion.Rotate(extrusionRotation, centreX, centreY);
 							            }
 						            }
 
@@ -443,6 +443,7 @@ namespace EDMD3X
                             {
                                 double uBound, lBound;
                                 string type = "";
+                                bool upperBoundRead = false;
 
                                 uBound = lBound = 0;
 
@@ -458,6 +459,7 @@ namespace EDMD3X
                                         if (propertyName.Contains("upperbound"))
                                         {
                                             double.TryParse(node2.ChildNodes[1].InnerText, out uBound);
+                                            upperBoundRead = true;
                                         }
                                         else if (propertyName.Contains("lowerbound"))
                                         {
@@ -469,12 +471,12 @@ namespace EDMD3X
                                         }
                                         else if (propertyName.Contains("thickness"))
                                         {
-                                            // Thickness is stored into uBound, so a layer given
-                                            // only a thickness gets a height equal to that
-                                            // thickness above a lower bound of 0. If the thickness
-                                            // property comes after upperbound, it replaces the
-                                            // upper bound.
-                                            double.TryParse(node2.ChildNodes[1].InnerText, out uBound);
+                                            // Thickness is stored into uBound when no upper bound
+                                            // has been read, so a layer given only a thickness
+                                            // gets a height equal to that thickness above a lower
+                                            // bound of 0. An upper bound read earlier is kept.
+                                            if (!upperBoundRead)
+                                                double.TryParse(node2.ChildNodes[1].InnerText, out uBound);
                                         }
 
                                     }
@@ -635,11 +637,12 @@ namespace EDMD3X
                                     //Needs to be done at the end - as curve segments to rotate
                                     if (comp.Shape.Rotation != 0)
                                     {
+                                        var extrusionRotation = comp.Shape.Rotation;
                                         if (!comp.Shape.OnTop)
-                                            comp.Shape.Rotation = -comp.Shape.Rotation;
+                                            extrusionRotation = -extrusionRotation;
 
                                         extrusion.GetCentre(ref centreX, ref centreY);
-                                        extrusion.Rotate(comp.Shape.Rotation, centreX, centreY);
+                                        extrusion.Rotate(extrusionRotation, centreX, centreY);
                                     }
                                 }
 
@@ -749,19 +752,19 @@ namespace EDMD3X
                     }
                     diel.lowerBound = objECAD.Layers[i - 1].upperBound;
                     diel.upperBound = objECAD.Layers[i].lowerBound;
-                    diel.height = diel.upperBound - diel.lowerBound;
+                    diel.height = EDMDBase.ConvertUnits(diel.upperBound - diel.lowerBound, mUnits, EDMDBase.UnitsEnum.Metric);
                     diel.number = tempList.Count;
                     diel.name = "Layer " + (tempList.Count).ToString();
                     tempList.Add(diel);
                 }
                 // The current layer is rebuilt as a new object rather than reused, and its height
-                // comes from its bounds. Any other fields of the original layer, such as pads and
+                // is copied from the original layer. Any other fields of the original layer, such as pads and
                 // traces it holds, are not carried into the new layer.
                 cwUDTDEF.clsLayer tempLayer = new cwUDTDEF.clsLayer();
                 tempLayer.type = objECAD.Layers[i].type;
                 tempLayer.upperBound = objECAD.Layers[i].upperBound;
                 tempLayer.lowerBound = objECAD.Layers[i].lowerBound;
-                tempLayer.height = tempLayer.upperBound - tempLayer.lowerBound;
+                tempLayer.height = objECAD.Layers[i].height;
                 tempLayer.name = "Layer " + (tempList.Count).ToString();
                 tempLayer.number = tempList.Count;
                 tempList.Add(tempLayer);
@@ -774,18 +777,20 @@ namespace EDMD3X
             }
             objECAD.Layers = tempList.ToArray();
             objECAD.nLayers = tempList.Count;
-            // Every existing board extrusion is pinned to layer 0 and to that layer's bounds. Its
+            // Every existing board extrusion is pinned to the first dielectric layer (layer 0 if
+            // there is none) and to that layer's bounds. Its
             // earlier zMaxLayer and zMinLayer values are discarded.
             int numExtr = objECAD.Boards[0].Shape.Extrusions.Length;
+            int outlineLayer = Math.Max(0, Array.FindIndex(objECAD.Layers, lyr => lyr.type == clsLayer.layerType.LAYERTYPE_DIELECTRIC));
             for (int i = 0; i < numExtr; i++)
             {
                 objECAD.Boards[0].Shape.Extrusions[i].zMaxDef = clsExtrusion.enmZdefinition.ZDEF_LayerNo;
                 objECAD.Boards[0].Shape.Extrusions[i].zMinDef = clsExtrusion.enmZdefinition.ZDEF_LayerBase;
-                objECAD.Boards[0].Shape.Extrusions[i].zMaxLayer = 0;
-                objECAD.Boards[0].Shape.Extrusions[i].zMinLayer = 0;
-                objECAD.Boards[0].Shape.Extrusions[i].zMin = objECAD.Layers[0].lowerBound;
-                objECAD.Boards[0].Shape.Extrusions[i].zMax = objECAD.Layers[0].upperBound;
-                objECAD.Boards[0].Shape.Extrusions[i].Name = "Board_Outline_1";
+                objECAD.Boards[0].Shape.Extrusions[i].zMaxLayer = outlineLayer;
+                objECAD.Boards[0].Shape.Extrusions[i].zMinLayer = outlineLayer;
+                objECAD.Boards[0].Shape.Extrusions[i].zMin = objECAD.Layers[outlineLayer].lowerBound;
+                objECAD.Boards[0].Shape.Extrusions[i].zMax = objECAD.Layers[outlineLayer].upperBound;
+                objECAD.Boards[0].Shape.Extrusions[i].Name = "Board_Outline_" + (outlineLayer + 1).ToString();
             }
             bool firstLayer = true;
 
@@ -794,7 +799,7 @@ namespace EDMD3X
                 if (objECAD.Layers[i].type == clsLayer.layerType.LAYERTYPE_DIELECTRIC)
                 {
                     // The first dielectric is skipped because the extrusions already placed on
-                    // layer 0 stand for it.
+                    // it stand for it.
                     if (firstLayer)
                     {
                         firstLayer = false;
@@ -940,10 +945,10 @@ namespace EDMD3X
                     if (newPad.Name != "" && newPad.Name.Contains("PIN_NUMBER"))
                     {
                         // The pin id is the text 11 characters past the start of PIN_NUMBER with
-                        // quotes removed. The item instance name is the part before its last dot,
-                        // and with no dot, Substring throws.
+                        // quotes removed. The item instance name is the part before its last dot;
+                        // with no dot, no item instance is looked up.
                         newPad.AssPinID = newPad.Name.Substring(newPad.Name.IndexOf("PIN_NUMBER") + 11).Replace("\"", "");
-                        EDMDItemInstance item = GetItemInstanceByName(newPad.AssPinID.Substring(0, newPad.AssPinID.LastIndexOf(".")), Items());
+                        EDMDItemInstance item = newPad.AssPinID.LastIndexOf(".") < 0 ? null : GetItemInstanceByName(newPad.AssPinID.Substring(0, newPad.AssPinID.LastIndexOf(".")), Items());
 
                         if (item != null)
                         {
