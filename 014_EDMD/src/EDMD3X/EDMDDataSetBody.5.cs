@@ -74,8 +74,9 @@ namespace EDMD3X
                     // For example, PIN_NUMBER="U1.3" gives "U1.3".
                     p.AssPinID = p.Name.Substring(p.Name.IndexOf("PIN_NUMBER") + 11).Replace("\"", "");
                     // The part before the last dot is the instance name, so "U1.3" looks up "U1".
-                    // If the pin ID has no dot, LastIndexOf returns -1 and Substring throws.
-                    EDMDItemInstance inst = GetItemInstanceByName(p.AssPinID.Substring(0, p.AssPinID.LastIndexOf(".")), Items());
+                    // If the pin ID has no dot, no instance is looked up.
+                    int dotIdx = p.AssPinID.LastIndexOf(".");
+                    EDMDItemInstance inst = (dotIdx < 0) ? null : GetItemInstanceByName(p.AssPinID.Substring(0, dotIdx), Items());
                     if (inst != null)
                     {
                         p.Shape.Rotation = inst.GetRotation(AngularUnitsEnum.Degs);
@@ -576,9 +577,8 @@ namespace EDMD3X
         {
             string[] transIds = null;
             string propData = "";
-            if (changes != null)
+            if (changes != null && changes.AbstractChanges != null)
             {
-                // AbstractChanges is enumerated without a null check.
                 foreach (EDMDTransaction t in changes.AbstractChanges)
                 {
                     if (t.Change != null)
