@@ -187,7 +187,7 @@ namespace EDMD3X
                 
             }
 
-            if (item != null)
+            if (item != null && item.ItemInstance != null)
             {
                 // The found item is an instance. Its ItemInstance.Item names the definition item,
                 // and that definition owns the shape reference.
@@ -633,7 +633,7 @@ namespace EDMD3X
             j = 0;
             
             // How often are instances used?
-            foreach (EDMDItem itm in this.Item5)
+            foreach (EDMDItem itm in this.Item5 ?? new EDMDItem[0])
             {
                 if (itm.ItemInstance != null)
                 {
@@ -768,9 +768,9 @@ namespace EDMD3X
 
             if (this.PolyLine5 != null)
             {
-                // The filtering runs only when there are at least two entries. Otherwise pls stays
-                // null, and the list is set to null below whether or not the single entry matched.
-                if (this.PolyLine5.Length > 1)
+                // The filtering runs whenever there is at least one entry. Only the matching
+                // polyline is dropped from the list.
+                if (this.PolyLine5.Length > 0)
                 {
                     Array.Resize<EDMDPolyLine>(ref pls, this.PolyLine5.Length);
                     foreach (EDMDPolyLine p in this.PolyLine5) 
@@ -814,8 +814,8 @@ namespace EDMD3X
                 if (this.AssemblyComponent5 != null)
                 {
                     // Entries are matched by their ShapeElement id, so every assembly component
-                    // using the shape is removed. As elsewhere, a list of one entry becomes null.
-                    if (this.AssemblyComponent5.Length > 1)
+                    // using the shape is removed. Entries using another shape are kept.
+                    if (this.AssemblyComponent5.Length > 0)
                     {
                         Array.Resize<EDMDAssemblyComponent>(ref acs, this.AssemblyComponent5.Length);
                         foreach (EDMDAssemblyComponent ac in this.AssemblyComponent5)
@@ -850,7 +850,7 @@ namespace EDMD3X
             {
                 if (this.CartesianPoint5 != null)
                 {
-                    if (this.CartesianPoint5.Length > 1)
+                    if (this.CartesianPoint5.Length > 0)
                     {
                         Array.Resize<EDMDCartesianPoint>(ref pnts, this.CartesianPoint5.Length);
                         foreach (EDMDCartesianPoint pnt in this.CartesianPoint5)
@@ -881,7 +881,7 @@ namespace EDMD3X
 
             if (this.Arc != null)
             {
-                if (this.Arc.Length > 1)
+                if (this.Arc.Length > 0)
                 {
                     Array.Resize<EDMDAngleProperty>(ref angles, this.Arc.Length);
                     foreach (EDMDAngleProperty a in this.Arc)
@@ -916,7 +916,7 @@ namespace EDMD3X
 
             if (this.CircleCentre5 != null)
             {
-                if (this.CircleCentre5.Length > 1)
+                if (this.CircleCentre5.Length > 0)
                 {
                     // Matching is by reference. The centre point of the removed circle is deleted
                     // with it.
