@@ -635,7 +635,7 @@ namespace EDMD3X
                                         // geometry item once for each instance, so several
                                         // instances each append a HEIGHT property.
                                         geometryItem.SetProperties(component.PartNumber, component.Name, scope, version);
-                                        EDMD.Common.AddItem(ref geometryItem.UserProperty, new EDMDUserSimpleProperty10(false, false, new EDMDName(scope, "HEIGHT"), component.Height.ToString()), "", false);
+                                        EDMD.Common.AddItem(ref geometryItem.UserProperty, new EDMDUserSimpleProperty10(false, false, new EDMDName(scope, "HEIGHT"), ConvertUnits(component.Height, UnitsEnum.Metric, units).ToString()), "", false);
 
                                         item.ItemInstance = new EDMDItemInstance(
                                             geometryItem.id,
