@@ -68,7 +68,7 @@ namespace EDMD3X
             }
             else
             {
-                rs.SetValue(((Byte)status).ToString());
+                rs.SetValue(((Byte)revStatus).ToString());
             }           
 
             // A notdefined status leaves Accept unchanged; any other non-accepted status writes a
