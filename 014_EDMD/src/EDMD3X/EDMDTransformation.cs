@@ -230,13 +230,13 @@ namespace EDMD3X
         }
         public double CalculateX()
         {
-            // Throws when dx is null or any term fails to parse; both products use dx.
-            double x = Double.Parse(this.xx) * Double.Parse(this.dx.Value) + Double.Parse(this.xy) * Double.Parse(this.dx.Value);                        
+            // Throws when dx or dy is null or any term fails to parse.
+            double x = Double.Parse(this.xx) * Double.Parse(this.dx.Value) + Double.Parse(this.xy) * Double.Parse(this.dy.Value);                        
             return x;                
         }
         public double CalculateY()
         {
-            double y = Double.Parse(this.yx) * Double.Parse(this.dy.Value) + Double.Parse(this.yy) * Double.Parse(this.dy.Value);
+            double y = Double.Parse(this.yx) * Double.Parse(this.dx.Value) + Double.Parse(this.yy) * Double.Parse(this.dy.Value);
             return y;
         }       
         
