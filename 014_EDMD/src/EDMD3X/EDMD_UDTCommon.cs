@@ -4,6 +4,7 @@ using System.Xml.Serialization;
 using cwUDTDEF;
 using cwLanguage;
 using System.IO;
+using System.Globalization;
 
 namespace EDMD3X
 {
@@ -330,13 +331,13 @@ namespace EDMD3X
             EDMDUserProperty prop = GetPropertyByName("LOWERBOUND",UserProperty);
             if (prop == null)
             {
-                // The value is written with the current culture's ToString, and GetLowerBound
-                // reads it back with Double.Parse under the same culture.
-                prop = new EDMDUserSimpleProperty10(false, false, new EDMDName("ECADSYSTEM", "LOWERBOUND"), lBound.ToString());
+                // The value is written with the invariant culture's ToString, and GetLowerBound
+                // reads it back under the invariant culture, taking either decimal mark.
+                prop = new EDMDUserSimpleProperty10(false, false, new EDMDName("ECADSYSTEM", "LOWERBOUND"), lBound.ToString(CultureInfo.InvariantCulture));
                 EDMD.Common.AddItem<EDMDUserProperty>(ref this.UserProperty, prop);
                 return;
             }
-            prop.SetValue(lBound.ToString());
+            prop.SetValue(lBound.ToString(CultureInfo.InvariantCulture));
         }
 
         public void SetUpperBound(double uBound)
@@ -344,11 +345,11 @@ namespace EDMD3X
             EDMDUserProperty prop = GetPropertyByName("UPPERBOUND",UserProperty);
             if (prop == null)
             {
-                prop = new EDMDUserSimpleProperty10(false, false, new EDMDName("ECADSYSTEM", "UPPERBOUND"), uBound.ToString());
+                prop = new EDMDUserSimpleProperty10(false, false, new EDMDName("ECADSYSTEM", "UPPERBOUND"), uBound.ToString(CultureInfo.InvariantCulture));
                 EDMD.Common.AddItem<EDMDUserProperty>(ref this.UserProperty, prop);
                 return;
             }
-            prop.SetValue(uBound.ToString());
+            prop.SetValue(uBound.ToString(CultureInfo.InvariantCulture));
         }
 
         public double GetLowerBound()
@@ -357,7 +358,7 @@ namespace EDMD3X
             EDMDUserProperty prop = GetPropertyByName("LOWERBOUND",UserProperty);
             // Order of sources: the stored property first, then the bound of the shape's curve
             // set, then 0.0. Double.Parse throws if the stored text is not a number.
-            if (prop != null) return Double.Parse(prop.GetValue());
+            if (prop != null) return Double.Parse(prop.GetValue().Replace(',', '.'), CultureInfo.InvariantCulture);
             EDMDCurveSet2d cv = GetCurveSet();
             if (cv != null) return cv.GetLowerBound();
             return 0.0;
@@ -367,7 +368,7 @@ namespace EDMD3X
         {
             //prefer to get from the property
             EDMDUserProperty prop = GetPropertyByName("UPPERBOUND",UserProperty);
-            if (prop != null) return Double.Parse(prop.GetValue());
+            if (prop != null) return Double.Parse(prop.GetValue().Replace(',', '.'), CultureInfo.InvariantCulture);
             EDMDCurveSet2d cv = GetCurveSet();
             if (cv != null) return cv.GetUpperBound();
             return 0.0;
