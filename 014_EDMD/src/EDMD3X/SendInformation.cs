@@ -204,9 +204,8 @@ namespace EDMD3X
             catch (Exception ex)
             {
                 MessageBox.Show("Save error: " + ex.ToString());
+                return false;
             }
-            // The result is true even after an error. Failures reach the user only through the
-            // message box.
             return true;
         }
 
@@ -224,7 +223,7 @@ namespace EDMD3X
                 // xsi:type attribute makes the indexer return null here.
                 foreach (XmlNode xn in xnl)
                 {
-                    if (xn.Attributes["xsi:type"].Value == "property:EDMDUserAnyProperty")
+                    if (xn.Attributes["xsi:type"] != null && xn.Attributes["xsi:type"].Value == "property:EDMDUserAnyProperty")
                     {
                         al.Add(xn);
                     }
