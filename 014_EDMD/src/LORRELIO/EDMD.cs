@@ -256,12 +256,12 @@ namespace LORRELIO
             {
                 if (item.Identifier != null && item.Identifier.Number == assemItemNumber)
                 {
-                    if (item.Accept.Value == "true")
+                    if (item.Accept?.Value == "true")
                     {
                         retStatus = cwUDTDEF.clsInstance.RevisionStatus.COMPLIANT;
                         break;
                     }
-                    else if (item.Accept.Value == "false")
+                    else if (item.Accept?.Value == "false")
                     {
                         retStatus = cwUDTDEF.clsInstance.RevisionStatus.Rejected;
                         break;
@@ -404,7 +404,7 @@ namespace LORRELIO
             if(this.UserProperty != null) {
                 foreach (var prop in this.UserProperty)
                 {
-                    if (prop.Key.SystemScope != "")
+                    if (!string.IsNullOrEmpty(prop.Key.SystemScope))
                     {
                         return prop.Key.SystemScope.ToUpper().StartsWith("MCAD");
                     }
@@ -555,8 +555,8 @@ namespace LORRELIO
         }
 
         /// <summary>
-        /// A newly created status property stores revStatus, while an existing one is overwritten
-        /// with status. IN_PROCESS returns before Accept is set, so any earlier Accept value stays.
+        /// A newly created status property stores revStatus, and an existing one is overwritten
+        /// with revStatus too. IN_PROCESS returns before Accept is set, so any earlier Accept value stays.
         /// </summary>
         public void SetAccept(cwUDTDEF.clsInstance.RevisionStatus status, cwUDTDEF.clsRevision.RevisionStatus revStatus)
         {
@@ -569,7 +569,7 @@ namespace LORRELIO
             }
             else
             {
-                prop.SetValue(((byte)status).ToString());
+                prop.SetValue(((byte)revStatus).ToString());
             }
 
             if (status == cwUDTDEF.clsInstance.RevisionStatus.IN_PROCESS)
@@ -1089,12 +1089,12 @@ namespace LORRELIO
 
         public double CalculateX()
         {
-            return double.Parse(xx) * double.Parse(dx.Value) + double.Parse(xy) * double.Parse(dx.Value);
+            return double.Parse(xx) * double.Parse(dx.Value) + double.Parse(xy) * double.Parse(dy.Value);
         }
 
         public double CalculateY()
         {
-            return double.Parse(yx) * double.Parse(dy.Value) + double.Parse(yy) * double.Parse(dy.Value);
+            return double.Parse(yx) * double.Parse(dx.Value) + double.Parse(yy) * double.Parse(dy.Value);
         }
 
 
