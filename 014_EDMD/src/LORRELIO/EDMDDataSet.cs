@@ -139,7 +139,7 @@ namespace LORRELIO
                destDataSet.ProcessInstruction = sendChangesInstruction;
             }
          }
-         if (ProcessInstruction != null)
+         if (ProcessInstruction != null && sendChangesInstruction != null)
          {
             // The source change id is taken over only while the destination has no id of its own.
             if (sendChangesInstruction.id == "")
