@@ -63,7 +63,7 @@ namespace LORRELIO
                 }
                 // nExtrusions is tested before the array is null-checked. Zmin and Zmax stay at 0
                 // when no PROFILE extrusion was found.
-                if (geometry.Shape.nExtrusions > 0 && geometry.Shape.Extrusions != null) {
+                if (i < geometry.Shape.nExtrusions && geometry.Shape.Extrusions != null) {
                     EDMDShapeElement fse = UDTExtrusionToShape(geometry.Shape.Extrusions[i], units, angUnits, x, y, prefix, useCompositeCurves, true, GetInstanceType(geometry), out multiComponentInstance,
                         currentZmin, currentZmax, false);
                     shaperef = AddComponent(geometry, fse.id);
