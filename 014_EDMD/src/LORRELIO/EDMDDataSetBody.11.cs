@@ -70,7 +70,7 @@ namespace LORRELIO
             {
                 // The located item points to another item (its instance) through
                 // ItemInstance.Item. The shape is reached through that instance.
-                objItemInstance = GetItemById(objItem.ItemInstance.Item, Items());
+                objItemInstance = objItem.ItemInstance is object ? GetItemById(objItem.ItemInstance.Item, Items()) : null;
                 if (objItemInstance != null)
                 {
                     // The instance's Shape id is looked up as an assembly component, then keep-in,
@@ -284,13 +284,13 @@ namespace LORRELIO
                                 objPolyLine.Point = null;
 
                                 // Get polyline
-                                rtn += destBody.AddObject(objPolyLine.CopyTo("", copyReference), ref newId, !copyReference);
+                                rtn += destBody.AddObject(objPolyLine, ref newId, !copyReference);
                                 objShape.DefiningShape = newId;
                                 if (objPoints != null)
                                 {
                                     foreach (EDMDCartesianPoint objPoint in objPoints)
                                     {
-                                        rtn += destBody.AddObject(objPoint, ref newId, !copyReference);
+                                        rtn += destBody.AddObject(objPoint.CopyTo("", copyReference), ref newId, !copyReference);
                                         objPolyLine.AddPoint(newId);
                                     }
                                 }
@@ -424,7 +424,7 @@ namespace LORRELIO
             Hashtable ht = new Hashtable();
 
             // Counts are taken over all items, including those about to be removed.
-            foreach (EDMDItem i in Item5)
+            foreach (EDMDItem i in Item5 ?? new EDMDItem[0])
             {
                 if (i.ItemInstance is object)
                 {
@@ -541,8 +541,8 @@ namespace LORRELIO
         {
             EDMDPolyLine[] lines = null;
             int i = 0;
-            // Only arrays longer than one are filtered. Otherwise the array is set to null.
-            if (PolyLine5 != null && PolyLine5.Length > 1)
+            // Only non-empty arrays are filtered. Otherwise the array is set to null.
+            if (PolyLine5 != null && PolyLine5.Length > 0)
             {
                 Array.Resize(ref lines, PolyLine5.Length);
 
@@ -580,7 +580,7 @@ namespace LORRELIO
             int i = 0;
             if (shape != null)
             {
-                if (AssemblyComponent5 != null && AssemblyComponent5.Length > 1)
+                if (AssemblyComponent5 != null && AssemblyComponent5.Length > 0)
                 {
                     Array.Resize(ref cmps, AssemblyComponent5.Length);
 
@@ -610,7 +610,7 @@ namespace LORRELIO
 
             if (pointId != null)
             {
-                if (CartesianPoint5 != null && CartesianPoint5.Length > 1)
+                if (CartesianPoint5 != null && CartesianPoint5.Length > 0)
                 {
                     Array.Resize(ref cps, CartesianPoint5.Length);
 
@@ -637,7 +637,7 @@ namespace LORRELIO
         {
             EDMDAngleProperty[] angles = null;
             int i = 0;
-            if (Arc != null && Arc.Length > 1)
+            if (Arc != null && Arc.Length > 0)
             {
                 Array.Resize(ref angles, Arc.Length);
 
@@ -667,7 +667,7 @@ namespace LORRELIO
             EDMDCircleCenter[] circles = null;
             int i = 0;
 
-            if (CircleCentre5 != null && CircleCentre5.Length > 1)
+            if (CircleCentre5 != null && CircleCentre5.Length > 0)
             {
                 Array.Resize(ref circles, CircleCentre5.Length);
 
