@@ -647,6 +647,7 @@ namespace LORRELIO
                             }
                             else
                             {
+                                objChange = null;
                                 foreach (EDMDAbstractChange chan in (List<object>)objCompInst.compAssociatedChanges)
                                 {
                                     if (chan.HasIdentifier(brdItem.Identifier))
@@ -999,7 +1000,7 @@ namespace LORRELIO
                             }
                         }
                     }
-                        if (geometry.Type == clsBaseComponent.ComponentType.enComponent &&
+                        if (geometry.Type == clsBaseComponent.ComponentType.enComponent ||
                             geometry.Type == clsBaseComponent.ComponentType.enPackageCell)
                         {
                             break;
