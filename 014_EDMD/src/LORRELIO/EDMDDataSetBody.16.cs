@@ -475,7 +475,7 @@ namespace LORRELIO
                         keepout.Shape.Xpos = 0;
                         keepout.Shape.Ypos = 0;
                         }
-                        if(doit)
+                        if(doit && curves != null)
                         {
                             nKeepin++;
                             // The array grows by one slot per accepted area. It starts as null, so
