@@ -596,8 +596,11 @@ namespace LORRELIO
                     else
                     {
                         ext.SingleInstance = new clsInstance();
-                        // In this branch InstanceName is read without the null check used above.
-                        ext.Identifier = boardItem.ItemInstance.InstanceName.ObjectName;
+                        // The instance name may be missing here as well.
+                        if (boardItem.ItemInstance.InstanceName != null)
+                        {
+                            ext.Identifier = boardItem.ItemInstance.InstanceName.ObjectName;
+                        }
                         ext.SingleInstance.Changed = GetBoardCutoutStatus(ref boardItem);
                         ext.SingleInstance.EDMDAssemblyID = boardItem.Identifier.Number;
                     }
@@ -862,8 +865,8 @@ namespace LORRELIO
                     {
                         foreach (EDMDChange c in change.Change)
                         {
-                            // NewItem is dereferenced here without a null check.
-                            if (c.NewItem.Number == assemblyItem.Identifier.Number)
+                            // Changes without a new item are skipped.
+                            if ((c.NewItem != null) && (c.NewItem.Number == assemblyItem.Identifier.Number))
                             {
                                 if (c.DeletedInstanceName != null)
                                 {
