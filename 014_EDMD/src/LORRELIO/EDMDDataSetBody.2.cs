@@ -66,11 +66,11 @@ namespace LORRELIO
 				boardId = objRev.objECAD.Boards[0].ID;
 			
 			// For a change message the text after the last "::" is replaced by the current time.
-			// The +1 keeps a single ':' before the new stamp, so "SW::B::01/01/24 00:00:00"
-			// becomes "SW::B:" followed by the time. An id without "::" gives LastIndexOf -1, so
-			// the whole id is replaced by the time.
+			// The separator is kept before the new stamp, so "SW::B::01/01/24 00:00:00"
+			// becomes "SW::B::" followed by the time. An id without "::" keeps the whole id,
+			// followed by "::" and the time.
 			if (msgType == "Change")
-				boardId = boardId.Substring(0, boardId.LastIndexOf("::") + 1) + DateTime.Now.ToString("MM/dd/yy HH:mm:ss");
+				boardId = (boardId.LastIndexOf("::") >= 0 ? boardId.Substring(0, boardId.LastIndexOf("::") + 2) : boardId + "::") + DateTime.Now.ToString("MM/dd/yy HH:mm:ss");
 
 			// Create the id for the board and assign it to the UDT
 			EDMDMain.EDMDBoardInfo boardRev = new EDMDMain.EDMDBoardInfo(boardId);
@@ -467,6 +467,7 @@ namespace LORRELIO
 						// The hole is taken before the extrusions so that the feature created
 						// below knows whether a hole exists.
 						viaHole = via1.GetViaHole(true);
+						curve = null;
 						foreach (clsExtrusion extru1 in via1.Shape.Extrusions)
 						{
 							if(extru1.ExtrudeType==clsExtrusion.enmExtrudeType.Extrusion)
@@ -499,9 +500,8 @@ namespace LORRELIO
 						}
 
 						// The hole outline is appended to the curve set of the last feature. If no
-						// extrusion produced a feature, curve is still null from the start or
-						// holds a previous via's set.
-						if(viaHole!=null)
+						// extrusion of this via produced a feature, the hole is not written.
+						if((viaHole!=null)&&(curve!=null))
 						{
 							UDTExtrusionToCurveSet(viaHole.Shape.Extrusions[0],ref curve,
 								units,angUnits,
@@ -671,17 +671,16 @@ namespace LORRELIO
 						}
 						else
 						{
-							// shpId keeps its value from the previous component in this case.
 							key = "";
+							shpId = "";
 						}
 
 						foreach (clsExtrusion extru1 in comp1.Shape.Extrusions)
 						{
 							stratum = GetStratumFromLayerNo(extru1.zMinLayer);
 
-							// The stratum is used before the null test further down, so a layer
-							// without a stratum throws here.
-							if(stratum.IsDielectric())
+							// A layer without a stratum, or with a dielectric stratum, is skipped.
+							if((stratum==null)||stratum.IsDielectric())
 								continue;
 
 							if( (extru1.ExtrudeType == clsExtrusion.enmExtrudeType.Extrusion) ||
@@ -745,7 +744,8 @@ namespace LORRELIO
 								// The placement uses the first point of the first extrusion,
 								// converted from metric. It is mirrored when the extrusion does
 								// not start on layer 0.
-								stratum.ShapeElementObj.ShapeDescriptionTransformation = 
+								if(stratum.ShapeElementObj!=null)
+									stratum.ShapeElementObj.ShapeDescriptionTransformation = 
 									new EDMDTransformation(extru1.zMinLayer!=0,
 									EDMDBase.ConvertUnits(comp1.Xpos+comp1.Shape.Xpos+comp1.Shape.Extrusions[0].LineSegments[0].x1,UnitsEnum.Metric,units),
 									EDMDBase.ConvertUnits(comp1.Ypos+comp1.Shape.Ypos+comp1.Shape.Extrusions[0].LineSegments[0].y1,UnitsEnum.Metric,units),0,
@@ -786,9 +786,8 @@ namespace LORRELIO
 							if(stratum!=null)
 								stratum.AddShapeElement(this,units,trace1,true);
 							
-							// When the layer has no stratum, this check throws, because stratum is
-							// null.
-							if((stratum.ShapeElementObj!=null)&&
+							// When the layer has no stratum, the extrusion is skipped.
+							if((stratum!=null)&&(stratum.ShapeElementObj!=null)&&
 								(stratum.ShapeElementObj.DefiningShapeCurveSetObj!=null))
 							{
 								UDTExtrusionToCurveSet(extru1,ref stratum.ShapeElementObj.DefiningShapeCurveSetObj,units,angUnits,
