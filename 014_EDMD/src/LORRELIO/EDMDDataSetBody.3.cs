@@ -422,8 +422,8 @@ namespace LORRELIO
                                     // tested only once.
                                     if (firstSeg != lastSeg)
                                     {
-                                        if ((Math.Round(lastSeg.x1, 4) == Math.Round(via.Xpos, 4)) &&
-                                            (Math.Round(lastSeg.y1, 4) == Math.Round(via.Ypos, 4)))
+                                        if ((Math.Round(lastSeg.x2, 4) == Math.Round(via.Xpos, 4)) &&
+                                            (Math.Round(lastSeg.y2, 4) == Math.Round(via.Ypos, 4)))
                                         {
                                             trc.AddVia(via, false, 4);
                                             break;
@@ -998,8 +998,7 @@ namespace LORRELIO
                 ShapeFromCompositeCurves_New(ccs, padExtrusion, padXForm);
             }
 
-            // -1 means no layer bound lies within 0.0001. The upper index is guarded below, but
-            // the lower one is used directly as an array index.
+            // -1 means no layer bound lies within 0.0001. Both indices are guarded below.
             int originalLowerLayerIdx = -1;
             int originalUpperLayerIdx = -1;
             double lower = double.Parse(objCurveSet.LowerBound.Value);
@@ -1024,7 +1023,10 @@ namespace LORRELIO
                 }
             }
 
-            udtObj.Layers[originalLowerLayerIdx].AddExistingPad(pad);
+            if (-1 != originalLowerLayerIdx)
+            {
+                udtObj.Layers[originalLowerLayerIdx].AddExistingPad(pad);
+            }
 
             // A pad spanning two layers is added to both. An unmatched upper bound leaves it on
             // the lower layer only.
@@ -1033,7 +1035,7 @@ namespace LORRELIO
                 udtObj.Layers[originalUpperLayerIdx].AddExistingPad(pad);
             }
 
-            padExtrusion.zMin = udtObj.Layers[originalLowerLayerIdx].lowerBound;
+            padExtrusion.zMin = (-1 != originalLowerLayerIdx) ? udtObj.Layers[originalLowerLayerIdx].lowerBound : lower;
             if (-1 != originalUpperLayerIdx)
             {
                 padExtrusion.zMax = udtObj.Layers[originalUpperLayerIdx].upperBound;
