@@ -377,7 +377,7 @@ namespace LORRELIO
         /// </summary>
         private void OrderAndMergeStratums()
         {
-            // The result puts bottom coppers first, then the single dielectric, then the top
+            // The result puts bottom coppers first, then the dielectrics, then the top
             // coppers. Each group is shifted so that it sits directly on the one below.
             EDMDStratum[] diels = null;
             EDMDStratum[] coppers = null;
@@ -400,12 +400,12 @@ namespace LORRELIO
             // Order the Diels
             if (diels != null)
             {
-                // This is a selection pass: each round takes a not-yet-taken stratum whose lower
-                // bound is no greater than min, and lowers min to it. min is not reset between
-                // rounds.
+                // This is a selection pass: each round takes the not-yet-taken stratum with the
+                // lowest lower bound. min is reset at the start of every round.
                 while (objs.Count < diels.Length)
                 {
                     strat = null;
+                    min = double.MaxValue;
                     foreach (EDMDStratum stratum in diels)
                     {
                         if (!objs.Contains(stratum) && stratum.GetLowerBound() <= min)
@@ -431,6 +431,7 @@ namespace LORRELIO
                 {
                     strat = null;
                     stratOn = null;
+                    min = double.MaxValue;
                     foreach (EDMDStratum stratum in coppers)
                     {
                         if (!objs.Contains(stratum) && stratum.GetLowerBound() <= min)
@@ -479,32 +480,34 @@ namespace LORRELIO
                 }
 
             }
-            // The dielectric is merged into the stack only when there is exactly one. With several
-            // dielectrics, none are added to newstratum.
-            if (diels != null && diels.Length == 1)
+            // Each dielectric is merged into the stack in turn, starting on the layer below it.
+            if (diels != null)
             {
-                // With the new IDX3 project option, the dielectric keeps an unprefixed name.
-                // Otherwise it is given the "LAYER_" prefix like the coppers.
-                if (cwOPTDEF.clsOptions.Instance.UseNewIDX3Project)
+                foreach (EDMDStratum diel in diels)
                 {
-                    EDMD.Common.AddItem(ref newstratum, diels[0], "", true);
-                }
-                else
-                {
-                    EDMD.Common.AddItem(ref newstratum, diels[0], "LAYER_", true);
-                }
-                // The dielectric is moved up to start on the bottom copper and keeps its
-                // thickness. For example, 0 to 1.6 on a 0.035 copper becomes 0.035 to 1.635.
-                diff = botbond - diels[0].GetLowerBound();
-                diels[0].SetLowerBound(botbond);
+                    // With the new IDX3 project option, the dielectric keeps an unprefixed name.
+                    // Otherwise it is given the "LAYER_" prefix like the coppers.
+                    if (cwOPTDEF.clsOptions.Instance.UseNewIDX3Project)
+                    {
+                        EDMD.Common.AddItem(ref newstratum, diel, "", true);
+                    }
+                    else
+                    {
+                        EDMD.Common.AddItem(ref newstratum, diel, "LAYER_", true);
+                    }
+                    // The dielectric is moved up to start on the bottom copper and keeps its
+                    // thickness. For example, 0 to 1.6 on a 0.035 copper becomes 0.035 to 1.635.
+                    diff = botbond - diel.GetLowerBound();
+                    diel.SetLowerBound(botbond);
 
-                // A zero top means no thickness was given, so the board height is used before the
-                // shift.
-                if (diels[0].GetUpperBound() == 0)
-                    diels[0].SetUpperBound(GetBoardHeight());
+                    // A zero top means no thickness was given, so the board height is used before the
+                    // shift.
+                    if (diel.GetUpperBound() == 0)
+                        diel.SetUpperBound(GetBoardHeight());
 
-                diels[0].SetUpperBound(diels[0].GetUpperBound() + diff);
-                botbond = diels[0].GetUpperBound();
+                    diel.SetUpperBound(diel.GetUpperBound() + diff);
+                    botbond = diel.GetUpperBound();
+                }
             }
 
             if (coppers != null)
@@ -598,8 +601,8 @@ namespace LORRELIO
 
                         curveSet = stratum.ShapeElementObj.GetDefiningShapeCurveSet(CurveSet2ds());
                         // Strata that share a lower bound (matched by exact double equality) share
-                        // one layer. For these, udtLayer stays as the layer created for the
-                        // earlier stratum.
+                        // one layer. For these, udtLayer is the layer created for the earlier
+                        // stratum with that bound.
                         if (!usedLowerBoundValues.Contains(stratum.GetLowerBound()))
                         {
                             udtLayer = stratum.ToUDTLayer(iLayer, mUnits);
@@ -607,6 +610,10 @@ namespace LORRELIO
                             udtObj.Layers[iLayer] = udtLayer;
                             usedLowerBoundValues.Add(stratum.GetLowerBound());
                             iLayer++;
+                        }
+                        else
+                        {
+                            udtLayer = udtObj.Layers[usedLowerBoundValues.IndexOf(stratum.GetLowerBound())];
                         }
                         // Shapes on a dielectric layer are named as PCB regions, and those on
                         // other layers as PCB features.
@@ -919,8 +926,7 @@ namespace LORRELIO
                                         bool itemInstanceAttribIdCompare = false;
 
                                         // Only the first attribute whose name contains "id" is
-                                        // compared. The id match is a substring test, so one id
-                                        // that contains another can also match.
+                                        // compared. The id must match exactly.
                                         for (int i = 0; i < childNodeB.Attributes.Count; i++)     //check for all atrribIdd in nodelist
                                         {
                                             string attName_lower = childNodeB.Attributes[i].Name.ToLower();
@@ -930,7 +936,7 @@ namespace LORRELIO
                                             {
                                                 itemInstanceAttribID = true;
 
-                                                if (!attValue_lower.Contains(iteminstanceID))
+                                                if (attValue_lower != iteminstanceID)
                                                 {
                                                     break;
                                                 }
