@@ -260,6 +260,8 @@ namespace LORRELIO
                                         }
                                     }
 
+                                    if (cObj == null)
+                                        continue;
                                     int pLineSeg = 0;
                                     ShapeFromCompositeCurveforCopper(curve, extrusion, edmdStrm.ShapeElementObj.ShapeDescriptionTransformation, ref pLineSeg, -1);
                                     extrusion.zMaxDef = clsExtrusion.enmZdefinition.RELATIVE_TO_BOTTOM_SURFACE;
@@ -343,7 +345,7 @@ namespace LORRELIO
                                                 }
                                                 extruNo++;
                                                 if (isCutOut && extrusion.nLineSegments > 0)
-                                                    continue;
+                                                    break;
                                             }
                                         }
 
@@ -411,19 +413,19 @@ namespace LORRELIO
                             }
                             pCurve = null;
                         }
-                        if (isCutOutGeomInThisShape == false)
+                        if (isCutOutGeomInThisShape == false && cObj != null)
                         {
                             cObj.Shape.OnTop = edmdStrm.StratumSurfaceDesignation != StringEnum.GetStringValue(EDMDStratum.EDMDStratumSurfaceDesignationEnum.BottomSurface);
                         }
 
                         // Bottom-side objects have their rotation mirrored.
-                        if (cObj.Shape.Rotation != 0 && cObj.Shape.OnTop == false)
+                        if (cObj != null && cObj.Shape.Rotation != 0 && cObj.Shape.OnTop == false)
                         {
                             cObj.Shape.Rotation = -(cObj.Shape.Rotation);
                         }
 
                         trObj = edmdStrm.ShapeElementObj.ShapeDescriptionTransformation;
-                        if (trObj != null)
+                        if (trObj != null && extrusion != null)
                         {
                             double rot = trObj.GetRotation(AngularUnitsEnum.Degs);
                             if (0 != rot)
@@ -486,6 +488,7 @@ namespace LORRELIO
                     lyrsLst.Add(objECAD.Layers[i]);
             }
             objECAD.Layers = lyrsLst.ToArray();
+            objECAD.nLayers = objECAD.Layers.Length;
             // An exchange sort on lowerBound. Equal lower bounds keep no guaranteed order.
             for (int i = 0; i < objECAD.Layers.Length; i++)
             {
@@ -763,7 +766,7 @@ namespace LORRELIO
                     pad.AssPinID = pad.Name.Substring(pad.Name.IndexOf("PIN_NUMBER") + 11).Replace("\"", "");
 
                     #region GetCentreOfPinForSet(4200022)
-                    EDMDItemInstance itInstance = GetItemInstanceByName(pad.AssPinID.Substring(0, pad.AssPinID.LastIndexOf(".")), Items());
+                    EDMDItemInstance itInstance = pad.AssPinID.LastIndexOf(".") < 0 ? null : GetItemInstanceByName(pad.AssPinID.Substring(0, pad.AssPinID.LastIndexOf(".")), Items());
                     if (itInstance != null)
                     {
                         pad.Shape.Rotation = itInstance.GetRotation(AngularUnitsEnum.Degs);
