@@ -95,7 +95,7 @@ namespace LORRELIO
                     newObj.AssPinID = newObj.Name.Substring(newObj.Name.IndexOf("PIN_NUMBER") + 11).Replace("\"", "");
                     // The instance name is the part of the pin id before the last dot, so U1.3
                     // looks up instance U1. The id is expected to have the form instance.pin.
-                    EDMDItemInstance iInstance = GetItemInstanceByName(
+                    EDMDItemInstance iInstance = newObj.AssPinID.LastIndexOf(".") < 0 ? null : GetItemInstanceByName(
                         newObj.AssPinID.Substring(0, newObj.AssPinID.LastIndexOf(".")), Items());
 
                     // Rotation and centre are overwritten only when the instance is found.
@@ -807,7 +807,7 @@ namespace LORRELIO
             // Returns null when no transaction carries an id.
             string[] ret = null;
             string pValue = "";
-            if (changes != null)
+            if (changes != null && changes.AbstractChanges != null)
             {
                 foreach (EDMDTransaction trans in changes.AbstractChanges)
                 {
