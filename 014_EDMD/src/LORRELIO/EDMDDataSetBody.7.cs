@@ -39,12 +39,12 @@ namespace LORRELIO
             // A Response file whose name does not start with "MCAD_" never uses the new object
             // model. When the model already holds more than one revision, createPOResp is passed
             // to the revision lookup by id.
-            if ((string.Compare(msgType, "Response", true) == 0) && (fileName.StartsWith("MCAD_", StringComparison.InvariantCultureIgnoreCase) == false))
+            if ((string.Compare(msgType, "Response", true) == 0) && (Path.GetFileName(fileName).StartsWith("MCAD_", StringComparison.InvariantCultureIgnoreCase) == false))
             {
                 //Component change info from such a response is not handled by the new object model.
                 useNewObjectModel = false;
 
-                if (revs.nRevisions > 1)
+                if (revs != null && revs.nRevisions > 1)
                 {
                     createPOResp = true;
                 }
@@ -393,6 +393,10 @@ namespace LORRELIO
                     }
                 }
             }
+            if (rev == null)
+            {
+                return revs;
+            }
             //EDMD - b.4.3 Beta
             if (cwOPTDEF.clsOptions.Instance.UseNewIDX3Project)
             {
@@ -580,6 +584,10 @@ namespace LORRELIO
             {
                 foreach (clsKeepout kp in keepouts)
                 {
+                    if (kp == null)
+                    {
+                        continue;
+                    }
                     foreach (clsInstance i in kp.Instances)
                     {
                         // A keepout on top goes below an SMD top layer, one index down. A keepout
@@ -913,7 +921,7 @@ namespace LORRELIO
                                 foreach (EDMDChange c in t.Change)
                                 {
                                     //different parent assembly ID than the current item
-                                    if (string.Compare(c.NewItem.Number, ParentID, StringComparison.InvariantCultureIgnoreCase) == 0)
+                                    if (c.NewItem == null || string.Compare(c.NewItem.Number, ParentID, StringComparison.InvariantCultureIgnoreCase) == 0)
                                     {
                                         continue;
                                     }
