@@ -86,9 +86,9 @@ namespace LORRELIO
         {
             double conversionFactor2;
             int nEx;
-            // This is the number of inches in a metre. Dividing a metre value by it gives inches,
-            // so 1.6 becomes about 0.063.
-            conversionFactor2 = 39.370078740157;
+            // This is the number of millimetres in an inch. Dividing a millimetre value by it gives
+            // inches, so 1.6 becomes about 0.063.
+            conversionFactor2 = 25.4;
             if ( newRev.objECAD == null )
                 return;
             if ( newRev.objECAD.Boards == null )
@@ -114,11 +114,13 @@ namespace LORRELIO
                 nEx = newRev.objECAD.Boards[0].Shape.nExtrusions / newRev.objECAD.nLayers;
                 for ( int k = 0; k < newRev.objECAD.Boards[0].Shape.nExtrusions; k++ )
                 {
-                    newRev.objECAD.Boards[0].Shape.Extrusions[k].zMin /= conversionFactor2;
-                    newRev.objECAD.Boards[0].Shape.Extrusions[k].zMax /= conversionFactor2;
-                    // The loop's own k++ plus nEx moves k ahead by nEx + 1 each pass. With nEx = 2
-                    // only indices 0 and 3 of 8 are converted. Any change to the stride changes
-                    // which extrusions get scaled.
+                    for ( int m = k; m <= k + nEx && m < newRev.objECAD.Boards[0].Shape.nExtrusions; m++ )
+                    {
+                        newRev.objECAD.Boards[0].Shape.Extrusions[m].zMin /= conversionFactor2;
+                        newRev.objECAD.Boards[0].Shape.Extrusions[m].zMax /= conversionFactor2;
+                    }
+                    // The loop's own k++ plus nEx moves k ahead by nEx + 1 each pass. The inner
+                    // loop converts every index in that span, so all extrusions are scaled once.
                     k = k + nEx;
                 }
                 // Only traces, and below them pads, with OnTop set have their first extrusion
@@ -768,8 +770,8 @@ namespace LORRELIO
                     }
                 }
             }
-            // Whatever the sign, changeX is minus the absolute value of the first X. So first X =
-            // 5 gives -5, but first X = -5 also gives -5 and moves it to -10.
+            // Whatever the sign, changeX is minus the first X. So first X = 5 gives -5 and first
+            // X = -5 gives 5, moving the first point to the origin.
             if ( zeroPoints )
             {
                 if ( pts != null )
@@ -777,14 +779,14 @@ namespace LORRELIO
                     if ( double.Parse( pts[0].X.Value ) > 0 )
                         changeX = -double.Parse( pts[0].X.Value );
                     else
-                        changeX = double.Parse( pts[0].X.Value );
+                        changeX = -double.Parse( pts[0].X.Value );
                     if ( double.Parse( pts[0].Y.Value ) > 0 )
                         changeY = -double.Parse( pts[0].Y.Value );
                     else
-                        changeY = double.Parse( pts[0].Y.Value );
-                    // The points are shifted only when both changes are nonzero. A first point
-                    // with either coordinate at 0 leaves the whole list unshifted.
-                    if ( changeX != 0.0 && changeY != 0.0 )
+                        changeY = -double.Parse( pts[0].Y.Value );
+                    // The points are shifted when either change is nonzero. A first point
+                    // already at the origin leaves the whole list unshifted.
+                    if ( changeX != 0.0 || changeY != 0.0 )
                     {
                         for ( int i = 0; i < pts.Length; i++ )
                         {
