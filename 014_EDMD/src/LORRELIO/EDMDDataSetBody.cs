@@ -301,9 +301,10 @@ namespace LORRELIO
                     st.GetItemInstanceObj(bodyToMerge.Items());
                     oldID = st.id;
 
-                    // If the stratum has no technology, the lookup key is null and Hashtable
-                    // throws ArgumentNullException.
-                    st.StratumTechnology = (string)hsNewIDs[st.StratumTechnology];
+                    // A stratum without a technology keeps its null reference, since Hashtable
+                    // does not accept a null key.
+                    if (st.StratumTechnology != null)
+                        st.StratumTechnology = (string)hsNewIDs[st.StratumTechnology];
                     if (st.ShapeElement != null)
                     {
                         for (int i = 0; i < st.ShapeElement.Length; i++)
