@@ -154,6 +154,8 @@ namespace LORRELIO
 
         public void removeProperty(string name)
         {
+            if (UserProperty == null)
+                return;
             for (int i = 0; i < UserProperty.Length; i++)
             {
                 if (UserProperty[i].Name.getObjectName() == name)
