@@ -84,8 +84,8 @@ namespace LORRELIO {
                     } else {
                         continue;
                     }
-                    // instances keeps its value from the previous feature when no item matches
-                    // this shape, because it is declared outside the loop and not reset.
+                    // instances is cleared for each feature, so a shape with no item has none.
+                    instances = null;
                     itm = GetItemByShapeId(isf.id, Items());
                     if(itm!=null)
                     {
@@ -126,6 +126,7 @@ namespace LORRELIO {
                         // prevRevs, so responses require at least one prior revision with a board.
                         clsExtrusion[] newExtrusions = prevRevs.Revisions[prevRevs.nRevisions - 1].objECAD.Boards[0].Shape.Extrusions;
                         int number = prevRevs.Revisions[prevRevs.nRevisions - 1].objECAD.Boards[0].Shape.nExtrusions;
+                        bool matchedExtrusion = false;
                         for (int i = 0; i < number; i++)
                         {
                             // A match on Name is always accepted; a match on Identifier is
@@ -135,19 +136,19 @@ namespace LORRELIO {
                             {
                                 clsExtrusion tempExtrusion = newExtrusions[i].Copy();
                                 brd.Shape.AddExistingExtrusion(ref tempExtrusion);
+                                matchedExtrusion = true;
                                 break;
                             }
                         }
                         if(parentItem!=null)
                         {
-                            if (parentItem.Accept.Value.ToLower() == "true")
+                            if (matchedExtrusion && parentItem.Accept.Value.ToLower() == "true")
                             {
-                                // Relies on the matching extrusion having been appended above; if
-                                // no previous extrusion matched, this marks whatever extrusion is
-                                // last on the board.
+                                // The matching extrusion was appended above, so it is the last
+                                // on the board.
                                 brd.Shape.Extrusions[brd.Shape.nExtrusions - 1].SingleInstance.Status = clsInstance.RevisionStatus.eAccepted;
                             }
-                            else if (parentItem.Accept.Value.ToLower() == "false")
+                            else if (matchedExtrusion && parentItem.Accept.Value.ToLower() == "false")
                             {
                                 brd.Shape.Extrusions[brd.Shape.nExtrusions - 1].SingleInstance.Status = clsInstance.RevisionStatus.eRejected;
                                 hasRejections = true;
@@ -584,6 +585,7 @@ namespace LORRELIO {
                         clsExtrusion[] newExtrusions = prevRevs.Revisions[prevRevs.nRevisions - 1].objECAD.Boards[0].Shape.Extrusions;
                         int number = prevRevs.Revisions[prevRevs.nRevisions - 1].objECAD.Boards[0].Shape.nExtrusions;
                         bool sameBoardOutline = false;
+                        bool matchedExtrusion = false;
                         for (int i = 0; i < number; i++) {
                             if (id == newExtrusions[i].Name || id == newExtrusions[i].Identifier ) {
                                 clsExtrusion tempExtrusion = newExtrusions[i].Copy();
@@ -597,10 +599,11 @@ namespace LORRELIO {
                                                 sameBoardOutline = true;
                                                 break;
                                             }
-                                            // Resizing to one less drops the last array slot, not
-                                            // slot m; the count is reduced to match so
+                                            // Slot m is removed by shifting the later slots down
+                                            // and resizing to one less; the count is reduced to match so
                                             // AddExistingExtrusion below appends after the
                                             // shortened array.
+                                            Array.Copy(brd.Shape.Extrusions, m + 1, brd.Shape.Extrusions, m, brd.Shape.nExtrusions - m - 1);
                                             Array.Resize(ref brd.Shape.Extrusions, brd.Shape.nExtrusions - 1);
                                             brd.Shape.nExtrusions = brd.Shape.nExtrusions - 1;
                                         }
@@ -609,16 +612,16 @@ namespace LORRELIO {
                                     break;
                                 }
                                 brd.Shape.AddExistingExtrusion(ref tempExtrusion);
+                                matchedExtrusion = true;
                                 break;
                             }
                         }
                         if (!sameBoardOutline && parentItem != null) {
-                            if (parentItem.Accept.Value.ToLower() == "true") {
+                            if (matchedExtrusion && parentItem.Accept.Value.ToLower() == "true") {
                                 // The accept state is written to the last extrusion, which is the
-                                // one just appended only when a match was found in the previous
-                                // revision.
+                                // one just appended for the match in the previous revision.
                                 brd.Shape.Extrusions[brd.Shape.nExtrusions - 1].SingleInstance.Status = clsInstance.RevisionStatus.eAccepted;
-                            } else if (parentItem.Accept.Value.ToLower() == "false") {
+                            } else if (matchedExtrusion && parentItem.Accept.Value.ToLower() == "false") {
                                 brd.Shape.Extrusions[brd.Shape.nExtrusions - 1].SingleInstance.Status = clsInstance.RevisionStatus.eRejected;
                                 hasRejections = true;
                             }
@@ -768,8 +771,10 @@ namespace LORRELIO {
                 foreach (EDMDTransaction trans in mChanges.AbstractChanges) {
                     if (trans.Change != null) {
                         foreach (EDMDChange cha in trans.Change) {
-                            // The user property list is enumerated without a null check, so every
-                            // change is expected to carry one.
+                            // Changes without a user property list are skipped.
+                            if (cha.UserProperty == null) {
+                                continue;
+                            }
                             foreach (EDMDUserProperty userprop in cha.UserProperty) {
                                 if (userprop.Key.ObjectName.ToUpper().Contains("IDX_TRANSACTION_SUBTYPE2") && userprop.GetValue() == "IDX_OBJECT_HOLE" && cha.DeletedInstanceName!=null && cha.NewItem != null && cha.NewItem.Sequence>=1) {
                                     return true;
