@@ -115,7 +115,7 @@ namespace LORRELIO {
     
     /// <remarks/>
     [EDMDType("foundation", "EDMDUserSimpleProperty")]
-    public abstract class EDMDUserSimpleProperty5 : EDMDUserSimpleProperty {
+    public class EDMDUserSimpleProperty5 : EDMDUserSimpleProperty {
 
         public EDMDUserSimpleProperty5(bool isChanged, bool isNew, EDMDName key, string value) : base(isChanged, isNew, key, value)
         {
@@ -172,12 +172,13 @@ namespace LORRELIO {
             this.index = index;
             
             // With UseGMTDateFormat on, the date argument is ignored and replaced by the current
-            // local time in yyyy-MM-ddTHH:mm:ss form. The offset comes from the time zone display
-            // name as the six characters from the first '+' or '-', e.g. "+01:00". A name with
-            // neither sign gives "+00:00".
+            // local time in yyyy-MM-ddTHH:mm:ss form. The offset is the local UTC offset in effect
+            // at that time, as the six characters from the first '+' or '-', e.g. "+01:00". Text
+            // with neither sign gives "+00:00".
             if(cwOPTDEF.clsOptions.Instance.UseGMTDateFormat)
             {
-                String offset = TimeZoneInfo.FindSystemTimeZoneById(TimeZone.CurrentTimeZone.StandardName).DisplayName;
+                DateTimeOffset now = DateTimeOffset.Now;
+                String offset = now.ToString("zzz");
 
                 if(offset.Contains("+"))
                 {
@@ -192,7 +193,7 @@ namespace LORRELIO {
                     offset = "+00:00";
                 }
 
-                String idxDate = DateTime.Now.ToString("yyyy-MM-ddTHH:mm:ss") + offset;
+                String idxDate = now.ToString("yyyy-MM-ddTHH:mm:ss") + offset;
 
                 this.Date = idxDate;
             }
