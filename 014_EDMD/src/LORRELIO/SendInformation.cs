@@ -207,9 +207,10 @@ namespace LORRELIO
 			catch (Exception ex)
 			{
 				System.Windows.Forms.MessageBox.Show("Save error: " + ex.ToString());
+				return false;
 			}
 
-			// Returns true even after an error, which is only shown in a message box.
+			// Reached only when the save succeeded; an error is shown in a message box and gives false.
 			return true;
 		}
 
@@ -227,8 +228,8 @@ namespace LORRELIO
 				// Collect list of XML nodes to be deleted...
 				foreach(XmlNode n in upList)
 				{
-					// Throws if a UserProperty element has no xsi:type attribute.
-					if(n.Attributes["xsi:type"].Value == "property:EDMDUserAnyProperty")
+					// A UserProperty element without an xsi:type attribute is kept.
+					if(n.Attributes["xsi:type"] != null && n.Attributes["xsi:type"].Value == "property:EDMDUserAnyProperty")
 						delNodes.Add(n);
 				}
 			
