@@ -673,6 +673,7 @@ namespace LORRELIO
 				case "basic":
 					return UnitsEnum.Basic;
 				case "IDX_DESIGN_SUMMARY_UNITS_INCHES":
+				case "IDX_DESIGN_SUMMARY_UNITS_INCH":
 				case "INCHES":
 				case "inches":
 				case "IN":
@@ -683,6 +684,7 @@ namespace LORRELIO
 				case "mm":
 					return UnitsEnum.Metric;
 				case "IDX_DESIGN_SUMMARY_UNITS_MILS":
+				case "IDX_DESIGN_SUMMARY_UNITS_MIL":
 				case "MILS":
 				case "mils":
 				case "MIL":
