@@ -84,14 +84,23 @@ namespace EDMD
                         {
                             if (cwOPTDEF.clsOptions.Instance.UseGMTDateFormat)
                             {
-                                timeVal = GetDateTimeByNewMethod(tRec.Date);
-                                retVal = true;
+                                try
+                                {
+                                    timeVal = GetDateTimeByNewMethod(tRec.Date);
+                                    retVal = true;
+                                }
+                                catch
+                                {
+                                    retVal = DateTime.TryParseExact(tRec.Date, "ddd MMM dd HH:mm:ss yyyy", enCulture, DateTimeStyles.None, out timeVal);
+                                }
                             }
                             else
                             {
                                 try
                                 {
-                                    retVal = DateTime.TryParseExact(tRec.Date, "ddd MMM dd hh:mm:ss yyyy", enCulture, DateTimeStyles.None, out timeVal);
+                                    retVal = DateTime.TryParseExact(tRec.Date, "ddd MMM dd HH:mm:ss yyyy", enCulture, DateTimeStyles.None, out timeVal);
+                                    if (!retVal)
+                                        throw new FormatException();
                                 }
                                 catch
                                 {
@@ -111,7 +120,7 @@ namespace EDMD
                     }
                 }
             }
-            return retVal;
+            return hRec != null;
         }
 
         public string GetRefDes()
@@ -350,12 +359,12 @@ namespace EDMD
                 index = Date.LastIndexOf("+");
                 isPlusSign = true;
             }
-            else if (Date.Contains("-"))
+            else if (Date.LastIndexOf("-") > Date.IndexOf(':'))
             {
                 index = Date.LastIndexOf("-");
             }
-            sDate = Date.Substring(0, index);
-            sTZ = Date.Substring(index + 1);
+            sDate = index < 0 ? Date : Date.Substring(0, index);
+            sTZ = index < 0 ? "" : Date.Substring(index + 1);
             
             sDate = sDate.Replace('T', ' ');
             DateTime dt = DateTime.Now;
@@ -369,6 +378,7 @@ namespace EDMD
                 dt = DateTime.ParseExact(sDate, "yyyy-MM-dd H:mm:ss", System.Globalization.CultureInfo.CurrentCulture);
             }
             TimeSpan offset = TimeSpan.Zero;
+            if (index >= 0)
             try
             {
                 if (-1 != sTZ.IndexOf(':'))
@@ -419,7 +429,7 @@ namespace EDMD
                 index = histRecords.Length + 1;
             }
 
-            EDMDHistoryRecord newRec = new EDMDHistoryRecord(index, Environment.UserName, DateTime.Now.ToString(@"ddd MMM dd HH:mm:ss yyyy"), toolName, toolRevision,
+            EDMDHistoryRecord newRec = new EDMDHistoryRecord(index, Environment.UserName, DateTime.Now.ToString(@"ddd MMM dd HH:mm:ss yyyy", CultureInfo.InvariantCulture), toolName, toolRevision,
                                                    EDMDTransactionState.FromEnum(state));
 
             Common.AddItem<EDMDHistoryRecord>(ref histRecords, newRec, "", false);

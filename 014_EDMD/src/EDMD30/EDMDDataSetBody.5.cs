@@ -321,7 +321,7 @@ namespace EDMD30
 			// that carries the Shape reference.
 			if (eDMDItem != null)
 			{
-				itemById = GetItemById(eDMDItem.ItemInstance.Item, Items());
+				itemById = eDMDItem.ItemInstance != null ? GetItemById(eDMDItem.ItemInstance.Item, Items()) : null;
 				if (itemById != null)
 				{
 					eDMDItemShape = GetAssemblyComponentById(itemById.Shape);
@@ -503,14 +503,14 @@ namespace EDMD30
 							points = GetPoints(polyLine);
 							polyLine = (EDMDPolyLine)polyLine.CopyTo("", copyReference);
 							polyLine.Point = null;
-							num += destBody.AddObject(polyLine.CopyTo("", copyReference), ref newId, !copyReference);
+							num += destBody.AddObject(polyLine, ref newId, !copyReference);
 							eDMDShapeElement.DefiningShape = newId;
 							if (points != null)
 							{
 								EDMDCartesianPoint[] array5 = points;
 								foreach (EDMDCartesianPoint eDMDCartesianPoint3 in array5)
 								{
-									num += destBody.AddObject(eDMDCartesianPoint3, ref newId, !copyReference);
+									num += destBody.AddObject(eDMDCartesianPoint3.CopyTo("", copyReference), ref newId, !copyReference);
 									polyLine.AddPoint(newId);
 								}
 							}
@@ -688,7 +688,7 @@ namespace EDMD30
 			// Counts how many instances reference each definition id. The count covers all items,
 			// including the ones that are kept.
 			Hashtable hashtable = new Hashtable();
-			EDMDItem[] item = Item5;
+			EDMDItem[] item = Item5 ?? new EDMDItem[0];
 			foreach (EDMDItem eDMDItem in item)
 			{
 				if (eDMDItem.ItemInstance != null)
@@ -748,6 +748,10 @@ namespace EDMD30
 			EDMDCurveSet2d definingShape = GetDefiningShape(shape);
 			EDMDCurveSet2d[] array = null;
 			int num = 0;
+			if (CurveSet2d5 == null)
+			{
+				return;
+			}
 			Array.Resize(ref array, CurveSet2d5.Length);
 			EDMDCurveSet2d[] curveSet2d = CurveSet2d5;
 			foreach (EDMDCurveSet2d eDMDCurveSet2d in curveSet2d)
@@ -797,14 +801,13 @@ namespace EDMD30
 		}
 
 		/// <summary>
-		/// Removes pl, compared by reference, and the points it lists. The rebuild only runs with
-		/// more than one polyline. With one or none, PolyLine5 is set to null.
+		/// Removes pl, compared by reference, and the points it lists.
 		/// </summary>
 		public void DeletePolyline(EDMDPolyLine pl)
 		{
 			EDMDPolyLine[] array = null;
 			int num = 0;
-			if (PolyLine5 != null && PolyLine5.Length > 1)
+			if (PolyLine5 != null && PolyLine5.Length > 0)
 			{
 				Array.Resize(ref array, PolyLine5.Length);
 				EDMDPolyLine[] polyLine = PolyLine5;
@@ -831,8 +834,8 @@ namespace EDMD30
 		}
 
 		/// <summary>
-		/// Removes the assembly components whose ShapeElement is shape.id. With one component or
-		/// none, the collection is set to null. A null shape leaves it unchanged.
+		/// Removes the assembly components whose ShapeElement is shape.id. A null shape leaves it
+		/// unchanged.
 		/// </summary>
 		public void DeleteAssyComponent(EDMDShapeElement shape)
 		{
@@ -840,7 +843,7 @@ namespace EDMD30
 			int num = 0;
 			if (shape != null)
 			{
-				if (AssemblyComponent5 != null && AssemblyComponent5.Length > 1)
+				if (AssemblyComponent5 != null && AssemblyComponent5.Length > 0)
 				{
 					Array.Resize(ref array, AssemblyComponent5.Length);
 					EDMDAssemblyComponent[] assemblyComponent = AssemblyComponent5;
@@ -862,8 +865,7 @@ namespace EDMD30
 		}
 
 		/// <summary>
-		/// Removes points by id. With one point or none, CartesianPoint5 is set to null. A null id
-		/// leaves it unchanged.
+		/// Removes points by id. A null id leaves CartesianPoint5 unchanged.
 		/// </summary>
 		public void DeletePoint(string pointId)
 		{
@@ -871,7 +873,7 @@ namespace EDMD30
 			int num = 0;
 			if (pointId != null)
 			{
-				if (CartesianPoint5 != null && CartesianPoint5.Length > 1)
+				if (CartesianPoint5 != null && CartesianPoint5.Length > 0)
 				{
 					Array.Resize(ref array, CartesianPoint5.Length);
 					EDMDCartesianPoint[] cartesianPoint = CartesianPoint5;
@@ -893,14 +895,13 @@ namespace EDMD30
 		}
 
 		/// <summary>
-		/// Removes angle, compared by reference, along with its start and end points. With one arc
-		/// or none, Arc is set to null.
+		/// Removes angle, compared by reference, along with its start and end points.
 		/// </summary>
 		public void DeleteAngle(EDMDAngleProperty angle)
 		{
 			EDMDAngleProperty[] array = null;
 			int num = 0;
-			if (Arc != null && Arc.Length > 1)
+			if (Arc != null && Arc.Length > 0)
 			{
 				Array.Resize(ref array, Arc.Length);
 				EDMDAngleProperty[] arc = Arc;
@@ -921,14 +922,13 @@ namespace EDMD30
 		}
 
 		/// <summary>
-		/// Removes circle and its centre point. With one circle centre or none, CircleCentre5 is
-		/// set to null.
+		/// Removes circle and its centre point.
 		/// </summary>
 		public void DeleteCircle(EDMDCircleCenter circle)
 		{
 			EDMDCircleCenter[] array = null;
 			int num = 0;
-			if (CircleCentre5 != null && CircleCentre5.Length > 1)
+			if (CircleCentre5 != null && CircleCentre5.Length > 0)
 			{
 				Array.Resize(ref array, CircleCentre5.Length);
 				EDMDCircleCenter[] circleCentre = CircleCentre5;

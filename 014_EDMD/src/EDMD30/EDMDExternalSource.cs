@@ -56,7 +56,7 @@ namespace EDMD30
             {
                 foreach (EDMDUserProperty prop in UserProperty)
                 {
-                    if (prop.Key.SystemScope != "")
+                    if (!string.IsNullOrEmpty(prop.Key.SystemScope))
                     {
                         return (prop.Key.SystemScope.ToUpper().StartsWith("MCAD"));
                     }

@@ -84,14 +84,23 @@ namespace EDMD3X
                         {
                             if (cwOPTDEF.clsOptions.Instance.UseGMTDateFormat)
                             {
-                                timeVal = GetDateTimeByNewMethod(tRec.Date);
-                                retVal = true;
+                                try
+                                {
+                                    timeVal = GetDateTimeByNewMethod(tRec.Date);
+                                    retVal = true;
+                                }
+                                catch
+                                {
+                                    retVal = DateTime.TryParseExact(tRec.Date, "ddd MMM dd HH:mm:ss yyyy", enCulture, DateTimeStyles.None, out timeVal);
+                                }
                             }
                             else
                             {
                                 try
                                 {
-                                    retVal = DateTime.TryParseExact(tRec.Date, "ddd MMM dd hh:mm:ss yyyy", enCulture, DateTimeStyles.None, out timeVal);
+                                    retVal = DateTime.TryParseExact(tRec.Date, "ddd MMM dd HH:mm:ss yyyy", enCulture, DateTimeStyles.None, out timeVal);
+                                    if (!retVal)
+                                        throw new FormatException();
                                 }
                                 catch
                                 {
@@ -111,7 +120,7 @@ namespace EDMD3X
                     }
                 }
             }
-            return retVal;
+            return hRec != null;
         }
 
         public string GetRefDes()
@@ -350,12 +359,12 @@ namespace EDMD3X
                 index = Date.LastIndexOf("+");
                 isPlusSign = true;
             }
-            else if (Date.Contains("-"))
+            else if (Date.LastIndexOf("-") > Date.IndexOf(':'))
             {
                 index = Date.LastIndexOf("-");
             }
-            sDate = Date.Substring(0, index);
-            sTZ = Date.Substring(index + 1);
+            sDate = index < 0 ? Date : Date.Substring(0, index);
+            sTZ = index < 0 ? "" : Date.Substring(index + 1);
             
             sDate = sDate.Replace('T', ' ');
             DateTime dt = DateTime.Now;
@@ -369,6 +378,7 @@ namespace EDMD3X
                 dt = DateTime.ParseExact(sDate, "yyyy-MM-dd H:mm:ss", System.Globalization.CultureInfo.CurrentCulture);
             }
             TimeSpan offset = TimeSpan.Zero;
+            if (index >= 0)
             try
             {
                 if (-1 != sTZ.IndexOf(':'))
@@ -419,7 +429,7 @@ namespace EDMD3X
                 index = histRecords.Length + 1;
             }
 
-            EDMDHistoryRecord newRec = new EDMDHistoryRecord(index, Environment.UserName, DateTime.Now.ToString(@"ddd MMM dd HH:mm:ss yyyy"), toolName, toolRevision,
+            EDMDHistoryRecord newRec = new EDMDHistoryRecord(index, Environment.UserName, DateTime.Now.ToString(@"ddd MMM dd HH:mm:ss yyyy", CultureInfo.InvariantCulture), toolName, toolRevision,
                                                    EDMDTransactionState.FromEnum(state));
 
             EDMD.Common.AddItem<EDMDHistoryRecord>(ref histRecords, newRec, "", false);
@@ -629,14 +639,17 @@ namespace EDMD3X
             login = "";
             if(!string.IsNullOrEmpty(Name))
             {
-                items = Name.Split(@"::".ToCharArray());
+                items = Name.Split(new string[] { "::" }, StringSplitOptions.None);
                 if (items.Length == 1)
                 {   //Test if it is 2018 n  5/5/2017 * 3:28:28 PM
                     items = Name.Split(' ');
-                    if (items.Length >= 3)
+                    int n = items[items.Length - 1].Contains(":") ? 2 : 3;
+                    if (items.Length >= n)
                     {
-                        dValue = items[items.Length - 3] + " " + items[items.Length - 2] + " " + items[items.Length - 1];
-                        for (int i = 0; i < items.Length - 3; i++)
+                        dValue = items[items.Length - n];
+                        for (int k = items.Length - n + 1; k < items.Length; k++)
+                            dValue += " " + items[k];
+                        for (int i = 0; i < items.Length - n; i++)
                         {
                             if (!string.IsNullOrEmpty(login))
                                 login += " ";

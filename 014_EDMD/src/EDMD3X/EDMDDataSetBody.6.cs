@@ -142,7 +142,7 @@ namespace EDMD3X
 					        // The change set's timestamp is preferred. The file's time, or its
 					        // archive entry's, is used only when the set has none. If neither is
 					        // available, the stored date is left untouched.
-					        hasTimestamp = changes.GetTimeStamp(out dt);
+					        hasTimestamp = changes != null && changes.GetTimeStamp(out dt);
 
 					        if (!hasTimestamp && fileTime != default(DateTime))
 					        {
@@ -293,6 +293,9 @@ namespace EDMD3X
 					}
 				}
 			}
+
+			if (rev == null)
+			    return revs;
 			
 			// With the new project option, layers, traces, vias, pads and filled areas are built
 			// only for a baseline without changes. Change files keep their layers from elsewhere.
@@ -1038,22 +1041,22 @@ namespace EDMD3X
 				}
 			}
 
-			// The shift is the negative of the first point's positive coordinate. For example, a
-			// first point of (5, 3) shifts every point by (-5, -3), so the first point lands on
-			// (0, 0). No shift is applied unless both values are non-zero.
+			// The shift is the negative of the first point's coordinate. For example, a first
+			// point of (5, -3) shifts every point by (-5, 3), so the first point lands on (0, 0).
+			// No shift is applied when both values are zero.
 			if (zeroPoints && pts != null)
 			{
 				if (Double.Parse(pts[0].X.Value) > 0)
 					minX = -(Double.Parse(pts[0].X.Value));
 				else
-					minX = Double.Parse(pts[0].X.Value);
+					minX = -(Double.Parse(pts[0].X.Value));
 				
 				if (Double.Parse(pts[0].Y.Value) > 0)
 					minY = -(Double.Parse(pts[0].Y.Value));
 				else
-					minY = Double.Parse(pts[0].Y.Value);
+					minY = -(Double.Parse(pts[0].Y.Value));
 				
-				if (minX != 0 && minY != 0)
+				if (minX != 0 || minY != 0)
 				{
 					for (int i = 0; i < pts.Length; i++)
 					{

@@ -335,6 +335,11 @@ namespace EDMD3X
                 {
                     result = GetStratumByLowerBound(ext.zMin);                    
                 }
+                if (result == null)
+                {
+                    result = new EDMDStratum("BOARDSTM", shapeId, "DesignLayerStratum", "PrimarySurface");
+                    EDMD.Common.AddItem(ref Stratum5, result, "BOARDSTM", true);
+                }
 
                 // The shape id is appended only when the stratum does not already list it, so
                 // calling this twice with the same shape adds no duplicate.

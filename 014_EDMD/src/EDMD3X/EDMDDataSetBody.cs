@@ -262,7 +262,8 @@ namespace EDMD3X
                     id = thisStratum.id;
                     // The technology and shape references are rewritten before the object lookups
                     // below, so the lookups use the new ids.
-                    thisStratum.StratumTechnology = (string)originalIds[thisStratum.StratumTechnology];
+                    if (thisStratum.StratumTechnology != null)
+                        thisStratum.StratumTechnology = (string)originalIds[thisStratum.StratumTechnology];
                     if (thisStratum.ShapeElement != null)
                     {
                         for (int i = 0; i < thisStratum.ShapeElement.Length; i++)

@@ -833,7 +833,7 @@ namespace EDMD3X
         }
     }
     [EDMDType("foundation", "EDMDUserSimpleProperty")]
-    public abstract class EDMDUserSimpleProperty5 : EDMDUserSimpleProperty
+    public class EDMDUserSimpleProperty5 : EDMDUserSimpleProperty
     {
         public EDMDUserSimpleProperty5(bool isChanged, bool isNew, EDMDName key, string value) : base(isChanged, isNew, key, value)
         {

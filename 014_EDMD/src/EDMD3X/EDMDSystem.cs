@@ -93,7 +93,7 @@ namespace EDMD3X
                 {
                     // Only the first property with a non-empty scope decides the result; later
                     // properties are never checked.
-                    if (prop.Key.SystemScope != "")
+                    if (!string.IsNullOrEmpty(prop.Key.SystemScope))
                         return prop.Key.SystemScope.ToUpper().StartsWith("MCAD");
                 }
             }

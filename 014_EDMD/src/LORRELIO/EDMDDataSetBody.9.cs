@@ -142,6 +142,11 @@ namespace LORRELIO
                 {
                     newStratum = this.GetStratumByLowerBound(ext.zMin);
                 }
+                if (newStratum == null)
+                {
+                    newStratum = new EDMDStratum("BOARDSTM", shapeId, "DesignLayerStratum", "PrimarySurface");
+                    EDMD.Common.AddItem(ref this.Stratum5, newStratum, "BOARDSTM", true);
+                }
                 // check to see if this shape ID is already attached to the stratum
                 for (int i = 0; i < newStratum.ShapeElement.GetLength(0); ++i)
                 {
