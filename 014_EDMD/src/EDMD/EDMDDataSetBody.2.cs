@@ -63,7 +63,7 @@ namespace EDMD
                                     trace.AddVia(via, false, 4);
                                     break;
                                 }
-                                else if (lineSegment1!=lineSegment2 && Math.Round(lineSegment2.x2, 4) == Math.Round(via.Xpos, 4)
+                                else if (Math.Round(lineSegment2.x2, 4) == Math.Round(via.Xpos, 4)
                                     && Math.Round(lineSegment2.y2,4)==Math.Round(via.Ypos,4))
                                 {
                                     trace.AddVia(via, false, 4);

@@ -537,7 +537,7 @@ namespace EDMD
                                         rotAngle = inst.dLocation.Rotation;
                                     }
                                     geometryItem.SetProperties(component.PartNumber, component.Name, scope, version);
-                                    Common.AddItem(ref geometryItem.UserProperty, new EDMDUserSimpleProperty10(false, false, new EDMDName(scope, "HEIGHT"), component.Height.ToString()), "", false);
+                                    Common.AddItem(ref geometryItem.UserProperty, new EDMDUserSimpleProperty10(false, false, new EDMDName(scope, "HEIGHT"), EDMDBase.ConvertUnits(component.Height, EDMDBase.UnitsEnum.Metric, units).ToString()), "", false);
 
                                     assyItem.ItemInstance = new EDMDItemInstance(geometryItem.id, new EDMDName(scope, assyItem.Identifier.Number), 
                                         EDMDBase.ConvertUnits(inst.Xpos + xOffset, EDMDBase.UnitsEnum.Metric, units), 

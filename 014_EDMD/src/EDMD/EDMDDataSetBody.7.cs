@@ -567,10 +567,10 @@ namespace EDMD
             if (board != null)
             {
                 val = GetPropertyValueByName("THICKNESS", board.ItemInstance.UserProperty);
-                // Double.Parse uses the current culture and throws on text that is not a number.
-                // The value is returned in the file's own units, without conversion.
+                // Either decimal mark is read, whatever the current culture; text that is not a
+                // number throws. The value is returned in the file's own units, without conversion.
                 if (val != "")
-                    boardHeight = Double.Parse(val);
+                    boardHeight = Double.Parse(val.Replace(',', '.'), global::System.Globalization.CultureInfo.InvariantCulture);
             }
             return boardHeight;
         }

@@ -682,6 +682,7 @@ namespace EDMD
                     totalCount++;
                     key = "";
                     added = false;
+                    ArrayList compStrata = new ArrayList();
                     if (!udtComp.IsFilteredOut())
                     {
                         if (udtComp.Shape.Extrusions != null)
@@ -737,13 +738,14 @@ namespace EDMD
                                             added = true;
                                         }
 
-                                        // Just check the first object's extrusion have been found and added
-                                        if (strat != null && extrusion == udtComp.Shape.Extrusions[0])
+                                        // One shape element per stratum of the component
+                                        if (strat != null && !compStrata.Contains(strat))
                                         {
                                             // Passing true creates a new shape when no
                                             // identical-sized pad has been seen yet. Passing false
                                             // reuses the shape id found in padLookUp.
                                             strat.AddShapeElement(this, units, udtComp, (string.IsNullOrEmpty(shapeId)));
+                                            compStrata.Add(strat);
                                         }
 
                                         // If this stratum's defining shape is empty then exctract its points from the UDT.

@@ -1169,13 +1169,22 @@ namespace EDMD
                         if ( ex.GetType() == typeof(FormatException) )
                         {
                             // Only a FormatException triggers a retry, with the current culture
-                            // switched to the opposite decimal separator; for example, a file
-                            // written with ',' that fails under '.' is parsed again with ','. Any
-                            // other exception, or a second failure, skips this revision and the
-                            // loop continues with the next one.
+                            // switched to the opposite decimal separator and back before the next
+                            // file; for example, a file written with ',' that fails under '.' is
+                            // parsed again with ','. Any other exception reports this revision as
+                            // a bad file and the loop continues with the next one.
                             SetDecimalDelimiter(GetOtherDelimiter(decimalDelimiter));
-                            rev.ToUDT(rev.fileName, ref udts, ref errors);
+                            try
+                            {
+                                rev.ToUDT(rev.fileName, ref udts, ref errors);
+                            }
+                            finally
+                            {
+                                SetDecimalDelimiter(decimalDelimiter);
+                            }
                         }
+                        else
+                            Common.AddItem<clsImportError>(ref errors, clsImportError.GetBadEDMDFileError(rev.fileName, false));
                     }
 				}
                 

@@ -220,7 +220,7 @@ namespace EDMD3X
                         rootItemNumber = item.Identifier.Number;
                     }
 
-                    if (item.ItemInstance != null)
+                    if ((item.ItemInstance != null) && (item.Identifier != null))
                     {
                         if (item.ItemInstance.InstanceName != null)
                         {
@@ -323,7 +323,7 @@ namespace EDMD3X
             }
 
             //Allegro
-            if (this.Body != null)
+            if ((this.Body != null) && (this.Body.ExternalSources() != null))
             {
                 // Unrecognised unit strings fall through to the next source rather than returning.
                 foreach (EDMDExternalSource src in this.Body.ExternalSources())

@@ -213,6 +213,7 @@ namespace EDMD3X
                 j = j + 1;
                 sKey = "";
                 isPad = false;
+                ArrayList compStrata = new ArrayList();
 
                 if (objComp.IsFilteredOut())
                 {
@@ -279,9 +280,10 @@ namespace EDMD3X
                             isPad = true;
                         }
 
-                        if ((objEDMDStratum != null) && (objEx == objComp.Shape.Extrusions[0]))
+                        if ((objEDMDStratum != null) && !compStrata.Contains(objEDMDStratum))
                         {
                             objEDMDStratum.AddShapeElement(this, units, objComp, string.IsNullOrEmpty(sData));
+                            compStrata.Add(objEDMDStratum);
                         }
 
                         if (objEDMDStratum.ShapeElementObj is object)

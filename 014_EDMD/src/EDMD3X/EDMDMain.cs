@@ -1204,8 +1204,17 @@ namespace EDMD3X
                         if (typeof(FormatException) == ex.GetType())
                         {
                             SetDecimalDelimiter(GetOtherDelimiter(decimalDelimiter));
-                            idx.ToUDT(idx.fileName, ref curRev, ref errors);
+                            try
+                            {
+                                idx.ToUDT(idx.fileName, ref curRev, ref errors);
+                            }
+                            finally
+                            {
+                                SetDecimalDelimiter(decimalDelimiter);
+                            }
                         }
+                        else
+                            EDMD.Common.AddItem<clsImportError>(ref errors, cwUDTDEF.clsImportError.GetBadEDMDFileError(idx.fileName, false), "", false);
                     }
                 }
                 if (hasBaseline == false)

@@ -211,7 +211,7 @@ namespace LORRELIO
                   {
                      sDesign = item.Identifier.Number;
                   }
-                  if(item.ItemInstance!=null)
+                  if(item.ItemInstance!=null && item.Identifier!=null)
                   {
                      if(item.ItemInstance.InstanceName!=null)
                      {
@@ -315,9 +315,8 @@ namespace LORRELIO
          if( GetGlobalUnits( ref globalUnits ) )
             return globalUnits;
 
-         if (this.Body != null)
+         if (this.Body != null && this.Body.ExternalSources() != null)
          {
-            // Unlike GetBoardParamsFromAllegro, ExternalSources() is not checked for null here.
             foreach (EDMDExternalSource oExtSource in this.Body.ExternalSources())
             {
                oProperty = oExtSource.GetPropertyByName("IDX_DESIGN_UNITS", oExtSource.UserProperty);

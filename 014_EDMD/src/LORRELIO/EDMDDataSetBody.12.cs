@@ -664,7 +664,7 @@ namespace LORRELIO
                                     geomItem.SetProperties(component.PartNumber, component.Name, scope, version);
 
                                     EDMD.Common.AddItem(ref geomItem.UserProperty, new EDMDUserSimpleProperty10(false, false,
-                                        new EDMDName(scope, "HEIGHT"), component.Height.ToString()), "", false);
+                                        new EDMDName(scope, "HEIGHT"), ConvertUnits(component.Height, UnitsEnum.Metric, units).ToString()), "", false);
 
                                     
                                     // Position is the instance plus offset, converted from metric,

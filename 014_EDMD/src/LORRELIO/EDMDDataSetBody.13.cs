@@ -856,7 +856,7 @@ namespace LORRELIO
                                         }
                                         
                                         //negative heights to ECAD layers mess up the stackup.
-                                        brdItem.ItemInstance = EDMDItemInstance.GetDefaultBoardInstance(height,
+                                        brdItem.ItemInstance = EDMDItemInstance.GetDefaultBoardInstance(ConvertUnits(height, UnitsEnum.Metric, units),
                                                 bi, objItem.id, scope, version);
                                     } else {
                                         //negative heights to ECAD layers mess up the stackup.
@@ -912,7 +912,7 @@ namespace LORRELIO
                                     if (geometry.Type != clsBaseComponent.ComponentType.enComponent && geometry.Type != clsBaseComponent.ComponentType.enPackageCell)
                                     {
                                         objItem.SetProperties(component.PartNumber, component.Name, scope, version);
-                                        EDMD.Common.AddItem<EDMDUserProperty>(ref objItem.UserProperty, new EDMDUserSimpleProperty10(false, false, new EDMDName(scope, "HEIGHT"), component.Height.ToString()), "", false);
+                                        EDMD.Common.AddItem<EDMDUserProperty>(ref objItem.UserProperty, new EDMDUserSimpleProperty10(false, false, new EDMDName(scope, "HEIGHT"), ConvertUnits(component.Height, UnitsEnum.Metric, units).ToString()), "", false);
 
                                         brdItem.ItemInstance = new EDMDItemInstance(
                                             objItem.id,

@@ -240,12 +240,12 @@ namespace LORRELIO
                                                                 // other than true or false leaves the status copied
                                                                 // from the earlier revision, but revStatus is still
                                                                 // set.
-                                                                if (string.Compare(itm.Accept.Value, "true", true) == 0)
+                                                                if (string.Compare(itm.Accept?.Value, "true", true) == 0)
                                                                 {
                                                                     extru.SingleInstance.Status = clsInstance.RevisionStatus.stRevised;
                                                                 }
 
-                                                                else if (string.Compare(itm.Accept.Value, "false", true) == 0)
+                                                                else if (string.Compare(itm.Accept?.Value, "false", true) == 0)
                                                                 {
                                                                     extru.SingleInstance.Status = clsInstance.RevisionStatus.stRejected;
                                                                     this.hasRejections = true;
@@ -481,8 +481,8 @@ namespace LORRELIO
 
         /// <summary>
         /// Reads the board THICKNESS instance property in file units; returns 0 when the board item
-        /// or the property is missing. double.Parse uses the current culture and throws on text it
-        /// cannot parse.
+        /// or the property is missing. Either decimal mark is read, whatever the current culture;
+        /// other text that is not a number throws.
         /// </summary>
         public double GetBoardHeight()
         {
@@ -501,7 +501,7 @@ namespace LORRELIO
                 sHeight = this.GetPropertyValueByName("THICKNESS", boardItem.ItemInstance.UserProperty);
                 if (sHeight != "")
                 {
-                    dblHeight = double.Parse(sHeight);
+                    dblHeight = double.Parse(sHeight.Replace(',', '.'), global::System.Globalization.CultureInfo.InvariantCulture);
                 }
             }
             return dblHeight;

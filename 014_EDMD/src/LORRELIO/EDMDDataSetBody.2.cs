@@ -650,6 +650,7 @@ namespace LORRELIO
 
 					key = "";
 					usedPad = false;
+					ArrayList compStrata = new ArrayList();
 					if(comp1.Shape.Extrusions!=null)
 					{
 						// The envelope is shifted to the origin, so the key holds only the size.
@@ -701,10 +702,13 @@ namespace LORRELIO
 								if(comp1.Type == clsBaseComponent.ComponentType.CutOut)
 									usedPad = true;
 
-								// A shape element is added only for the first extrusion. It gets a
-								// new curve set only when no matching pad shape was found.
-								if((stratum!=null)&&(extru1==comp1.Shape.Extrusions[0]))
+								// A shape element is added once per stratum of the component. It gets
+								// a new curve set only when no matching pad shape was found.
+								if((stratum!=null)&&!compStrata.Contains(stratum))
+								{
 									stratum.AddShapeElement(this,units,comp1,string.IsNullOrEmpty(shpId));
+									compStrata.Add(stratum);
+								}
 								
 								// With a curve set the geometry is written. Without one, the shape
 								// points to the reused pad shape.

@@ -402,7 +402,8 @@ namespace LORRELIO
                                 }
                                 else
                                 {
-                                    // This path tests only the first and last segments.
+                                    // This path tests only the start of the first segment and the
+                                    // end of the last segment.
                                     // Coordinates are rounded to 4 places, so 1.00004 and 0.99996
                                     // both compare as 1.0000.
                                     firstSeg = trc.Shape.Extrusions[0].LineSegments[0];
@@ -412,22 +413,18 @@ namespace LORRELIO
                                         Math.Round(firstSeg.y1, 4) == Math.Round(via.Ypos, 4))
                                     {
                                         trc.AddVia(via, false, 4);
-                                        // Here the break leaves the trace loop, so on this path
-                                        // only the first matching trace on each layer gets the
-                                        // via.
-                                        break;
+                                        // This moves on to the next trace, so the remaining
+                                        // traces on this layer are still checked.
+                                        continue;
                                     }
 
-                                    // With a single segment, first and last are the same and are
-                                    // tested only once.
-                                    if (firstSeg != lastSeg)
+                                    // With a single segment, first and last are the same, and
+                                    // its end is tested here.
+                                    if ((Math.Round(lastSeg.x2, 4) == Math.Round(via.Xpos, 4)) &&
+                                        (Math.Round(lastSeg.y2, 4) == Math.Round(via.Ypos, 4)))
                                     {
-                                        if ((Math.Round(lastSeg.x2, 4) == Math.Round(via.Xpos, 4)) &&
-                                            (Math.Round(lastSeg.y2, 4) == Math.Round(via.Ypos, 4)))
-                                        {
-                                            trc.AddVia(via, false, 4);
-                                            break;
-                                        }
+                                        trc.AddVia(via, false, 4);
+                                        continue;
                                     }
                                 }
                             }

@@ -502,7 +502,7 @@ namespace LORRELIO
                             boardThickness -= geometry.parentobjECAD.Layers[geometry.parentobjECAD.Layers.Length - 1].height;
                         }
                     }
-                    asmCompItem.ItemInstance = EDMDItemInstance.GetDefaultBoardInstance(boardThickness, bi, subGeomItem.id, scope, this.version);
+                    asmCompItem.ItemInstance = EDMDItemInstance.GetDefaultBoardInstance(ConvertUnits(boardThickness, UnitsEnum.Metric, units), bi, subGeomItem.id, scope, this.version);
                     asmCompItem.ItemInstance.InstanceName.ObjectName = tExt.Name;
                     // The instance name and owner are stored back on the extrusion.
                     // AddChangedBoardItem reads Identifier and EDMDAssemblyID from there when it
@@ -675,7 +675,7 @@ namespace LORRELIO
                 }
                 else
                 {
-                    brdAssyItem.ItemInstance.UserProperty[0] = new EDMDUserSimpleProperty10(false, false, new EDMDName("MCADSYSTEM", "THICKNESS"), boardThickness.ToString());
+                    brdAssyItem.ItemInstance.UserProperty[0] = new EDMDUserSimpleProperty10(false, false, new EDMDName("MCADSYSTEM", "THICKNESS"), ConvertUnits(boardThickness, UnitsEnum.Metric, units).ToString());
                 }
 
                 extCount = extCount + 1;

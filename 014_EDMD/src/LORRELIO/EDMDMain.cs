@@ -1162,13 +1162,23 @@ namespace LORRELIO
                     }
                     catch (Exception ex)
                     {
-                        // Only a format error triggers a retry with the other delimiter; any
-                        // exception also turns off the reload status handling.
+                        // Only a format error triggers a retry with the other delimiter, which is
+                        // switched back before the next file; any other exception is reported as
+                        // a bad file. Any exception also turns off the reload status handling.
                         if (typeof(System.FormatException) == ex.GetType()) // if there's an error converting data types using invariant culture, try using another culture
                         {
                             SetDecimalDelimiter(GetOtherDelimiter(decimalDelimiter));
-                            rev.ToUDT(rev.fileName, ref retObj, ref errors);
+                            try
+                            {
+                                rev.ToUDT(rev.fileName, ref retObj, ref errors);
+                            }
+                            finally
+                            {
+                                SetDecimalDelimiter(decimalDelimiter);
+                            }
                         }
+                        else
+                            EDMD.Common.AddItem<cwUDTDEF.clsImportError>(ref errors, cwUDTDEF.clsImportError.GetBadEDMDFileError(rev.fileName, false));
                         ReloadIDX = false;
                     }
                 }

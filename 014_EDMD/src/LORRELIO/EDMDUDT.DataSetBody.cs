@@ -142,13 +142,13 @@ namespace LORRELIO {
                         }
                         if(parentItem!=null)
                         {
-                            if (matchedExtrusion && parentItem.Accept.Value.ToLower() == "true")
+                            if (matchedExtrusion && parentItem.Accept?.Value.ToLower() == "true")
                             {
                                 // The matching extrusion was appended above, so it is the last
                                 // on the board.
                                 brd.Shape.Extrusions[brd.Shape.nExtrusions - 1].SingleInstance.Status = clsInstance.RevisionStatus.eAccepted;
                             }
-                            else if (matchedExtrusion && parentItem.Accept.Value.ToLower() == "false")
+                            else if (matchedExtrusion && parentItem.Accept?.Value.ToLower() == "false")
                             {
                                 brd.Shape.Extrusions[brd.Shape.nExtrusions - 1].SingleInstance.Status = clsInstance.RevisionStatus.eRejected;
                                 hasRejections = true;
@@ -400,6 +400,7 @@ namespace LORRELIO {
                                     cutOut.Instances[0].Owner = GetUDTOwner(singleInst.InstanceName.SystemScope);
                                     cutOut.HoleOwner=(cwUDTDEF.clsHole.enmHoleOwner)(cutOut.Instances[0].Owner );
                                     
+                                    prevRevInst = null;
                                     // Without a previous revision every MCAD hole counts as
                                     // unchanged; otherwise it is deleted or added, and an added
                                     // hole is looked up in earlier revisions.
@@ -423,8 +424,8 @@ namespace LORRELIO {
                                         } else {
                                             cutOut.Instances[0].Changed = clsInstance.InstanceChanged.eUnknown;
                                         }
-                                        cutOut.Instances[0].dLocation.Xpos =prevRevInst.Xpos- ConvertUnits(dX, mUnits, UnitsEnum.Metric) ;
-                                        cutOut.Instances[0].dLocation.Ypos = prevRevInst.Ypos-ConvertUnits(dY, mUnits, UnitsEnum.Metric);
+                                        cutOut.Instances[0].dLocation.Xpos =prevRevInst.Xpos- dX ;
+                                        cutOut.Instances[0].dLocation.Ypos = prevRevInst.Ypos-dY;
                                     }
                                     cutOut.Instances[0].Xpos = dX;
                                     cutOut.Instances[0].Ypos = dY;
@@ -617,11 +618,11 @@ namespace LORRELIO {
                             }
                         }
                         if (!sameBoardOutline && parentItem != null) {
-                            if (matchedExtrusion && parentItem.Accept.Value.ToLower() == "true") {
+                            if (matchedExtrusion && parentItem.Accept?.Value.ToLower() == "true") {
                                 // The accept state is written to the last extrusion, which is the
                                 // one just appended for the match in the previous revision.
                                 brd.Shape.Extrusions[brd.Shape.nExtrusions - 1].SingleInstance.Status = clsInstance.RevisionStatus.eAccepted;
-                            } else if (matchedExtrusion && parentItem.Accept.Value.ToLower() == "false") {
+                            } else if (matchedExtrusion && parentItem.Accept?.Value.ToLower() == "false") {
                                 brd.Shape.Extrusions[brd.Shape.nExtrusions - 1].SingleInstance.Status = clsInstance.RevisionStatus.eRejected;
                                 hasRejections = true;
                             }
