@@ -187,6 +187,25 @@ namespace EDMD.Tests
         }
 
         [Fact]
+        public void Baseline20OpensBesideACustomizedLayerFileWithTwoCopperLayers()
+        {
+            string baseline = Save2x("BRD1.idx");
+            clsECADRevisions custom = Board(clsBaseComponent.ComponentType.Area, clsBaseComponent.ComponentType.Part);
+            custom.objECAD.Layers[0].type = clsLayer.layerType.CONDUCTIVE;
+            custom.objECAD.Layers[0].height = 1.6;
+            clsLayer top = custom.objECAD.AddLayer();
+            top.type = clsLayer.layerType.CONDUCTIVE;
+            top.height = 0.035;
+            string layers = Path.Combine(folder, "BRD1_layers.idx");
+            Assert.True(EDMDMain.FromUDT("BRD1", custom, -1, EDMDBase.UnitsEnum.Metric, EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM",
+                Namespaces.EDMDSchemaVersion.v20, ".", false).Save(layers, true, false, Namespaces.EDMDSchemaVersion.v20, ".", true));
+            File.WriteAllText(layers, File.ReadAllText(layers).Replace("</foundation:Header>", "<foundation:UserProperty xsi:type=\"property:EDMDUserSimpleProperty\"><property:Key>"
+                + "<foundation:ObjectName>IDX_FILE_TYPE</foundation:ObjectName></property:Key><property:Value>CUSTOMIZED_LAYER</property:Value></foundation:UserProperty></foundation:Header>"));
+
+            AssertPart(LoadedBoard(Load2x(baseline)));
+        }
+
+        [Fact]
         public void Baseline3xDialectsLoadBackTheBoardItsPartAndKeepout()
         {
             clsImportError[] errors = null;
@@ -457,6 +476,18 @@ namespace EDMD.Tests
         }
 
         [Fact]
+        public void AChangeDatedAfterNoonIsTheLatestInItsHistory()
+        {
+            var change = new EDMDChange();
+            change.UserProperty = new EDMDUserProperty[] { new EDMDUserAnyProperty(false, false, new EDMDName("MCADSYSTEM", "IDX_HISTORY"), new EDMDHistory(new[] {
+                new EDMDHistoryRecord(1, "jo", "Tue Mar 05 09:10:00 2024", "ECAD", "1", ""), new EDMDHistoryRecord(2, "jo", "Tue Mar 05 14:03:22 2024", "ECAD", "1", "") })) };
+
+            EDMDHistoryRecord latest;
+            Assert.True(change.GetLatestHistoryRecord(out latest));
+            Assert.Equal(2, latest.index);
+        }
+
+        [Fact]
         public void AnAcceptedOrRejectedPartIsWrittenAndReadBackWithThatAnswer()
         {
             var item = new EDMDItem();
@@ -484,6 +515,27 @@ namespace EDMD.Tests
             Assert.Equal(2, back.Revisions.Length);
             clsInstance after = back.Revisions[1].objECAD.Boards[0].Components.Single().Instances.Single();
             Assert.Equal(new[] { 30.0, 40.0 }, new[] { after.Xpos, after.Ypos });
+        }
+
+        [Fact]
+        public void A30ChangeFileKeepsTheBoardIdBeforeItsNewTimeStamp()
+        {
+            clsECADRevisions revs = Board(clsBaseComponent.ComponentType.enBoard, clsBaseComponent.ComponentType.enComponent);
+            string baseline = Path.Combine(folder, "BRD1.idx");
+            Assert.True(LORRELIO.EDMDMain.FromUDT("BRD1", revs, 0, LORRELIO.EDMDBase.UnitsEnum.Metric, LORRELIO.EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM",
+                LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", false, "New").Save(baseline, true, false, LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", true));
+            MoveR1InNextRevision(revs);
+            Assert.True(LORRELIO.EDMDMain.FromUDT("BRD1", revs, 1, LORRELIO.EDMDBase.UnitsEnum.Metric, LORRELIO.EDMDBase.AngularUnitsEnum.Degs, "MCADSYSTEM",
+                LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", false, "Change").Save(Path.Combine(folder, "BRD1_change.idx"), false, false, LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", true));
+
+            clsImportError[] errors = null;
+            clsECADRevisions current = null;
+            string lastChange = "";
+            clsECADRevisions back = LORRELIO.EDMDMain.ToUDTAll(baseline, ".", ref errors, LORRELIO.EDMDMain.Load(baseline, ".", ref errors, null), false, ref current, ref lastChange, true);
+            Assert.Equal(2, back.Revisions.Length);
+            string id = back.Revisions[1].objECAD.Boards[0].ID;
+            Assert.StartsWith("SW::BRD1::", id);
+            Assert.Equal(revs.Revisions[1].objECAD.Boards[0].ID, id);
         }
 
         [Fact]

@@ -137,4 +137,21 @@ public class UDTTreeTests
             Assert.Equal(new[] { 1, 3, 1 }, found);
         }
     }
+
+    [Fact]
+    public void FindInTheTreeSelectsTheFirstMatchFirst()
+    {
+        using (var tree = ShowDesign(MakeDesign()))
+        using (var find = new frmFind("CircuitWorks", tree.GetECADTreeView()))
+        {
+            find.Show();
+            var what = (ComboBox)find.Controls.Find("cbFindWhat", true)[0];
+            what.Text = "RES_0603";
+            typeof(ComboBox).GetMethod("OnTextUpdate", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                .Invoke(what, new object[] { System.EventArgs.Empty });
+            ((Button)find.Controls.Find("btnFind", true)[0]).PerformClick();
+
+            Assert.Equal("R1", tree.GetECADTreeView().SelectedNode.Nodes[0].Text);
+        }
+    }
 }
