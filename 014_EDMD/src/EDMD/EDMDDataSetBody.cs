@@ -165,7 +165,8 @@ namespace EDMD
                     strat.GetItemInstanceObj(bodyToMerge.Items());
                     newID = (strat.id);
                     // From here on, StratumTechnology holds this body's id for the technology.
-                    strat.StratumTechnology = (string)sourceDestLookup[strat.StratumTechnology];
+                    if (strat.StratumTechnology != null)
+                        strat.StratumTechnology = (string)sourceDestLookup[strat.StratumTechnology];
                     if (strat.ShapeElement != null)
                     {
                         for (int i = 0; i < strat.ShapeElement.Length; i++)
@@ -621,6 +622,7 @@ namespace EDMD
 
                         if (via.Shape.Extrusions != null)
                         {
+                            cs = null;
                             hole = via.GetViaHole(true);
                             foreach (uddt.clsExtrusion extrusion in via.Shape.Extrusions)
                             {
@@ -680,6 +682,7 @@ namespace EDMD
                     totalCount++;
                     key = "";
                     added = false;
+                    ArrayList compStrata = new ArrayList();
                     if (!udtComp.IsFilteredOut())
                     {
                         if (udtComp.Shape.Extrusions != null)
@@ -705,15 +708,14 @@ namespace EDMD
                                 { shapeId = ""; }
                             }
                             else
-                            { key = ""; }
+                            { key = ""; shapeId = ""; }
 
                             foreach (uddt.clsExtrusion extrusion in udtComp.Shape.Extrusions)
                             {
                                 strat = this.GetStratumFromLayerNo(extrusion.zMinLayer);
 
-                                // strat is not checked for null here. A layer number with no
-                                // matching "LAYER_n" stratum fails at this point.
-                                if (!strat.IsDielectric())
+                                // A layer number with no matching "LAYER_n" stratum is skipped.
+                                if (strat != null && !strat.IsDielectric())
                                 {
                                     if (extrusion.ExtrudeType == uddt.clsExtrusion.enmExtrudeType.Add_Material || extrusion.ExtrudeType == uddt.clsExtrusion.enmExtrudeType.Remove_Material)
                                     {
@@ -736,13 +738,14 @@ namespace EDMD
                                             added = true;
                                         }
 
-                                        // Just check the first object's extrusion have been found and added
-                                        if (strat != null && extrusion == udtComp.Shape.Extrusions[0])
+                                        // One shape element per stratum of the component
+                                        if (strat != null && !compStrata.Contains(strat))
                                         {
                                             // Passing true creates a new shape when no
                                             // identical-sized pad has been seen yet. Passing false
                                             // reuses the shape id found in padLookUp.
                                             strat.AddShapeElement(this, units, udtComp, (string.IsNullOrEmpty(shapeId)));
+                                            compStrata.Add(strat);
                                         }
 
                                         // If this stratum's defining shape is empty then exctract its points from the UDT.
@@ -781,6 +784,7 @@ namespace EDMD
                                         // offset plus the first point of the first extrusion,
                                         // converted from metric to the output units with no
                                         // rotation. The flag is true for any layer other than 0.
+                                        if (strat.ShapeElementObj != null)
                                         strat.ShapeElementObj.ShapeDescriptionTransformation = new EDMDTransformation(
                                                         (extrusion.zMinLayer != 0),
                                                         ConvertUnits(udtComp.Xpos + udtComp.Shape.Xpos + udtComp.Shape.Extrusions[0].LineSegments[0].x1, UnitsEnum.Metric, units),

@@ -402,7 +402,8 @@ namespace LORRELIO
                                 }
                                 else
                                 {
-                                    // This path tests only the first and last segments.
+                                    // This path tests only the start of the first segment and the
+                                    // end of the last segment.
                                     // Coordinates are rounded to 4 places, so 1.00004 and 0.99996
                                     // both compare as 1.0000.
                                     firstSeg = trc.Shape.Extrusions[0].LineSegments[0];
@@ -412,22 +413,18 @@ namespace LORRELIO
                                         Math.Round(firstSeg.y1, 4) == Math.Round(via.Ypos, 4))
                                     {
                                         trc.AddVia(via, false, 4);
-                                        // Here the break leaves the trace loop, so on this path
-                                        // only the first matching trace on each layer gets the
-                                        // via.
-                                        break;
+                                        // This moves on to the next trace, so the remaining
+                                        // traces on this layer are still checked.
+                                        continue;
                                     }
 
-                                    // With a single segment, first and last are the same and are
-                                    // tested only once.
-                                    if (firstSeg != lastSeg)
+                                    // With a single segment, first and last are the same, and
+                                    // its end is tested here.
+                                    if ((Math.Round(lastSeg.x2, 4) == Math.Round(via.Xpos, 4)) &&
+                                        (Math.Round(lastSeg.y2, 4) == Math.Round(via.Ypos, 4)))
                                     {
-                                        if ((Math.Round(lastSeg.x1, 4) == Math.Round(via.Xpos, 4)) &&
-                                            (Math.Round(lastSeg.y1, 4) == Math.Round(via.Ypos, 4)))
-                                        {
-                                            trc.AddVia(via, false, 4);
-                                            break;
-                                        }
+                                        trc.AddVia(via, false, 4);
+                                        continue;
                                     }
                                 }
                             }
@@ -998,8 +995,7 @@ namespace LORRELIO
                 ShapeFromCompositeCurves_New(ccs, padExtrusion, padXForm);
             }
 
-            // -1 means no layer bound lies within 0.0001. The upper index is guarded below, but
-            // the lower one is used directly as an array index.
+            // -1 means no layer bound lies within 0.0001. Both indices are guarded below.
             int originalLowerLayerIdx = -1;
             int originalUpperLayerIdx = -1;
             double lower = double.Parse(objCurveSet.LowerBound.Value);
@@ -1024,7 +1020,10 @@ namespace LORRELIO
                 }
             }
 
-            udtObj.Layers[originalLowerLayerIdx].AddExistingPad(pad);
+            if (-1 != originalLowerLayerIdx)
+            {
+                udtObj.Layers[originalLowerLayerIdx].AddExistingPad(pad);
+            }
 
             // A pad spanning two layers is added to both. An unmatched upper bound leaves it on
             // the lower layer only.
@@ -1033,7 +1032,7 @@ namespace LORRELIO
                 udtObj.Layers[originalUpperLayerIdx].AddExistingPad(pad);
             }
 
-            padExtrusion.zMin = udtObj.Layers[originalLowerLayerIdx].lowerBound;
+            padExtrusion.zMin = (-1 != originalLowerLayerIdx) ? udtObj.Layers[originalLowerLayerIdx].lowerBound : lower;
             if (-1 != originalUpperLayerIdx)
             {
                 padExtrusion.zMax = udtObj.Layers[originalUpperLayerIdx].upperBound;

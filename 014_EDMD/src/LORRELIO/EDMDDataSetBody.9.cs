@@ -142,6 +142,11 @@ namespace LORRELIO
                 {
                     newStratum = this.GetStratumByLowerBound(ext.zMin);
                 }
+                if (newStratum == null)
+                {
+                    newStratum = new EDMDStratum("BOARDSTM", shapeId, "DesignLayerStratum", "PrimarySurface");
+                    EDMD.Common.AddItem(ref this.Stratum5, newStratum, "BOARDSTM", true);
+                }
                 // check to see if this shape ID is already attached to the stratum
                 for (int i = 0; i < newStratum.ShapeElement.GetLength(0); ++i)
                 {
@@ -497,7 +502,7 @@ namespace LORRELIO
                             boardThickness -= geometry.parentobjECAD.Layers[geometry.parentobjECAD.Layers.Length - 1].height;
                         }
                     }
-                    asmCompItem.ItemInstance = EDMDItemInstance.GetDefaultBoardInstance(boardThickness, bi, subGeomItem.id, scope, this.version);
+                    asmCompItem.ItemInstance = EDMDItemInstance.GetDefaultBoardInstance(ConvertUnits(boardThickness, UnitsEnum.Metric, units), bi, subGeomItem.id, scope, this.version);
                     asmCompItem.ItemInstance.InstanceName.ObjectName = tExt.Name;
                     // The instance name and owner are stored back on the extrusion.
                     // AddChangedBoardItem reads Identifier and EDMDAssemblyID from there when it
@@ -670,7 +675,7 @@ namespace LORRELIO
                 }
                 else
                 {
-                    brdAssyItem.ItemInstance.UserProperty[0] = new EDMDUserSimpleProperty10(false, false, new EDMDName("MCADSYSTEM", "THICKNESS"), boardThickness.ToString());
+                    brdAssyItem.ItemInstance.UserProperty[0] = new EDMDUserSimpleProperty10(false, false, new EDMDName("MCADSYSTEM", "THICKNESS"), ConvertUnits(boardThickness, UnitsEnum.Metric, units).ToString());
                 }
 
                 extCount = extCount + 1;
