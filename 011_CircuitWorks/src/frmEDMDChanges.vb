@@ -765,7 +765,7 @@ Public Class frmEDMDChanges
                             counter = changes.Length
                         End If
                         Array.Resize(changes, counter + 1)
-                        changes(counter) = ECADChangeTag.LORRELIOhange
+                        changes(counter) = ECADChangeTag.EDMD3XChange
                         Array.Resize(tickedInstances, counter + 1)
                         tickedInstances(counter) = CType(nod.Tag, EDMDChangeTag).UDTChangeInstance
                     Else
@@ -967,7 +967,7 @@ Public Class frmEDMDChanges
     ''' </summary>
     Public Class EDMDChangeTag
         Public EDMDChange As EDMD.EDMDAbstractChange
-        Public LORRELIOhange As EDMD3X.EDMDAbstractChange
+        Public EDMD3XChange As EDMD3X.EDMDAbstractChange
         Public LORRELIOChange As LORRELIO.EDMDAbstractChange
         Public UDTChangeInstance As clsInstance
         Private IsResponse As Boolean
@@ -977,8 +977,8 @@ Public Class frmEDMDChanges
             Me.UDTChangeInstance = UDTChangeInstance
             Me.IsResponse = isResponse
         End Sub
-        Public Sub New(ByVal LORRELIOhange As EDMD3X.EDMDAbstractChange, ByVal UDTChangeInstance As clsInstance, ByVal isResponse As Boolean)
-            Me.LORRELIOhange = LORRELIOhange
+        Public Sub New(ByVal EDMD3XChange As EDMD3X.EDMDAbstractChange, ByVal UDTChangeInstance As clsInstance, ByVal isResponse As Boolean)
+            Me.EDMD3XChange = EDMD3XChange
             Me.UDTChangeInstance = UDTChangeInstance
             Me.IsResponse = isResponse
         End Sub
@@ -996,8 +996,8 @@ Public Class frmEDMDChanges
         Public Sub SetDescription(ByVal desc As String)
             If Not EDMDChange Is Nothing Then
                 EDMDChange.SetDescription(desc)
-            ElseIf Not LORRELIOhange Is Nothing Then
-                LORRELIOhange.SetDescription(desc)
+            ElseIf Not EDMD3XChange Is Nothing Then
+                EDMD3XChange.SetDescription(desc)
             ElseIf Not LORRELIOChange Is Nothing Then
                 LORRELIOChange.SetDescription(desc)
             End If
@@ -1018,8 +1018,8 @@ Public Class frmEDMDChanges
             Get
                 If Not EDMDChange Is Nothing Then
                     Return EDMDChange.Description
-                ElseIf Not LORRELIOhange Is Nothing Then
-                    Return LORRELIOhange.Description
+                ElseIf Not EDMD3XChange Is Nothing Then
+                    Return EDMD3XChange.Description
                 ElseIf Not LORRELIOChange Is Nothing Then
                     Return LORRELIOChange.Description
                 Else
