@@ -184,7 +184,7 @@ namespace LORRELIO
                     {
                         // One flag per transaction: after the first cutout is restored, the rest
                         // of the transaction's changes are skipped.
-                        bool TotaluruFound = false;
+                        bool cutoutFound = false;
                         foreach (EDMDChange change in transaction.Change)
                         {
                             foreach (EDMDUserProperty userProperty in change.UserProperty)
@@ -209,7 +209,7 @@ namespace LORRELIO
                                                 {
                                                     if (findExtru == extrusions[i].Identifier)
                                                     {
-                                                        TotaluruFound = true;
+                                                        cutoutFound = true;
                                                         cwUDTDEF.clsExtrusion extru = extrusions[i].Copy();
                                                         extru.SingleInstance.Changed = clsInstance.InstanceChanged.IS_DELETED;
                                                         extru.SingleInstance.Status = clsInstance.RevisionStatus.stAccepted;
@@ -225,7 +225,7 @@ namespace LORRELIO
                                                 {
                                                     if (findExtru == extrusions[i].Name || findExtru == extrusions[i].Identifier)
                                                     {
-                                                        TotaluruFound = true;
+                                                        cutoutFound = true;
 
                                                         cwUDTDEF.clsExtrusion extru = extrusions[i].Copy();
                                                         // Added before its status is set; the status set
@@ -260,23 +260,23 @@ namespace LORRELIO
                                                 }
                                             }
 
-                                            if (TotaluruFound)
+                                            if (cutoutFound)
                                             {
                                                 break; // out of the for loop
                                             }
                                         }
-                                        if (TotaluruFound)
+                                        if (cutoutFound)
                                         {
                                             break;
                                         }
                                     }
                                 }
-                                if (TotaluruFound)
+                                if (cutoutFound)
                                 {
                                     break;
                                 }
                             }
-                            if (TotaluruFound)
+                            if (cutoutFound)
                             {
                                 break;
                             }
