@@ -15,8 +15,8 @@ Partial Public Class clsSWFunc
         Dim swMath As SolidWorks.Interop.sldworks.MathUtility = objSWApp.GetMathUtility
         Dim p1 As SolidWorks.Interop.sldworks.MathPoint = swMath.CreatePoint(startPt)
         Dim p2 As SolidWorks.Interop.sldworks.MathPoint = swMath.CreatePoint(endPt)
-        Dim slced As SolidWorks.Interop.sldworks.MathVector = p2.Subtract(p1)
-        Dim seg As SolidWorks.Interop.sldworks.Curve = swModeler.CreateLine(startPt, slced.ArrayData)
+        Dim lineVector As SolidWorks.Interop.sldworks.MathVector = p2.Subtract(p1)
+        Dim seg As SolidWorks.Interop.sldworks.Curve = swModeler.CreateLine(startPt, lineVector.ArrayData)
         ' The sheet is the line swept along up, so up sets both the direction and the height of
         ' the face.
         Dim surf As SolidWorks.Interop.sldworks.Surface = swModeler.CreateSweptSurface(seg, up)
@@ -29,13 +29,13 @@ Partial Public Class clsSWFunc
         ' (0,0,0), end (1,0,0) and up (0,0,0.2) give corners (0,0,0), (1,0,0), (1,0,0.2) and
         ' (0,0,0.2).
         Dim edges(0 To 3) As SolidWorks.Interop.sldworks.Curve
-        edges(0) = swModeler.CreateLine(startPt, slced.ArrayData)
+        edges(0) = swModeler.CreateLine(startPt, lineVector.ArrayData)
         edges(0) = edges(0).CreateTrimmedCurve2(startPt(0), startPt(1), startPt(2),
                                                 endPt(0), endPt(1), endPt(2))
         edges(1) = swModeler.CreateLine(endPt, upvect.ArrayData)
         edges(1) = edges(1).CreateTrimmedCurve2(endPt(0), endPt(1), endPt(2),
                                                 p3(0), p3(1), p3(2))
-        edges(2) = swModeler.CreateLine(p3, slced.Scale(-1).ArrayData)
+        edges(2) = swModeler.CreateLine(p3, lineVector.Scale(-1).ArrayData)
         edges(2) = edges(2).CreateTrimmedCurve2(p3(0), p3(1), p3(2),
                                                 p4(0), p4(1), p4(2))
         edges(3) = swModeler.CreateLine(p4, upvect.Scale(-1).ArrayData)
