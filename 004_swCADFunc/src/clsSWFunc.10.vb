@@ -41,7 +41,7 @@ Partial Public Class clsSWFunc
         objSWModel = objSWApp.ActiveDoc
 
         Try
-            Dim muda As String
+            Dim tempFolder As String
             If File.Exists(tracesBMP) Then
                 ' Clears read-only and other attributes before the file is read or copied.
                 File.SetAttributes(tracesBMP, IO.FileAttributes.Normal)
@@ -50,18 +50,18 @@ Partial Public Class clsSWFunc
                 tracesPicAspectRatio = tracesPictureBox.Width / tracesPictureBox.Height
             Else
 
-                muda = IO.Path.GetTempPath
+                tempFolder = IO.Path.GetTempPath
 
                 ' When the bitmap is missing, a file with the same name in the temp folder is
                 ' copied over tracesBMP. With no separator, LastIndexOf returns -1 and the whole
                 ' string is used as the name.
                 Dim firstIndexToSlash = tracesBMP.LastIndexOf(IO.Path.DirectorySeparatorChar)
-                Dim muda2 = tracesBMP.Substring(firstIndexToSlash + 1)
-                muda2 = muda + muda2
+                Dim tempBitmapPath = tracesBMP.Substring(firstIndexToSlash + 1)
+                tempBitmapPath = tempFolder + tempBitmapPath
 
-                If File.Exists(muda2) Then
-                    File.SetAttributes(muda2, IO.FileAttributes.Normal)
-                    File.Copy(muda2, tracesBMP, True)
+                If File.Exists(tempBitmapPath) Then
+                    File.SetAttributes(tempBitmapPath, IO.FileAttributes.Normal)
+                    File.Copy(tempBitmapPath, tracesBMP, True)
 
                     tracesPictureBox = New Bitmap(tracesBMP)
                     tracesPicAspectRatio = tracesPictureBox.Width / tracesPictureBox.Height
