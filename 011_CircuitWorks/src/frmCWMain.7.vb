@@ -62,7 +62,7 @@ Partial Public Class frmCWMain
         Dim lProceed As Boolean = True
         Dim tmpFrm As frmCWChild = Nothing
         Dim isBoardImport As Boolean = False
-        Dim isParturImport As Boolean = False
+        Dim isFirstEDMDLoad As Boolean = False
         Dim EDMDFileFromAPI As String = ""
 
         clsSWFunc.Instance().GetSW3DExperienceState()
@@ -128,11 +128,11 @@ Partial Public Class frmCWMain
                         Msg.Close()
                     Case ".idx", ".xml", ".idz"
                         isBoardImport = True
-                        ' isParturImport is set only when the objRevisions field is still Nothing
+                        ' isFirstEDMDLoad is set only when the objRevisions field is still Nothing
                         ' before this load. It then keeps the last revision's path from being
                         ' overwritten and allows the EDMD copy at the end.
                         If IsNothing(objRevisions) Then
-                            isParturImport = True
+                            isFirstEDMDLoad = True
                         End If
                         Msg.Show()
                         Application.DoEvents()
@@ -241,7 +241,7 @@ Partial Public Class frmCWMain
             If ((objRevisions.SourceFormat <> clsECADRevisions.eSourceFormat.inputFiles) Or objRevisions.ECADFilePath = "") AndAlso objRevisions.SourceFormat <> 5 Then
                 If 1 = objRevisions.nRevisions Then
                     objRevisions.Revisions(0).ECADFilePath = strFileNameIn
-                ElseIf Not isParturImport Then
+                ElseIf Not isFirstEDMDLoad Then
                     objRevisions.Revisions(objRevisions.nRevisions - 1).ECADFilePath = strFileNameIn
                 End If
             End If
@@ -365,7 +365,7 @@ Partial Public Class frmCWMain
 
         ' This step runs whether or not the open succeeded. Copy errors are ignored and do not
         ' change the return value.
-        If isParturImport And Not String.IsNullOrEmpty(EDMDFileFromAPI) Then
+        If isFirstEDMDLoad And Not String.IsNullOrEmpty(EDMDFileFromAPI) Then
             Try
                 Dim lFileName = Path.GetFileName(EDMDFileFromAPI)
                 Dim lSharedPath = Path.Combine(clsOptions.Instance.EDMDSharedFolder, lFileName)
