@@ -196,7 +196,7 @@ Public Partial Class AssemblyEventHandler
     End Function
 
     Private Function objSWFeatMgrTab_ActivateNotify(ByRef View As Object) As Integer
-        '201905 CIR6892 Open Assy and part at same time very slow: tree built with temp directory
+        '201905 Open Assy and part at same time very slow: tree built with temp directory
         ActivateSWFeatureTree()
         objSWFeatMgrTab_ActivateNotify = 0
 
@@ -367,7 +367,7 @@ Public Partial Class AssemblyEventHandler
             objCWTree.RefreshTree("CO", True, True)
         End If
 
-        'Added 20200701 for CIR8190. These toolbar selection updates need to be processed if there is a selection (CIR6276)
+        'Added 20200701. These toolbar selection updates need to be processed if there is a selection
         If objRevisions.nSelectedItems > 0 Then
             Me.userAddin.ShowProperties(objRevisions, False)
         End If
@@ -505,7 +505,7 @@ Public Partial Class AssemblyEventHandler
 
         'Called from the SolidWorks tree or from CWTree
         Try
-            '201810 CIR-6602: CW-FM: After changing 1 instance to DNI, then add to selection set, some instance are missing
+            '201810 After changing 1 instance to DNI, then add to selection set, some instance are missing
             If NodeIn = "CO" Then
                 Dim sPartName As String
                 Dim sPartNumber As String

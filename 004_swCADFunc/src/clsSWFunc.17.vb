@@ -92,7 +92,7 @@ Partial Public Class clsSWFunc
                     CwAttr = CwAttr.GetNextFeature
                 Loop
             End If
-            'CODE ADDED TO FIX AN ISSUE WITH PREVIOUS CUSTOMER WITH VERSION ();26.1 CHECK FOR FEATURE NAME
+            'CHECK FOR FEATURE NAME
             If AttrFeatName = "CWX_data" Then
                 swAttDef = objSWApp.DefineAttribute("CWX_data")
                 swAttDef.AddParameter(AttRefDesName, swParamType_e.swParamTypeString, 0, Nothing)
