@@ -134,7 +134,6 @@ Public Class frmCWChild
    End Sub
 
    Public Sub ShowSplitTree()
-      'small fix for issue : 15281
       If SplitContainer2.Height > 50 Then
          SplitContainer2.Panel2Collapsed = False
          SplitContainer2.SplitterDistance = SplitContainer2.Height / 2
@@ -142,7 +141,6 @@ Public Class frmCWChild
    End Sub
 
    Public Sub HideSplitTree()
-      'small fix for issue : 15281
       If SplitContainer2.Height > 50 Then
          SplitContainer2.Panel2Collapsed = True
       End If

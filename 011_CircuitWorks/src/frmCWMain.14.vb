@@ -49,7 +49,7 @@ Partial Public Class frmCWMain
                         ' neither empty nor "Temp". In every other case the cache path from the
                         ' lookup is not used and the board keeps its current CADPath.
                         If (strPLMID <> "") And (strPLMID <> "Temp") Then
-                            'SWX-552 - Only download files if PLMID is valid for board - if PLMID of Board is empty or Temp, use local file stored in 3DX cache 
+                            'Only download files if PLMID is valid for board - if PLMID of Board is empty or Temp, use local file stored in cache
                             'Download the latest version of the file from the server
                             clsSWFunc.Instance.DownloadFileFromPlatform(strPLMID, strFilePath)
                             ' CADPath and the path table change only when the download call left a
@@ -107,7 +107,7 @@ Partial Public Class frmCWMain
                         objDatabase.GetCachePathForDocument(strDocName, strFilePath, False)
                         If clsOptions.Instance.SW3DExperienceState = eCWSW3DExperienceState.State3DX Then
                             If (strPLMID <> "") And (strPLMID <> "Temp") Then
-                                'SWX-552 - Only download files if PLMID is valid for board - if PLMID of Board is empty or Temp, use local file stored in 3DX cache 
+                                'Only download files if PLMID is valid for board - if PLMID of Board is empty or Temp, use local file stored in cache
                                 'Download the latest version of the file from the server
                                 clsSWFunc.Instance.DownloadFileFromPlatform(strPLMID, strFilePath)
                                 If strFilePath.Trim <> "" Then

@@ -21,9 +21,6 @@ Partial Public Class frmCWMain
 	''' This function is a crude implementation in absence of better solution
 	''' to handle syncing and on-demand CircuitWorks workflows with CollabUI. Temporary solution and will be discard once we have the ability to embed SourceSync build in CirctiWorks executable
 	''' </summary>
-	''' <remarks>
-	''' Fix made for salesforce issues 00374619,00375621 , 00375959 and 00344636 IR 2541215
-	''' </remarks>
 	Private Sub objCADInterface_ShowCollaborationUIInTaskPane()
 		' In VB, And and AndAlso share precedence and run left to right. The PLM id is therefore
 		' looked up only after the connector and platform state checks pass.
@@ -56,7 +53,7 @@ Partial Public Class frmCWMain
 	''' Called whenever there is a new remote action from PDM and even from the launch of WindchillCollabConnector UI
 	''' </summary>
 	''' <remarks>
-	''' Fix made for idea &quot;CircuitWorks integration with CollabUI&quot; and CASE-SF-00385615 IR 2651626
+	''' Fix made for idea &quot;integration with CollabUI&quot;
 	''' New implementation is done here to allow tab enable which would prevent the caching on UIWS behaviour
 	''' </remarks>
 	Private Sub UpdateCollaborationStatus() Handles obj3DExperiencePanel.UpdateECADTaskStatus
@@ -173,7 +170,7 @@ Partial Public Class frmCWMain
 				End If
 				frmSummary.UserCancelled = False
 
-				'Feature #2259 for CircuitWorks. IDXv3 - [Allow continuation of packages and change revisions after synchronization
+				'IDXv3 - [Allow continuation of packages and change revisions after synchronization
 				MarkLibraryComponents(objRevisions, True, True)
 				RefreshChildForms(True, True, "CO", False, False)
 
@@ -495,7 +492,7 @@ Partial Public Class frmCWMain
 		Dim objECADfromSW As New clsECADRevisions
 		Try
 			If objCADInterface.CurrentlyOpenDocument = False Then Return objECADfromSW
-			If objCADInterface.IsAssemblyViewOnly Then ' case 05571 - Check if assembly is set to view only (5.0):
+			If objCADInterface.IsAssemblyViewOnly Then ' Check if assembly is set to view only (5.0):
 				ShowMessage(clsLanguage.langStr(1387), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
 				Return objECADfromSW
 			End If

@@ -436,8 +436,8 @@ Partial Public Class frmCWMain
 
         If Not (success) Then
 
-            'dualccpp_013: BoardChanges may not be properly applied due to updated Revisions. Asks user to continue update when board changes may not be applied or stop the update.
-            'dualccpp_020-027: After we update Revision, Board will be selected to change, do not ask this message for mnuUpdate2.Tag = "SW"
+            'BoardChanges may not be properly applied due to updated Revisions. Asks user to continue update when board changes may not be applied or stop the update.
+            'After we update Revision, Board will be selected to change, do not ask this message for mnuUpdate2.Tag = "SW"
             If bool3dxChangesHandlInMulipleDoc Then
                 byDialogResult = DialogResult.Yes
             ElseIf boolHasMateReference = False Then

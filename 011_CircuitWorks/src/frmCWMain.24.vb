@@ -16,8 +16,8 @@ Partial Public Class frmCWMain
 
 #Region "Push Pull Form Events"
   Private Sub btnPush_Click(sender As Object, e As System.EventArgs) Handles btnPush.Click
-    Dim is3DEXPLoggedIn As Integer = swCADFunc.clsSWFunc.Instance().GetSW3DExperienceState()  '' SWX-1883
-    Dim PropertyTableName = swCADFunc.clsSWFunc.Instance().GetComponentTableName()  ' SWX-1883
+    Dim is3DEXPLoggedIn As Integer = swCADFunc.clsSWFunc.Instance().GetSW3DExperienceState()
+    Dim PropertyTableName = swCADFunc.clsSWFunc.Instance().GetComponentTableName()
 
     If (Not cwOPTDEF.clsOptions.Instance.IsSwXDotWorks And Not cwOPTDEF.clsOptions.Instance.Is3DEXPConnector) Or
         cwOPTDEF.clsOptions.Instance.SW3DExperienceState <> 1 Then
@@ -41,7 +41,7 @@ Partial Public Class frmCWMain
     ' child form, EDMDIDXFile stays empty.
     If files.Length = 0 Then
       If Not IsNothing(objChildForm) Then
-        EDMDIDXFile = objChildForm.SavePlatformProSTEPIDXFile  ' SWX-2005
+        EDMDIDXFile = objChildForm.SavePlatformProSTEPIDXFile
       End If
 
 
@@ -81,16 +81,15 @@ Partial Public Class frmCWMain
       'Once user hits Okay then take the previous settings on the form and complete the push
 
       ' test for Baseline
-      If files.Length = 0 Or files.Length = 1 Then ' SWX-2005
+      If files.Length = 0 Or files.Length = 1 Then
         iRevType = 1
 
         'check and remove any < > in the description. This code can be removed after a complete CW release.
-        If EDMDPushPull.DescriptionText.Contains("<") Or EDMDPushPull.DescriptionText.Contains(">") Then EDMDPushPull.DescriptionText = ""  ' 3DX-16
+        If EDMDPushPull.DescriptionText.Contains("<") Or EDMDPushPull.DescriptionText.Contains(">") Then EDMDPushPull.DescriptionText = ""
         AddHeaderCommentsToIDXFile(EDMDIDXFile, EDMDPushPull.DescriptionText)
         objRevisions.Revisions(0).EDMDChangeNote = EDMDPushPull.DescriptionText
 
         platformClient.CreateTaskAndUploadDeliverableFile(EDMDIDXFile, plmDocTitle, DocumentAttribute.MAIN, TaskSynopsis.COMMIT)
-        ' SWX-2005
         ' Since CircuitWorks does not support the distinguishation between Baseline and Increment, we're assuming the code here always operated on Baseline.
         If Not IsNothing(objRevisions) AndAlso objRevisions.SourceFormat = cwUDTDEF.clsECADRevisions.eSourceFormat.CircuitWorks Then
           objRevisions.SourceFormat = cwUDTDEF.clsECADRevisions.eSourceFormat.CircuitWorksBaseline
@@ -98,7 +97,7 @@ Partial Public Class frmCWMain
 
       ElseIf files.Length > 1 Then
         '// is increment,
-        '// --- if prev CollaboratorID exist good, if not fail SWX-1854
+        '// --- if prev CollaboratorID exist good, if not fail
         '// create a UpdateTask, state "create" and modify the CW role to the collaborator Id and attach the increment file. Note if this fails no idx file shoul dbe saved.
         Dim fName As String = EDMDIDXFile.ToLower
         ' fName is already lower case, so Contains is effectively case-insensitive. An
@@ -112,7 +111,7 @@ Partial Public Class frmCWMain
         ' When iRevType stays 0, nothing is uploaded and no result message is shown. The
         ' description is stored only if there is a single revision.
         SetEDMDPushPullDescription(EDMDPushPull, If(iRevType = 2, "Change", If(iRevType = 3, "Response", "")))
-        Dim pushTaskState As TaskState = TaskState.Create  ' SWX-2005
+        Dim pushTaskState As TaskState = TaskState.Create
         If iRevType = 2 Then
           platformClient.CreateTaskAndUploadDeliverableFile(EDMDIDXFile, plmDocTitle, DocumentAttribute.SECONDARY, TaskSynopsis.INCREMENT)
         ElseIf iRevType = 3 Then
@@ -202,9 +201,9 @@ Partial Public Class frmCWMain
 
   Private Sub btnRevertMCADChanges_Click(sender As Object, e As EventArgs) Handles btnRevertMCADChanges.Click
     Try
-      ' SWX-1884 If logged in and not JavaScript preview, make sure idx contains the latest 3DEXP metadata before we refresh the SW assembly
-      Dim is3DEXPLoggedIn As Integer = swCADFunc.clsSWFunc.Instance().GetSW3DExperienceState  ' SWX-1884 
-      Dim PropertyTableName = swCADFunc.clsSWFunc.Instance().GetComponentTableName()  ' SWX-1883
+      ' If logged in and not JavaScript preview, make sure idx contains the latest metadata before we refresh the assembly
+      Dim is3DEXPLoggedIn As Integer = swCADFunc.clsSWFunc.Instance().GetSW3DExperienceState
+      Dim PropertyTableName = swCADFunc.clsSWFunc.Instance().GetComponentTableName()
 
       Dim bUnDoCreatedTask = False ' does not apply for Snapshot (SW 2014)
       ' The platform undo is tried only when online. Offline, the local revert goes straight to
@@ -216,7 +215,7 @@ Partial Public Class frmCWMain
           Exit Sub
         End If
         fetchPlatformLoginInfo(False)
-        bUnDoCreatedTask = platformClient.UNDOCreatedTask  ' SWX-2196
+        bUnDoCreatedTask = platformClient.UNDOCreatedTask
         If Not bUnDoCreatedTask Then
           MessageBox.Show(clsLanguage.langStr(3020), clsOptions.Instance.AppName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
           Exit Sub
@@ -227,7 +226,7 @@ Partial Public Class frmCWMain
       Dim Response As DialogResult = MessageBox.Show(cwLanguage.clsLanguage.langStr(3021), Appname, MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation)
       If Response = Windows.Forms.DialogResult.No Then Exit Sub
 
-      If (bUnDoCreatedTask Or cwOPTDEF.clsOptions.Instance.SW3DExperienceState <> 1) Then  ' SWX-2196
+      If (bUnDoCreatedTask Or cwOPTDEF.clsOptions.Instance.SW3DExperienceState <> 1) Then
         ' Only a last revision owned by the client is reverted. It is deleted, and the assembly is
         ' rebuilt from revision 0.
         If objRevisions.Revisions(objRevisions.nRevisions - 1).Owner = cwUDTDEF.clsRevision.RevisionOwner.Client Then
@@ -275,8 +274,8 @@ Partial Public Class frmCWMain
 
 #Region "Pull requesting"
   Private Sub btnPull_Click(sender As Object, e As EventArgs) Handles btnPull.Click
-    Dim is3DEXPLoggedIn As Integer = swCADFunc.clsSWFunc.Instance().GetSW3DExperienceState()  '' SWX-1883
-    Dim PropertyTableName = swCADFunc.clsSWFunc.Instance().GetComponentTableName()  ' SWX-1883
+    Dim is3DEXPLoggedIn As Integer = swCADFunc.clsSWFunc.Instance().GetSW3DExperienceState()
+    Dim PropertyTableName = swCADFunc.clsSWFunc.Instance().GetComponentTableName()
 
     If (Not cwOPTDEF.clsOptions.Instance.IsSwXDotWorks And Not cwOPTDEF.clsOptions.Instance.Is3DEXPConnector) Or
         cwOPTDEF.clsOptions.Instance.SW3DExperienceState <> 1 Then
@@ -318,7 +317,7 @@ Partial Public Class frmCWMain
 #Region "CircuitWorks - Connection to 3D Experience Web Platform "
   Private Sub btnRefreshConnection_Click(sender As Object, e As EventArgs) Handles btnRefreshConnection.Click
     Dim is3DEXPLoggedIn As Integer = swCADFunc.clsSWFunc.Instance().GetSW3DExperienceState()
-    Dim PropertyTableName = swCADFunc.clsSWFunc.Instance().GetComponentTableName()  ' SWX-1883
+    Dim PropertyTableName = swCADFunc.clsSWFunc.Instance().GetComponentTableName()
 
     If (Not cwOPTDEF.clsOptions.Instance.IsSwXDotWorks And Not cwOPTDEF.clsOptions.Instance.Is3DEXPConnector) Or
        cwOPTDEF.clsOptions.Instance.SW3DExperienceState <> 1 Then
@@ -333,11 +332,11 @@ Partial Public Class frmCWMain
 #End Region
 
   Private Sub mnuUpdate1_Click(sender As Object, e As System.EventArgs) Handles mnuUpdate1.Click
-    UpdateSelected() ' 3DX-13 : Refactored some code that is being re-used
+    UpdateSelected() ' Refactored some code that is being re-used
   End Sub
 
 #Region "Update menu options"
-  ' 3DX-13 : Refactored some code that is being re-used
+  ' Refactored some code that is being re-used
   Private Sub UpdateSelected()
     Dim bAddedFeatureRows As Boolean = False
     Dim strSubItems() As String
@@ -387,7 +386,7 @@ Partial Public Class frmCWMain
           ListItemUpdate(objCompare.objResults, objFeatureRow)
           ProgressBarValue(nItemCount, nTotalCount)
           nItemCount += 1
-          ' 3DX-31: Added a sanity check becuase the action was canceled by the user or the update failed.
+          ' Added a sanity check becuase the action was canceled by the user or the update failed.
           If objRevisions.BuildStage <> cwUDTDEF.clsECADRevisions.eBuildStage.InitializatioinStarted Then
             Exit For
           End If
@@ -414,7 +413,7 @@ Partial Public Class frmCWMain
         lvResults.Columns(1).Width = 100
         ' The first two columns take 80 + 100 = 180 pixels, and 10 more are left as margin. For
         ' example, a 600-pixel list gives column 2 a width of 410.
-        tmpString = CStr(lvResults.Width - 190) ' 3DX-176 : Just the div by 3 is no longer valid since we show less columns.  We can make the changed column significantly wider.
+        tmpString = CStr(lvResults.Width - 190) ' Just the div by 3 is no longer valid since we show less columns.  We can make the changed column significantly wider.
         lvResults.Columns(2).Width = CInt(tmpString)
       End If
     End If
@@ -426,12 +425,12 @@ Partial Public Class frmCWMain
   End Sub
 
   Private Sub mnuUpdate2_Click(sender As Object, e As System.EventArgs) Handles mnuUpdate2.Click
-    UpdateAll() ' 3DX-13 : Refactored some code that is being re-used
+    UpdateAll() ' Refactored some code that is being re-used
   End Sub
 
-  ' 3DX-13 : Refactored some code that is being re-used
+  ' Refactored some code that is being re-used
   Private Function UpdateAll(Optional ByRef UserCancelled As Boolean = False) As Boolean
-    ' 3DX-21 - For code style purposes I'm changing 'rtn' to a more descriptive 'result'
+    ' For code style purposes I'm changing 'rtn' to a more descriptive 'result'
     Dim result As Boolean
     Dim bAddedFeatureRows As Boolean = False
     Dim strSubItems() As String
@@ -461,7 +460,7 @@ Partial Public Class frmCWMain
         End If
       ElseIf mnuUpdate2.Tag = "SW" Then
         If lvResults.Items.Count > 0 Then
-          objRevisions.BuildStage = cwUDTDEF.clsECADRevisions.eBuildStage.InitializatioinStarted ' 3DX-31: Added a sanity check becuase the action was canceled by the user or the update failed.
+          objRevisions.BuildStage = cwUDTDEF.clsECADRevisions.eBuildStage.InitializatioinStarted ' Added a sanity check becuase the action was canceled by the user or the update failed.
           ' On failure the list is kept and reported as cancelled, so the rows can still be
           ' retried.
           If UpdateAllComponents(objCompare.objResults) = True Then
@@ -483,7 +482,7 @@ Partial Public Class frmCWMain
         If bAddedFeatureRows Then
           lvResults.Columns(0).Width = 80
           lvResults.Columns(1).Width = 100
-          lvResults.Columns(2).Width = lvResults.Width - 190 ' 80 - 80 - 2: 3DX-176 : Just the div by 3 is no longer valid since we show less columns.  We can make the changed column significantly wider.
+          lvResults.Columns(2).Width = lvResults.Width - 190 ' 80 - 80 - 2: Just the div by 3 is no longer valid since we show less columns.  We can make the changed column significantly wider.
         End If
       End If
 

@@ -97,7 +97,7 @@ Partial Public Class frmCWMain
 
         ' A missing file stops the open without a message.
         If TmpRes = DialogResult.Cancel Or Not File.Exists(strFileNameIn) Then
-            'CW-4733: Issue in Opening the circuit works software through circuit studio
+            'Issue in Opening the software through circuit studio
             lProceed = False
         Else
             ' An empty file is rejected before any loader runs.
@@ -302,9 +302,9 @@ Partial Public Class frmCWMain
                     Dim lBottomBMP As String
                     ' Board name "lib/main.v2.emn" becomes "main.v2", giving "main.v2_top.bmp" and
                     ' "main.v2_bottom.bmp". A "/" prefix is stripped only when the name has a dot.
-                    Dim boardName = objRevisions.objECAD.Boards(0).Name 'Fix for CSW-24226
+                    Dim boardName = objRevisions.objECAD.Boards(0).Name
                     Dim ind As Integer = boardName.LastIndexOf(".", StringComparison.InvariantCultureIgnoreCase)
-                    If (ind <> -1) Then 'Fix for CSW-23313
+                    If (ind <> -1) Then
                         boardName = boardName.Substring(0, ind)
                         If (boardName.Contains("/")) Then
                             boardName = boardName.Substring(boardName.LastIndexOf("/") + 1)
@@ -313,7 +313,7 @@ Partial Public Class frmCWMain
 
                     Dim s = clsLocalOptions.Instance.ComponentPath
                     Dim indc As Integer = s.LastIndexOf("Components", StringComparison.InvariantCultureIgnoreCase)
-                    If (indc <> -1) Then 'Fix for CSW-23313
+                    If (indc <> -1) Then
                         s = s.Substring(0, indc)
                     End If
 
@@ -417,7 +417,7 @@ Partial Public Class frmCWMain
         If Me.MdiChildren Is Nothing = False Then
             For i = 0 To Me.MdiChildren.Length - 1
                 With CType(Me.MdiChildren(i), frmCWChild)
-                    If .GetobjRevisions() Is Nothing = False Then 'Fix for CSW-23545
+                    If .GetobjRevisions() Is Nothing = False Then
                         If .GetobjRevisions.BoardName <> "" And BoardName <> "" Then
                             If RemoveInvalidChars(.GetobjRevisions.BoardName.ToUpper) = RemoveInvalidChars(BoardName.ToUpper) Then
                                 Return CType(Me.MdiChildren(i), frmCWChild)
@@ -487,14 +487,14 @@ Partial Public Class frmCWMain
         Return Nothing
     End Function
 
-    ''' <summary>CSW-25351 - Returns eCAD object based on board name</summary>
+    ''' <summary>Returns eCAD object based on board name</summary>
 
     Public Function GetECADObjectFromChildWindow(ByVal BoardName As String) As clsECADRevisions
         Dim i As Integer
         If Me.MdiChildren Is Nothing = False Then
             For i = 0 To Me.MdiChildren.Length - 1
                 With CType(Me.MdiChildren(i), frmCWChild)
-                    If .GetobjRevisions() Is Nothing = False Then 'Fix for CSW-23545
+                    If .GetobjRevisions() Is Nothing = False Then
                         ' Unlike GetChildWindowFromBoardName, the names are compared without
                         ' RemoveInvalidChars.
                         If .GetobjRevisions.BoardName <> "" And BoardName <> "" Then
@@ -509,7 +509,7 @@ Partial Public Class frmCWMain
         Return Nothing
     End Function
 
-    ''' <summary> CSW-26379 - Returns eCAD object based on folder name only. CSW-26464 - Modified for EDMD</summary>
+    ''' <summary> Returns eCAD object based on folder name only. Modified for EDMD</summary>
 
     Public Function GetECADObjectFromChildWindowByFolder(ByVal fileName As String) As clsECADRevisions
         ' Only a ProStep-sourced board is returned; any other match yields Nothing.

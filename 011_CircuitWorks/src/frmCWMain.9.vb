@@ -353,7 +353,7 @@ UpdateToolbars:
         ' The application progress bar counts only unfiltered components, while the loop and the
         ' SOLIDWORKS bar cover all of them. With 10 components and 3 filtered out, the loop runs
         ' 10 times against a total of 7.
-        nComponents = nActualComponents - nFilteredComponents ' #3953077: Set nComponents to actual count of unfiltered components only
+        nComponents = nActualComponents - nFilteredComponents ' Set nComponents to actual count of unfiltered components only
         objCADInterface.StartSWProgressBar(nActualComponents)
 
         For cid = 0 To nActualComponents - 1

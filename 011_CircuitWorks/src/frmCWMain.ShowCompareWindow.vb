@@ -82,7 +82,7 @@ Partial Public Class frmCWMain
 			Dim k As Integer
 			Dim Spaces As Integer
 			
-			' 9/1/2009 ACCD-32157 Add in all layer Changes
+			' 9/1/2009 Add in all layer Changes
 			For k = 0 To objCompareIn.objResults.objECAD.nLayers - 1
 				Dim lv1 As ListViewItem
 				Dim lv2 As ListViewItem
