@@ -193,11 +193,11 @@ Partial Public Class frmOptions
             End Select
 
 
-            ' eQty selects index 1 and eSelect index 2; any other value shows the first entry.
+            ' eAscending selects index 1 and eDescending index 2; any other value shows the first entry.
             Select Case clsLocalOptions.Instance.TreeSortOrder
-                Case eArnz.eQty
+                Case eTreeSortOrder.eAscending
                     Me.cboTreeSortOrder.SelectedIndex = 1
-                Case eArnz.eSelect
+                Case eTreeSortOrder.eDescending
                     Me.cboTreeSortOrder.SelectedIndex = 2
                 Case Else
                     Me.cboTreeSortOrder.SelectedIndex = 0

@@ -240,9 +240,9 @@ Partial Public Class frmOptions
             End Select
 
             Select Case clsOptions.Instance.TreeSortOrder
-                Case 1
+                Case eTreeSortOrder.eAscending
                     cboTreeSortOrder.SelectedIndex = 1
-                Case 2
+                Case eTreeSortOrder.eDescending
                     cboTreeSortOrder.SelectedIndex = 2
                 Case Else
                     cboTreeSortOrder.SelectedIndex = 0
@@ -493,11 +493,11 @@ Partial Public Class frmOptions
         '----------------------navigator features order--------------------------
         Select Case cboTreeSortOrder.SelectedIndex
             Case 1
-                clsLocalOptions.Instance.TreeSortOrder = 1
+                clsLocalOptions.Instance.TreeSortOrder = eTreeSortOrder.eAscending
             Case 2
-                clsLocalOptions.Instance.TreeSortOrder = 2
+                clsLocalOptions.Instance.TreeSortOrder = eTreeSortOrder.eDescending
             Case Else
-                clsLocalOptions.Instance.TreeSortOrder = 0
+                clsLocalOptions.Instance.TreeSortOrder = eTreeSortOrder.eNone
         End Select
 
         'navigator options

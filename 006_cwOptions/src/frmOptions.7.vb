@@ -91,11 +91,11 @@ Partial Public Class frmOptions
 
         Select Case cboTreeSortOrder.SelectedIndex
             Case 1
-                clsOptions.Instance.TreeSortOrder = 1
+                clsOptions.Instance.TreeSortOrder = eTreeSortOrder.eAscending
             Case 2
-                clsOptions.Instance.TreeSortOrder = 2
+                clsOptions.Instance.TreeSortOrder = eTreeSortOrder.eDescending
             Case Else
-                clsOptions.Instance.TreeSortOrder = 0
+                clsOptions.Instance.TreeSortOrder = eTreeSortOrder.eNone
         End Select
 
         Select Case cboNameDelimiter.SelectedIndex

@@ -428,10 +428,10 @@ namespace cwUDTTree
 				// order.
 				switch (cwOPTDEF.clsOptions.Instance.TreeSortOrder)
 				{
-					case 1:
+					case (int)eTreeSortOrder.eAscending:
 						SortAscending();
 						break;
-					case 2:
+					case (int)eTreeSortOrder.eDescending:
 						SortDescending();
 						break;
 					default:

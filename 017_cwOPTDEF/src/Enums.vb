@@ -118,10 +118,10 @@ Public Enum SearchCriterion
 End Enum
 
 ''' <summary>Sort order of the component tree.</summary>
-Public Enum eArnz
-    eName = 0
-    eQty = 1
-    eSelect = 2
+Public Enum eTreeSortOrder
+    eNone = 0
+    eAscending = 1
+    eDescending = 2
 End Enum
 
 ''' <summary>Delimiter between the primary and secondary names in the component tree.</summary>

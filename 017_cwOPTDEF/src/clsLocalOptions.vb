@@ -39,7 +39,7 @@ Public Class clsLocalOptions
     Public Property TreeDisplayPrimary As Integer = 0
     Public Property TreeDisplaySecondary As Integer = 0
     Public Property TreeDisplayDelimiter As Integer = eDelimeter.eUnderscore
-    Public Property TreeSortOrder As Integer = eArnz.eName
+    Public Property TreeSortOrder As Integer = eTreeSortOrder.eNone
 
     ''' <summary>Extension of the CAD part files (the program's option).</summary>
     <XmlIgnore()> Public ReadOnly Property CADPartExt As String

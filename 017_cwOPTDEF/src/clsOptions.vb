@@ -189,7 +189,7 @@ Partial Public Class clsOptions
     ' General
     Public Property DisplayUnits As Integer = CwLmDisplayUnit.eSameAsCAD
     Public Property MoveComponents As Boolean = False
-    Public Property TreeSortOrder As Integer = eArnz.eName
+    Public Property TreeSortOrder As Integer = eTreeSortOrder.eNone
     Public Property ShowSetupWizard As Boolean = True
     Public Property HelpFile As String = ""
     Public Property CADExecPath As String = ""
