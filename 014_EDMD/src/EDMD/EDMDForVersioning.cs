@@ -152,7 +152,7 @@ namespace EDMD
 
             // For versions other than CW, the summary-based name is tried first and returned when
             // found; otherwise the search falls through to the assembly items.
-            if (EDMDMain.Version != Namespaces.EDMDSchemaVersion.v12) //V31-16490
+            if (EDMDMain.Version != Namespaces.EDMDSchemaVersion.v12)
             {
                 boardInfo = this.GetBoardParamsFromAllegro();
                 if (boardInfo != null)

@@ -52,7 +52,7 @@ namespace LORRELIO
                 // them to the board.
                 return udtObj.Boards[0];
             }
-            // COOL-27424: a cutout would otherwise be read as a pad due to the StartsWith logic
+            // a cutout would otherwise be read as a pad due to the StartsWith logic
             if (symbolTypeStr.ToUpper().Contains("CUTOUT"))
             {
                 // A cutout should not be a pad, it should be an extrusion. BREP Bottom and BREP Top
@@ -233,7 +233,7 @@ namespace LORRELIO
 
             #region ported from IDX3_Base projects
             // Upsert
-            if (clsOptions.Instance.UseNewIDX3Project)// COOL-17480 - have option to use new project layout from IDX3_Base. Old layout already in production to make this change, IDX v5 will use new layout.
+            if (clsOptions.Instance.UseNewIDX3Project)// have option to use new project layout from IDX3_Base. Old layout already in production to make this change, IDX v5 will use new layout.
             {
                 body.Person = new EDMDPerson();
                 body.Person.id = Environment.UserName;
@@ -293,8 +293,8 @@ namespace LORRELIO
             try
             {
 
-                // IGO-9923[V.12.0.2.0] The second Approval and third Approve preceding Ready to build, caused the Error message box "Persistent manager not instantiated"
-                // IGO-9923[V.12.0.2.0] Updated condition statement in new method "FromUDTBoard(...)", so that it does not create Mechanical data object from an already existing one.
+                // The second Approval and third Approve preceding Ready to build, caused the Error message box "Persistent manager not instantiated"
+                // Updated condition statement in new method "FromUDTBoard(...)", so that it does not create Mechanical data object from an already existing one.
                 body.FromUDTBoard(boardName, objRev, units, angUnits, baseLine, version, scope, ref boardId, ref changes, msgType, ignoreBoardExtrusions);
             }
             catch (Exception ex)
@@ -1062,7 +1062,7 @@ namespace LORRELIO
                 case clsBaseComponent.ComponentType.TraceKeepOut: //10
                     tableOfComps = rev.objECAD.Boards[0].TraceKeepOuts;
                     break;
-                case clsBaseComponent.ComponentType.ViaKeepOut: // IGO-3149
+                case clsBaseComponent.ComponentType.ViaKeepOut:
                     tableOfComps = rev.objECAD.Boards[0].ViaKeepOuts;
                     break;
             }

@@ -150,7 +150,7 @@ namespace LORRELIO
                         }
                     }
 
-                    //XC-908: Break up change and response resulting from diff rev id
+                    //Break up change and response resulting from diff rev id
                     if (existingrev == null)
                     {
                         //We need to set up a new revision for this since the id is different.
@@ -348,7 +348,7 @@ namespace LORRELIO
                 {
                     rev.EDMDChangeObject = changes;
 
-                    //1855: If actor is available, we use it as owner
+                    //If actor is available, we use it as owner
                     if (changes.AbstractChanges != null)
                     {
                         if (!string.IsNullOrEmpty(changes.AbstractChanges[0].Actor))
@@ -457,7 +457,7 @@ namespace LORRELIO
                 }
                 else
                 {
-                    //3828: Revise board thickness if 'IDX_TRANSACTION_SUBTYPE2' = 'IDX_OBJECT_BOARD_CUTOUT'
+                    //Revise board thickness if 'IDX_TRANSACTION_SUBTYPE2' = 'IDX_OBJECT_BOARD_CUTOUT'
                     Boolean bBoardCutout = false;
                     if (mChanges.AbstractChanges != null)
                     {

@@ -166,7 +166,7 @@ namespace LORRELIO
             return newStratum;
         }
 
-        //Added to handle returning a new BOARDSTM everytime we need to add substrate in order to fix EDMD-365 
+        //Added to handle returning a new BOARDSTM everytime we need to add substrate
         private EDMDStratum AddBoard_New(clsExtrusion ext, string shapeId)
         {
             EDMDStratum newStratum = null;
@@ -175,7 +175,7 @@ namespace LORRELIO
             return newStratum;
         }
 
-        //Added to keep tracking of the multiple ISF that needs to be added to fix EDMD-365
+        //Added to keep tracking of the multiple ISF that needs to be added
         private EDMDInterStratumFeature AddBoard_NewISF(clsExtrusion ext, int extCount)
         {
             EDMDInterStratumFeature newISF = null;
@@ -255,7 +255,7 @@ namespace LORRELIO
             return newFeat.id;
         }
 
-        //Added to assign appropriate Stratum for PIN object (fix  EDMD-718)
+        //Added to assign appropriate Stratum for PIN object
         private string AddHole_New(clsBaseComponent geometry, string shapeId, string startumName)
         {
             EDMDInterStratumFeature newFeat = EDMDInterStratumFeature.CreateFeatureFromHole("HOLEFEATURE", shapeId, geometry, this);
@@ -393,10 +393,10 @@ namespace LORRELIO
                 }
             }
 
-            //Added to extract layer DATA from the outlines (for fix EDMD-307 and EDMD-318)
+            //Added to extract layer DATA from the outlines
             this.AddBoardLayers(geometry.Shape.Extrusions, units, baseLine, tempExtrusions.Count, ref objLayers);
 
-            //Added to resolve the EDMD shapeElement Order issue while arrangig multiple outlines (for fix EDMD-319)
+            //Added to resolve the EDMD shapeElement Order issue while arrangig multiple outlines
             clsExtrusion[] tempArr = tempExtrusions.ToArray();
             int extCount = 0;
             string boardAsyName = "PCB";
@@ -444,7 +444,7 @@ namespace LORRELIO
                     newISF.ShapeElement = shapeElem.id;
                     shapeId = newISF.id;
 
-                    //Added for EDMD-951 to support SAB (Substrate Added Beyond Board outline)
+                    //Added to support SAB (Substrate Added Beyond Board outline)
                     try
                     {
                         // A name longer than the base outline name contributes its tail to the
@@ -518,7 +518,7 @@ namespace LORRELIO
             }
         }
 
-        //Added to save changes into Change file (fix EDMD-708, EDMD-755 and EDMD-948)
+        //Added to save changes into Change file
         private void AddChangedBoardItem(clsBaseComponent geometry, clsBaseComponent component, ref EDMDItem brdAssyItem,
             UnitsEnum units, AngularUnitsEnum angUnits, bool isChangeFile, string scope, string prefix, EDMDMain.EDMDBoardInfo bi, int sequence, ref EDMDChanges changes, ref clsLayer[] objLayers, 
             int itemNumber = -1, int instNumber = 1,
@@ -544,7 +544,7 @@ namespace LORRELIO
                 scope = "ECADSYSTEM";//Since new board changes are sent from ecad to mcad
             }
 
-            // Now added to make sure first item always goes to the Board (BOARDSTM) even if MCAD changes the Board thickness (fix EDMD-469)
+            // Now added to make sure first item always goes to the Board (BOARDSTM) even if MCAD changes the Board thickness
             //(in case ECAD also added any cutouts or fblind/buried outlines then those items will go to BOARDSTM1, BOARDSTM2 etc)
             foreach (clsExtrusion ext in geometry.Shape.Extrusions)
             {
@@ -653,7 +653,7 @@ namespace LORRELIO
                 }
                 else // For subsequent run (during files comparision), the logic should work as we have extracted all required data from refXML
                 {
-                    // In case if the changes are from MCAD then we should save the name of the instance into IDX_OBJECTSNAME user property value (fix EDMD-899)
+                    // In case if the changes are from MCAD then we should save the name of the instance into IDX_OBJECTSNAME user property value
                     if (clsInstance.InstanceOwner.MCAD == ext.SingleInstance.Owner)
                     {
                         instanceName.ObjectName = ext.Name;
@@ -666,9 +666,9 @@ namespace LORRELIO
                 }
                 brdAssyItem.ItemInstance = new EDMDItemInstance(subGeomItem.id, instanceName);
 
-                //Added for EDMD-585 to save SoldermaskThickness value
+                //Added to save SoldermaskThickness value
                 brdAssyItem.ItemInstance.UserProperty = new EDMDUserProperty[1];
-                //Added extra checking of ext.type for fix EDMD-708
+                //Added extra checking of ext.type
                 if (isChangeFile == false && ext.ExtrudeType == clsExtrusion.enmExtrudeType.OUTLINE)
                 {
                     brdAssyItem.ItemInstance.UserProperty[0] = new EDMDUserSimpleProperty10(false, false, new EDMDName("MCADSYSTEM", "THICKNESS"), "0");
@@ -827,19 +827,19 @@ namespace LORRELIO
                                 "SolidWorks", "34.2.1.0002", "", histRec);
                         }
                     }
-                    else if (isChangeFile == true && geometry.Changed == clsInstance.InstanceChanged.ADDED)//For Added Board Item, keep the transaction id (fix EDMD-948)
+                    else if (isChangeFile == true && geometry.Changed == clsInstance.InstanceChanged.ADDED)//For Added Board Item, keep the transaction id
                     {
                         newChange.Change[0].id = "";
                         newChange.Change[0].SetProperties(transactionID, "ECADSYSTEM", "SolidWorks", "", "", EDMDChange.EDMDTransactionTypeEnum.IDX_OBJECT_BOARD,
                             EDMDChange.EDMDTransactionStateEnum.Baseline, histRec, clsBaseComponent.ComponentType.UNKNOWN, false);
                     }
-                    else if (isChangeFile == true && geometry.Changed == clsInstance.InstanceChanged.Deleted)//For Deleted Board Item (fix EDMD-948)
+                    else if (isChangeFile == true && geometry.Changed == clsInstance.InstanceChanged.Deleted)//For Deleted Board Item
                     {
                         newChange.Change[0].id = "";
                         newChange.Change[0].SetProperties("", "ECADSYSTEM", "SolidWorks", "", "", EDMDChange.EDMDTransactionTypeEnum.IDX_OBJECT_BOARD,
                             EDMDChange.EDMDTransactionStateEnum.Baseline, histRec, clsBaseComponent.ComponentType.BOARDOUTLINE, false);
                     }
-                    else//For all other Board Items (fix EDMD-948)
+                    else//For all other Board Items
                     {
                         newChange.Change[0].id = "";
                         newChange.Change[0].SetProperties("", "ECADSYSTEM", "SolidWorks", "", "", EDMDChange.EDMDTransactionTypeEnum.IDX_OBJECT_BOARD,

@@ -526,7 +526,6 @@ namespace LORRELIO
             // Create a folder for the possibly multiple boards
             // passed us as part of this Structure
             // 
-            //redmine 24345
             if (boardName == "")
             {
                 boardName = objRevs.Revisions[revNo].objECAD.Boards[0].Name;
@@ -534,7 +533,7 @@ namespace LORRELIO
 
             // The board subfolder is added only when the folder was not taken from the revision's
             // own path; otherwise the board name would be nested twice.
-            if (folderName != crevFileFolder) //13563 - When we use SyncFolder, there was not enough checking to make sure folderName was for sure the board folder at this point
+            if (folderName != crevFileFolder) //When we use SyncFolder, there was not enough checking to make sure folderName was for sure the board folder at this point
             {
                 folderName = BuildFolder(folderName, boardName, true);
             }
@@ -608,7 +607,7 @@ namespace LORRELIO
                     //Force a unique ID
                     if (objRevs.Revisions[revNo].RevisionID == 0)
                     {
-                        //10657 - "For some reason the RevisionID is not set to System.DateTime.GetTicks(), the RevisionID is having its value set somewhere else... but I can confirm that it is 0 here."
+                        //"For some reason the RevisionID is not set to System.DateTime.GetTicks(), the RevisionID is having its value set somewhere else... but I can confirm that it is 0 here."
                         objRevs.Revisions[revNo].RevisionID = RevIDPrevChange + instanceCountPrevChanges;
                     }
 
@@ -738,7 +737,7 @@ namespace LORRELIO
                 // use the existing folder if that is given
                 if (boardName == "")
                 {
-                    boardName = objRevs.BoardName; //14269
+                    boardName = objRevs.BoardName;
                     if (boardName == "")
                     {
                         boardName = objRevs.Revisions[revNo].objECAD.Boards[0].Name;
@@ -813,7 +812,7 @@ namespace LORRELIO
             {
                 // In append mode the archive is named after the folder, so all writes in a session
                 // go into the same archive.
-                if (AppendEDMDFiles())//RedMine 14478 - Multiple idz files happen when appending on direct-link path, so this will keep the same name throughout the session
+                if (AppendEDMDFiles())//Multiple idz files happen when appending on direct-link path, so this will keep the same name throughout the session
                     return Path.GetDirectoryName(fileName) + Path.DirectorySeparatorChar + Path.GetFileName(Path.GetDirectoryName(fileName)) + ".idz";
                 else
                     return Path.GetDirectoryName(fileName) + Path.DirectorySeparatorChar + Path.GetFileNameWithoutExtension(fileName) + ".idz";
@@ -863,14 +862,14 @@ namespace LORRELIO
                 rev = EDMDMain.Load(fileName, decimalDelimiter, ref errors, null);
                 if (rev != null && rev.dataset != null && rev.dataset.Body != null)
                 {
-                    rev.dataset.Body.SetFileLocation(extFilename, isMCAD, "", ""); //13889 - The Engineering Release Assembly ID and Title can square away in the EDMD Import as it once had in the previous method
+                    rev.dataset.Body.SetFileLocation(extFilename, isMCAD, "", ""); //The Engineering Release Assembly ID and Title can square away in the EDMD Import as it once had in the previous method
                     rev.Save(fileName, (rev.changes == null), false, EDMDMain.Version, decimalDelimiter, true);
                 }
             }
         }
         public static void SetExternalLocation2(string fileName, string extFilename, bool isMCAD, string decimalDelimiter)
         {
-            int pos = fileName.LastIndexOf(Path.DirectorySeparatorChar); //redmine 23051
+            int pos = fileName.LastIndexOf(Path.DirectorySeparatorChar);
             if ((-1 != pos))
             {
                 string directory = fileName.Substring(0, pos);
@@ -967,7 +966,7 @@ namespace LORRELIO
                 rev.id = objRevs.latest.objECAD.Boards[0].ID;
             }
 
-            rev.dataset = EDMDDataSet.FromUDT(boardName, users, (RevNo <= 0), units, angUnits, version, scope, ref rev.id, ref rev.changes, msgType, ignoreBoardExtrusions); //redmine 24786
+            rev.dataset = EDMDDataSet.FromUDT(boardName, users, (RevNo <= 0), units, angUnits, version, scope, ref rev.id, ref rev.changes, msgType, ignoreBoardExtrusions);
 
             if (rev.dataset.Body != null)
             {
@@ -977,7 +976,6 @@ namespace LORRELIO
                     //
                     // Convert all 2d5 Curves, into CompositeCurves
                     //
-                    //redmine 22794
                     if (rev.dataset.Body.CurveSet2d5 != null)
                     {
                         for (int j = 0; j < rev.dataset.Body.CurveSet2d5.Length; j++)
@@ -1009,8 +1007,8 @@ namespace LORRELIO
                 if (objRevs.Revisions[0].Owner == cwUDTDEF.clsRevision.RevisionOwner.ECAD)
                     rev.dataset.Body.SetFileLocation(objRevs.MCADNativeFilePath, true, objRevs.Title, objRevs.EngReleaseAssemID);
 
-                // The extLocation (libGUID) should always be from the Owner of the EDMD session -- RedMine13889
-                if (objRevs.Revisions[0].Owner == cwUDTDEF.clsRevision.RevisionOwner.MCAD)// if the changes are from MCAD, the extLocation is from ECAD -- redmine 14178
+                // The extLocation (libGUID) should always be from the Owner of the EDMD session
+                if (objRevs.Revisions[0].Owner == cwUDTDEF.clsRevision.RevisionOwner.MCAD)// if the changes are from MCAD, the extLocation is from ECAD
                     rev.dataset.Body.SetFileLocation(objRevs.ECADNativeFilePath, false, objRevs.Title, objRevs.EngReleaseAssemID);
             }
 
@@ -1453,7 +1451,7 @@ namespace LORRELIO
 
             return retVal;
         }
-        // 10357+11033 - Uses LoadAllFromZip instead of LoadAll, as the overloaded functions had some dependencies that needed to change.
+        // Uses LoadAllFromZip instead of LoadAll, as the overloaded functions had some dependencies that needed to change.
         public static EDMDMain[] LoadAllFromZip(string fileName, EDMDMain edmdFile, cwUDTDEF.clsECADRevisions curRevs, string decimalDelimiter, ref bool hasBaseline, ref cwUDTDEF.clsImportError[] errors)
         {
             EDMDMain[] revs = null;
@@ -1624,7 +1622,7 @@ namespace LORRELIO
             EDMDDataSetBody baseChange = null;
             int idzErrors = 0;
 
-            //10357+11033 - Load and LoadAll should not be dependent upon each other
+            //Load and LoadAll should not be dependent upon each other
             if (fileName.ToUpper().EndsWith("IDZ"))
                 return LoadAllFromZip(fileName, edmdFile, curRevs, decimalDelimiter, ref hasBaseline, ref errors);
 
@@ -2152,10 +2150,9 @@ namespace LORRELIO
             {
                 //InvariantCulture uses a format of mm/dd/yyyy
                 DateTime tmpDate;
-                //redmine 65466 - changed culture for compatibility with major version change from 3.2 to 64
+                //changed culture for compatibility with major version change from 3.2 to 64
                 System.Globalization.CultureInfo culture = System.Globalization.CultureInfo.CreateSpecificCulture("en-US");
                 System.Globalization.DateTimeStyles styles = System.Globalization.DateTimeStyles.None;
-                //redmine 24786
                 if (sBoardInfo != "" && sBoardInfo != null)
                 {
 
@@ -2196,7 +2193,7 @@ namespace LORRELIO
                             {
                                 timestamp = tmpDate;
                             }
-                            //This is a Fallback for backward compatibility -- redmine 14176
+                            //This is a Fallback for backward compatibility
                             else if (DateTime.TryParse(tokens[2], out tmpDate))
                             {
                                 timestamp = tmpDate;
