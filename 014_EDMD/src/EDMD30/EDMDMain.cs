@@ -150,14 +150,13 @@ namespace EDMD30
 				System.Globalization.DateTimeStyles styles =
 					System.Globalization.DateTimeStyles.None;
 
-				//Issue #1999304: "::" is used as separator instead of "/"
+				//"::" is used as separator instead of "/"
                 if (sBoardInfo != "" && sBoardInfo != null)
                 {
                     string[] s = sBoardInfo.Split(new string[] { "::" }, StringSplitOptions.None);
 
                     DateTime dateValue = new DateTime();
 
-                    //Issue #2138045/#2080215
                     //Watch for split arrays with != 3 entries.
                     if (s != null)
                     {
@@ -189,7 +188,7 @@ namespace EDMD30
 			/// </summary>
 			public override string ToString()
 			{
-				//Issue #1999304: "::" is used as separator instead of "/"
+				//"::" is used as separator instead of "/"
                 if (timestamp != DateTime.MinValue)
                     return prefix + "::" + boardName + "::" + timestamp.ToString("MM/dd/yy HH:mm:ss");
 				else return prefix + "::" + boardName + "::" + version;
@@ -369,7 +368,7 @@ namespace EDMD30
             return ext.ToUpper() == ".XML" || ext.ToUpper() == ".IDX" || ext.ToUpper() == ".IDZ";
         }
 
-        //#1812659: .ldf didn't come out in the right unit 
+        //.ldf didn't come out in the right unit
 		private static bool ExistsOnDisk(string folderName, string MCADfilename, cwUDTDEF.clsRevision rev, bool isBaseline)
 		{
             string rev1FileName = "";
@@ -440,7 +439,7 @@ namespace EDMD30
                 boardName = objRevs.BoardName;
                 for (int i = 0; i < objRevs.Revisions.Length; i++)
                 {
-                    // Bug #1989713: EDMD 3.0- crash in idfMain.cs when saving
+                    // EDMD 3.0- crash in idfMain.cs when saving
                     if (objRevs.Revisions[i].GetRevisionStatus(false) == cwUDTDEF.clsRevision.RevisionStatus.PendingSync)
                         return false;
                     // The out arguments are passed in a different order from the parameter list,
@@ -573,12 +572,11 @@ namespace EDMD30
             EDMDRevs = null;
 
             boardName = objRevs.BoardName;
-            //Issue #2367064
             if (AppendEDMDFiles() && !SaveAsIDZ())
             {
                 bool boo = false;
                 cwUDTDEF.clsImportError[] ers = null;
-                if (!IsEDMDFile(objRevs.Revisions[0].ECADFilePath))  //#2153357
+                if (!IsEDMDFile(objRevs.Revisions[0].ECADFilePath))
                     LoadAll(folderName + "\\" + boardName + "\\MCAD_Baseline.idx", null, null, decimalDelimiter, ref boo, ref ers);
                 else if (objRevs.nRevisions>0) 
                     LoadAll(objRevs.Revisions[0].ECADFilePath, null, null, decimalDelimiter, ref boo, ref ers);
@@ -605,7 +603,6 @@ namespace EDMD30
                     if (msgType == EDMDMain.MessageTypes.Change)
                         objRevs.SetIdsFromPreviousRevisions(objRevs.Revisions[i]);
 
-					//#2086082
 					revSet = EDMDMain.FromUDT(boardName, objRevs, i, units, angUnits, EDMDMain.MessageTypes.GetSystemScopeFromMessageType(msgType), version, decimalDelimiter, rotateBottomComponents);
                     nPrevItems = revSet.dataset.Body.GetInstanceCount();
                     previousId = objRevs.Revisions[i].RevisionID;
@@ -613,8 +610,8 @@ namespace EDMD30
                     revSet.fileName = brdPath + "\\" + outFileName;
                     // Prefixes the transaction ids with the file name, so ids stay distinct once
                     // several revisions are appended into one combined file.
-                    revSet.SetTransactionIdPrefixes(outFileName);  //#2047401 To Avoid duplicate Id
-                    //#2207504 Software Crash
+                    revSet.SetTransactionIdPrefixes(outFileName);  //To Avoid duplicate Id
+                    //Software Crash
                     if (SaveAsIDZ())
                     {
                         if (IsIDZFile(objRevs.Revisions[0].ECADLibraryFilePath) && AppendEDMDFiles())
@@ -688,10 +685,10 @@ namespace EDMD30
                     }
                 }
                 outFileName += extName;
-                //Issue #2290446: BuildFolder() is called outside ExistsOnDisk()
+                //BuildFolder() is called outside ExistsOnDisk()
                 if (boardName == "")
                 {
-                    boardName = objRevs.BoardName; //#1880781 & 1548349: crash with long board name
+                    boardName = objRevs.BoardName; //crash with long board name
                     if (boardName == "")
                         boardName = objRevs.Revisions[i].objECAD.Boards[0].Name;
                     folderName = BuildFolder(folderName, boardName, true);
@@ -706,14 +703,13 @@ namespace EDMD30
                     if (msgType == EDMDMain.MessageTypes.Change)
                         objRevs.SetIdsFromPreviousRevisions(objRevs.Revisions[i]);
 
-                    //#2086082
                     revSet = EDMDMain.FromUDT(boardName, objRevs, i, units, angUnits, EDMDMain.MessageTypes.GetSystemScopeFromMessageType(msgType), version, decimalDelimiter, rotateBottomComponents);
                     nPrevItems = revSet.dataset.Body.GetInstanceCount();
                     previousId = objRevs.Revisions[i].RevisionID;
                     revSet.MessageType = msgType;
                     // Once a save fails, boo stays false and no further files are written.
                     if (boo)
-                        //#1817606:Odd Behavior importing the .LDF file created from Layout through EDM-D option
+                        //Odd Behavior importing the .LDF file created from Layout through EDM-D option
                         boo = revSet.Save(folderName + "\\" + outFileName, i == 0, true, version, decimalDelimiter, ignoreOptions);
                 }
             }
@@ -785,7 +781,6 @@ namespace EDMD30
         /// </summary>
         public static bool AppendEDMDFiles()
         {
-            //Issue #2138045
             return ((clsOptions.Instance.EDMDChangeFiles == 1) &&  (clsOptions.Instance.EDMDExportVersion != 0));
         }
 
@@ -820,7 +815,7 @@ namespace EDMD30
         /// </summary>
         private static void SetDecimalDelimiter(string decimalDelimiter)
         {
-            //#1828899: Need to make ToUpper the same as ECAD side.
+            //Need to make ToUpper the same as ECAD side.
             System.Globalization.CultureInfo nfi = new System.Globalization.CultureInfo(System.Threading.Thread.CurrentThread.CurrentCulture.LCID);
             
             if (!string.IsNullOrEmpty(decimalDelimiter))
@@ -865,7 +860,6 @@ namespace EDMD30
             
             SetDecimalDelimiter(decimalDelimiter);
             
-			//Bugfix #2016209
             retVal.dataset = EDMDDataSet.FromUDT(boardName, rev, RevNo <= 0, units, angUnits, version, scope, ref retVal.id, ref retVal.changes);
 			if (retVal.dataset.Body != null)
 			{
@@ -982,7 +976,7 @@ namespace EDMD30
                         // A format error triggers one retry with the other decimal separator. The
                         // delimiter is switched back before the next file, and any other
                         // exception is reported as a bad file.
-                        if (typeof(System.FormatException) == ex.GetType())  //#1730914: Wrong Data display in on Part in importing IDX from HyperLynx
+                        if (typeof(System.FormatException) == ex.GetType())  //Wrong Data display in on Part in importing IDX from HyperLynx
                         {
                             SetDecimalDelimiter(GetOtherDelimiter(decimalDelimiter));
                             try
@@ -1153,7 +1147,7 @@ namespace EDMD30
 
             if (revs == null)
                 return false;
-            //Bugfix: #2020624 Reading from exported LDFs multiple times, causes crash
+            //Reading from exported LDFs multiple times, causes crash
             // to fix this issue, need to check RevisionID instead of filenames.
             if (revs.Revisions == null)
                 return false;
@@ -1270,9 +1264,9 @@ namespace EDMD30
                             if (baseline != null)
                                 baseline.dataset.Body.Merge(newSet.dataset.Body);
                     }
-                    else                     //Bugfix #2086082
+                    else
                     {
-                        //Issue #2362326 - No revision available but MD product set to "AccessDesigner".
+                        //No revision available but MD product set to "AccessDesigner".
                         if (newSet.changes == null)
                         {
                             hasBaseline = true;
@@ -1330,7 +1324,7 @@ namespace EDMD30
 					}
 					else 
 						newSet = Load(aFile, decimalDelimiter, ref errors, null);
-						//#2012439 Bugfix: Fix EDMD3.0 Synchronize crash
+						//Fix EDMD3.0 Synchronize crash
 					if (newSet == null) //if there is bad idx, DF doesn't show any problem report
 					{
 						// A bad file discards all earlier errors, so only the last bad file is
@@ -1367,7 +1361,7 @@ namespace EDMD30
 					{
 						cwUDTDEF.clsECADRevisions tempRevs = null;
                         tempRevs = baseline.ToUDT(fileName, ref tempRevs, ref errors);
-                        //Doesn't Work for Migrate - #2020624 & #1964937
+                        //Doesn't Work for Migrate
                         curRevs.Revisions[0] = tempRevs.Revisions[0];
                         curRevs.latest.objECAD.Boards[0].Traces = tempRevs.Revisions[0].objECAD.Boards[0].Traces;
                         curRevs.latest.objECAD.Boards[0].nTraces = tempRevs.Revisions[0].objECAD.Boards[0].nTraces;
@@ -1401,8 +1395,7 @@ namespace EDMD30
 				}
 			}
 
-            //#1830367 #2127418 #1799861
-            //#1771779- Appending Changes Data Exported From Synthesize Layout Netlist DataBase Missing   
+            //Appending Changes Data Exported From Synthesize Layout Netlist DataBase Missing
             if (retVal != null)
             {
                 MergeChanges(retVal);
@@ -1468,7 +1461,6 @@ namespace EDMD30
                     foreach (EDMDTransaction trchanges in revisions[num].changes.AbstractChanges)
                         foreach (EDMDChange chg in trchanges.Change)
                         {
-                            //#2161303
                             if (revisions[num].dataset.Body.ChangeExistsInDataSet(chg) == false)
                             {
                                 // Walks backwards so the most recent earlier copy of the item
@@ -1487,7 +1479,6 @@ namespace EDMD30
             }
         }
         
-        //#2086082 Error #3.
         //Find LAYER_TYPE where the index of the first substrate in stackup occurs.
         private static int GetFirstDielectricLayer(cwUDTDEF.clsLayer[] layers)
         {
