@@ -514,14 +514,14 @@ Partial Public Class clsSWFunc
             Dim TaskpaneAssembly As System.Reflection.Assembly
             ' One embedded bitmap per size, in ascending order 20 to 128. bytesData(5) gives the
             ' six elements 0 to 5.
-            Dim TracerBTH As New SolidWorksTools.File.BitmapHandler
+            Dim bitmapHandler As New SolidWorksTools.File.BitmapHandler
             TaskpaneAssembly = System.Reflection.Assembly.GetAssembly(Me.GetType)
-            bytesData(0) = TracerBTH.CreateFileFromResourceBitmap("swCADFunc.FeatureManager_20.png", TaskpaneAssembly)
-            bytesData(1) = TracerBTH.CreateFileFromResourceBitmap("swCADFunc.FeatureManager_32.png", TaskpaneAssembly)
-            bytesData(2) = TracerBTH.CreateFileFromResourceBitmap("swCADFunc.FeatureManager_40.png", TaskpaneAssembly)
-            bytesData(3) = TracerBTH.CreateFileFromResourceBitmap("swCADFunc.FeatureManager_64.png", TaskpaneAssembly)
-            bytesData(4) = TracerBTH.CreateFileFromResourceBitmap("swCADFunc.FeatureManager_96.png", TaskpaneAssembly)
-            bytesData(5) = TracerBTH.CreateFileFromResourceBitmap("swCADFunc.FeatureManager_128.png", TaskpaneAssembly)
+            bytesData(0) = bitmapHandler.CreateFileFromResourceBitmap("swCADFunc.FeatureManager_20.png", TaskpaneAssembly)
+            bytesData(1) = bitmapHandler.CreateFileFromResourceBitmap("swCADFunc.FeatureManager_32.png", TaskpaneAssembly)
+            bytesData(2) = bitmapHandler.CreateFileFromResourceBitmap("swCADFunc.FeatureManager_40.png", TaskpaneAssembly)
+            bytesData(3) = bitmapHandler.CreateFileFromResourceBitmap("swCADFunc.FeatureManager_64.png", TaskpaneAssembly)
+            bytesData(4) = bitmapHandler.CreateFileFromResourceBitmap("swCADFunc.FeatureManager_96.png", TaskpaneAssembly)
+            bytesData(5) = bitmapHandler.CreateFileFromResourceBitmap("swCADFunc.FeatureManager_128.png", TaskpaneAssembly)
 
             'Create the taskpane
             Dim TaskPaneTitle As String = cwLanguage.clsLanguage.langStr(1727)
