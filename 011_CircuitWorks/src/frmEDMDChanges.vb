@@ -483,24 +483,24 @@ Public Class frmEDMDChanges
                     ' as there are extrusions, in the same order.
                     If ignoreBoardExtrusions = False And udtRev.objECAD.Boards(0).Shape.nExtrusions > 0 Then
                         Dim iExtr As Integer = 0
-                        For Each strand In udtRev.objECAD.Boards(0).Shape.Extrusions
-                            ' iExtr counts from 1, so the first strand uses AbstractChanges(0).
+                        For Each extrusion In udtRev.objECAD.Boards(0).Shape.Extrusions
+                            ' iExtr counts from 1, so the first extrusion uses AbstractChanges(0).
                             iExtr += 1
-                            nodeDescription = strand.Name
-                            ' Falls back to the identifier when the strand has no name, so the
+                            nodeDescription = extrusion.Name
+                            ' Falls back to the identifier when the extrusion has no name, so the
                             ' node never shows blank text.
-                            If String.IsNullOrEmpty(nodeDescription) Then nodeDescription = strand.Identifier
+                            If String.IsNullOrEmpty(nodeDescription) Then nodeDescription = extrusion.Identifier
 
                             Dim newChildNode As New DevComponents.AdvTree.Node(nodeDescription)
 
                             Dim partNumber As String
                             If mainRev.MessageType = "Response" Then
-                                partNumber = strand.SingleInstance.EDMDAssemblyID
+                                partNumber = extrusion.SingleInstance.EDMDAssemblyID
                             Else
-                                partNumber = "PCB" + strand.Name.Substring(13)
+                                partNumber = "PCB" + extrusion.Name.Substring(13)
                             End If
 
-                            newChildNode.Tag = New EDMDChangeTag(mainRev.changes.AbstractChanges(iExtr - 1), strand.SingleInstance, mainRev.MessageType = "Response")
+                            newChildNode.Tag = New EDMDChangeTag(mainRev.changes.AbstractChanges(iExtr - 1), extrusion.SingleInstance, mainRev.MessageType = "Response")
 
                             newChildNode.Cells(0).Editable = False
                             newChildNode.Cells(0).CheckBoxVisible = True
@@ -513,7 +513,7 @@ Public Class frmEDMDChanges
 
                             If mainRev.MessageType = "Change" Then
 
-                                Select Case strand.SingleInstance.Changed
+                                Select Case extrusion.SingleInstance.Changed
                                     Case clsInstance.InstanceChanged.Changed
                                         'Do nothing. The instance has already changed within the ECADFile
                                     Case clsInstance.InstanceChanged.Moved
@@ -529,7 +529,7 @@ Public Class frmEDMDChanges
                                         'Currently can't find an appropriate image for these...
                                 End Select
                             Else
-                                Select Case strand.SingleInstance.Status
+                                Select Case extrusion.SingleInstance.Status
                                     Case clsInstance.RevisionStatus.Accepted
                                         newChildNode.Image = Me.ImageList1.Images(11)
                                     Case clsInstance.RevisionStatus.Rejected
