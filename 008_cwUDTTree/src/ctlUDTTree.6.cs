@@ -1053,7 +1053,7 @@ namespace cwUDTTree
                             // and No (the default) cancels the edit.
                             if (((!Regex.IsMatch(strRefDes, "^[A-Z][0-9]*$")) || (strRefDes.Length < 2)))
                             {
-                                if (DialogResult.Yes != MessageBox.Show(this, clsLanguage.langStr(clsLanguage.StringID.IString1112, ref strRefDes), "CircuitWorks", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2))
+                                if (DialogResult.Yes != MessageBox.Show(this, clsLanguage.langStr(clsLanguage.StringID.IStringConfirmUnusualRefDes, ref strRefDes), "CircuitWorks", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2))
                                 {
                                     e.CancelEdit = true;
                                     return;

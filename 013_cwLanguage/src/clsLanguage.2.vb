@@ -42,7 +42,7 @@ Partial Public Class clsLanguage
     ''' String ids of the tree's label-edit messages.
     ''' </summary>
     Public NotInheritable Class StringID
-        Public Const IString1112 As Integer = 1112
+        Public Const IStringConfirmUnusualRefDes As Integer = 1112
         Public Const IStringNameCannotBeEmpty As Integer = 3220
 
         Private Sub New()
