@@ -125,7 +125,7 @@ Partial Public Class frmCWMain
         '	Filter Panel
         '***************************************
         'Filters
-        DirectCast(rbFilter, RibbonBar).Text = langStr(623)
+        rbFilter.Text = langStr(623)
         ' Select by type
         btnComponents.Text = langStr(581)
         ' Filter buttons use the Filter image variants and Select buttons the I_Select images.
@@ -196,7 +196,7 @@ Partial Public Class frmCWMain
         suTTI.BodyText = langStr(661)
         SuperTooltip1.SetSuperTooltip(btnNotes, suTTI)
         ' Filter settings
-        DirectCast(rbFilterSettings, RibbonBar).Text = langStr(625)
+        rbFilterSettings.Text = langStr(625)
         btnImportFilters.Text = langStr(626)
         btnImportFilters.Image = objDPIHelper.GetImageResource(rm, "I_CWOpenFilters", False)
         suTTI = New SuperTooltipInfo
@@ -215,7 +215,7 @@ Partial Public Class frmCWMain
         '***************************************
         '	Library
         '***************************************
-        DirectCast(rbLibrary, RibbonBar).Text = langStr(628)
+        rbLibrary.Text = langStr(628)
         btnLibrary.Text = langStr(628)
         btnLibrary.Image = objDPIHelper.GetImageResource(rm, "I_Library", False)
         suTTI = New SuperTooltipInfo
@@ -227,7 +227,7 @@ Partial Public Class frmCWMain
         '***************************************
         '	Properties
         '***************************************
-        DirectCast(rbProperties, RibbonBar).Text = langStr(167)
+        rbProperties.Text = langStr(167)
         btnProperties.Text = langStr(167)
         btnProperties.Image = objDPIHelper.GetImageResource(rm, "Properties", False)
         suTTI = New SuperTooltipInfo
@@ -239,7 +239,7 @@ Partial Public Class frmCWMain
         '***************************************
         '	Compare
         '***************************************
-        DirectCast(rbCompare, RibbonBar).Text = langStr(629)
+        rbCompare.Text = langStr(629)
         btnCompare.Text = langStr(629)
         btnCompare.Image = objDPIHelper.GetImageResource(rm, "Compare", False)
         suTTI = New SuperTooltipInfo
@@ -251,7 +251,7 @@ Partial Public Class frmCWMain
         '***************************************
         '	MCAD Design
         '***************************************
-        DirectCast(rbSolidWorks, RibbonBar).Text = langStr(630)
+        rbSolidWorks.Text = langStr(630)
 
         btnToCAD.Text = langStr(631)
         btnToCAD.Image = objDPIHelper.GetImageResource(rm, "I_BuildSWAssembly", False)
@@ -284,7 +284,7 @@ Partial Public Class frmCWMain
         '***************************************
         '	Preview
         '***************************************
-        DirectCast(rbPreview, RibbonBar).Text = langStr(622)
+        rbPreview.Text = langStr(622)
         btnZoomExtents.Text = langStr(1080)
         btnZoomExtents.Image = objDPIHelper.GetImageResource(rm, "Zoom_Extent_SW2005", False)
         suTTI = New SuperTooltipInfo
@@ -332,7 +332,7 @@ Partial Public Class frmCWMain
         '***************************************
         '	Select by type
         '***************************************
-        DirectCast(rbSelectFilter, RibbonBar).Text = langStr(2003)
+        rbSelectFilter.Text = langStr(2003)
         ' Captions 581, 580, 579, 592, 593, 594, 1508 and 624 are shared by the Filter, Select and
         ' Show panels, so changing one of these entries renames three buttons. Their tooltip ids
         ' differ from panel to panel.
@@ -367,7 +367,7 @@ Partial Public Class frmCWMain
         '***************************************
         '	Show
         '***************************************
-        DirectCast(rbShow, RibbonBar).Text = langStr(639)
+        rbShow.Text = langStr(639)
         btnShowComponents.Text = langStr(581)
         btnShowComponents.Image = objDPIHelper.GetImageResource(rm, "I_CWChip", False)
         suTTI = New SuperTooltipInfo
@@ -470,7 +470,7 @@ Partial Public Class frmCWMain
         '***************************************
         '	Windows
         '***************************************
-        DirectCast(rbWindows, RibbonBar).Text = langStr(644)
+        rbWindows.Text = langStr(644)
         btnHorizontal.Text = langStr(645)
         btnHorizontal.Image = objDPIHelper.GetImageResource(rm, "Tile_Horizontal", False)
         suTTI = New SuperTooltipInfo
@@ -493,11 +493,11 @@ Partial Public Class frmCWMain
         suTTI.BodyText = langStr(702)
         SuperTooltip1.SetSuperTooltip(btnArrange, suTTI)
 
-        DirectCast(rbChanges, RibbonBar).Text = langStr(1332)
+        rbChanges.Text = langStr(1332)
 
-        DirectCast(rbMessages, RibbonBar).Text = langStr(1363)
+        rbMessages.Text = langStr(1363)
 
-        DirectCast(rbPlatformCollab, RibbonBar).Text = langStr(2922)
+        rbPlatformCollab.Text = langStr(2922)
 
         btnSync.Text = langStr(1345)
         btnSync.Image = objDPIHelper.GetImageResource(rm, "I_CWSync3", False)
