@@ -114,17 +114,17 @@ Partial Public Class frmCWMain
                         Msg.Show()
                         ' DoEvents lets the wait form paint before the blocking load.
                         Application.DoEvents()
-                        objRevisions = GetECADObject(strFileNameIn, "", 5, lHasErrors, aryErrors, EDMDFileFromAPI, False)
+                        objRevisions = GetECADObject(strFileNameIn, "", clsECADRevisions.eSourceFormat.NexusAscii, lHasErrors, aryErrors, EDMDFileFromAPI, False)
                         Msg.Close()
                     Case ".idf"
                         Msg.Show()
                         Application.DoEvents()
-                        objRevisions = GetECADObject(strFileNameIn, "", 4, lHasErrors, aryErrors, EDMDFileFromAPI, False)
+                        objRevisions = GetECADObject(strFileNameIn, "", clsECADRevisions.eSourceFormat.IDF, lHasErrors, aryErrors, EDMDFileFromAPI, False)
                         Msg.Close()
                     Case ".cwx"
                         Msg.Show()
                         Application.DoEvents()
-                        objRevisions = GetECADObject(strFileNameIn, "", 1, lHasErrors, aryErrors, EDMDFileFromAPI, False)
+                        objRevisions = GetECADObject(strFileNameIn, "", clsECADRevisions.eSourceFormat.Cwx, lHasErrors, aryErrors, EDMDFileFromAPI, False)
                         Msg.Close()
                     Case ".idx", ".xml", ".idz"
                         isBoardImport = True
@@ -236,9 +236,9 @@ Partial Public Class frmCWMain
         Cursor.Current = Cursors.WaitCursor
         If lProceed Then
             ' The chosen path is stamped onto a revision unless an inputFiles load already set
-            ' ECADFilePath, or the format is 5. With one revision it goes to revision 0; with
+            ' ECADFilePath, or the format is NexusAscii. With one revision it goes to revision 0; with
             ' several it goes to the last one.
-            If ((objRevisions.SourceFormat <> clsECADRevisions.eSourceFormat.inputFiles) Or objRevisions.ECADFilePath = "") AndAlso objRevisions.SourceFormat <> 5 Then
+            If ((objRevisions.SourceFormat <> clsECADRevisions.eSourceFormat.inputFiles) Or objRevisions.ECADFilePath = "") AndAlso objRevisions.SourceFormat <> clsECADRevisions.eSourceFormat.NexusAscii Then
                 If 1 = objRevisions.nRevisions Then
                     objRevisions.Revisions(0).ECADFilePath = strFileNameIn
                 ElseIf Not isFirstEDMDLoad Then

@@ -8,7 +8,6 @@ Public Class clsECADRevisions
     ''' <summary>Format of the file a design was read from or is written to.</summary>
     Public Enum eSourceFormat
         Unknown = 0
-        ' The main window's open passes 1 (.cwx), 4 (.idf) and 5 (.asc, read by the PADS reader) as plain numbers.
         Cwx = 1
         IDF2 = 2
         IDF3 = 3
