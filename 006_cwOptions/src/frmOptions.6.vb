@@ -706,10 +706,10 @@ Partial Public Class frmOptions
 
         'Saving File Format
         If rbIDX.Checked Then
-            ' Only rbIDX gives IDX. Any other state, including no button checked, saves XML.
+            ' Only rbIDX gives IDX. Any other state, including no button checked, saves IDZ.
             clsOptions.Instance.EDMDFileFormat = FileFormatOption.eIDX
         Else
-            clsOptions.Instance.EDMDFileFormat = FileFormatOption.eXML
+            clsOptions.Instance.EDMDFileFormat = FileFormatOption.eIDZ
         End If
 
         'Saving EDMD change handling

@@ -91,11 +91,11 @@ End Enum
 ''' <summary>File format of an EDMD export.</summary>
 Public Enum FileFormatOption
     eIDX = 0
-    eXML = 1
+    eIDZ = 1
 End Enum
 
 Public Enum eProStepFileFormat
-    eXMLFormat = FileFormatOption.eXML
+    eIDZFormat = FileFormatOption.eIDZ
     eIDXFormat = FileFormatOption.eIDX
 End Enum
 

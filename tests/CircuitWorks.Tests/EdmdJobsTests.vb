@@ -62,7 +62,7 @@ Public Class EdmdJobsTests
             ".ELECTRICAL", "CONN J-2 MM 8", "0 0 0 0", "0 5 0 0", "0 5 2.5 0", "0 0 2.5 0", "0 0 0 0", ".END_ELECTRICAL"},
             {".BOARD_OUTLINE MCAD", "1.6", "0 0 0 0", "0 100 0 0", "0 100 50 0", "0 0 50 0", "0 0 0 0", ".END_BOARD_OUTLINE"}.Concat(Holes).Concat({
             ".PLACEMENT", "RES R-10K R1", "20 20 0 0 TOP PLACED", "CONN J-2 J1", "70 30 0 0 TOP PLACED", ".END_PLACEMENT"}))))
-        Dim idx As String = Path.Combine(clsOptions.Instance.EDMDSharedFolder, Name & If(clsOptions.Instance.EDMDFileFormat = FileFormatOption.eXML, ".idz", ".idx"))
+        Dim idx As String = Path.Combine(clsOptions.Instance.EDMDSharedFolder, Name & If(clsOptions.Instance.EDMDFileFormat = FileFormatOption.eIDZ, ".idz", ".idx"))
         Child().GetobjRevisions().ECADFilePath = idx
         Child().GetobjRevisions().SourceFormat = clsECADRevisions.eSourceFormat.EDMD_2_0
         Assert.True(Child().SaveECADFile(False))
@@ -188,7 +188,7 @@ Public Class EdmdJobsTests
         ' change goes into an archive of its own, or into the baseline's when changes are added to a file (the baseline is
         ' not written again), is the program's own and is mailed; opened anew, J1 is where it was moved.
         CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
-        clsOptions.Instance.EDMDFileFormat = FileFormatOption.eXML
+        clsOptions.Instance.EDMDFileFormat = FileFormatOption.eIDZ
         clsOptions.Instance.EDMDCommunication = clsOptions.enumEDMDCommunication.ecMail
         Dim Assembly = Function() CType(CType(App.ActiveDoc, SolidWorks.Interop.sldworks.AssemblyDoc).GetComponents(True), Object())
         ' J1 moved by DX (m) in the host, then Import Model (its parts keep the package's ids) and Sync.
@@ -300,7 +300,7 @@ Public Class EdmdJobsTests
             Dim mentor As String = Child().GetobjRevisions().ECADFilePath
             Child().ResetDirtyFlag()
             Child().Close()
-            clsOptions.Instance.EDMDFileFormat = FileFormatOption.eXML
+            clsOptions.Instance.EDMDFileFormat = FileFormatOption.eIDZ
             clsOptions.Instance.EDMDSharedFolder = Directory.CreateDirectory(Path.Combine(Shared_, "mentor")).FullName
             clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
             Dim opened As DateTime = DateTime.Now
@@ -452,7 +452,7 @@ Public Class EdmdJobsTests
             server.Start()
             Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", server.Port.ToString())
             ' With the IDZ format chosen (no IDX file read yet), the board is pushed as an archive.
-            clsOptions.Instance.EDMDFileFormat = FileFormatOption.eXML
+            clsOptions.Instance.EDMDFileFormat = FileFormatOption.eIDZ
             EDMD.EDMDMain.HasIDXFile = False
             Try
                 ' The board's assembly, open in the host, is on the platform.

@@ -978,7 +978,7 @@ namespace EDMD
 		{
 			// An idx file already in use for the board forces plain idx output, even when the zip
 			// format is selected.
-			return (cwOPTDEF.clsOptions.Instance.EDMDFileFormat == 1 && !EDMDMain.HasIDXFile);
+			return (cwOPTDEF.clsOptions.Instance.EDMDFileFormat == (int)cwOPTDEF.FileFormatOption.eIDZ && !EDMDMain.HasIDXFile);
 		}
 
 		public static void SetExternalLocation(string fileName, string extFilename, bool isMCAD, string decimalDelimiter)

@@ -920,7 +920,7 @@ namespace EDMD3X
 
         static public bool SaveAsIDZ()
         {
-            return (clsOptions.Instance.EDMDFileFormat == 1 && !HasIDXFile);
+            return (clsOptions.Instance.EDMDFileFormat == (int)FileFormatOption.eIDZ && !HasIDXFile);
         }
 
         static public void SetExternalLocation(string fileName, string extFilename, bool isMCAD, string decimalDelimiter)

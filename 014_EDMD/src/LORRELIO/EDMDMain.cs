@@ -851,7 +851,7 @@ namespace LORRELIO
         public static bool SaveAsIDZ()
         {
             // An existing plain idx file overrides the option to save as an archive.
-            return cwOPTDEF.clsOptions.Instance.EDMDFileFormat == 1 && HasIDXFile == false;
+            return cwOPTDEF.clsOptions.Instance.EDMDFileFormat == (int)cwOPTDEF.FileFormatOption.eIDZ && HasIDXFile == false;
         }
         public static void SetExternalLocation(string fileName, string extFilename, bool isMCAD, string decimalDelimiter)
         {
