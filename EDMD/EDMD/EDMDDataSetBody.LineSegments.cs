@@ -304,23 +304,9 @@ namespace EDMD
 			// is non-zero.
 			if (zeroPoints && points != null)
 			{
-				if (double.Parse(points[0].X.Value) > 0)
-				{
-					xOff = -double.Parse(points[0].X.Value);
-				}
-				else
-				{
-					xOff = -double.Parse(points[0].X.Value);
-				}
+				xOff = -double.Parse(points[0].X.Value);
 				
-				if (double.Parse(points[0].Y.Value) > 0)
-				{
-					yOff = -double.Parse(points[0].Y.Value);
-				}
-				else
-				{
-					yOff = -double.Parse(points[0].Y.Value);
-				}
+				yOff = -double.Parse(points[0].Y.Value);
 				
 				if (xOff != 0 || yOff != 0)
 				{

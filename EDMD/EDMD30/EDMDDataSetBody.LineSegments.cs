@@ -573,14 +573,8 @@ namespace EDMD30
             {
                 if (points != null)
                 {
-                    if (double.Parse(points[0].X.Value) > 0)
-                        ifXOffset = -double.Parse(points[0].X.Value);
-                    else
-                        ifXOffset = -double.Parse(points[0].X.Value);
-                    if (double.Parse(points[0].Y.Value) > 0)
-                        ifYOffset = -double.Parse(points[0].Y.Value);
-                    else
-                        ifYOffset = -double.Parse(points[0].Y.Value);
+                    ifXOffset = -double.Parse(points[0].X.Value);
+                    ifYOffset = -double.Parse(points[0].Y.Value);
                     if (ifXOffset != 0 || ifYOffset != 0)
                     {
                         for (int i = 0; i < points.Length; i++)
@@ -735,14 +729,8 @@ namespace EDMD30
             {
                 if (points != null)
                 {
-                    if (double.Parse(points[0].X.Value) > 0)
-                        ifXOffset = -double.Parse(points[0].X.Value);
-                    else
-                        ifXOffset = -double.Parse(points[0].X.Value);
-                    if (double.Parse(points[0].Y.Value) > 0)
-                        ifYOffset = -double.Parse(points[0].Y.Value);
-                    else
-                        ifYOffset = -double.Parse(points[0].Y.Value);
+                    ifXOffset = -double.Parse(points[0].X.Value);
+                    ifYOffset = -double.Parse(points[0].Y.Value);
                     if (ifXOffset != 0 || ifYOffset != 0)
                     {
                         for (int i = 0; i < points.Length; i++)

@@ -1046,15 +1046,9 @@ namespace EDMD3X
 			// No shift is applied when both values are zero.
 			if (zeroPoints && pts != null)
 			{
-				if (Double.Parse(pts[0].X.Value) > 0)
-					minX = -(Double.Parse(pts[0].X.Value));
-				else
-					minX = -(Double.Parse(pts[0].X.Value));
+				minX = -(Double.Parse(pts[0].X.Value));
 				
-				if (Double.Parse(pts[0].Y.Value) > 0)
-					minY = -(Double.Parse(pts[0].Y.Value));
-				else
-					minY = -(Double.Parse(pts[0].Y.Value));
+				minY = -(Double.Parse(pts[0].Y.Value));
 				
 				if (minX != 0 || minY != 0)
 				{

@@ -776,14 +776,8 @@ namespace LORRELIO
             {
                 if ( pts != null )
                 {
-                    if ( double.Parse( pts[0].X.Value ) > 0 )
-                        changeX = -double.Parse( pts[0].X.Value );
-                    else
-                        changeX = -double.Parse( pts[0].X.Value );
-                    if ( double.Parse( pts[0].Y.Value ) > 0 )
-                        changeY = -double.Parse( pts[0].Y.Value );
-                    else
-                        changeY = -double.Parse( pts[0].Y.Value );
+                    changeX = -double.Parse( pts[0].X.Value );
+                    changeY = -double.Parse( pts[0].Y.Value );
                     // The points are shifted when either change is nonzero. A first point
                     // already at the origin leaves the whole list unshifted.
                     if ( changeX != 0.0 || changeY != 0.0 )
