@@ -92,18 +92,10 @@ namespace LORRELIO
                             }
                             else
                             {
-                                try
+                                retVal = DateTime.TryParseExact(tRec.Date, "ddd MMM dd HH:mm:ss yyyy", enCulture, DateTimeStyles.None, out timeVal);
+                                if (!retVal && clsOptions.Instance.NewIDX3ECADPARTNER=="CADENCE")
                                 {
-                                    retVal = DateTime.TryParseExact(tRec.Date, "ddd MMM dd HH:mm:ss yyyy", enCulture, DateTimeStyles.None, out timeVal);
-                                    if (!retVal)
-                                        throw new FormatException();
-                                }
-                                catch
-                                {
-                                    if (clsOptions.Instance.NewIDX3ECADPARTNER=="CADENCE")
-                                    {
-                                        retVal = DateTime.TryParseExact(tRec.Date, "ddd MMM  d HH:mm:ss yyyy", enCulture, DateTimeStyles.None, out timeVal);
-                                    }
+                                    retVal = DateTime.TryParseExact(tRec.Date, "ddd MMM  d HH:mm:ss yyyy", enCulture, DateTimeStyles.None, out timeVal);
                                 }
                             }
                         }
