@@ -63,6 +63,12 @@ namespace EDMD {
         /// Appends srcArray to dstArray in place and returns the new length. When srcArray is null,
         /// dstArray is left alone and 0 is returned, not the existing length.
         /// </summary>
+        /// <summary>
+        /// Reads a number written with either decimal mark, whatever the current culture.
+        /// </summary>
+        public static double ParseEitherMark(string value) {
+            return double.Parse(value.Replace(',', '.'), System.Globalization.CultureInfo.InvariantCulture);
+        }
         public static int AddToArray<T>(T[] srcArray, ref T[] dstArray) {
             int newmemsize = 0;
             int nextidx = 0;

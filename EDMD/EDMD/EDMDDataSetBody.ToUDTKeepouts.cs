@@ -570,7 +570,7 @@ namespace EDMD
                 // Either decimal mark is read, whatever the current culture; text that is not a
                 // number throws. The value is returned in the file's own units, without conversion.
                 if (val != "")
-                    boardHeight = Double.Parse(val.Replace(',', '.'), global::System.Globalization.CultureInfo.InvariantCulture);
+                    boardHeight = EDMD.Common.ParseEitherMark(val);
             }
             return boardHeight;
         }

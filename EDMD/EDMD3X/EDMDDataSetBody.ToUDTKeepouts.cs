@@ -905,7 +905,7 @@ namespace EDMD3X
                 sVal = GetPropertyValueByName("THICKNESS", boardItem.ItemInstance.UserProperty);
                 // Either decimal mark is read, whatever the current culture.
                 if (sVal != "")
-                    height = double.Parse(sVal.Replace(',', '.'), global::System.Globalization.CultureInfo.InvariantCulture);
+                    height = EDMD.Common.ParseEitherMark(sVal);
             }
             return height;
         }

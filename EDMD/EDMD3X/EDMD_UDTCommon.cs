@@ -357,8 +357,8 @@ namespace EDMD3X
             //prefer to get from the property
             EDMDUserProperty prop = GetPropertyByName("LOWERBOUND",UserProperty);
             // Order of sources: the stored property first, then the bound of the shape's curve
-            // set, then 0.0. Double.Parse throws if the stored text is not a number.
-            if (prop != null) return Double.Parse(prop.GetValue().Replace(',', '.'), CultureInfo.InvariantCulture);
+            // set, then 0.0. The parse throws if the stored text is not a number.
+            if (prop != null) return EDMD.Common.ParseEitherMark(prop.GetValue());
             EDMDCurveSet2d cv = GetCurveSet();
             if (cv != null) return cv.GetLowerBound();
             return 0.0;
@@ -368,7 +368,7 @@ namespace EDMD3X
         {
             //prefer to get from the property
             EDMDUserProperty prop = GetPropertyByName("UPPERBOUND",UserProperty);
-            if (prop != null) return Double.Parse(prop.GetValue().Replace(',', '.'), CultureInfo.InvariantCulture);
+            if (prop != null) return EDMD.Common.ParseEitherMark(prop.GetValue());
             EDMDCurveSet2d cv = GetCurveSet();
             if (cv != null) return cv.GetUpperBound();
             return 0.0;

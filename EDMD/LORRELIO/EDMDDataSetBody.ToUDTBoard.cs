@@ -501,7 +501,7 @@ namespace LORRELIO
                 sHeight = this.GetPropertyValueByName("THICKNESS", boardItem.ItemInstance.UserProperty);
                 if (sHeight != "")
                 {
-                    dblHeight = double.Parse(sHeight.Replace(',', '.'), global::System.Globalization.CultureInfo.InvariantCulture);
+                    dblHeight = EDMD.Common.ParseEitherMark(sHeight);
                 }
             }
             return dblHeight;
