@@ -30,6 +30,7 @@ Public Class clsUDTIDF
         IDFVer = IDFVersion
 
         objBoardFileWriter = New IO.StreamWriter(FileName, False)
+        Try
         objBoardFileWriter.WriteLine(".HEADER")
         If UCase(objRevisions.FileType) = "PANEL_FILE" Then
             s = "PANEL_FILE"
@@ -458,9 +459,8 @@ Public Class clsUDTIDF
                     s = RoundValue(objRevisions.objECAD.Boards(0).Notes(i).Xpos, True, True) & " "
                     s = s & RoundValue(objRevisions.objECAD.Boards(0).Notes(i).Ypos, True, True) & " "
                     s = s & RoundValue(objRevisions.objECAD.Boards(0).Notes(i).Height, True, True) & " "
-                    ' The note length is written as it stands, without unit conversion, rounding
-                    ' or separator handling.
-                    s = s & CStr(objRevisions.objECAD.Boards(0).Notes(i).Length) & " "
+                    ' The note length is converted, rounded and formatted like the other lengths.
+                    s = s & RoundValue(objRevisions.objECAD.Boards(0).Notes(i).Length, True, True) & " "
                     s = s & Chr(34) & objRevisions.objECAD.Boards(0).Notes(i).Text & Chr(34)
                     objBoardFileWriter.WriteLine(s)
                 Next
@@ -505,12 +505,12 @@ Public Class clsUDTIDF
                     s = s & RoundValue(objRevisions.objECAD.Boards(0).Components(i).Instances(j).Ypos, True, True) & " "
 
                     If IDFVersion = 3 Then
-                        If objRevisions.objECAD.Boards(0).Components(i).Instances(j).Zpos < 0 Then
-                            LowestInstance = 0
-                            For k = 0 To objRevisions.objECAD.Boards(0).Components(i).nInstances - 1
-                                tmpDbl = objRevisions.objECAD.Boards(0).Components(i).Instances(k).Zpos
-                                If tmpDbl < LowestInstance Then LowestInstance = tmpDbl
-                            Next
+                        LowestInstance = 0
+                        For k = 0 To objRevisions.objECAD.Boards(0).Components(i).nInstances - 1
+                            tmpDbl = objRevisions.objECAD.Boards(0).Components(i).Instances(k).Zpos
+                            If tmpDbl < LowestInstance Then LowestInstance = tmpDbl
+                        Next
+                        If LowestInstance < 0 Then
                             ' A negative Zpos on any instance shifts the whole component. The
                             ' lowest Zpos (never above 0) is added to the first extrusion's zMax,
                             ' and every instance's Zpos is raised by the same amount and clamped
@@ -550,9 +550,12 @@ Public Class clsUDTIDF
             objBoardFileWriter.WriteLine(".END_PLACEMENT")
         End If
 
-        ' The board file is closed before the library is written. WriteLibraryFile reassigns the
-        ' same writer field, so closing it first keeps the board file from being left open.
-        objBoardFileWriter.Close()
+        Finally
+            ' The board file is closed before the library is written, also when a section fails.
+            ' WriteLibraryFile reassigns the same writer field, so closing it first keeps the
+            ' board file from being left open.
+            objBoardFileWriter.Close()
+        End Try
         Hole = Nothing
 
         ' Write out the Library File...
