@@ -34,6 +34,7 @@ Partial Public Class compWizForm
             xPos += f.Size
 
         Next
+        b.Dispose()
 
 
     End Sub
@@ -221,17 +222,16 @@ Partial Public Class compWizForm
 
         If Not IO.File.Exists(fileName) Then Return False
 
-        ' The UCS name is appended as two bytes per character: the character's code, then a
-        ' zero wildcard for the high byte. For example, a two-character name grows the pattern
-        ' from 18 to 22 bytes. Convert.ToByte throws an OverflowException for any character
-        ' above U+00FF, so the name must stay within that range.
+        ' The UCS name is appended as two bytes per character: the character's low byte, then
+        ' its high byte, which is a zero wildcard for characters up to U+00FF. For example, a
+        ' two-character name grows the pattern from 18 to 22 bytes.
         If UCSName <> "" Then
             currentPosition = CWXStrings.Length
             Array.Resize(CWXStrings, currentPosition + (UCSName.Length * 2))
             For Each c As Char In UCSName.ToCharArray()
-                CWXStrings(currentPosition) = Convert.ToByte(c)
+                CWXStrings(currentPosition) = CByte(AscW(c) And &HFF)
                 currentPosition = currentPosition + 1
-                CWXStrings(currentPosition) = 0
+                CWXStrings(currentPosition) = CByte(AscW(c) >> 8)
                 currentPosition = currentPosition + 1
             Next
         End If
@@ -240,7 +240,8 @@ Partial Public Class compWizForm
 
             i = fs.ReadByte()
             ' This streams the file one byte at a time. seq counts how many pattern bytes have
-            ' matched in a row, and any mismatch resets it to zero. The loop stops at end of
+            ' matched in a row; a mismatch resets it, and the current byte is tested again as
+            ' a possible pattern start. The loop stops at end of
             ' file or once the whole pattern has matched.
             While (i <> -1) And (seq < CWXStrings.Length)
                 b = Convert.ToByte(i)
@@ -248,6 +249,7 @@ Partial Public Class compWizForm
                     seq = seq + 1
                 Else
                     seq = 0
+                    If b = CWXStrings(0) Then seq = 1
                 End If
                 i = fs.ReadByte()
             End While
