@@ -277,10 +277,10 @@ Partial Public Class compWizForm
     Dim sCopyFiles As String = "Copy file options"
 
     ''' <summary>
-    ''' Page 5 'Would you like CircuitWorks to copy the files to the default library folder at ‘xxx’, or reference them from their current locations?' caption
+    ''' Page 5 'Would you like CircuitWorks to copy the files to the default library folder at ‘%1’, or reference them from their current locations?' caption
     ''' </summary>
     ''' <remarks></remarks>
-    Dim sMoveFiles As String = "Would you like CircuitWorks to copy the files to the default library folder at 'xxx', or reference them from their current locations?"
+    Dim sMoveFiles As String = "Would you like CircuitWorks to copy the files to the default library folder at '%1', or reference them from their current locations?"
 
     ''' <summary>
     ''' Page 5 'Copy the components to the default library folder' option
@@ -840,7 +840,11 @@ Partial Public Class compWizForm
             lvItem.ImageIndex = selected.ImageIndex
             lvItem.Tag = selected.Tag
 
-            lvSWFiles.Items.Add(lvItem)
+            If Not lvItem.Tag.ToString.ToUpper.EndsWith(".ZIP") Or cbFolder.SelectedFolder.ToUpper.EndsWith(".ZIP") Then
+                If Not ExistsInList(lvSWFiles, lvItem.Text) Then
+                    lvSWFiles.Items.Add(lvItem)
+                End If
+            End If
             selected.Remove()
         Next
 
@@ -949,7 +953,7 @@ Partial Public Class compWizForm
                 s1 = txtPattern.Text.Substring(0, selectionStart)
             End If
 
-            If Not txtPattern.Text = "" And selectionStart + selectionLength < txtPattern.Text.Length And selectionStart + selectionLength <> 0 Then
+            If Not txtPattern.Text = "" And selectionStart + selectionLength < txtPattern.Text.Length Then
                 s2 = txtPattern.Text.Substring(selectionStart + selectionLength)
             End If
         End If
@@ -1019,7 +1023,7 @@ Partial Public Class compWizForm
                 s1 = txtPattern.Text.Substring(0, selectionStart)
             End If
 
-            If Not txtPattern.Text = "" And selectionStart + selectionLength < txtPattern.Text.Length And selectionStart + selectionLength <> 0 Then
+            If Not txtPattern.Text = "" And selectionStart + selectionLength < txtPattern.Text.Length Then
                 s2 = txtPattern.Text.Substring(selectionStart + selectionLength)
             End If
 
