@@ -80,11 +80,11 @@ Public Class frmCopyLibrary
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        ' Neither option starts checked, so OK without a choice ends the dialog as Cancel after
+        ' Neither option starts checked, so OK without a choice keeps the dialog open after
         ' the message.
         If rdoChangeLocation.Checked = False And rdoCopyOverwrite.Checked = False Then
             MsgBox("Please select a copy option for your previous library. The wizard cannot proceed without this.", MsgBoxStyle.Exclamation, Me.Text)
-            Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
+            Me.DialogResult = System.Windows.Forms.DialogResult.None
         Else
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
             CopyLibrary = rdoCopyOverwrite.Checked
