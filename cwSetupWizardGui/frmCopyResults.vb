@@ -305,15 +305,22 @@ Public Class frmCopyResults
             returnValue &= vbCrLf
 
             For Each item As ListViewItem In lvResults.Items
-                returnValue &= item.SubItems(0).Text & delimiter
-                returnValue &= item.SubItems(1).Text & delimiter
-                returnValue &= item.SubItems(2).Text & delimiter
-                returnValue &= item.SubItems(3).Text
+                returnValue &= QuoteField(item.SubItems(0).Text, delimiter) & delimiter
+                returnValue &= QuoteField(item.SubItems(1).Text, delimiter) & delimiter
+                returnValue &= QuoteField(item.SubItems(2).Text, delimiter) & delimiter
+                returnValue &= QuoteField(item.SubItems(3).Text, delimiter)
                 returnValue &= vbCrLf
             Next
         End If
 
         Return returnValue
+    End Function
+
+    Private Function QuoteField(ByVal value As String, ByVal delimiter As String) As String
+        If value.Contains(delimiter) OrElse value.Contains("""") OrElse value.Contains(vbCr) OrElse value.Contains(vbLf) Then
+            Return """" & value.Replace("""", """""") & """"
+        End If
+        Return value
     End Function
 
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
