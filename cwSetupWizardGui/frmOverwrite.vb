@@ -197,6 +197,7 @@ Public Class frmOverwrite
             ' Strips the argument placeholder, e.g. "viewer.exe %1" becomes "viewer.exe".
             sPath = oKey.GetValue("").ToString.Replace(" %1", "")
         End If
+        If oKey IsNot Nothing Then oKey.Close()
 
         ' The launch requires the 3dxml command key to exist, even when the path came from the
         ' class id.
@@ -268,7 +269,11 @@ Public Class frmOverwrite
 
         If sPath <> "" Then
             ' The default value of <ProgID>\CLSID.
-            sClassId = Registry.ClassesRoot.OpenSubKey(sPath & "\CLSID").GetValue("")
+            Dim oKey As RegistryKey = Registry.ClassesRoot.OpenSubKey(sPath & "\CLSID")
+            If oKey IsNot Nothing Then
+                sClassId = oKey.GetValue("")
+                oKey.Close()
+            End If
         Else
             Return ""
         End If
@@ -286,11 +291,16 @@ Public Class frmOverwrite
         If sClassId <> "" Then
             oKey = Registry.ClassesRoot.OpenSubKey("CLSID", False)
             If oKey IsNot Nothing Then
+                Dim oParent As RegistryKey = oKey
                 oKey = oKey.OpenSubKey(sClassId, False)
+                oParent.Close()
                 If oKey IsNot Nothing Then
+                    oParent = oKey
                     oKey = oKey.OpenSubKey("LocalServer32")
+                    oParent.Close()
                     If oKey IsNot Nothing Then
                         sPath = oKey.GetValue("")
+                        oKey.Close()
                         Return sPath
                     End If
                 End If
@@ -305,6 +315,7 @@ Public Class frmOverwrite
         If sPath = "" AndAlso oKey IsNot Nothing Then
             sPath = oKey.GetValue("").ToString.Replace(" %1", "")
         End If
+        If oKey IsNot Nothing Then oKey.Close()
 
         If oKey IsNot Nothing Then
             Dim myProcess As New Process()
