@@ -350,7 +350,9 @@ Public Partial Class AssemblyEventHandler
             Dim swSelCompModDoc As SolidWorks.Interop.sldworks.ModelDoc2
             swSelCompModDoc = swSelComp.GetModelDoc()
 
-            clsSWFunc.Instance.OpenCADPart(swSelCompModDoc.GetPathName, "")
+            If Not swSelCompModDoc Is Nothing Then
+                clsSWFunc.Instance.OpenCADPart(swSelCompModDoc.GetPathName, "")
+            End If
 
         End If
 
