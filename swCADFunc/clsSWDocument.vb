@@ -59,6 +59,7 @@ Public Class clsSWDocument
             ' References are dropped and a collection forced so the COM wrappers can be released
             ' after each call.
             swCfg = Nothing
+            If swDoc IsNot Nothing Then swDoc.CloseDoc()
             swDoc = Nothing
             swCfgMgr = Nothing
             swPicture = Nothing
@@ -105,6 +106,8 @@ Public Class clsSWDocument
         Catch ex As Exception
             ' Entries added before the failure stay in ConfigNames.
             Return False
+        Finally
+            If swDoc IsNot Nothing Then swDoc.CloseDoc()
         End Try
     End Function
 
