@@ -29,7 +29,7 @@ Partial Public Class clsSWFunc
             If strSketchId <> "" Then
                 Dim sketchIdArray() As String = strSketchId.Split("|"c)
                 For Each sketchStr As String In sketchIdArray
-                    If sketchStr.StartsWith(h.ID) Then
+                    If sketchStr.StartsWith(h.ID & "=") Then
                         Dim smallArray() As String = sketchStr.Split("="c)
                         GetSketchId = smallArray(smallArray.Length - 1) 'Just in case sketch id has = in it.
                         Exit Function
@@ -504,6 +504,7 @@ Partial Public Class clsSWFunc
     Public Function AddPLMIDTo3DXTables(ByRef documentName As String, ByRef plmID As String, IsBoard As Boolean) As Boolean
         Try
             objDatabase.UpdatePLMIDForDocument(documentName, plmID, IsBoard)
+            Return True
         Catch
             Return False
         End Try
@@ -538,6 +539,10 @@ Partial Public Class clsSWFunc
                     recentDir = dir
                 End If
             Next
+            If recentDir.Length() = 0 Then
+                UploadModelTo3dExperiecne = False
+                Exit Function
+            End If
             Dim strList As String() = System.IO.Directory.GetFiles(recentDir, "*.sldprt")
             Dim iCount As Integer = strList.Count
 
