@@ -75,7 +75,9 @@ Partial Public Class clsSWFunc
                     ' failed download.
                     Instance().DownloadFileFromPlatform(plmIDOut, cachePath)
                     If String.IsNullOrEmpty(cachePath) Then
-                        CloseActiveDoc(False)
+                        If intermediateClose = False Then
+                            CloseActiveDoc(False)
+                        End If
                         Return False
                     End If
                     AddPLMIDTo3DXTables(name, plmIDOut, IsBoard)
@@ -145,8 +147,8 @@ Partial Public Class clsSWFunc
                             Return False
                         End If
 
-                        objSWApp.OpenDoc(files(0), swDocumentTypes_e.swDocPART)
-                        objSWModel = objSWApp.ActiveDoc
+                        objSWModel = objSWApp.OpenDoc(files(0), swDocumentTypes_e.swDocPART)
+                        If objSWModel Is Nothing Then Return False
                         Dim namedExtensionAfter As ModelDocExtension = objSWModel.Extension
 
                         If namedExtensionAfter Is Nothing Then
@@ -240,7 +242,10 @@ Partial Public Class clsSWFunc
 
                 objOpenDcomponent = OpenCADPart(srcFilePath, "")
                 objSWApp.DocumentVisible(True, 1)
-                If objOpenDcomponent = False Then Return False
+                If objOpenDcomponent = False Then
+                    objSWApp.DocumentVisible(bVisible, 1)
+                    Return False
+                End If
                 objOpenDcomponent = SaveModelTo3DExperience(srcFilePath, objPLMID, IsBoard, cachePath, intermediateClose)
                 objSWApp.DocumentVisible(bVisible, 1)
 
@@ -250,9 +255,9 @@ Partial Public Class clsSWFunc
                 objOpenDcomponent = SaveModelTo3DExperience(srcFilePath, objPLMID, IsBoard, cachePath, intermediateClose)
             End If
 
-            ' Under this option the component takes the new path and ID even if the save returned
-            ' False, and the database row is not updated.
-            If cwOPTDEF.clsOptions.Instance.IsSwXDotWorks Then
+            ' Under this option the component takes the new path and ID when the save succeeded,
+            ' and the database row is not updated.
+            If cwOPTDEF.clsOptions.Instance.IsSwXDotWorks And objOpenDcomponent Then
                 objComponent.CADPath = cachePath
                 objComponent.swDocID = objPLMID
                 AddNewPathTo3DXTable(objPLMID, cachePath, IsBoard)
@@ -354,6 +359,7 @@ Partial Public Class clsSWFunc
             EndSWProgressBar()
             Return True
         Catch ex As Exception
+            EndSWProgressBar()
             Return False
         End Try
     End Function
