@@ -81,7 +81,7 @@ Partial Public Class clsSWFunc
                             ' The file is opened silently only to read the coordinate system
                             ' transform, and is closed again before placement.
                             swModel = objSWApp.OpenDoc6(Component.CADPath, CInt(swDocumentTypes_e.swDocASSEMBLY), CInt(swOpenDocOptions_e.swOpenDocOptions_Silent), "", Warnings, ErrorMessages)
-                            Dim featFeatures = swModel.FeatureManager.GetFeatures(True)
+                            Dim featFeatures = If(swModel IsNot Nothing, swModel.FeatureManager.GetFeatures(True), Nothing)
                             If featFeatures IsNot Nothing Then
                                 For Each Feature As Feature In featFeatures
                                     ' The name match ignores case, and a suppressed coordinate
@@ -98,7 +98,7 @@ Partial Public Class clsSWFunc
                         Else
                             Dim swModel As ModelDoc2
                             swModel = objSWApp.OpenDoc6(Component.CADPath, CInt(swDocumentTypes_e.swDocPART), CInt(swOpenDocOptions_e.swOpenDocOptions_Silent), "", Warnings, ErrorMessages)
-                            Dim featFeatures = swModel.FeatureManager.GetFeatures(False)
+                            Dim featFeatures = If(swModel IsNot Nothing, swModel.FeatureManager.GetFeatures(False), Nothing)
                             If featFeatures IsNot Nothing Then
                                 For Each Feature As Feature In featFeatures
                                     If Feature.Name.ToUpper = cwOPTDEF.clsOptions.Instance.UCSName.ToUpper And Not Feature.IsSuppressed Then
@@ -246,8 +246,12 @@ Partial Public Class clsSWFunc
             objSWApp.DocumentVisible(True, swDocumentTypes_e.swDocPART)
             objSWApp.DocumentVisible(True, swDocumentTypes_e.swDocASSEMBLY)
 
-            ' If no instance qualified, strComps is still Nothing, so this line throws and the
-            ' function returns False without adding anything.
+            ' If no instance qualified, strComps is still Nothing, so the preference is restored
+            ' and the function returns without adding anything.
+            If strComps Is Nothing Then
+                objSWApp.SetUserPreferenceToggle(18, Quality)
+                Return True
+            End If
             strDefaultAssyConfig = String.Format("Adding {0:D} components to Solidworks Assembly. This will take some time......", strComps.Count)
             RaiseEvent SendFeedback(strDefaultAssyConfig, 0)
 
