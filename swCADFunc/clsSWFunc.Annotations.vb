@@ -360,6 +360,7 @@ Partial Public Class clsSWFunc
 
         Dim swComps As Object
         Dim bFront As Boolean
+        Dim progBar As UserProgressBar = Nothing
 
         Try
 
@@ -369,7 +370,6 @@ Partial Public Class clsSWFunc
                 'resolve all LW components.
                 Call CType(objSWModel, Object).ResolveAllLightWeightComponents(False)
 
-                Dim progBar As UserProgressBar = Nothing
                 objSWApp.GetUserProgressBar(progBar)
                 progBar.Start(0, 100, clsLanguage.langStr(1096)) '******Getting list of components*********
 
@@ -518,6 +518,7 @@ Partial Public Class clsSWFunc
                     Next
 
                     progBar.End()
+                    progBar = Nothing
                     objSWModel.EditRebuild3()
 
                     Return 0 'OK
@@ -543,6 +544,9 @@ Partial Public Class clsSWFunc
             ' The shared model reference is dropped. Other routines read ActiveDoc again before
             ' use.
             objSWModel = Nothing
+            If Not progBar Is Nothing Then
+                progBar.End()
+            End If
         End Try
 
     End Function
