@@ -56,6 +56,7 @@ Partial Public Class clsSWFunc
         Dim strItemName As String
         Dim nItemIndex As Integer
         Dim nItemSubIndex As Integer
+        Dim blnDepthSet As Boolean
 
         ' Without a change set nothing is touched, and the call returns False.
         If objBoardChangesIn Is Nothing Then
@@ -67,7 +68,7 @@ Partial Public Class clsSWFunc
         ' traces, vias or filled areas. The call then returns False before any document state is
         ' changed.
         If objBoardChangesIn.nPads > 0 Or objBoardChangesIn.nTraces > 0 Or objBoardChangesIn.nVias > 0 Or _
-        objBoardChangesIn.nFilledAreas > 0 Or objBoardChangesIn.nPads > 0 Or objNewBoard.nTraces > 0 Or objNewBoard.nVias > 0 Or objNewBoard.nFilledAreas > 0 Then
+        objBoardChangesIn.nFilledAreas > 0 Or objNewBoard.nPads > 0 Or objNewBoard.nTraces > 0 Or objNewBoard.nVias > 0 Or objNewBoard.nFilledAreas > 0 Then
             UpdateBoardEntities = False
             Exit Function ' Don't process the BD that have Pads or Traces changed for now
         End If
@@ -77,8 +78,9 @@ Partial Public Class clsSWFunc
         If itemToUpdate <> "" Then
             arrItem = Split(itemToUpdate, ",")
             strItemName = arrItem(0)
-            nItemIndex = CInt(arrItem(1))
-            nItemSubIndex = CInt(arrItem(2))
+            If arrItem.Length > 1 Then nItemIndex = CInt(arrItem(1))
+            If arrItem.Length > 2 Then nItemSubIndex = CInt(arrItem(2))
+            itemToUpdate = strItemName
         End If
 
         ' The component is looked up by file name. If it is not found, the call returns False
@@ -95,7 +97,6 @@ Partial Public Class clsSWFunc
         If Not IsNothing(swAssy) AndAlso swAssy.GetType() <> swDocumentTypes_e.swDocASSEMBLY Then
             swAssy = objSWModel
         End If
-        swAssy.SetAddToDB(True)
 
         If swAssy Is Nothing Then
             UpdateBoardEntities = False
@@ -105,6 +106,7 @@ Partial Public Class clsSWFunc
             UpdateBoardEntities = False
             Exit Function
         End If
+        swAssy.SetAddToDB(True)
 
         ' An alignment of 0 makes the call return False, so no plane name is built from it.
         lngCurrentAssyAlignment = GetCurrentAssyAlignment()
@@ -190,10 +192,11 @@ Partial Public Class clsSWFunc
                                             ' below is made against the part.
                                             objSWBoardModel.SketchManager.InsertSketch(True)
                                             objSWBoardModel = swComp.GetModelDoc2()
-                                            ' A sketch feature has no extrude definition, and any
-                                            ' failure while changing the depth is swallowed here.
-                                            ' Either way the outline still counts as updated, so
+                                            ' A sketch feature has no extrude definition and is
+                                            ' passed over. A failed depth change ends the call with
+                                            ' False. Otherwise the outline counts as updated, so
                                             ' later board features are deleted.
+                                            blnDepthSet = True
                                             Try
                                                 swExtrudeFeat = swFeat.GetDefinition()
                                                 If TypeOf swExtrudeFeat Is IExtrudeFeatureData2 Then
@@ -202,10 +205,20 @@ Partial Public Class clsSWFunc
                                                     ' metres, the unit the API uses. For example, 1.6
                                                     ' becomes 0.0016.
                                                     swExtrudeFeat.SetDepth(True, objBoardChangesIn.Height / 1000)
-                                                    swFeat.ModifyDefinition(swExtrudeFeat, GetActiveModelDoc2(), swComp)
+                                                    blnDepthSet = swFeat.ModifyDefinition(swExtrudeFeat, GetActiveModelDoc2(), swComp)
                                                 End If
+                                            Catch ex As InvalidCastException
                                             Catch ex As Exception
+                                                blnDepthSet = False
                                             End Try
+                                            If Not blnDepthSet Then
+                                                objSWModel.EditAssembly()
+                                                If Not AssyEventHandler Is Nothing Then
+                                                    AssyEventHandler.SuspendNotifications = False
+                                                End If
+                                                UpdateBoardEntities = False
+                                                Exit Function
+                                            End If
                                             blnBoardSketchUpdated = True
                                         Else
                                             ' This is an extra board feature found after the
@@ -601,7 +614,7 @@ Partial Public Class clsSWFunc
         ' skipped, because their features were already removed during the walk and are not
         ' redrawn.
         For i = 0 To objBoardChangesIn.nRouteKeepIns - 1
-            If (itemToUpdate = "" Or itemToUpdate = "RK") AndAlso objBoardChangesIn.RouteKeepIns(i).Changed <> clsInstance.InstanceChanged.Deleted Then
+            If (itemToUpdate = "" Or itemToUpdate = "RI") AndAlso objBoardChangesIn.RouteKeepIns(i).Changed <> clsInstance.InstanceChanged.Deleted Then
                 swComp.Select(False)
                 objSWModel.EditPart2(True, True, editStatus)
                 objSWModel.ClearSelection2(True)
