@@ -141,6 +141,7 @@ Partial Public Class clsSWFunc
             For idx As Integer = 0 To UBound(baseComponentsIn)
                 component = baseComponentsIn(idx)
                 If Not component.IsFilteredOut Then
+                    blnOK = False
                     Try
                         ' Errors in one component are shown and the loop goes on with the next.
                         blnOK = ModelGeometry(component, 0, orientationIn, baseComponentsIn(idx).Name, rVal, gVal, bVal, tVal, component.Xpos, component.Ypos, 0, False, "", "", False)
@@ -417,7 +418,7 @@ Partial Public Class clsSWFunc
                             Case swLengthUnit_e.swMETER
                                 value = value / 0.001
                             Case swLengthUnit_e.swINCHES
-                                value = value / 0.0393
+                                value = value * 25.4
                         End Select
                         If Abs(value - desiredInstanceHeight) < 0.01 Then
                             bFound2 = True
@@ -476,6 +477,10 @@ Partial Public Class clsSWFunc
             End If
 
         Catch ex As Exception
+            If makeInvisible Then
+                objSWApp.CloseDoc(ComponentIn.CADPath)
+                objSWApp.DocumentVisible(True, swDocumentTypes_e.swDocPART)
+            End If
             Return False
         End Try
 
