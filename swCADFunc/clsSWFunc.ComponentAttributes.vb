@@ -148,7 +148,8 @@ Partial Public Class clsSWFunc
             ' If the definition still cannot be registered, nothing is written and the function
             ' still returns True.
             If AttributeType > AttributeTypes.Attr_None Then
-                ' Tries CWX_0, CWX_1, … until an instance is created. AttID is class-level and is
+                ' Tries CWX_0, CWX_1, … until an instance is created, and stops when a name not in
+                ' use still gives no instance. AttID is class-level and is
                 ' incremented after every attempt, including the successful one. Example: AttID 3,
                 ' CWX_3 fails, CWX_4 succeeds, so AttID ends at 5 and the next call starts at
                 ' CWX_5.
@@ -160,6 +161,7 @@ Partial Public Class clsSWFunc
                         swAtt = swAttDef.CreateInstance5(objSWAssy, CurrentComponent, AttName, 1, 1)
                     End If
                     AttID += 1
+                    If swAtt Is Nothing AndAlso CType(objSWAssy, ModelDoc2).FeatureByName(AttName) Is Nothing Then Return False
                 Loop
                 AttRefDesValue = swAtt.GetParameter(AttRefDesName)
                 If RefDes <> "" Then
@@ -285,10 +287,10 @@ Partial Public Class clsSWFunc
                     If Identifier <> "" Then AttIdentifierValue.SetStringValue2(Identifier, swInConfigurationOpts_e.swAllConfiguration, "")
                 End If
 
-                ' If this returns Nothing, the next property write throws and the function returns
-                ' False. The attribute values above are already written by then.
+                ' If this returns Nothing, the property writes below are skipped. The attribute
+                ' values above are already written by then.
                 Dim objModDoc As ModelDoc2 = objComponent.GetModelDoc2
-                If PartName <> "" Then
+                If PartName <> "" AndAlso objModDoc IsNot Nothing Then
                     ' The property is deleted first so the add writes a fresh text property
                     ' instead of meeting an existing one.
                     objModDoc.DeleteCustomInfo2("", "CW_Name")
@@ -296,7 +298,7 @@ Partial Public Class clsSWFunc
                     Call SetSaveFlag(objModDoc)
                 End If
 
-                If PartNo <> "" Then
+                If PartNo <> "" AndAlso objModDoc IsNot Nothing Then
                     objModDoc.DeleteCustomInfo2("", "CW_Number")
                     objModDoc.AddCustomInfo3("", "CW_Number", CInt(swCustomInfoType_e.swCustomInfoText), PartNo)
                     Call SetSaveFlag(objModDoc)
