@@ -102,6 +102,7 @@ Partial Public Class clsSWFunc
         Dim swFeatMngr As FeatureManager
 
         swConfig = objSWModel.GetActiveConfiguration()
+        If swConfig Is Nothing Then Return
         swRootComponent = swConfig.GetRootComponent()
         swAssemblyComponent = swRootComponent
 
@@ -354,7 +355,7 @@ Partial Public Class clsSWFunc
             swAssemblyComponent = swRootComponent
             vChildComp = swAssemblyComponent.GetChildren()
             Dim iItemCount As Integer
-            iItemCount = UBound(vChildComp) + 1
+            If Not vChildComp Is Nothing Then iItemCount = UBound(vChildComp) + 1
             For i% = 0 To iItemCount - 1
                 swComponent = vChildComp(i%)
                 If (swComponent.IsSuppressed = False) Then
@@ -486,7 +487,7 @@ Partial Public Class clsSWFunc
             swAssemblyComponent = swRootComponent
             vChildComp = swAssemblyComponent.GetChildren()
             Dim iItemCount As Integer
-            iItemCount = UBound(vChildComp) + 1
+            If Not vChildComp Is Nothing Then iItemCount = UBound(vChildComp) + 1
             For i% = 0 To iItemCount - 1
                 swComponent = vChildComp(i%)
 
@@ -606,7 +607,7 @@ Partial Public Class clsSWFunc
             swAssemblyComponent = swRootComponent
             vChildComp = swAssemblyComponent.GetChildren()
             Dim iItemCount As Integer
-            iItemCount = UBound(vChildComp) + 1
+            If Not vChildComp Is Nothing Then iItemCount = UBound(vChildComp) + 1
             For i% = 0 To iItemCount - 1
                 swComponent = vChildComp(i%)
 
@@ -651,7 +652,7 @@ Partial Public Class clsSWFunc
             swAssemblyComponent = swRootComponent
             vChildComp = swAssemblyComponent.GetChildren()
             Dim iItemCount As Integer
-            iItemCount = UBound(vChildComp) + 1
+            If Not vChildComp Is Nothing Then iItemCount = UBound(vChildComp) + 1
             For i% = 0 To iItemCount - 1
                 swComponent = vChildComp(i%)
 
