@@ -281,6 +281,7 @@ Partial Public Class clsSWFunc
 		' The key is optional; when absent, uploadedfilePath stays empty.
 		If Not (val Is Nothing) Then
 			uploadedfilePath = val.GetValue("ShellRoot")
+			val.Close()
 		End If
 		CreateDPIHelper()
 	End Sub
@@ -354,7 +355,7 @@ Partial Public Class clsSWFunc
                 If TypeOf spFeat Is Sketch Then
                     Return spFeat
                 End If
-                subFeat = feat.GetNextSubFeature
+                subFeat = subFeat.GetNextSubFeature
             End While
         End If
         Return Nothing
@@ -557,6 +558,7 @@ Partial Public Class clsSWFunc
     Public Function AddSketchAttributeIdStrings(ByVal platedIdString As String, ByVal unplatedIdString As String) As Boolean
         Dim sketchWithName As Sketch = Nothing
         Dim sketchWithOtherName As Sketch = Nothing
+        Dim result As Boolean = True
         Dim att As SolidWorks.Interop.sldworks.Attribute = Nothing
 
         ' An empty id string leaves that attribute untouched.
@@ -569,7 +571,7 @@ Partial Public Class clsSWFunc
                 'create a sketch and set sketch att
                 att = AddSketchAttribute(sketchWithName, True)
             End If
-            SetSketchIdAttribute(att, platedIdString)
+            result = SetSketchIdAttribute(att, platedIdString) AndAlso result
 
         End If
 
@@ -581,9 +583,10 @@ Partial Public Class clsSWFunc
                 att = AddSketchAttribute(sketchWithOtherName, False)
             End If
 
-            SetSketchIdAttribute(att, unplatedIdString)
+            result = SetSketchIdAttribute(att, unplatedIdString) AndAlso result
         End If
 
+        Return result
     End Function
 
     'Define the SW sketch attribute
@@ -731,9 +734,9 @@ Partial Public Class clsSWFunc
             Dim OlocalfileName = Path.GetFileName(BrowsedFile)
 
             ' Merging only happens for major revision above 25 and a file named ecadopt.xml in any
-            ' case. Otherwise missing options just fail validation. This needs a connected
-            ' application; without one the Catch branch is taken.
-            If MissingOptionList.Count > 0 And (MajorRevision(objSWApp.RevisionNumber()) > 25) And (OlocalfileName.ToLower = "ecadopt.xml") Then
+            ' case. Otherwise missing options just fail validation. When options are missing, this
+            ' needs a connected application; without one the Catch branch is taken.
+            If MissingOptionList.Count > 0 AndAlso (MajorRevision(objSWApp.RevisionNumber()) > 25) AndAlso (OlocalfileName.ToLower = "ecadopt.xml") Then
 
                 If clsOptions.Instance.HasWritePermissionOnDir(oLocalDir) Then
                     ' here we need to update the oLocalXmlDoc in the Local appdata path
@@ -829,6 +832,7 @@ Partial Public Class clsSWFunc
 
             SubKey = Registry.CreateSubKey(CADRegLoc)
             SubKey.SetValue(KeyIn, ValueIn)
+            SubKey.Close()
 
         Catch
 
