@@ -282,7 +282,7 @@ Partial Public Class clsSWFunc
 										CptList(cptIndex).OriginX = dX
 										CptList(cptIndex).OriginY = dY
 
-										For iSketchBlockLineSegmentsindex = 0 To UBound(cLineSegment)
+										For iSketchBlockLineSegmentsindex = 0 To If(cLineSegment Is Nothing, -1, UBound(cLineSegment))
 											With cLineSegment(iSketchBlockLineSegmentsindex)
 												.x1 = .x1 - dX
 												.x2 = .x2 - dX
@@ -515,6 +515,13 @@ Partial Public Class clsSWFunc
 
 		' Any exception ends the walk silently, and the components collected up to that point are
 		' returned. The result is Nothing if none were collected.
+		If Not CptList Is Nothing AndAlso CptList.Length > cptIndex Then
+			If cptIndex = 0 Then
+				CptList = Nothing
+			Else
+				ReDim Preserve CptList(cptIndex - 1)
+			End If
+		End If
 		GetGeometryFromComponentsFeatures = CptList
 
 	End Function
