@@ -484,17 +484,17 @@ Partial Public Class clsSWFunc
 
                                 If Not IsNothing(tmpLineSegments2) Then
                                     ssize = ssize + tmpLineSegments2.Length
-                                End If
 
-                                If Not IsNothing(tmpLineSegments) Then
-                                    Index = ssize - tmpLineSegments2.Length
-                                End If
+                                    If Not IsNothing(tmpLineSegments) Then
+                                        Index = ssize - tmpLineSegments2.Length
+                                    End If
 
-                                ' ssize is the running total of segments. For example, 4 segments
-                                ' followed by 3 gives ssize 7, and the second block is copied
-                                ' starting at index 4.
-                                ReDim Preserve tmpLineSegments(ssize - 1)
-                                tmpLineSegments2.CopyTo(tmpLineSegments, Index)
+                                    ' ssize is the running total of segments. For example, 4 segments
+                                    ' followed by 3 gives ssize 7, and the second block is copied
+                                    ' starting at index 4.
+                                    ReDim Preserve tmpLineSegments(ssize - 1)
+                                    tmpLineSegments2.CopyTo(tmpLineSegments, Index)
+                                End If
                             End If
                     End Select
                 End If
