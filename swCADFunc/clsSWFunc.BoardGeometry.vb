@@ -217,7 +217,7 @@ Partial Public Class clsSWFunc
                                 If Not IsNothing(currentLineSegment) Then
                                     count1 = count1 + currentLineSegment.Length
                                 End If
-                                If Not IsNothing(objLineSegment) Then
+                                If Not IsNothing(objLineSegment) AndAlso Not IsNothing(currentLineSegment) Then
                                     count2 = count1 - currentLineSegment.Length
                                 End If
                                 If CombinedBoardExtrusionsToSingle Then
@@ -227,12 +227,14 @@ Partial Public Class clsSWFunc
                                     ' and count2 = 0; a second sketch of 6 gives count1 = 10 and
                                     ' count2 = 4, so the array grows to 10 and the new segments
                                     ' are copied from index 4.
-                                    ReDim Preserve objLineSegment(count1 - 1)
-                                    currentLineSegment.CopyTo(objLineSegment, count2)
+                                    If Not IsNothing(currentLineSegment) Then
+                                        ReDim Preserve objLineSegment(count1 - 1)
+                                        currentLineSegment.CopyTo(objLineSegment, count2)
+                                    End If
                                 Else
                                     ' Only the first feature of a given name with a non-empty
                                     ' outline is kept.
-                                    If Not dictionaryExtrusionLineSegList.ContainsKey(swFeat.Name) And currentLineSegment.Length > 0 Then
+                                    If Not dictionaryExtrusionLineSegList.ContainsKey(swFeat.Name) AndAlso Not IsNothing(currentLineSegment) AndAlso currentLineSegment.Length > 0 Then
                                         dictionaryExtrusionLineSegList.Add(swFeat.Name, currentLineSegment)
                                     End If
                                 End If
@@ -280,7 +282,7 @@ Partial Public Class clsSWFunc
                                 currentExtrusionSketch = currentParentFeature.GetSpecificFeature2
                                 Dim CutlineSegments() As cwUDTDEF.clsLineSegment
                                 CutlineSegments = GetLineSegmentsFromSketch(currentExtrusionSketch, objCurrentComponent, IsAssy)                 'Actual creation of silhouette of the feature
-                                If Not dictionaryNonChamferExtrusionLineSegList.ContainsKey(swFeat.Name) And CutlineSegments.Length > 0 Then
+                                If Not dictionaryNonChamferExtrusionLineSegList.ContainsKey(swFeat.Name) AndAlso Not IsNothing(CutlineSegments) AndAlso CutlineSegments.Length > 0 Then
                                     dictionaryNonChamferExtrusionLineSegList.Add(swFeat.Name, CutlineSegments)
                                 End If
                             End If
@@ -425,6 +427,13 @@ Partial Public Class clsSWFunc
                 count += 1
             End If
         Catch
+            ' Return the rollback bar to the end when the walk stops early.
+            Try
+                If objFeatMan IsNot Nothing Then
+                    objFeatMan.EditRollback(swMoveRollbackBarTo_e.swMoveRollbackBarToEnd, "")
+                End If
+            Catch
+            End Try
         End Try
         Return objCOMPONENTS
     End Function
