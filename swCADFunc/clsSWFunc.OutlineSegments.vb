@@ -8,7 +8,7 @@ Partial Public Class clsSWFunc
                                                  Optional ByRef objHoles() As cwUDTDEF.clsLineSegment = Nothing _
                                                  ) As cwUDTDEF.clsLineSegment()
 
-        ' Any exception makes the function return Nothing, and objHoles may already hold the holes
+        ' Any exception is passed on to the caller, and objHoles may already hold the holes
         ' collected before it.
         Try
             '---SWDeclarations
@@ -59,7 +59,7 @@ Partial Public Class clsSWFunc
             GetLineSegmentsFromOutlines = outLine
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Function
@@ -123,12 +123,14 @@ Partial Public Class clsSWFunc
                     Y3 = Math.Round(PointsIn(i + 7), RoundTo)
             End Select
 
-            ' A vertical step gives an infinite slope. Two coincident points give NaN, which never
-            ' equals another slope, so the result is False.
+            ' A vertical step gives an infinite slope, and two vertical steps count as one line.
+            ' Two coincident points give NaN, and such points count as lying on the line.
             Slope1 = Math.Round(((Y2 - Y1) / (X2 - X1)), RoundTo)
             Slope2 = Math.Round(((Y3 - Y2) / (X3 - X2)), RoundTo)
 
-            If Not Slope1 = Slope2 Then
+            If Not Slope1 = Slope2 _
+               AndAlso Not (Double.IsInfinity(Slope1) AndAlso Double.IsInfinity(Slope2)) _
+               AndAlso Not Double.IsNaN(Slope1) AndAlso Not Double.IsNaN(Slope2) Then
                 IsProjectedArcALine = False
                 Exit For
             End If
