@@ -115,13 +115,13 @@ Partial Public Class clsSWFunc
                                     newSegment.X1 = -arrCurveParam(2)
                                     newSegment.Y1 = arrCurveParam(1)
                                 Case LineSegmentOrientation.NDX
-                                    newSegment.X1 = arrCurveParam(0)
+                                    newSegment.X1 = -arrCurveParam(0)
                                     newSegment.Y1 = arrCurveParam(1)
                                 Case LineSegmentOrientation.NDXnegZ
-                                    newSegment.X1 = arrCurveParam(0)
+                                    newSegment.X1 = -arrCurveParam(0)
                                     newSegment.Y1 = -arrCurveParam(2)
                                 Case LineSegmentOrientation.NDYnegZ
-                                    newSegment.X1 = -arrCurveParam(2)
+                                    newSegment.X1 = arrCurveParam(2)
                                     newSegment.Y1 = arrCurveParam(1)
                             End Select
                         End If
