@@ -91,6 +91,14 @@ Partial Public Class clsSWFunc
         Return False
     End Function
 
+    Private Function IsSkippedItem(ByVal skippedItems As Object, ByVal index As Integer) As Boolean
+        If skippedItems Is Nothing Then Return False
+        For Each item As Object In CType(skippedItems, Array)
+            If CInt(item) = index Then Return True
+        Next
+        Return False
+    End Function
+
     Private Function GetLineSegmentsFromPatternInstances(ByRef objGeometries() As cwUDTDEF.clsBaseComponent, ByRef objComponent As Component2, ByRef objFeature As Feature, ByRef objSketch As Sketch, ByRef CoordsStart() As Double, ByRef CoordsEnd() As Double, ByRef CoordsCenter() As Double, ByRef TotalInstances As Double, ByRef Diameter As Double) As cwUDTDEF.clsLineSegment()
         Dim totalSegs As Integer
         Dim objLineSegments() As cwUDTDEF.clsLineSegment = New cwUDTDEF.clsLineSegment(totalSegs) {}
@@ -107,26 +115,26 @@ Partial Public Class clsSWFunc
         For i = 0 To TotalInstances - 1
             If TypeOf swFeatureData Is CircularPatternFeatureData Then
                 Dim swCircularPatternFeatureData As CircularPatternFeatureData = swFeatureData
-                Dim skippedItemArray As Integer = swCircularPatternFeatureData.IGetSkippedItemArray
+                Dim skippedItemArray As Object = swCircularPatternFeatureData.GetSkippedItemArray
                 Dim skippedItemCount As Integer = swCircularPatternFeatureData.GetSkippedItemCount
-                If i = skippedItemArray Then Continue For
+                If skippedItemCount > 0 AndAlso IsSkippedItem(skippedItemArray, i) Then Continue For
                 swMathTransform = swCircularPatternFeatureData.GetTransform(i)
             End If
 
             If TypeOf swFeatureData Is LinearPatternFeatureData Then
                 Dim swLinearPatternFeatureData As LinearPatternFeatureData = swFeatureData
-                Dim skippedItemArray As Integer = swLinearPatternFeatureData.IGetSkippedItemArray
+                Dim skippedItemArray As Object = swLinearPatternFeatureData.GetSkippedItemArray
                 Dim skippedItemCount As Integer = swLinearPatternFeatureData.GetSkippedItemCount
                 swLinearPatternFeatureData.PropagateVisualProperty = True
-                If i = skippedItemArray Then Continue For
+                If skippedItemCount > 0 AndAlso IsSkippedItem(skippedItemArray, i) Then Continue For
                 swMathTransform = swLinearPatternFeatureData.GetTransform(i)
             End If
 
             If TypeOf swFeatureData Is CurveDrivenPatternFeatureData Then
                 Dim swCurveDrivenPatternFeatureData As CurveDrivenPatternFeatureData = swFeatureData
-                Dim skippedItemArray As Integer = swCurveDrivenPatternFeatureData.IGetSkippedItemArray
+                Dim skippedItemArray As Object = swCurveDrivenPatternFeatureData.GetSkippedItemArray
                 Dim skippedItemCount As Integer = swCurveDrivenPatternFeatureData.GetSkippedItemCount
-                If i = skippedItemArray Then Continue For
+                If skippedItemCount > 0 AndAlso IsSkippedItem(skippedItemArray, i) Then Continue For
                 swMathTransform = swCurveDrivenPatternFeatureData.GetTransform(i)
             End If
 
@@ -197,6 +205,7 @@ Partial Public Class clsSWFunc
                 totalSegs += 1
             End If
         Next
+        If objLineSegments.Length > totalSegs Then ReDim Preserve objLineSegments(totalSegs - 1)
         Return objLineSegments
     End Function
 
@@ -333,6 +342,9 @@ Partial Public Class clsSWFunc
                 topPt = New Point(0, 0)
                 bottomPt = New Point(0, 0)
                 centerPt = New Point(0, 0)
+                IsArc = False
+                radiuis = 0
+                Anticlockwise = False
                 ' topPt, bottomPt and centerPt are reset for every face, because
                 ' GetStartEndPtsFromEdges leaves them unchanged when no edge qualifies.
                 GetStartEndPtsFromEdges(ghotObjBox, topPt, bottomPt, centerPt, IsArc, radiuis, Anticlockwise)
@@ -372,6 +384,10 @@ Partial Public Class clsSWFunc
                 totalSegs += 1
             End If
         Next
+        ' A face dropped last still holds its slot, which is cut off here. With no face kept the
+        ' result is Nothing, as when no face qualifies.
+        If totalSegs = 0 Then Return Nothing
+        If objLineSegments.Length > totalSegs Then ReDim Preserve objLineSegments(totalSegs - 1)
         Return objLineSegments
     End Function
 
