@@ -50,9 +50,9 @@ Partial Public Class clsSWFunc
         DataValueArray = tableDrivenPattern.PointArray
         NoOfCoords = tableDrivenPattern.GetPointCount
 
-        ' "/" yields a Double that is then rounded to Integer. PointArray is read as three doubles
-        ' per instance, so 9 values give 3 instances.
-        NoOfInstances = NoOfCoords / 3
+        ' GetPointCount counts points, one per instance. PointArray holds an X and a Y per
+        ' point, so 3 instances give 6 values.
+        NoOfInstances = NoOfCoords
 
         If tableDrivenPattern.UseCentroid = False Then
             CenterCoordinates(0) = CoordsCenter(0)
@@ -80,7 +80,7 @@ Partial Public Class clsSWFunc
 
             CoordsCenter(0) = DataValueArray(ii + 0)
             CoordsCenter(1) = DataValueArray(ii + 1)
-            CoordsCenter(2) = DataValueArray(ii + 2)
+            CoordsCenter(2) = 0
             CoordsCenter(0) = CoordsCenter(0) * 1000
             CoordsCenter(1) = CoordsCenter(1) * 1000
             CoordsCenter(2) = CoordsCenter(2) * 1000
@@ -104,7 +104,7 @@ Partial Public Class clsSWFunc
             ObjSketchLine.IncludeAngle = 360
             ObjSketchLine.segType = clsLineSegment.enumsegType.CIRCLE
 
-            ii = ii + 3
+            ii = ii + 2
 
             LineSegCount = LineSegCount + 1
 
@@ -230,7 +230,7 @@ Partial Public Class clsSWFunc
                 End If
             Else
                 If angleCircle1 > angleCircle2 Then
-                    If angleCircle1 < angleFromPt And angleFromPt > angleCircle2 Then
+                    If angleCircle1 < angleFromPt Or angleFromPt < angleCircle2 Then
                         IsPointOnCurve = True
                     End If
                 End If
