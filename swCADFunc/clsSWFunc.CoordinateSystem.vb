@@ -305,7 +305,9 @@ Partial Public Class clsSWFunc
 
             ' The empty configuration name writes a file-level property. The same "CW_Board" =
             ' "Yes" pair is what IsBoardComponent reads.
-            objmodDoc.AddCustomInfo3("", "CW_Board", swCustomInfoType_e.swCustomInfoText, "Yes")
+            If Not objmodDoc.AddCustomInfo3("", "CW_Board", swCustomInfoType_e.swCustomInfoText, "Yes") Then
+                objmodDoc.CustomInfo2("", "CW_Board") = "Yes"
+            End If
             SetSaveFlag(objmodDoc)
 
 
