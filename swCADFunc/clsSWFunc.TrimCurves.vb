@@ -444,6 +444,7 @@ Partial Public Class clsSWFunc
                             Else
                                 If i = 0 Then
                                     curveArray = Nothing
+                                    i = -1
                                 Else
                                     ' This drops the slot added for this segment. i is lowered so
                                     ' that the increment at 475 leaves the same index for the next
@@ -635,7 +636,7 @@ Partial Public Class clsSWFunc
                     ctrPt(1) = (ctrPt(1) + ypos) / 1000
                 ElseIf lineSegment.segType = cwUDTDEF.clsLineSegment.enumsegType.Circle Then 'Circle so endpt and ctr Pt = startPt
                     'findPt to right of startpt by diameter in x 
-                    ctrPt = startPt
+                    ctrPt = CType(startPt.Clone(), Double())
                     ' The circle's start and end point is one radius along +X from the centre.
                     ' Side uses +Y at 655, the same as GetEdgePt.
                     endPt(0) = ctrPt(0) + lineSegment.Diameter / 2000
@@ -715,11 +716,11 @@ Partial Public Class clsSWFunc
                 'ARC only has one point given in this lineSeg but with the direction of the arc so that needs to be 
                 'figured out.
                 If lineSegment.segType = cwUDTDEF.clsLineSegment.enumsegType.Arc Then 'ARC SEGMENTS HAVE THE CENTER DEFINED so calculate
-                    lineSegment.GetCentre(ctrPt(1), ctrPt(2))
+                    lineSegment.GetCentre(ctrPt(2), ctrPt(1))
                     ctrPt(0) = zOffset / 1000
 
-                    ctrPt(1) = (ctrPt(1) + xPos) / 1000
-                    ctrPt(2) = (-ctrPt(2) - ypos) / 1000
+                    ctrPt(1) = (ctrPt(1) + ypos) / 1000
+                    ctrPt(2) = (-ctrPt(2) - xPos) / 1000
 
                 ElseIf lineSegment.segType = cwUDTDEF.clsLineSegment.enumsegType.Circle Then
                     'Circle so endpt and ctr Pt = startpt
