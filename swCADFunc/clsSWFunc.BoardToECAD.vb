@@ -38,7 +38,7 @@ Partial Public Class clsSWFunc
             ' feature box.
             varValue = objCurrentComponent.GetBox(False, True)
 
-            If varValue Is DBNull.Value Then
+            If varValue Is Nothing OrElse varValue Is DBNull.Value Then
                 GetZRange = False
                 Exit Function
             End If
@@ -128,6 +128,7 @@ Partial Public Class clsSWFunc
         ' Both ends are rounded to 6 decimals so that equal heights compare equal later.
         ZMaxVal = Math.Round(ZPos, nPrecisionZ)
         ZMinVal = Math.Round(ZNeg, nPrecisionZ)
+        GetZRange = True
     End Function
 
     Private Function GetZRange2(ByRef objCurrentComponent As SolidWorks.Interop.sldworks.Component2, ByVal GeometryType As cwUDTDEF.clsBaseComponent.ComponentType, ByVal IsAssy As Boolean, ByRef ZMaxVal As Double, ByRef ZMinVal As Double, ByRef Coords() As Double, Optional ByVal BoardOrientation As Byte = 0) As Boolean
@@ -212,7 +213,7 @@ Partial Public Class clsSWFunc
             End If
         End If
 
-        If GeometryType = clsBaseComponent.ComponentType.cwtIntegratedCircuit Then
+        If GeometryType = clsBaseComponent.ComponentType.cwtIntegratedCircuit And BoardOrientation <> 0 Then
             ZNeg = ZNeg * 1000
             ZPos = ZPos * 1000
         End If
@@ -220,6 +221,7 @@ Partial Public Class clsSWFunc
         ' This function rounds to 4 decimals, while GetZRange rounds to 6.
         ZMaxVal = Math.Round(ZPos, nPrecisionZ)
         ZMinVal = Math.Round(ZNeg, nPrecisionZ)
+        GetZRange2 = True
 
     End Function
 
