@@ -328,7 +328,7 @@ Partial Public Class clsSWFunc
                                     comp.RefDesPrefix = "R"
                                 Else
                                     Dim part_number_prefix As String = Regex.Match(comp.PartNumber, "[A-Z].*").Value
-                                    If part_number_prefix <> "" And existingPrefix.Length = 1 Then
+                                    If part_number_prefix <> "" And part_number_prefix.Length = 1 Then
                                         comp.RefDesPrefix = part_number_prefix
                                     Else
                                         comp.RefDesPrefix = "R"
@@ -642,7 +642,7 @@ Partial Public Class clsSWFunc
                     If instanceIndex = "" Then
                         instanceNumber = 1
                     Else
-                        instanceNumber = CInt(instanceIndex)
+                        If Not Integer.TryParse(instanceIndex, instanceNumber) Then Continue For
                     End If
                     If instanceNumber > hitIndex Then hitIndex = instanceNumber
 
