@@ -147,17 +147,18 @@ Partial Public Class clsSWFunc
                         ' ***********************************************************************************************************************
                         ' * Check if hole data comes from modified hole
                         ' **********************************************************************************************************************
+                        Dim partialMatch As Boolean = False
                         For h As Integer = 0 To ObjModifiedHoleParameterList.listNonPlatedHoles.Count - 1
                             If ObjModifiedHoleParameterList.listNonPlatedHoles(h).CircuitWorksFeatureName = objGeometryIn.Shape.Extrusions(extLoop%).LineSegments(0).exportedName Then
                                 newHole.HoleType = ObjModifiedHoleParameterList.listNonPlatedHoles(h).HoleType
                                 newHole.HoleOwner = ObjModifiedHoleParameterList.listNonPlatedHoles(h).HoleOwner
                                 newHole.AssociatedPart = ObjModifiedHoleParameterList.listNonPlatedHoles(h).AssociatedPart
                                 Exit For
-                            ElseIf objGeometryIn.Shape.Extrusions(extLoop%).LineSegments(0).exportedName.ToLower.Contains(ObjModifiedHoleParameterList.listNonPlatedHoles(h).CircuitWorksFeatureName.ToLower) Then
+                            ElseIf Not partialMatch AndAlso objGeometryIn.Shape.Extrusions(extLoop%).LineSegments(0).exportedName.ToLower.Contains(ObjModifiedHoleParameterList.listNonPlatedHoles(h).CircuitWorksFeatureName.ToLower) Then
                                 newHole.HoleType = ObjModifiedHoleParameterList.listNonPlatedHoles(h).HoleType
                                 newHole.HoleOwner = ObjModifiedHoleParameterList.listNonPlatedHoles(h).HoleOwner
                                 newHole.AssociatedPart = ObjModifiedHoleParameterList.listNonPlatedHoles(h).AssociatedPart
-                                Exit For
+                                partialMatch = True
                             End If
                         Next
                     End If
@@ -226,10 +227,14 @@ Partial Public Class clsSWFunc
                             ' 4, and the segments then run from -2 to 2.
                             Holeoffestx = minx + (maxx - minx) / 2
                             Holeoffesty = miny + (maxy - miny) / 2
+                            If objGeometryIn.Shape.Extrusions(extLoop%).nLineSegments = 1 Then
+                                newHole.Xpos = Holeoffestx + objGeometryIn.Shape.Xpos
+                                newHole.Ypos = Holeoffesty + objGeometryIn.Shape.Ypos
+                            End If
 
                             ' The centring writes back into the input geometry's segments, so
                             ' the caller's shape is left shifted after this call. In this
-                            ' branch the hole position is not taken from the centre, and only
+                            ' branch a single-segment hole is placed at the centre, and only
                             ' the slot values set above place a multi-segment hole.
                             For segindex As Integer = 0 To objGeometryIn.Shape.Extrusions(extLoop%).nLineSegments - 1
                                 objGeometryIn.Shape.Extrusions(extLoop%).LineSegments(segindex).x1 =
