@@ -21,7 +21,7 @@ Partial Public Class clsSWFunc
         If FeatureName.ToUpper.Contains(clsOptions.Instance.GetCADFeatureName(clsBaseComponent.ComponentType.Board).ToUpper) Then
             featureType = clsBaseComponent.ComponentType.Board
         ElseIf FeatureName.ToUpper.Contains(clsOptions.Instance.GetCADFeatureName(clsBaseComponent.ComponentType.Panel).ToUpper) Then
-            featureType = clsBaseComponent.ComponentType.Board
+            featureType = clsBaseComponent.ComponentType.Panel
         ElseIf FeatureName.ToUpper.Contains(clsOptions.Instance.GetCADFeatureName(clsBaseComponent.ComponentType.Component).ToUpper) Then
             featureType = clsBaseComponent.ComponentType.Component
         ElseIf FeatureName.ToUpper.Contains(clsOptions.Instance.GetCADFeatureName(clsBaseComponent.ComponentType.ctHole_NPTH).ToUpper) Then
@@ -197,14 +197,16 @@ Partial Public Class clsSWFunc
     Public Function GetFileConfigPLMID(ByVal FilePath As String) As String
         Dim configPLMID As String = ""
         Dim componentManager As RoutingComponentManager = Nothing
+        Dim partsHidden As Boolean = False
         Try
             Dim loadedByCircuitWorks1 As Boolean = False
             Dim modelDoc As ModelDoc2 = Nothing
             modelDoc = objSWApp.GetOpenDocumentByName(FilePath)
             If IsNothing(modelDoc) = True Then
                 ' Parts are made invisible before OpenDoc7 so the temporary load opens no window.
-                ' Visibility is switched back only in the branch that closes the document again.
+                ' Visibility is switched back when the document is closed again, or if the load fails.
                 objSWApp.DocumentVisible(False, swDocumentTypes_e.swDocPART)
+                partsHidden = True
                 Dim ds As DocumentSpecification = objSWApp.GetOpenDocSpec(FilePath)
                 ds.Selective = True
                 ds.DocumentType = swDocumentTypes_e.swDocPART
@@ -218,6 +220,7 @@ Partial Public Class clsSWFunc
                 Dim errorCode As Long = ds.Error
                 Dim warningCode As Long = ds.Warning
                 If IsNothing(modelDoc) = True Then
+                    objSWApp.DocumentVisible(True, swDocumentTypes_e.swDocPART)
                     Return configPLMID
                 Else
                     loadedByCircuitWorks1 = True
@@ -238,7 +241,7 @@ Partial Public Class clsSWFunc
                 objSWApp.DocumentVisible(True, swDocumentTypes_e.swDocPART)
             End If
             ' The manager is fetched after the temporary document is closed. GetRoutingCompManager
-            ' may create a part and close every open document.
+            ' may create and close a temporary part.
             componentManager = GetRoutingCompManager()
             If componentManager IsNot Nothing Then
                 'Returns the Component "PLMID, Rev, type" if it exists on Active Document
@@ -258,6 +261,9 @@ Partial Public Class clsSWFunc
                 End If
             End If
         Catch ex As System.Exception
+            If partsHidden Then
+                objSWApp.DocumentVisible(True, swDocumentTypes_e.swDocPART)
+            End If
             Return ""
         End Try
         Return configPLMID
@@ -510,13 +516,13 @@ Partial Public Class clsSWFunc
                     GetRoutingCompManager = myModelView.Extension.GetRoutingComponentManager()
                 End If
                 ' When the active document gives no manager, or nothing is active, a new part is
-                ' created only to obtain one. Then all open documents are closed, unsaved ones
-                ' included, because CloseAllDocuments is passed True.
+                ' created only to obtain one. Then only that new part is closed again, so other
+                ' open documents are left untouched.
                 If GetRoutingCompManager Is Nothing Then
                     myModelView = objSWApp.NewPart
                     If myModelView IsNot Nothing Then
                         GetRoutingCompManager = myModelView.Extension.GetRoutingComponentManager()
-                        objSWApp.CloseAllDocuments(True)
+                        objSWApp.CloseDoc(myModelView.GetTitle())
                     End If
                 End If
             End If
