@@ -367,6 +367,7 @@ Partial Public Class clsSWFunc
         End Select
 
         If ComponentNumber = "" Then ComponentNumber = ComponentName 'no number, name only
+        If ComponentName = "" Then ComponentName = ComponentNumber 'no name, number only
 
     End Sub
 
