@@ -338,7 +338,8 @@ Partial Public Class clsSWFunc
                 If currThinBody Is Nothing Then
                     currThinBody = CType(b.Copy, SolidWorks.Interop.sldworks.Body2)
                 Else
-                    currThinBody.Operations2(swBodyOperationType_e.SWBODYADD, b.Copy, [error])
+                    Dim unionBodies As Object = currThinBody.Operations2(swBodyOperationType_e.SWBODYADD, b.Copy, [error])
+                    If unionBodies IsNot Nothing Then currThinBody = CType(unionBodies(0), SolidWorks.Interop.sldworks.Body2)
                 End If
 
                 tickenBody = swModeler.ThickenSheet(currThinBody, width, swThickenDirection_e.swThickenDirection_Both)
