@@ -137,6 +137,7 @@ Partial Public Class clsSWFunc
             For Each extrusion As clsExtrusion In extrusions
                 bodyCount = 0
                 bodies = Nothing
+                bMultipleEnds = Nothing
                 ZMin = extrusion.zMin
                 If trace.Shape.OnTop = True Then
                     ' The offset lifts only top traces, but it is taken off the height for both
@@ -151,10 +152,12 @@ Partial Public Class clsSWFunc
                 Else
                     If Not extrusion.LineSegments Is Nothing Then
                         ' Cleaning replaces the array, so counter below indexes the cleaned
-                        ' segments, and nLineSegments is reset to match. Cleaning never returns
-                        ' Nothing, so reading Length here is fine.
+                        ' segments, and nLineSegments and LineWidths are cut down to match. Cleaning
+                        ' never returns Nothing, so reading Length here is fine.
+                        Dim originalSegments() As clsLineSegment = extrusion.LineSegments
                         extrusion.LineSegments = CleanLineSegments2(extrusion.LineSegments) 'dit binnen te zetten voorkomt dat de boolean optelling buiten de verwachte tekst valt, en er is onafhankelijk te bepalen of er een hoogtetekst wordt gezet
                         extrusion.nLineSegments = extrusion.LineSegments.Length
+                        If extrusion.variableLineWidth AndAlso Not extrusion.LineWidths Is Nothing Then extrusion.LineWidths = Array.ConvertAll(extrusion.LineSegments, Function(ls) extrusion.LineWidths(Array.IndexOf(originalSegments, ls)))
                         Dim counter As Integer = 0
                         For Each lineseg As clsLineSegment In extrusion.LineSegments
                             bodylineseg = GetSurfaceSegment(lineseg, clsOptions.Instance.Orientation, ZMin, zHeight, swModeler, swMathUtility)
@@ -165,8 +168,8 @@ Partial Public Class clsSWFunc
                                 bodies(bodyCount) = CType(bodylineseg, Body2).Copy
                                 bodyCount += 1
 
-                                ' bMultipleEnds is declared once for the whole call and is not
-                                ' cleared between extrusions. When segments are not thickened one
+                                ' bMultipleEnds is declared once for the whole call and is
+                                ' cleared at the start of each extrusion. When segments are not thickened one
                                 ' by one, the first sheet becomes the accumulator and every later
                                 ' sheet is unioned into it.
                                 If bMultipleEnds Is Nothing Then
@@ -198,13 +201,13 @@ Partial Public Class clsSWFunc
                                         bMultipleEnds = bodylineseg
                                     End If
                                 Else
-                                    ' Union errors on the accumulator are swallowed, and its
-                                    ' result is not checked.
+                                    ' A failed union on the accumulator is recorded, but the
+                                    ' loop goes on.
                                     Try
                                         'add trace by segment(Allegro net and all others)
-                                        CType(bMultipleEnds, Body2).Operations2(swBodyOperationType_e.swBodyOperationUnion, bodylineseg, iRet)
+                                        If CType(bMultipleEnds, Body2).Operations2(swBodyOperationType_e.swBodyOperationUnion, bodylineseg, iRet) Is Nothing Then bSuccess = False
                                     Catch ex As Exception
-
+                                        bSuccess = False
                                     End Try
                                 End If
                             Else
@@ -306,7 +309,7 @@ Partial Public Class clsSWFunc
                         ' Traces with variable widths are thickened per segment, because the
                         ' combined sheet is thickened with the single LineWidth only. The returned
                         ' body is not used here.
-                        AddTraceToBody(baseBody, trace, layerNoMax, layerNoMax, offsetFromBoard, bSuccess, trace.Shape.Extrusions(0).variableLineWidth, feedbackfunc, traceAdded, onlyTopAndBottom, zHeight, swModeler, swMathUtility)
+                        AddTraceToBody(baseBody, trace, layerNoMax, layerNoMin, offsetFromBoard, bSuccess, trace.Shape.Extrusions(0).variableLineWidth, feedbackfunc, traceAdded, onlyTopAndBottom, zHeight, swModeler, swMathUtility)
                         If traceAdded = True Then
                             ' This counts traces where traceAdded is True, and message 11 reports
                             ' that total.
@@ -549,6 +552,8 @@ Partial Public Class clsSWFunc
             If ext1.ExtrudeType <> ext2.ExtrudeType Then Return False
             If ext1.LineSegments Is Nothing And ext2.LineSegments Is Nothing Then
                 Return True
+            ElseIf ext1.LineSegments Is Nothing Or ext2.LineSegments Is Nothing Then
+                Return False
             ElseIf ext1.LineSegments.Length <> ext2.LineSegments.Length Then
                 Return False
             End If
