@@ -69,7 +69,7 @@ Partial Public Class clsSWFunc
     Dim layerChunk As Integer = numLayers - halfLayersCount
     ' This is the stride through the board's extrusions per step of the full walk, e.g. 12
     ' extrusions over a chunk of 2 step by 6.
-    Dim partialextrusioncount As Integer = CInt(objECAD.Boards(0).Shape.Extrusions.Count() / layerChunk)
+    Dim partialextrusioncount As Integer = CInt(objECAD.Boards(0).Shape.Extrusions.Count() / System.Math.Max(layerChunk, 1))
     Dim countExtrusions As Integer = 0
     Dim bFirstPass As Boolean = True
 
@@ -339,7 +339,7 @@ Partial Public Class clsSWFunc
             ' copy so they become a separate feature.
             If asOneFeature Then
               objPadsBody = objTracesPadsBody
-            Else
+            ElseIf Not objTracesPadsBody Is Nothing Then
               objPadsBody = CType(objTracesPadsBody.Copy, SolidWorks.Interop.sldworks.Body2)
             End If
 
@@ -431,7 +431,7 @@ Partial Public Class clsSWFunc
             feedbackfunc.Invoke(langStr(35, CStr(s3), False), 0)
             If asOneFeature Then
               objCopperAreas = objTracesPadsBody
-            Else
+            ElseIf Not objTracesPadsBody Is Nothing Then
               objCopperAreas = CType(objTracesPadsBody.Copy, SolidWorks.Interop.sldworks.Body2)
             End If
 
