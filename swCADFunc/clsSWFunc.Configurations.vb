@@ -477,7 +477,7 @@ Partial Public Class clsSWFunc
                                     value /= 0.001
                                 Case 3
                                     'inches
-                                    value /= 0.0393
+                                    value *= 25.4
                             End Select
 
                             'test if exists
@@ -547,8 +547,11 @@ Partial Public Class clsSWFunc
 
 
         Catch ex As Exception
-            ' An exception skips the close and the visibility reset, so a document opened by this
-            ' function stays open with part visibility off.
+            ' A document opened by this function is closed and part visibility is switched back on.
+            If bOpenLocal Then
+                objSWApp.CloseDoc(ComponentIn.CADPath)
+                objSWApp.DocumentVisible(True, 1)
+            End If
             Return False
 
         End Try
@@ -588,7 +591,10 @@ Partial Public Class clsSWFunc
                 swPartModel = objSWApp.OpenDoc6(filePathToLoad, 1, 1, "", swErrs, swWarns)
 
                 ' If the file cannot be opened, nothing has been added to the component lists yet.
-                If IsNothing(swPartModel) Then Return False
+                If IsNothing(swPartModel) Then
+                    objSWApp.DocumentVisible(curDocAvail, 1)
+                    Return False
+                End If
                 bOpenLocal = True
             End If
 
@@ -668,7 +674,7 @@ Partial Public Class clsSWFunc
                                 value /= 0.001
                             Case 3
                                 'inches
-                                value /= 0.0393
+                                value *= 25.4
                         End Select
 
                         'NOW the value is in mm
@@ -695,6 +701,10 @@ Partial Public Class clsSWFunc
             End If
 
         Catch ex As Exception
+            If bOpenLocal Then
+                objSWApp.CloseDoc(filePathToLoad)
+                objSWApp.DocumentVisible(curDocAvail, 1)
+            End If
             Return False
         End Try
 
@@ -746,6 +756,8 @@ Partial Public Class clsSWFunc
                     ' Called only for its Success flag, which GetCustomProperty2 sets whenever the
                     ' read does not throw.
                     GetCustomProperty2("", r.Value, objSWPartModel, customPropertyNameExists)
+                    ' The flag holds only if the name is also listed among the document-level names.
+                    customPropertyNameExists = customPropertyNameExists AndAlso ExistsInStringArray(objSWPartModel.GetCustomInfoNames2(""), r.Value)
                     If customPropertyNameExists Then
                         ' The empty configuration name writes document-level properties, not
                         ' configuration-specific ones.
