@@ -262,6 +262,7 @@ Partial Public Class clsSWFunc
 
         Try
             objSWModel = Me.GetActiveModelDoc2()
+            objBoardComponent = Nothing
             If Me.objSWModel.GetType = swDocumentTypes_e.swDocASSEMBLY Then
                 'Traverse assembly and find all components
                 swRootComp = Me.objSWModel.GetActiveConfiguration.GetRootComponent
@@ -372,9 +373,9 @@ Partial Public Class clsSWFunc
                     AddToComponentArray(arrTreeChildComponents, numberOfTreeChildComponents, n, numberOfChildren, tree_item.Object)
             End Select
             next_item = tree_item.GetNext
-            ' When a non-component item has no next sibling, the walk continues into that item's
-            ' first child instead of ending.
-            If (Not isCompItem) And (IsNothing(next_item)) Then
+            ' When a non-component, non-feature item has no next sibling, the walk continues into
+            ' that item's first child instead of ending. Feature items were already walked above.
+            If (Not isCompItem) And (tree_item.ObjectType <> swTreeControlItemType_e.swFeatureManagerItem_Feature) And (IsNothing(next_item)) Then
                 tree_item = tree_item.GetFirstChild
             Else
                 tree_item = next_item
@@ -443,6 +444,7 @@ Partial Public Class clsSWFunc
                 ' Loop to traverse the model tree to resolve all components, ignoring suppressed.
                 For i As Integer = 0 To numberOfTreeChildComponents - 1
                     swChildComponent = arrTreeChildComponents(i)
+                    If swChildComponent Is Nothing Then Continue For
                     swModel = swChildComponent.GetModelDoc2
 
                     'check if component ok
