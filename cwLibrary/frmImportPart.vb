@@ -43,9 +43,9 @@ Public Class frmImportPart
 
     Private Sub frmImportPart_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         Page = 1
-        ShowPage(Page)
         lvSWFiles.Items.Clear()
         lvToAdd.Items.Clear()
+        ShowPage(Page)
         'Set radiobutton for default orientation
         Select Case lDefaultOrientation
             Case 1 'Front Plane +
@@ -84,6 +84,7 @@ Public Class frmImportPart
         If My.Settings.MultipleCptsPath <> "" Then
             objFolderBrowse.SelectedPath = My.Settings.MultipleCptsPath
             ShowPathInCrumbBar(My.Settings.MultipleCptsPath)
+            ShowFiles = True
             ' Lists the files of whichever item the path walk ended on.
             CrumbarSelectedItemChanged()
         End If
@@ -160,7 +161,8 @@ Public Class frmImportPart
                     Dim fiSubDirs As IO.FileInfo()
                     If chkSubfolders.Checked = True Then
                         ' With subfolders on, a single unreadable folder makes GetFiles throw. The
-                        ' catch then leaves the list holding whatever was added before.
+                        ' catch then shows the error and leaves the list holding whatever was
+                        ' added before.
                         fiSubDirs = oDirInfo.GetFiles("*.sldasm", SearchOption.AllDirectories)
                     Else
                         fiSubDirs = oDirInfo.GetFiles("*.sldasm", SearchOption.TopDirectoryOnly)
@@ -197,6 +199,8 @@ Public Class frmImportPart
                 'Save path for use in other forms
                 LastPath = oDirInfo.FullName
             End If
+        Catch ex As Exception When TypeOf ex Is UnauthorizedAccessException OrElse TypeOf ex Is IOException
+            MessageBox.Show(ex.Message)
         Catch ex As Exception
 
         End Try
@@ -252,7 +256,7 @@ Public Class frmImportPart
         Try
             ' "C:\Parts\Lib" splits into "C:", "Parts" and "Lib". The first segment is matched
             ' against the drive items and the rest against folder names, ignoring case.
-            Dim PathArray() As String = Split(PathIn, System.IO.Path.DirectorySeparatorChar)
+            Dim PathArray() As String = Split(PathIn.TrimEnd(System.IO.Path.DirectorySeparatorChar), System.IO.Path.DirectorySeparatorChar)
             Dim RootCounter As Integer = 0
             For Each PathPart As String In PathArray
                 For Each CrumbBarItem As DevComponents.DotNetBar.CrumbBarItem In CrumbBar2.SelectedItem.SubItems
@@ -650,7 +654,7 @@ Public Class frmImportPart
                 pnPage2.Visible = False
                 pnPage3.Visible = False
                 pnPage4.Visible = False
-                btnNext.Enabled = True
+                btnNext.Enabled = lvToAdd.Items.Count > 0
                 btnBack.Enabled = False
             Case Is = 2 'Do you want to leave files where they are?
                 pnPage1.Visible = False
