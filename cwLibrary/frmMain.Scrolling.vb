@@ -21,15 +21,21 @@ Partial Public Class frmMain
             ComponentList.Columns.Remove(oldHeader)
             'remove the controls of the column to delete, so the new columns can be arranged without the deleted column
             If Me.SplitContainerMain.Panel1.Controls.ContainsKey("cbFilter_" & oldHeader.Text) Then
-                Me.SplitContainerMain.Panel1.Controls.RemoveByKey("cbFilter_" & oldHeader.Text)
+                Dim oldCbFilter As Control = Me.SplitContainerMain.Panel1.Controls("cbFilter_" & oldHeader.Text)
+                Me.SplitContainerMain.Panel1.Controls.Remove(oldCbFilter)
+                oldCbFilter.Dispose()
             End If
 
             If Me.SplitContainerMain.Panel1.Controls.ContainsKey("btnFilter_" & oldHeader.Text) Then
-                Me.SplitContainerMain.Panel1.Controls.RemoveByKey("btnFilter_" & oldHeader.Text)
+                Dim oldBtnFilter As Control = Me.SplitContainerMain.Panel1.Controls("btnFilter_" & oldHeader.Text)
+                Me.SplitContainerMain.Panel1.Controls.Remove(oldBtnFilter)
+                oldBtnFilter.Dispose()
             End If
 
             If Me.SplitContainerMain.Panel1.Controls.ContainsKey("btnClearFilter_" & oldHeader.Text) Then
-                Me.SplitContainerMain.Panel1.Controls.RemoveByKey("btnClearFilter_" & oldHeader.Text)
+                Dim oldBtnClearFilter As Control = Me.SplitContainerMain.Panel1.Controls("btnClearFilter_" & oldHeader.Text)
+                Me.SplitContainerMain.Panel1.Controls.Remove(oldBtnClearFilter)
+                oldBtnClearFilter.Dispose()
             End If
 
             Dim cnt As Integer = -1
