@@ -67,6 +67,7 @@ Partial Public Class frmMain
         If objGraphics.DpiX > 96 Then
             dpiScaleFactor = objGraphics.DpiX / 96
         End If
+        objGraphics.Dispose()
 
         ' Set the delay in milliseconds...
         componentsSearchBox.Delay = 1000
