@@ -438,6 +438,7 @@ Partial Public Class frmMain
       End If
 
     Catch ex As Exception
+      MessageBox.Show(ex.ToString, AppName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
     End Try
 
   End Sub
@@ -699,8 +700,8 @@ Partial Public Class frmMain
 
       End If
 
-    Catch
-
+    Catch ex As Exception
+      MessageBox.Show(ex.ToString, AppName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
     End Try
 
   End Sub
@@ -793,6 +794,7 @@ Partial Public Class frmMain
     Finally
 
       Cursor = System.Windows.Forms.Cursors.Default
+      dlg.Dispose()
 
     End Try
 
