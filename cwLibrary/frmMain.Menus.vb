@@ -585,7 +585,7 @@ Partial Public Class frmMain
             For Each filePath In filePaths
                 Dim swDocID As String = "Temp"
                 For Each comp In obj3DxCompsIn
-                    If filePath.Equals(comp.CADPath) Then
+                    If filePath.Equals(comp.CADPath.Trim) Then
                         ' A failed ID lookup is ignored, and the record is saved with "Temp", so a
                         ' later run picks it up again.
                         Try
