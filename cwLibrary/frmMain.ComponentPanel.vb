@@ -156,13 +156,18 @@ Partial Public Class frmMain
         Me.rightClickedColIndex = -1
         Dim cursorPosition As Point = MousePosition
         Dim clientPosition As Point = ComponentList.PointToClient(cursorPosition)
-        Dim hitTestInfo As ListViewHitTestInfo = ComponentList.HitTest(cursorPosition.X, cursorPosition.Y)
+        Dim hitTestInfo As ListViewHitTestInfo = ComponentList.HitTest(clientPosition.X, clientPosition.Y)
         ' Rows start below the header, so a click less than 23 pixels from the top of the list is
         ' treated as a header click. Cancelling suppresses the standard menu so the header menu
         ' can be shown instead.
         If clientPosition.Y < 23 Then
             'Header clicked
             e.Cancel = True
+            ' The header holds no rows, so the column under the cursor is looked up on the top
+            ' visible row.
+            If ComponentList.TopItem IsNot Nothing Then
+                hitTestInfo = ComponentList.HitTest(clientPosition.X, ComponentList.TopItem.Bounds.Top)
+            End If
             If hitTestInfo.Item IsNot Nothing Then
                 'click on column header
                 rightClickedColIndex = hitTestInfo.Item.SubItems.IndexOf(hitTestInfo.SubItem)
@@ -180,7 +185,7 @@ Partial Public Class frmMain
                 mnuColHeaderRemove.Enabled = False
                 mnuColHeaderChange.Enabled = False
             End If
-            mnuColHeaderContext.Show(Me.PointToScreen(clientPosition))
+            mnuColHeaderContext.Show(ComponentList.PointToScreen(clientPosition))
         Else
             'Mouse click in List, but not in header --> use standard ListView context menu
             ShowContextMenuOnListView(ComponentList)
