@@ -7,8 +7,8 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' In an import row, standard property columns start at index 15 and custom properties at index
-    ''' 20. Index 15 also supplies the extra value passed to AddComponentAsText in the IsSwXDotWorks
-    ''' and Is3DEXPConnector modes.
+    ''' 20, each one index later in the IsSwXDotWorks and Is3DEXPConnector modes. Index 15 supplies
+    ''' the extra value passed to AddComponentAsText in those two modes.
     ''' </summary>
     Private Const COMPONENTS_TABLE_MIN_COLUMNS As Integer = 15
     Private Const COMPONENTS_TABLE_MAX_COLUMNS As Integer = 20
@@ -142,7 +142,7 @@ Partial Public Class frmMain
                                     Path = ""
                                 End If
 
-                                If IsNumeric(Mid(Fields2(0), 1, 1)) Then
+                                If IsNumeric(Mid(Fields(0), 1, 1)) Then
                                     compType = "N"
                                 Else
                                     compType = Mid(Fields(0), 1, 1)
@@ -330,6 +330,7 @@ Partial Public Class frmMain
                                     Double.TryParse(Fields(12), ADDEDHeight)
                                     Double.TryParse(Fields(13), ADDEDCost)
                                     If cwOPTDEF.clsOptions.Instance.IsSwXDotWorks Then
+                                        ADDED = False
                                         ' Index COMPONENTS_TABLE_MIN_COLUMNS always exists here,
                                         ' because this branch requires a UBound of at least that
                                         ' value. In this mode a row with a blank value at that
@@ -359,18 +360,21 @@ Partial Public Class frmMain
 
                                     'Get the properties that are included in the import file and add them to the properties list for this component.
                                     Dim iPropertyNumber As Integer = UBound(Fields)
+                                    Dim iColumnOffset As Integer = 0
+                                    If cwOPTDEF.clsOptions.Instance.IsSwXDotWorks Or cwOPTDEF.clsOptions.Instance.Is3DEXPConnector Then iColumnOffset = 1
                                     Dim PropertiesListFromFile As New ArrayList
 
                                     CompProperties = objDatabase.GetAllProperties()
-                                    If iPropertyNumber >= COMPONENTS_TABLE_MIN_COLUMNS Then
+                                    If iPropertyNumber >= COMPONENTS_TABLE_MIN_COLUMNS + iColumnOffset Then
 
                                         'Loop through all the fields that could have properties and gather their data.
-                                        For i As Integer = COMPONENTS_TABLE_MIN_COLUMNS To iPropertyNumber Step 1
-                                            ' Standard properties take indexes 15 through 19 only.
+                                        For i As Integer = COMPONENTS_TABLE_MIN_COLUMNS + iColumnOffset To iPropertyNumber Step 1
+                                            ' Standard properties take indexes 15 through 19 only,
+                                            ' or 16 through 20 when index 15 holds the document ID.
                                             ' For a row of 23 fields (UBound 22), indexes 15-19
                                             ' give five property values and indexes 20-22 are left
                                             ' for the custom-property loop below.
-                                            If i >= COMPONENTS_TABLE_MAX_COLUMNS Then Exit For
+                                            If i >= COMPONENTS_TABLE_MAX_COLUMNS + iColumnOffset Then Exit For
                                             PropertiesListFromFile.Add(Fields(i))
                                         Next
 
@@ -398,8 +402,8 @@ Partial Public Class frmMain
 
                                     ExtraInfo = objDatabase.GetAllCustomProperties()
                                     'Sub-Items Import/Export functionality: Loop through all the fields that could have properties and gather their data.
-                                    If iPropertyNumber >= COMPONENTS_TABLE_MAX_COLUMNS Then
-                                        For i As Integer = COMPONENTS_TABLE_MAX_COLUMNS To iPropertyNumber Step 1
+                                    If iPropertyNumber >= COMPONENTS_TABLE_MAX_COLUMNS + iColumnOffset Then
+                                        For i As Integer = COMPONENTS_TABLE_MAX_COLUMNS + iColumnOffset To iPropertyNumber Step 1
                                             PropertiesCustomListFromFile.Add(Fields(i))
                                         Next
 
@@ -613,55 +617,59 @@ Partial Public Class frmMain
                     Dim objFile As System.IO.StreamWriter
                     ' CreateText replaces an existing file of the same name.
                     objFile = fil.CreateText
-                    For i As Integer = 0 To comps.Length - 1
-                        ' Columns are written in a fixed order: name, part number, path, file,
-                        ' configuration, height, orientation, prefix, type, CAD system, four shape
-                        ' values, then device class. Values are not quoted, so a value that
-                        ' contains the delimiter becomes extra fields when read back.
-                        SaveString = comps(i).Name & DefaultDelimiter & comps(i).PartNumber &
-                                    DefaultDelimiter & comps(i).ShortPath & DefaultDelimiter & comps(i).FileName &
-                                    DefaultDelimiter & comps(i).CADConfig & DefaultDelimiter &
-                                    (comps(i).Height / 1000).ToString &
-                                    DefaultDelimiter & comps(i).Orientation.ToString &
-                                    DefaultDelimiter & comps(i).RefDesPrefix &
-                                    DefaultDelimiter & comps(i).Type &
-                                    DefaultDelimiter & comps(i).CADSystem &
-                                    DefaultDelimiter & comps(i).Shape.Xpos.ToString &
-                                    DefaultDelimiter & comps(i).Shape.Ypos.ToString &
-                                    DefaultDelimiter & comps(i).Shape.Rotation.ToString &
-                                    DefaultDelimiter & comps(i).Shape.Zpos.ToString &
-                                    DefaultDelimiter & comps(i).DeviceClass
+                    Try
+                        For i As Integer = 0 To comps.Length - 1
+                            ' Columns are written in a fixed order: name, part number, path, file,
+                            ' configuration, height, orientation, prefix, type, CAD system, four shape
+                            ' values, then device class. Values are not quoted, so a value that
+                            ' contains the delimiter becomes extra fields when read back.
+                            SaveString = comps(i).Name & DefaultDelimiter & comps(i).PartNumber &
+                                        DefaultDelimiter & comps(i).ShortPath & DefaultDelimiter & comps(i).FileName &
+                                        DefaultDelimiter & comps(i).CADConfig & DefaultDelimiter &
+                                        (comps(i).Height / 1000).ToString &
+                                        DefaultDelimiter & comps(i).Orientation.ToString &
+                                        DefaultDelimiter & comps(i).RefDesPrefix &
+                                        DefaultDelimiter & comps(i).Type &
+                                        DefaultDelimiter & comps(i).CADSystem &
+                                        DefaultDelimiter & comps(i).Shape.Xpos.ToString &
+                                        DefaultDelimiter & comps(i).Shape.Ypos.ToString &
+                                        DefaultDelimiter & comps(i).Shape.Rotation.ToString &
+                                        DefaultDelimiter & comps(i).Shape.Zpos.ToString &
+                                        DefaultDelimiter & comps(i).DeviceClass
 
-                        ' This extra column lands at index 15. ImportFromFile reads that index as
-                        ' the last AddComponentAsText argument in the same two modes. Property
-                        ' columns then start at 16 instead of 15.
-                        If cwOPTDEF.clsOptions.Instance.IsSwXDotWorks Or cwOPTDEF.clsOptions.Instance.Is3DEXPConnector Then
-                            SaveString &= DefaultDelimiter & comps(i).swDocID
-                        End If
+                            ' This extra column lands at index 15. ImportFromFile reads that index as
+                            ' the last AddComponentAsText argument in the same two modes. Property
+                            ' columns then start at 16 instead of 15.
+                            If cwOPTDEF.clsOptions.Instance.IsSwXDotWorks Or cwOPTDEF.clsOptions.Instance.Is3DEXPConnector Then
+                                SaveString &= DefaultDelimiter & comps(i).swDocID
+                            End If
 
-                        If PropertyList.Count <> 0 Then
-                            For j As Integer = 0 To (PropertyList.Count - 1)
-                                '   Get the Property Value -value for current Component and current Property 
-                                Dim lPropertyValue As String = objDatabase.GetComponentPropertiesValue(Integer.Parse(comps(i).ID), PropertyList.ElementAt(j).Key)
-                                '  Add it to the 'save' string
-                                SaveString &= DefaultDelimiter & lPropertyValue
-                            Next
-                        End If
-                        'Sub-Items Import/Export functionality: check that there is ANY CustomProperty in the LibraryMaintenance list.
-                        If CustomPropertyList.Count <> 0 Then
-                            'At least ONE CustomProperty has been defined by the user in the 'Library Maintenance'.
-                            'So, get each CustomProperty Value for CURRENT component (i) and iterate with each CustomProperyName. 
-                            For j As Integer = 0 To (CustomPropertyList.Count - 1)
-                                '   Get the 'Custom Property' based on current Component.ID and the usersCustomProperty. 
-                                SaveString = SaveString & DefaultDelimiter & GetUpdatedValueForSubitem(CustomPropertyList(j).Value, comps(i).ID)
-                            Next
-                        End If
-                        ' Custom values are looked up by property name, but ImportFromFile maps
-                        ' them back by position. Both therefore depend on GetAllCustomProperties
-                        ' returning the same order.
-                        objFile.WriteLine(SaveString)
-                    Next
-                    objFile.Close()
+                            If PropertyList.Count <> 0 Then
+                                For j As Integer = 0 To (PropertyList.Count - 1)
+                                    '   Get the Property Value -value for current Component and current Property 
+                                    Dim lPropertyValue As String = objDatabase.GetComponentPropertiesValue(Integer.Parse(comps(i).ID), PropertyList.ElementAt(j).Key)
+                                    '  Add it to the 'save' string
+                                    SaveString &= DefaultDelimiter & lPropertyValue
+                                Next
+                            End If
+                            'Sub-Items Import/Export functionality: check that there is ANY CustomProperty in the LibraryMaintenance list.
+                            If CustomPropertyList.Count <> 0 Then
+                                'At least ONE CustomProperty has been defined by the user in the 'Library Maintenance'.
+                                'So, get each CustomProperty Value for CURRENT component (i) and iterate with each CustomProperyName. 
+                                For j As Integer = 0 To (CustomPropertyList.Count - 1)
+                                    '   Get the 'Custom Property' based on current Component.ID and the usersCustomProperty. 
+                                    SaveString = SaveString & DefaultDelimiter & GetUpdatedValueForSubitem(CustomPropertyList(j).Value, comps(i).ID)
+                                Next
+                            End If
+                            ' Custom values are looked up by property name, but ImportFromFile maps
+                            ' them back by position. Both therefore depend on GetAllCustomProperties
+                            ' returning the same order.
+                            objFile.WriteLine(SaveString)
+                        Next
+                        objFile.Close()
+                    Finally
+                        objFile.Dispose()
+                    End Try
                     MessageBox.Show(cwLanguage.clsLanguage.langStr(1234, FileName), AppName, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
             End If
