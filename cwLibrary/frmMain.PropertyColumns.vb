@@ -24,10 +24,11 @@ Partial Public Class frmMain
 	Private Sub componentLibrary_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles componentsSearchBox.TextChanged
 		Dim strSearchString As String = componentsSearchBox.Text
 		Dim searchItemResult As ListViewItem
+		Dim bHadFocus As Boolean = componentsSearchBox.Focused
 
 		Try
 			' The box is disabled while the list is rebuilt, and Finally re-enables it even when
-			' an exception was shown.
+			' an exception was shown, and gives focus back if the box had it.
 			componentsSearchBox.Enabled = False
 
 			' Pending edits to the single selected item are saved first, because the list is
@@ -99,6 +100,9 @@ Partial Public Class frmMain
 			MessageBox.Show(ex.Message.ToString)
 		Finally
 			componentsSearchBox.Enabled = True
+			If bHadFocus Then
+				componentsSearchBox.Focus()
+			End If
 		End Try
 	End Sub
 
