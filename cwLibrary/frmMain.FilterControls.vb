@@ -32,7 +32,7 @@ Partial Public Class frmMain
             ' The search loop leaves i equal to e.ColumnIndex, so this branch handles a resize of
             ' the first column.
             If i = 0 Then                                                       'we are resizing the very first column header
-                If ComponentList.Columns(i).Width < 40 Then
+                If ComponentList.Columns(i).Width < CInt(40 * dpiScaleFactor) Then
                     'hide cb, clear filter button, and filter button because we don't have enough real estate for the dropdown containers
                     If SplitContainerMain.Panel1.Controls.ContainsKey("cbFilter_" & ComponentList.Columns(i).Text) Then 'this is the filtering cb with combobox dropdown
                         ' The combo box leaves room for the button beside it: column width minus
@@ -505,6 +505,7 @@ Partial Public Class frmMain
                 nMaxWidth = newWidth
             End If
         Next
+        g.Dispose()
         senderComboBox.DropDownWidth = nMaxWidth
     End Sub
 
