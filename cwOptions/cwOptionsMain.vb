@@ -254,6 +254,9 @@ Partial Public Class frmOptions
     Private Sub txtSharedfolder_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles txtSharedfolder.LostFocus
         Dim strPath As String
 
+        ' Text that was set in code may be a shortened display copy; Tag already holds the full path.
+        If Not txtSharedfolder.Modified Then Exit Sub
+
         strPath = txtSharedfolder.Text
         ' Empty text becomes the separator alone.
         If strPath.EndsWith(IO.Path.DirectorySeparatorChar) <> True Then strPath = strPath & IO.Path.DirectorySeparatorChar
