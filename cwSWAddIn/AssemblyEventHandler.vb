@@ -156,8 +156,11 @@ Public Class AssemblyEventHandler
                         cwOPTDEF.clsOptions.Instance.AddOnExport = False
                         ' objRevisions is replaced even when Result is False, so HasTreeBeenBuilt
                         ' reports True after any export attempt.
-                        objRevisions = swCADFunc.clsSWFunc.Instance.ExportAssembly(Result, True)
-                        cwOPTDEF.clsOptions.Instance.AddOnExport = Disp
+                        Try
+                            objRevisions = swCADFunc.clsSWFunc.Instance.ExportAssembly(Result, True)
+                        Finally
+                            cwOPTDEF.clsOptions.Instance.AddOnExport = Disp
+                        End Try
 
                         ' TreeDirty is cleared below whether or not the export succeeded, so a
                         ' failed export is retried only after the next change or a forced rebuild.
@@ -246,7 +249,9 @@ Public Class AssemblyEventHandler
             objModelDoc = objComponent.GetModelDoc
 
             'Open the component..
-            swCADFunc.clsSWFunc.Instance.OpenCADPart(objModelDoc.GetPathName, "")
+            If Not objModelDoc Is Nothing Then
+                swCADFunc.clsSWFunc.Instance.OpenCADPart(objModelDoc.GetPathName, "")
+            End If
         End If
 
     End Sub
@@ -403,10 +408,13 @@ Public Class AssemblyEventHandler
 
                     'Need to zoom into view of CAD component before showing properites...
                     SuspendNotifications = True
-                    Result = swCADFunc.clsSWFunc.Instance.ZoomByName(CADFeat, OnTop, True)
+                    Try
+                        Result = swCADFunc.clsSWFunc.Instance.ZoomByName(CADFeat, OnTop, True)
 
-                    Result = swCADFunc.clsSWFunc.Instance.SetSelectedItemProperties(Index, PartNumber, "", "")
-                    SuspendNotifications = False
+                        Result = swCADFunc.clsSWFunc.Instance.SetSelectedItemProperties(Index, PartNumber, "", "")
+                    Finally
+                        SuspendNotifications = False
+                    End Try
 
                 End If
 
