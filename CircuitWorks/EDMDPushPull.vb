@@ -83,6 +83,7 @@ Public Class EDMDPushPull
         Else
             frmUsers.Close()
         End If
+        frmUsers.Dispose()
     End Sub
 
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
@@ -121,6 +122,7 @@ Public Class EDMDPushPull
     End Sub
 
     Private Sub txtUserName_TextChanged(sender As Object, e As EventArgs) Handles txtUserName.TextChanged
+        checkNameClicked = False
         setButtonStates()
     End Sub
 
