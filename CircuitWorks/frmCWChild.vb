@@ -565,7 +565,7 @@ Public Class frmCWChild
                clsOptions.Instance.LastFolder = App_Path()
             End If
             If BoardName = "" Then
-               .InitialDirectory = System.IO.Path.GetDirectoryName(clsOptions.Instance.LastFolder)
+               .InitialDirectory = clsOptions.Instance.LastFolder
             Else
                .InitialDirectory = System.IO.Path.GetDirectoryName(BoardName)
             End If
@@ -575,7 +575,7 @@ Public Class frmCWChild
             ' dialog's default index, 1.
             Select Case objRevisions.SourceFormat
                Case clsECADRevisions.eSourceFormat.Cwx
-                  .FilterIndex = 6
+                  .FilterIndex = 12
                Case clsECADRevisions.eSourceFormat.IDF2
                   .FilterIndex = 1
                Case clsECADRevisions.eSourceFormat.IDF3
@@ -589,7 +589,9 @@ Public Class frmCWChild
             ' ChangeExtension with "" leaves a trailing dot, which the next line drops:
             ' "Board.emn" becomes "Board." and then "Board".
             BoardName = System.IO.Path.ChangeExtension(BoardName, "")
-            BoardName = BoardName.Substring(0, BoardName.Length - 1)
+            If BoardName <> "" Then
+               BoardName = BoardName.Substring(0, BoardName.Length - 1)
+            End If
             .FileName = BoardName
             Result = .ShowDialog
             BoardName = .FileName
@@ -782,7 +784,7 @@ Public Class frmCWChild
          Success = SaveECADObject(BoardName, LibraryFile, objRevisions.SourceFormat)
       End If ' If ShowDialog Then
       ' In both branches BoardName holds the full file path at this point, not a bare name.
-      If objRevisions.BoardName = "" Then
+      If objRevisions IsNot Nothing AndAlso objRevisions.BoardName = "" Then
          objRevisions.BoardName = BoardName
       End If
       Return Success
@@ -1002,11 +1004,12 @@ Public Class frmCWChild
             Component = objRevisions.latest.objECAD.Boards(0).Components(objRevisions.selectedItems(i).cptID - 1)
             If Component.Buildstatus = clsComponent.enmBuildStatus.Normal Then
                FileToDelete = Component.CADPath
-               ' In connected modes only the file name is kept, not the stored path.
+               ' In connected modes only the file name is shown, not the stored path.
                If (clsOptions.Instance.IsSwXDotWorks Or clsOptions.Instance.Is3DEXPConnector) Then
-                  FileToDelete = IO.Path.GetFileName(FileToDelete)
+                  DeleteStatus.SetCaption(Component.Name, IO.Path.GetFileName(FileToDelete))
+               Else
+                  DeleteStatus.SetCaption(Component.Name, FileToDelete)
                End If
-               DeleteStatus.SetCaption(Component.Name, FileToDelete)
                DeleteStatus.ShowDialog()
                If DeleteStatus.DeleteStatus = frmDelete.DeleteCodes.Yes Then
                   If objDatabase.DeleteComponent(Component.ID) = True Then 'Remove component from library
@@ -1377,8 +1380,8 @@ Public Class frmCWChild
       ' A path without a separator is left untouched.
       If Not lastIndex = -1 Then
          Dim tempFile = boardFile.Substring(0, lastIndex) & IO.Path.DirectorySeparatorChar & "TempIDX.txt"
-         Dim writer As IO.StreamWriter = IO.File.CreateText(tempFile)
          Dim reader As IO.StreamReader = IO.File.OpenText(boardFile)
+         Dim writer As IO.StreamWriter = IO.File.CreateText(tempFile)
          Dim str As String
          str = reader.ReadLine
          While Not IsNothing(str)
@@ -1456,7 +1459,7 @@ Public Class frmCWChild
 
    ''' <summary>
    ''' Fingerprint of the board data, used as the dirty flag. The object graph is binary-serialized,
-   ''' read back as text, hashed with SHA-1, and the 20 hash bytes become a 20-character string. The
+   ''' its bytes hashed with SHA-1, and the 20 hash bytes become a 20-character string. The
    ''' result is only compared for equality. Any failure returns an empty string.
    ''' </summary>
    Private Function GetUniqueID(ByRef objECADin As cwUDTDEF.clsUDTDEF) As String
@@ -1475,7 +1478,7 @@ Public Class frmCWChild
          Stream.Position = 0
          StreamReader = New IO.StreamReader(Stream)
 
-         ByteSourceText = Asciier.GetBytes(StreamReader.ReadToEnd())
+         ByteSourceText = DirectCast(Stream, IO.MemoryStream).ToArray()
          ByteHash = objsha1cs.ComputeHash(ByteSourceText)
          StrHash = Asciier.GetString(ByteHash)
          StreamReader.Close()
@@ -1706,9 +1709,9 @@ Public Class frmCWChild
          End If
          Select Case Result
             Case DialogResult.Yes
-               ' The return value is not checked, so the form closes even when the save fails or
-               ' its dialog is cancelled.
-               SaveECADFile(True)
+               ' A failed or cancelled save keeps the form open, unless a critical save error
+               ' dropped the board.
+               If Not SaveECADFile(True) AndAlso objRevisions IsNot Nothing Then e.Cancel = True
             Case DialogResult.No
             Case Else
                e.Cancel = True
@@ -1728,5 +1731,6 @@ Public Class frmCWChild
 
       Dim objFrmEDMDReport As New frmEDMDReport(Me.objRevisions)
       objFrmEDMDReport.ShowDialog()
+      objFrmEDMDReport.Dispose()
    End Sub
 End Class

@@ -470,6 +470,7 @@ Public Class HostJobsTests
         Assert.False(MenuItem("mnuDisassociate").Enabled)
 
         ' Opened again, the board's resistor is found in the library: it can be disassociated, which takes it out.
+        Main.MdiChildren.OfType(Of frmCWChild)().Single().ResetDirtyFlag()
         CloseDialogs(Sub() Main.MdiChildren.OfType(Of frmCWChild)().Single().Close())
         Main.OpenECADFile(Board)
         Tree = Descendants(Main.MdiChildren.OfType(Of frmCWChild)().Single().ctlUDTTree).OfType(Of TreeView)().First(Function(t) t.Visible)
