@@ -20,6 +20,7 @@ Partial Public Class frmCWMain
     Dim RetBool As Boolean
     Dim FileExists As Boolean
     Dim OverwriteStatus As Byte
+    Dim KeptExisting As Boolean = False
     Try
       ' The feedback window is not reopened while a revert of MCAD changes is running.
       If Not isRevertMCADChangesBtnClicked Then
@@ -192,9 +193,11 @@ Partial Public Class frmCWMain
                     ' the remembered board choice is used.
                     If Not frmOverwriteBrd.chkDontRemind.Checked Then
                       OverwriteStatus = frmOverwriteBrd.formReturnVal
+                      frmOverwriteBrd.Dispose()
                       frmOverwriteBrd = Nothing
                     Else
                       OverwriteStatus = clsOptions.Instance.LastOverwriteStatusForBoard
+                      frmOverwriteBrd.Dispose()
                     End If
 
                   End If
@@ -296,8 +299,9 @@ Partial Public Class frmCWMain
 
                 ShowFeedback(langStr(65)) ' changing the language variables to their appropriate strings
                 ' Keeping the board always ends with RetBool False, so the shared save step below
-                ' is skipped and the active document is closed.
+                ' is skipped and the active document is closed. The build still counts as done.
                 RetBool = False
+                KeptExisting = True
             End Select
 
           Case eCWComponentTypes.CW_FOOTPRINT,
@@ -329,7 +333,7 @@ Partial Public Class frmCWMain
                   Else
                     'MessageBox.show of delete and ok
                     Dim ResponseStr As String
-                    ResponseStr = langStr(2724, ComponmentFileName & ".sldprt")
+                    ResponseStr = langStr(2724, ComponmentFileName)
                     ' OK deletes the library record and marks the model "Temp", so the build
                     ' continues at the generated path as a new component. Cancel stops with RetVal
                     ' 4.
@@ -369,7 +373,7 @@ Partial Public Class frmCWMain
                   End If
                 Else
                   Dim ResponseStr As String
-                  ResponseStr = langStr(2724, ComponmentFileName & ".sldprt")
+                  ResponseStr = langStr(2724, ComponmentFileName)
                   If DialogResult.OK = MessageBox.Show(ResponseStr, Appname, MessageBoxButtons.OKCancel) Then
                     objDatabase.DeleteComponent(ModelIn.ID)
                     ModelIn.swDocID = "Temp"
@@ -420,6 +424,7 @@ Partial Public Class frmCWMain
               Else
                 ShowFeedback(langStr(67))
                 RetBool = False
+                KeptExisting = True
               End If
             Else
               ' A new component is modeled only if its first extrusion has line segments.
@@ -668,7 +673,8 @@ Partial Public Class frmCWMain
         objCADInterface.CloseActiveDoc(True)
         BuildCADModel = False
       End If
-      BuildCADModel = True
+      ' A kept existing file is no failure.
+      BuildCADModel = RetBool Or KeptExisting
     Catch ex As Exception
       ShowFeedback(langStr(30), 7)
       ' Any exception marks the build as errored and closes the active document without
