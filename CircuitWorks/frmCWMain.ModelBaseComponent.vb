@@ -44,7 +44,7 @@ Partial Public Class frmCWMain
         ' UBound gives the last index, not the count. For 5 components it is 4, the loop runs 0 to
         ' 4 and progress goes up to 5. An empty array gives -1, so the loop does not run.
         nBaseCompCount = UBound(BaseComponentsIn)
-        objCADInterface.StartSWProgressBar(nBaseCompCount)
+        objCADInterface.StartSWProgressBar(nBaseCompCount + 1)
         For ibc = 0 To nBaseCompCount
             Dim BaseCompIn As clsBaseComponent = BaseComponentsIn(ibc)
 
