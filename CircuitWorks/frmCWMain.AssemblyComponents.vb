@@ -26,7 +26,15 @@ Partial Public Class frmCWMain
                    objRevisions.objECAD.Boards(0).nComponents + _
                    objRevisions.objECAD.Boards(0).nCompKeepOuts + _
                    objRevisions.objECAD.Boards(0).nRouteKeepOuts + _
-                   objRevisions.objECAD.Boards(0).nRouteKeepIns
+                   objRevisions.objECAD.Boards(0).nRouteKeepIns + _
+                   objRevisions.objECAD.Boards(0).nCompKeepIns + _
+                   objRevisions.objECAD.Boards(0).nViaKeepOuts + _
+                   objRevisions.objECAD.Boards(0).nTraceKeepOuts + _
+                   objRevisions.objECAD.Boards(0).nTestPKeepOuts + _
+                   objRevisions.objECAD.Boards(0).nSilkKeepOuts + _
+                   objRevisions.objECAD.Boards(0).nHoleKeepOuts + _
+                   objRevisions.objECAD.Boards(0).nOtherOutlines + _
+                   objRevisions.objECAD.Boards(0).nSoldermaskKeepOuts
 
 
         ' The label starts at zero over the same total that is passed to ProgressBarValue.
