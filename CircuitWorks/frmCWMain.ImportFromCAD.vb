@@ -233,7 +233,7 @@ Partial Public Class frmCWMain
 					' A child form opened at the start takes priority. Otherwise the window is
 					' looked up by the board name of the fresh export.
 					childFormWithAssemblyName = childFormWithTwoDialogBoxes
-				Else
+				ElseIf Not objECADFromNewEngRelAssem Is Nothing Then
 					childFormWithAssemblyName = GetChildWindowFromBoardName(objECADFromNewEngRelAssem.BoardName)
 				End If
 				If Not childFormWithAssemblyName Is Nothing Then
