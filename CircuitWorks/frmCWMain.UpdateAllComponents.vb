@@ -127,14 +127,21 @@ Partial Public Class frmCWMain
                         nProgressDone = i + 1
                         Call ProgressBarValue(nProgressDone, nProgressTotal)
 
-                        ' Any build stage other than eCompleted jumps past the reopen, add and
-                        ' refresh steps, and the function still returns True.
-                        If objRevisions.BuildStage <> clsECADRevisions.eBuildStage.eCompleted Then GoTo UpdateFinished
+                        ' Any build stage other than eCompleted reopens a closed assembly, skips the
+                        ' add and refresh steps, and the function returns False.
+                        If objRevisions.BuildStage <> clsECADRevisions.eBuildStage.eCompleted Then
+                            If bActiveDocAssembly = True Then
+                                bActiveDocAssembly = False
+                                Call objCADInterface.OpenAssemblyDocument(ActiveDocPath)
+                            End If
+                            Return False
+                        End If
 
                     Next i
 
                     ' The assembly is reopened only if this function closed it.
                     If bActiveDocAssembly = True Then
+                        bActiveDocAssembly = False
                         Call objCADInterface.OpenAssemblyDocument(ActiveDocPath)
                     End If
 
@@ -154,8 +161,14 @@ UpdateFinished:
             Cursor = Cursors.Default
             Return True
 
-        Catch
-            ' Any exception yields False with no detail kept.
+        Catch ex As Exception
+            ' Any exception yields False; the detail is written to the debug output and a
+            ' closed assembly is reopened.
+            System.Diagnostics.Debug.WriteLine(ex.ToString())
+            If bActiveDocAssembly = True Then
+                bActiveDocAssembly = False
+                Call objCADInterface.OpenAssemblyDocument(ActiveDocPath)
+            End If
             Return False
         Finally
             ' This also runs on the early Return False.
