@@ -609,6 +609,7 @@ Partial Public Class frmCWMain
             If objNode.Tag = "7" Then  'Errors
                 objFeedback = New frmProcessErrors
                 objFeedback.ShowDialog()
+                objFeedback.Dispose()
                 If ShowWindow Then
                     ShowFeedbackWindow(0, True, False, False)
                 End If
@@ -755,7 +756,7 @@ Partial Public Class frmCWMain
     Private Sub barProgress_Click(sender As System.Object, e As System.EventArgs) Handles barProgress.Click
         'Ask user if they want to cancel the build board.
         'If yes blast delete all the rows in the tblRegister, tblRevisions and tblComponentInstances in the database for tblBoards.intBoardID
-        If Not objRevisions.objECAD.Boards(0) Is Nothing AndAlso objRevisions.BuildStage > 0 Then
+        If Not objRevisions Is Nothing AndAlso Not objRevisions.objECAD.Boards(0) Is Nothing AndAlso objRevisions.BuildStage > 0 Then
             ' Button2 (No) is the default so Enter does not cancel. This only sets BuildStage to
             ' CancelBuild; the build stops only where that stage is read.
             If ShowMessage(langStr(240), MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
