@@ -105,7 +105,7 @@ Partial Public Class frmCWMain
             If bSuccess = True Then
                 If AnnotateTop = True Then
                     ' PrimaryAnno and SecondaryAnno must hold numbers. A failed conversion or call
-                    ' is swallowed, and the last value of bSuccess is returned.
+                    ' is caught, and False is returned.
                     nRetVal = objCADInterface.AddAssyAnnotations(CInt(PrimaryAnno), CInt(SecondaryAnno), Delimiter, False, True, msg)
                     ' AddAssyAnnotations returns 0 on success, 1 for a wrong alignment and 2 on failure.
                     bSuccess = (nRetVal = 0)
@@ -115,7 +115,8 @@ Partial Public Class frmCWMain
                 End If
             End If
         Catch ex As Exception
-            'ignore error
+            'annotation did not complete
+            bSuccess = False
         End Try
         Return bSuccess
     End Function
@@ -432,12 +433,12 @@ Partial Public Class frmCWMain
             End If
         Next
 
-        ' Among plated holes, Nothing names are skipped and only the first non-Nothing name
-        ' decides: non-empty returns True, empty stops the search.
+        ' Among plated holes, Nothing and empty names are skipped, and any non-empty name
+        ' returns True.
         For Each Hole In objMainFormHoleslist.listPlatedHoles
             If Not Hole.userDefinedName Is Nothing Then
                 If String.IsNullOrEmpty(Hole.userDefinedName) Then
-                    Exit For
+                    Continue For
                 End If
                 Return True
             End If
