@@ -470,6 +470,7 @@ Partial Public Class frmCWMain
                 End If
             Next
         End If
+        If objLayersCheckBoxes Is Nothing Then Exit Sub
         'If all the layers are visible then also set the the 'All' layer to visible
         If VisCount = objLayersCheckBoxes.Count - 1 Then
             objLayersCheckBoxes(0).Checked = True
@@ -802,12 +803,13 @@ Partial Public Class frmCWMain
 
             If ((clsOptions.Instance.IsSwXDotWorks Or clsOptions.Instance.Is3DEXPConnector) And clsOptions.Instance.SW3DExperienceState = clsOptions.SW3DExperienceStatus.eEnabled) Then
                 If Not clsOptions.Instance.AutoSaveTo3dexperience Then
-                    Dim saveFilesWindow As frmSaveTo3DExperience = New frmSaveTo3DExperience()
-                    saveFilesWindow.ShowDialog()
+                    Using saveFilesWindow As frmSaveTo3DExperience = New frmSaveTo3DExperience()
+                        saveFilesWindow.ShowDialog()
 
-                    If Not (saveFilesWindow.formReturnVal = 1) Then
-                        Exit Sub
-                    End If
+                        If Not (saveFilesWindow.formReturnVal = 1) Then
+                            Exit Sub
+                        End If
+                    End Using
                 End If
 
                 ' Per file, PLM ids are handled only after the bulk save reports success for
@@ -959,6 +961,7 @@ Partial Public Class frmCWMain
                     createNewPCBAssemblydialog.Close()
                 End If
             Catch ex As Exception
+                MessageBox.Show(ex.Message, Appname, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End If
     End Sub
@@ -974,6 +977,8 @@ Partial Public Class frmCWMain
     Private Sub btnToBuildModelAsPart_Click(sender As System.Object, e As System.EventArgs) Handles btnToBMPart.Click
 
         Dim BuildResult As Integer = 0
+        Dim fn As String = ""
+        Dim ldffn As String = ""
 
         Try
 
@@ -982,8 +987,7 @@ Partial Public Class frmCWMain
             ' Temporary names are built from the board name. ChangeExtension with "" keeps a
             ' trailing dot, so "Board_temp$" becomes "Board_temp$." and the Select appends the
             ' extension, giving "Board_temp$.emn" and "Board_temp$.emp".
-            Dim fn As String = objRevisions.BoardName & "_temp$"
-            Dim ldffn As String
+            fn = objRevisions.BoardName & "_temp$"
             ldffn = objRevisions.BoardName & "_temp$"
             ldffn = Path.ChangeExtension(ldffn, "")
             fn = Path.ChangeExtension(fn, "")
@@ -1027,7 +1031,12 @@ Partial Public Class frmCWMain
             File.Delete(fn)
             File.Delete(ldffn)
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, Appname, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Try
+                If File.Exists(fn) Then File.Delete(fn)
+                If File.Exists(ldffn) Then File.Delete(ldffn)
+            Catch
+            End Try
         End Try
 
 
