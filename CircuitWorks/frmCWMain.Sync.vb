@@ -227,7 +227,7 @@ Partial Public Class frmCWMain
 
                 If clsOptions.Instance.EDMDCommunication = clsOptions.enumEDMDCommunication.ecMail Then
                     MAPI.SendMail(clsOptions.Instance.EDMDReceiverEmail,
-                                      langStr(1367, mEDMDRevs(0).boardInfo.boardName), "", sFilesString)
+                                      langStr(1367, objChanges.mEDMD3XRevs(0).boardInfo.boardName), "", sFilesString)
                 End If
 
 
@@ -355,7 +355,7 @@ Partial Public Class frmCWMain
                 End If
                 If clsOptions.Instance.EDMDCommunication = clsOptions.enumEDMDCommunication.ecMail Then
                     MAPI.SendMail(clsOptions.Instance.EDMDReceiverEmail,
-                                  langStr(1367, mEDMDRevs(0).boardInfo.boardName), "", sFilesString)
+                                  langStr(1367, objChanges.mLORRELIORevs(0).boardInfo.boardName), "", sFilesString)
                 End If
             End If
 
@@ -409,8 +409,11 @@ Partial Public Class frmCWMain
             Dim frmW As New frmWait(clsOptions.Instance.ShortAppName, langStr(1357))
             frmW.Show()
             Application.DoEvents()
-            cwEDMDUDT.Messaging.SyncToDB(clsOptions.Instance.EDMDSharedFolder, True, False)
-            frmW.Close()
+            Try
+                cwEDMDUDT.Messaging.SyncToDB(clsOptions.Instance.EDMDSharedFolder, True, False)
+            Finally
+                frmW.Close()
+            End Try
         End If
     End Sub
 
