@@ -87,7 +87,7 @@ Partial Public Class frmCWMain
         'check and remove any < > in the description. This code can be removed after a complete CW release.
         If EDMDPushPull.DescriptionText.Contains("<") Or EDMDPushPull.DescriptionText.Contains(">") Then EDMDPushPull.DescriptionText = ""
         AddHeaderCommentsToIDXFile(EDMDIDXFile, EDMDPushPull.DescriptionText)
-        objRevisions.Revisions(0).EDMDChangeNote = EDMDPushPull.DescriptionText
+        If Not IsNothing(objRevisions) Then objRevisions.Revisions(0).EDMDChangeNote = EDMDPushPull.DescriptionText
 
         platformClient.CreateTaskAndUploadDeliverableFile(EDMDIDXFile, plmDocTitle, DocumentAttribute.MAIN, TaskSynopsis.COMMIT)
         ' Since CircuitWorks does not support the distinguishation between Baseline and Increment, we're assuming the code here always operated on Baseline.
@@ -164,7 +164,7 @@ Partial Public Class frmCWMain
         ' Only the first line that contains foundation:description, in any case, is replaced. The
         ' whole line is replaced, so anything else on it is lost.
         If Not found And fileLine.Length > 0 And fileLine.ToLower.Contains("foundation:description") Then
-          fileLine = "<foundation:Description>" + DescriptionText + "</foundation:Description>"
+          fileLine = "<foundation:Description>" + System.Security.SecurityElement.Escape(DescriptionText) + "</foundation:Description>"
           found = True
         End If
         idxFile.WriteLine(fileLine)
@@ -269,6 +269,7 @@ Partial Public Class frmCWMain
       End If
     Catch ex As Exception
       isRevertMCADChangesBtnClicked = False
+      MessageBox.Show(ex.Message, clsOptions.Instance.AppName, MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Try
   End Sub
 
@@ -346,14 +347,14 @@ Partial Public Class frmCWMain
     Dim instanceIndex, partIndex As Integer
     Dim objSelectedItem As ListViewItem
 
-    ' Row tags have the form "ID,instanceIndex,partIndex". For example, "CO,3,1" means component
-    ' 3, instance 1.
-    strSubItems = Split(lvResults.SelectedItems.Item(0).Tag, ",")
-    ID = strSubItems(0)
-    instanceIndex = CInt(strSubItems(1))
-    partIndex = CInt(strSubItems(2))
-
     If lvResults.SelectedItems.Count > 0 Then
+      ' Row tags have the form "ID,instanceIndex,partIndex". For example, "CO,3,1" means component
+      ' 3, instance 1.
+      strSubItems = Split(lvResults.SelectedItems.Item(0).Tag, ",")
+      ID = strSubItems(0)
+      instanceIndex = CInt(strSubItems(1))
+      partIndex = CInt(strSubItems(2))
+
       ' "CW" merges the change into the ECAD data and removes the matching rows. "SW" applies the
       ' selected rows to the assembly.
       If mnuUpdate1.Tag = "CW" Then
@@ -496,6 +497,7 @@ Partial Public Class frmCWMain
       ProgressBarMessage("")
       Me.Cursor = Cursors.Default
       result = False
+      MessageBox.Show(ex.Message, clsOptions.Instance.AppName, MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Try
     Return result
   End Function
