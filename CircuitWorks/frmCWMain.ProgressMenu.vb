@@ -114,6 +114,7 @@ Partial Public Class frmCWMain
         If (SortingColumn Is Nothing) Then
 
             sortOrdering = SortOrder.Ascending
+            SortAscending = False
         ElseIf (ch.Equals(SortingColumn)) Then
 
             If SortAscending Then
@@ -127,6 +128,7 @@ Partial Public Class frmCWMain
         Else
 
             sortOrdering = SortOrder.Ascending
+            SortAscending = False
         End If
         SortingColumn = ch
 
@@ -283,7 +285,7 @@ Partial Public Class frmCWMain
         dlg.Title = langStr(346)
         dlg.Filter = langStr(1102) + " (*.txt)|*.txt"
 
-        cwOPTDEF.clsOptions.Instance.LastCustomFolder = dlg.InitialDirectory
+        dlg.InitialDirectory = cwOPTDEF.clsOptions.Instance.LastCustomFolder
 
         Try
 
@@ -434,7 +436,7 @@ Partial Public Class frmCWMain
     End Sub
     Protected Overrides Sub WndProc(ByRef m As Message)
 
-        If m.WParam = WM_LBUTTONDOWN Then
+        If m.Msg = WM_LBUTTONDOWN Then
             ClearPopUps()
         End If
         MyBase.WndProc(m)
@@ -461,7 +463,7 @@ Partial Public Class frmCWMain
                     End If
                 End If
 
-                If CInt(objRevisions.BuildStage) <> 0 Then
+                If Not (objRevisions Is Nothing) AndAlso CInt(objRevisions.BuildStage) <> 0 Then
 
                     If MessageBox.Show(langStr(240), Appname, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
                         objRevisions.BuildStage = clsECADRevisions.eBuildStage.Modelling
