@@ -360,6 +360,8 @@ Exit_Function:
                     bRet = objCADInterface.SaveActivePartDoc(ModelIn.CADPath, CloseFile, "", False)
                     If bRet Then
                         objDatabase.CheckInToPDM(ModelIn.CADPath, True, False)
+                    Else
+                        Return False
                     End If
                 Else
                     ' A failed model closes the open part, and returning False keeps the caller
