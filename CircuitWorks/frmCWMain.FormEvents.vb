@@ -403,8 +403,8 @@ Partial Public Class frmCWMain
         Using lineBrush As New SolidBrush(SWColorScheme.outlineClr)
             Using lineColor As New Pen(lineBrush, 1)
                 e.Graphics.DrawLine(lineColor, New Point(clientRect.X, ribbonRect.Y + ribbonRect.Height + 1), New Point(clientRect.X + clientRect.Width, ribbonRect.Y + ribbonRect.Height + 1))
-                ' Width - 1 keeps the right edge inside the client rectangle.
-                e.Graphics.DrawRectangle(lineColor, clientRect.X, clientRect.Y, clientRect.Width - 1, clientRect.Height)
+                ' Width - 1 and Height - 1 keep the right and bottom edges inside the client rectangle.
+                e.Graphics.DrawRectangle(lineColor, clientRect.X, clientRect.Y, clientRect.Width - 1, clientRect.Height - 1)
             End Using
         End Using
     End Sub
