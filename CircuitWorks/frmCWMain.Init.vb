@@ -247,6 +247,7 @@ Partial Public Class frmCWMain
         If formGraphics.DpiX > 96 Then
             scaleFactor = formGraphics.DpiX / 96.0F
         End If
+        formGraphics.Dispose()
 
         Try
             'Translate btns on the form
