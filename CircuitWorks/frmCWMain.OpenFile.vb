@@ -224,7 +224,9 @@ Partial Public Class frmCWMain
                     If Form.CriticalError Then
                         objRevisions = Nothing
                         lProceed = False
+                        isConnectedIDXWorkflow = False
                     End If
+                    Form.Dispose()
 
                 End If
             Else
@@ -398,7 +400,7 @@ Partial Public Class frmCWMain
                 Rules = RuleSerializer.LoadRules(FilterDataPath, blnValidFormat)
                 If Not blnValidFormat Then
                     Rules = RuleSerializer.LoadRulesFromEarlierFile(FilterDataPath, blnValidFormat)
-                    Exit Sub
+                    If Not blnValidFormat Then Exit Sub
                 End If
                 objRevisions.objECAD.Boards(0).ApplyRules(Rules)
                 objChildForm.SetobjRules(Rules)
