@@ -394,7 +394,7 @@ Partial Public Class frmCWMain
                     Not String.IsNullOrEmpty(objRevisions.EngReleaseAssemID) Then
                     Dim assyFilePath As String = ""
                     clsSWFunc.Instance().DownloadFileFromPlatform(originalPlmID, assyFilePath)
-                    objCADInterface.OpenAssemblyDocument(assyFilePath)
+                    Arg2 = objCADInterface.OpenAssemblyDocument(assyFilePath)
                 Else
                     Arg2 = objCADInterface.CreateCADAssembly(sModelName & cwOPTDEF.clsOptions.Instance.CADAssyExt)
                 End If
@@ -454,6 +454,11 @@ BuildFinished:
             retVal = 1
 
         Catch ex As Exception
+            If objRevisions Is Nothing = False Then
+                objRevisions.BuildStage = 0
+            End If
+            mnuSaveText.Enabled = True
+            ShowFeedback(ex.Message, 7)
             retVal = 0
         End Try
 
@@ -486,15 +491,17 @@ BuildFinished:
                 End If
             End If
             'build file name and strip out invalid chars
+            Dim sModelName As String
             If objRevisions.ECADFilePath <> "" Then
                 If objRevisions.BoardName = "" Then
-                    RemoveInvalidChars(IO.Path.GetFileNameWithoutExtension(objRevisions.ECADFilePath))
+                    sModelName = RemoveInvalidChars(IO.Path.GetFileNameWithoutExtension(objRevisions.ECADFilePath))
                 Else
-                    RemoveInvalidChars(objRevisions.BoardName)
+                    sModelName = RemoveInvalidChars(objRevisions.BoardName)
                 End If
             Else
-                RemoveInvalidChars(objRevisions.BoardName)
+                sModelName = RemoveInvalidChars(objRevisions.BoardName)
             End If
+            SaveBoardAssembly(sModelName & cwOPTDEF.clsOptions.Instance.CADAssyExt)
         End If
 
         If success = True And cwOPTDEF.clsOptions.Instance.UseEDMD = True Then
