@@ -390,6 +390,7 @@ BuildComponent:
                 ' the models should be fetched and built if not existing in library
                 If objRevisions.BuildStage <> clsECADRevisions.eBuildStage.BuildModels0 Then
                     'abort building models and return to construct state
+                    objCADInterface.EndSWProgressBar()
                     Return objRevisions.BuildStage
                 End If
 
@@ -397,6 +398,7 @@ BuildComponent:
                 ' 3 and 4 from StartComponentBuildProcess stop the whole loop. Its Boolean return
                 ' is not used.
                 If RetVal = 3 Or RetVal = 4 Then
+                    objCADInterface.EndSWProgressBar()
                     Return RetVal
                 End If
 
@@ -430,6 +432,7 @@ BuildComponent:
                     If Not System.IO.File.Exists(objComponent.CADPath) Then
                         StartComponentBuildProcess(objComponent, RetVal)
                         If RetVal = 3 Or RetVal = 4 Then
+                            objCADInterface.EndSWProgressBar()
                             Return RetVal
                         End If
                         componentNum = componentNum + 1
