@@ -159,7 +159,7 @@ Partial Public Class frmCWMain
 								lv3.SubItems.Add(langStr(1591, objCompareIn.objResults.objECAD.layers(k).name))
 								lv3.ImageIndex = 35
 						End Select
-						lv3.SubItems.Add(langStr(1420, objCompareIn.objResults.objECAD.layers(k).Height) & sUnits)
+						lv3.SubItems.Add(langStr(1420, Math.Round(objCompareIn.objResults.objECAD.layers(k).Height / UnitScale, 4)) & sUnits)
 						lv3.Tag = "LY," & k & ",0"
 						lv3.ToolTipText = lv3.Text & ": " & sMsg
 						lvResults.Items.Add(lv3)
