@@ -27,6 +27,7 @@ Partial Public Class frmCWMain
     ''' (status 3) is seen. Sections that end with status 1 or 2 do not change the result.
     ''' </summary>
     Private Function ModelBoard(Optional ByVal useCustomWorkflow As Boolean = False) As Boolean
+        Dim snappingChanged As Boolean = False
         Try
 
             ' Both name maps are cleared at the start so that names recorded by a previous build
@@ -77,6 +78,7 @@ Partial Public Class frmCWMain
                 objCADInterface.CreateZOffsetPlane(objRevisions.objECAD.LayerZmax(layer), $"{featureName} {objRevisions.objECAD.Layers(layer).name}")
             Next
             objCADInterface.enableSnapping()
+            snappingChanged = True
             Dim red As Byte
             Dim green As Byte
             Dim blue As Byte
@@ -100,8 +102,8 @@ Partial Public Class frmCWMain
                 ShowFeedback(langStr(39, False), 0)
                 Return True
             End If
-            ' Snapping is enabled only while the board outline is built. restoreSnapping runs only
-            ' when the build reaches the end; early returns and exceptions skip it.
+            ' Snapping is enabled only while the board outline is built. restoreSnapping runs at
+            ' the end of the build, or from the Finally block on early returns and exceptions.
             objCADInterface.disableSnapping()
 
             'If set to build copper pours as keepouts, then they are modelled with traces/pads, otherwise the filledareas are modelled separately with its 
@@ -708,7 +710,7 @@ L:
                             ShowFeedback(langStr(1149, False), 0)
                             objRevisions.BuildStage = cwUDTDEF.clsECADRevisions.eBuildStage.bsModelSketchReady
                         Case 3
-                            ShowFeedback(langStr(38, False), 0)
+                            ShowFeedback(langStr(39, False), 0)
                             Return True
                     End Select
                 End If
@@ -737,7 +739,7 @@ L:
                             ShowFeedback(langStr(137, False), 0)
                             objRevisions.BuildStage = cwUDTDEF.clsECADRevisions.eBuildStage.bsModelSketchReady
                         Case 3
-                            ShowFeedback(langStr(38, False), 0)
+                            ShowFeedback(langStr(39, False), 0)
                             Return True
                     End Select
                 End If
@@ -761,9 +763,12 @@ L:
             ModelBoard = True
             AddCadPathToList(objRevisions.objECAD.Boards(0).CADPath)
 
+            snappingChanged = False
             objCADInterface.restoreSnapping()
         Catch ex As Exception
             ModelBoard = False
+        Finally
+            If snappingChanged Then objCADInterface.restoreSnapping()
         End Try
 
     End Function
