@@ -399,7 +399,6 @@ Public Class frmEDMDReport
         ' are used.
         Me.New() 'my class's initializing code   
         mUDTRevs = udtRevs
-        AddRevs(udtRevs)
         ' Fills the "%1" placeholder in the designer caption "History of '%1'" with the first
         ' board's name.
         gbChanges.Text = gbChanges.Text.Replace("%1", udtRevs.objECAD.Boards(0).Name)
@@ -423,6 +422,7 @@ Public Class frmEDMDReport
         ImageList1.Images.Add("9", objDPIHelper.GetImageResource(rm, "I_CWRemovedLarge", cwDPIHelper.enumImageType.IMAGE_PNG))
         ImageList1.Images.Add("10", objDPIHelper.GetImageResource(rm, "I_CWRejectLarge", cwDPIHelper.enumImageType.IMAGE_PNG))
         ImageList1.Images.Add("11", objDPIHelper.GetImageResource(rm, "Accept_large", cwDPIHelper.enumImageType.IMAGE_PNG))
+        AddRevs(udtRevs)
     End Sub
 
     Public Sub New()
