@@ -135,11 +135,11 @@ Public MustInherit Class DatabaseBaseCollection
     End Sub
 
     Private Sub CommittedToDatabaseHandler(sender As Object)
-        RaiseEvent ItemCommitedToDatabase(sender, curIndex)
+        RaiseEvent ItemCommitedToDatabase(sender, IndexOf(DirectCast(sender, DatabaseBase)))
     End Sub
 
     Private Sub RetrievedFromDatabaseHandler(sender As Object)
-        RaiseEvent ItemRetrievedFromDatabase(sender, curIndex)
+        RaiseEvent ItemRetrievedFromDatabase(sender, IndexOf(DirectCast(sender, DatabaseBase)))
     End Sub
 
     Public Event ItemCommitedToDatabase(sender As Object, index As Integer)
@@ -163,8 +163,9 @@ Public MustInherit Class DatabaseBaseCollection
 
     Public Function ToDatabase(Db As clsDatabase) As Integer
         curIndex = 0
+        ToDatabase = -1
         For Each item As Object In Me
-            item.ToDatabase(Db)
+            If item.ToDatabase(Db) = 0 Then ToDatabase = 0
             curIndex += 1
         Next
     End Function
