@@ -43,7 +43,7 @@ Public Class DatabaseHelperFunctions
             Dim Attrs() As Object = prp.GetCustomAttributes(False)
             If Not Attrs Is Nothing Then
                 For Each a As Object In Attrs
-                    If Att.GetType Is a.GetType Then Return True
+                    If Att.GetType Is a.GetType AndAlso (Not TypeOf a Is DatabasePropertyAttribute OrElse CType(a, DatabasePropertyAttribute).attType = CType(Att, DatabasePropertyAttribute).attType) Then Return True
                 Next
             End If
             Return False
@@ -75,7 +75,7 @@ Public Class DatabaseHelperFunctions
         Public Shared Function GetMembers(ByVal cls As Object, ByVal GetBase As Boolean) As MemberInfo()
             Dim f As BindingFlags
             If GetBase Then
-                f = Reflection.BindingFlags.Default
+                f = Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
             Else
                 f = Reflection.BindingFlags.DeclaredOnly Or Reflection.BindingFlags.Instance
             End If
@@ -88,7 +88,7 @@ Public Class DatabaseHelperFunctions
         Public Shared Function GetEvents(ByVal cls As Object, ByVal GetBase As Boolean) As EventInfo()
             Dim f As BindingFlags
             If GetBase Then
-                f = Reflection.BindingFlags.Default
+                f = Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
             Else
                 f = Reflection.BindingFlags.DeclaredOnly Or Reflection.BindingFlags.Instance
             End If
@@ -236,6 +236,7 @@ Public Class DatabaseHelperFunctions
                 Try
                     Return cmd.ExecuteNonQuery <> 0
                 Catch ex As Exception
+                    Throw
                 End Try
             End If
         End Function
@@ -327,6 +328,8 @@ Public Class DatabaseHelperFunctions
                         End If
                     ElseIf TypeOf f.Value Is String Then
                         Val = CStr(Val).Replace("'", "''")
+                    ElseIf TypeOf f.Value Is Double OrElse TypeOf f.Value Is Single OrElse TypeOf f.Value Is Decimal Then
+                        Val = Convert.ToString(f.Value, System.Globalization.CultureInfo.InvariantCulture)
                     End If
                     Dim q As String = SQLBuilder.GetQualifier(tp, DateAsString)
                     If TypeOf f.Value Is String Then
@@ -336,7 +339,11 @@ Public Class DatabaseHelperFunctions
                         Val = CStr(Val).Replace("'", "''")
                     End If
                     If delimiter = "AND" Or delimiter = "OR" Then
-                        Out &= Nm & "=" & q & Val & q
+                        If f.Value Is Nothing OrElse f.Value Is DBNull.Value Then
+                            Out &= Nm & " IS NULL"
+                        Else
+                            Out &= Nm & "=" & q & Val & q
+                        End If
                         If i < Count Then
                             Out &= " " & delimiter & " "
                         End If
@@ -353,6 +360,7 @@ Public Class DatabaseHelperFunctions
                 Out = Out.TrimEnd(delimiter)
                 Return Out.Trim(" ")
             Catch ex As Exception
+                Throw
             End Try
             Return Nothing
         End Function
@@ -410,7 +418,7 @@ Public Class DatabaseHelperFunctions
                 f = New Field(fld.Name, fld.Type, fld.Size, fld.Value)
                 fs.Add(f)
             Next
-            Return Nothing
+            Return fs
         End Function
     End Class
 #Region "SQL Stments"
@@ -426,6 +434,7 @@ Public Class DatabaseHelperFunctions
                 If Flds.Count = 0 Then Return ""
                 Return "INSERT INTO " & TableName & " (" & Flds.ToString(",", Fields.ToStringTYPE.Names) & ") VALUES (" & Flds.ToString(",", Fields.ToStringTYPE.Values) & ")"
             Catch ex As Exception
+                Throw
             End Try
             Return Nothing
         End Function
@@ -474,8 +483,8 @@ Public Class DatabaseHelperFunctions
             If DB.State <> ConnectionState.Open Then DB.Open()
 
             Dim myCommand As Common.DbCommand = DbObj.CreateCommand("SELECT * FROM " & TableName, DB, Nothing)
+            Dim myReader As Common.DbDataReader = Nothing
             Try
-                Dim myReader As Common.DbDataReader
                 myReader = myCommand.ExecuteReader(CommandBehavior.KeyInfo)
                 Dim mySchemaTable As DataTable = myReader.GetSchemaTable
 
@@ -487,7 +496,7 @@ Public Class DatabaseHelperFunctions
                         If col.ColumnName.ToUpper = "ISKEY" Then
                             If CBool(dr.Item(col)) = True Then
                                 If Flds Is Nothing Then Flds = New Fields
-                                Dim f As New Field(fN, col.DataType, Nothing)
+                                Dim f As New Field(fN, CType(dr.Item("DataType"), System.Type), Nothing)
                                 Flds.Add(f)
                             End If
                         End If
@@ -496,6 +505,8 @@ Public Class DatabaseHelperFunctions
                 If Not mySchemaTable Is Nothing Then mySchemaTable.Dispose() : myReader.Close()
                 Return Flds
             Catch ex As Exception
+                If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
+                Throw
             End Try
             Return Nothing
         End Function
@@ -509,6 +520,7 @@ Public Class DatabaseHelperFunctions
                 clsCollection.AddWithHandler(Cls)
             End While
             dr.Close()
+            Return True
         End Function
         Public Function PropertiesFromSQL(ByVal Sql As String, ByRef cls As Object) As Boolean
             Dim dr As Common.DbDataReader = Me.DbObj.CreateReader(Sql)
@@ -586,6 +598,7 @@ Public Class DatabaseHelperFunctions
                 i = comm.ExecuteNonQuery()
             Catch ex As Exception
                 i = 0
+                DB.Close()
                 Throw New Exception(ex.Message & vbCrLf & "SQL: " & sqll & vbCrLf & "DB: " & DB.DataSource)
             End Try
             DB.Close()
