@@ -187,11 +187,18 @@ Public Class clsDatabase
 
         Try
             Try
-                ' File.Copy does not overwrite, so an existing .OLD backup is kept and the failure
-                ' is ignored. The path comes from the shared database name, which is the one last
+                ' An existing .OLD backup is replaced. If the copy fails the table is left as it
+                ' is. The path comes from the shared database name, which is the one last
                 ' set on any instance.
-                File.Copy(mDatabaseName, mDatabaseName & ".OLD")
+                File.Copy(mDatabaseName, mDatabaseName & ".OLD", True)
             Catch ex As Exception
+                If showProgress Then
+                    Try
+                        mProgressDlg.Close()
+                    Catch
+                    End Try
+                End If
+                Return 0
             End Try
             db.ExecuteNonQuery("DROP TABLE " & dbCls.TableName, "")
             ' The recreated table holds only the ID column at this point.
@@ -582,6 +589,7 @@ Public Class clsDatabase
         Dim newValue As String = Nothing
         Dim theID As Integer = 0
         Dim defaultTblName As String = clsOptions.Instance.ComponentTableName
+        Dim updates As New System.Collections.Generic.List(Of String)
 
         ' Makes at most two passes. The first uses the configured components table. A second pass
         ' on COMPONENTS happens only when the configured name is '3DXCOMPONENTS', quotes included
@@ -642,14 +650,13 @@ Public Class clsDatabase
                                         ' Doubling single quotes keeps the value inside the
                                         ' literal, so R'1 becomes 'R''1'.
                                         Sql = "UPDATE " & defaultTblName & " SET DEVICECLASS = '" & Replace(newValue, "'", "''") & "' WHERE ID = " & theID & ""
-                                        'Update the DeviceClass column with the RefDesSeed value
-                                        Using cmd As System.Data.Common.DbCommand = conn.CreateCommand()
-                                            cmd.Connection = conn
-                                            cmd.CommandType = CommandType.Text
-                                            cmd.CommandText = Sql
-                                            cmd.ExecuteNonQuery()
-                                        End Using
+                                        'Queue the update of the DeviceClass column with the RefDesSeed value
+                                        updates.Add(Sql)
                                     End While
+                                    ' Updates run once the reader is closed, because some
+                                    ' providers allow no other command while a reader is open.
+                                    rdr.Close()
+                                    RunStatements(conn, updates)
                                 End If
 
                             End Using
@@ -673,37 +680,32 @@ Public Class clsDatabase
                                         Try
                                             value = rdr("DeviceClass")
                                         Catch ex As Exception
-                                            If ex.GetHashCode = DBNullExceptionCode Then
+                                            If IsDBNull(rdr("DeviceClass")) Then
                                                 ok = False
                                                 newValue = rdr("RefDesSeed")
                                                 theID = rdr("ID")
                                                 Sql = "UPDATE " & defaultTblName & " SET DEVICECLASS = '" & Replace(newValue, "'", "''") & "' WHERE ID = " & theID & ""
-                                                'Update the DeviceClass column with the RefDesSeed value
-                                                Using cmd As System.Data.Common.DbCommand = conn.CreateCommand()
-                                                    cmd.Connection = conn
-                                                    cmd.CommandType = CommandType.Text
-                                                    cmd.CommandText = Sql
-                                                    cmd.ExecuteNonQuery()
-                                                End Using
+                                                'Queue the update of the DeviceClass column with the RefDesSeed value
+                                                updates.Add(Sql)
                                             End If
                                         End Try
                                         'Updates the value if it is blank.
-                                        If (ok And value Is Nothing) Or value = "" Then
+                                        If ok And (value Is Nothing Or value = "") Then
                                             newValue = rdr("RefDesSeed")
                                             theID = rdr("ID")
                                             Sql = "UPDATE " & defaultTblName & " SET DEVICECLASS = '" & Replace(newValue, "'", "''") & "' WHERE ID = " & theID & ""
-                                            'Update the DeviceClass column with the RefDesSeed value
-                                            Using cmd As System.Data.Common.DbCommand = conn.CreateCommand()
-                                                cmd.Connection = conn
-                                                cmd.CommandType = CommandType.Text
-                                                cmd.CommandText = Sql
-                                                cmd.ExecuteNonQuery()
-                                            End Using
+                                            'Queue the update of the DeviceClass column with the RefDesSeed value
+                                            updates.Add(Sql)
                                         End If
-                                        ' Reset for every row so the flag from one row never
-                                        ' carries into the next.
+                                        ' Reset for every row so the flag and value from one row
+                                        ' never carry into the next.
                                         ok = True
+                                        value = Nothing
                                     End While
+                                    ' Updates run once the reader is closed, because some
+                                    ' providers allow no other command while a reader is open.
+                                    rdr.Close()
+                                    RunStatements(conn, updates)
                                 End If
                             End Using
                         End If
@@ -730,6 +732,18 @@ Public Class clsDatabase
         End Try
 
     End Function
+
+    Private Shared Sub RunStatements(conn As DbConnection, statements As System.Collections.Generic.List(Of String))
+        For Each s As String In statements
+            Using cmd As System.Data.Common.DbCommand = conn.CreateCommand()
+                cmd.Connection = conn
+                cmd.CommandType = CommandType.Text
+                cmd.CommandText = s
+                cmd.ExecuteNonQuery()
+            End Using
+        Next
+        statements.Clear()
+    End Sub
 
     Public Function CreateSQLDatabase(sqlFile As String, Optional createDatabase As Boolean = True) As Boolean
         If dbType <> DatabaseTypeEnum.Sql Then Return False
@@ -876,6 +890,7 @@ Public Class clsDatabase
             Dim rv As Object = Nothing
 
             rv = db.ExecuteScalar("SELECT SyncTime FROM Sync ORDER BY ID DESC")
+            db.Close()
             If rv Is Nothing Then
                 Return Nothing
             Else
@@ -1104,19 +1119,25 @@ Public Class clsDatabase
             End If
 
             sql &= where & " ORDER BY ID DESC"
-            sdr = db.CreateReader(sql)
+            Try
+                sdr = db.CreateReader(sql)
 
-            Dim msg As Message
-            Dim msgUB As Integer
-            While sdr.Read
-                ' The array grows by one element per row, so reading n rows copies it n times.
-                ReDim Preserve rv(msgUB)
-                msg = New Message
-                db.Helper.PropertiesFromDataReader(sdr, msg, False)
-                rv(msgUB) = msg
+                Dim msg As Message
+                Dim msgUB As Integer
+                If sdr IsNot Nothing Then
+                    While sdr.Read
+                        ' The array grows by one element per row, so reading n rows copies it n times.
+                        ReDim Preserve rv(msgUB)
+                        msg = New Message
+                        db.Helper.PropertiesFromDataReader(sdr, msg, False)
+                        rv(msgUB) = msg
 
-                msgUB += 1
-            End While
+                        msgUB += 1
+                    End While
+                End If
+            Finally
+                db.Close()
+            End Try
 
             ' No rows gives Nothing rather than an empty array. Results are newest first by ID.
             Return rv
