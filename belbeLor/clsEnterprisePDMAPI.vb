@@ -18,7 +18,7 @@ Public Class clsEnterprisePDMAPI
         '-------------------------------------------------------------
 
         Dim rootPath As String = mVault.RootFolderPath
-        Dim splitPath() As String = path.ToUpper().Replace(rootPath.ToUpper(), "").Split(New Char() {Chr(92)})
+        Dim splitPath() As String = If(Strings.Replace(path, rootPath, "", 1, -1, CompareMethod.Text), "").Split(New Char() {Chr(92)})
         Dim curFolder As IEdmFolder5
         Dim subFolder As IEdmFolder5
 
@@ -220,7 +220,11 @@ Public Class clsEnterprisePDMAPI
         Dim folder As IEdmFolder5
         '----------Try to login
         Try
-            Connect(mUserName, mPassword, mVaultName)
+            If Not Connect(mUserName, mPassword, mVaultName) Then
+                MsgBox(cwLanguage.clsLanguage.langStr(2404, mVaultName), MsgBoxStyle.Critical, "CircuitWorks")
+                IsPDMConnectionError = True
+                Return False
+            End If
 
         Catch ex As Exception
             '-------- could not login.  show a message and exit function
@@ -287,13 +291,16 @@ Public Class clsEnterprisePDMAPI
                 If Not file Is Nothing Then
                     Dim version As Integer = file.GetLocalVersionNo(Filename)
                     '------- Check if we already have the latest (or requested version) or are working on it
-                    If version = file.CurrentVersion Or (IsCheckedOutToMe(file) And IsCheckedOutOnThisMachine(file)) Then
+                    Dim wanted As Integer = file.CurrentVersion
+                    If TypeOf Revision Is Integer AndAlso CInt(Revision) > 0 Then wanted = CInt(Revision)
+                    If (version = wanted And Not TypeOf Revision Is String) Or (IsCheckedOutToMe(file) And IsCheckedOutOnThisMachine(file)) Then
                         Return True
                     End If
                     file.GetFileCopy(0, Revision, destFolder, 1, "")
 
                     version = file.GetLocalVersionNo(Filename)
-                    Return version = file.CurrentVersion
+                    If TypeOf Revision Is String Then Return version > 0
+                    Return version = wanted
                 End If
             End If
         End If
@@ -396,6 +403,7 @@ Public Class clsEnterprisePDMAPI
         Connect(mUserName, mPassword, mVaultName)
 
         If KeepCheckedOut = True Then flags = EdmUnlockFlag.EdmUnlock_KeepLocked Else flags = EdmUnlockFlag.EdmUnlock_Simple
+        If RemoveLocalCopy = True Then flags = flags Or EdmUnlockFlag.EdmUnlock_RemoveLocalCopy
         Try
             Dim folder As IEdmFolder5 = Nothing
             file = mVault.GetFileFromPath(Filename, folder)

@@ -19,7 +19,8 @@ namespace CWEdmLib
     public enum EdmUnlockFlag
     {
         EdmUnlock_Simple = 0,
-        EdmUnlock_KeepLocked = 1
+        EdmUnlock_KeepLocked = 1,
+        EdmUnlock_RemoveLocalCopy = 2
     }
 
     public struct EdmViewInfo
@@ -343,6 +344,12 @@ namespace CWEdmLib
             {
                 doc.LockUser = 0;
                 doc.LockComputer = "";
+            }
+            if ((flags & (int)EdmUnlockFlag.EdmUnlock_RemoveLocalCopy) != 0)
+            {
+                // The checked-in version is kept in the vault; only this machine's copy goes.
+                File.Delete(local);
+                doc.LocalVersion = 0;
             }
             store.Save(state);
         }
