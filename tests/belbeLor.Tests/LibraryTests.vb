@@ -1,3 +1,4 @@
+Imports System.Data.SQLite
 Imports System.IO
 Imports belbeLor
 Imports cwOPTDEF
@@ -169,6 +170,29 @@ Public Class LibraryTests
         Assert.True(library.DeleteComponent2("Main_MainBoard", True))
         Assert.False(library.IsBoardInLibrary(board, boardId))
         Assert.True(library.GetPLMIDForDocument("MainBoard.sldprt", plmId, False))
+    End Sub
+
+    <Fact>
+    Public Sub OpeningTheLibraryFillsEveryMissingDeviceClassFromItsRefDesSeed()
+        NewLibrary("older")
+        Dim folder As String = Path.Combine(mFolder, "older")
+        ' Rows as an older library kept them: a device class set, then one never set (NULL), then an empty one.
+        Using conn As New SQLiteConnection("Data Source=" & Path.Combine(folder, clsLibrary.DatabaseFileName) & ";Version=3")
+            conn.Open()
+            For Each row As String() In {New String() {"C0603", "C", "CAP"}, New String() {"R0805", "R", Nothing}, New String() {"U1", "U", ""}}
+                Using cmd As New SQLiteCommand("INSERT INTO Components (Name, RefDesSeed, DeviceClass) VALUES (@name, @seed, @class)", conn)
+                    cmd.Parameters.AddWithValue("@name", row(0))
+                    cmd.Parameters.AddWithValue("@seed", row(1))
+                    cmd.Parameters.AddWithValue("@class", If(row(2), CObj(DBNull.Value)))
+                    cmd.ExecuteNonQuery()
+                End Using
+            Next
+        End Using
+
+        Dim library As clsLibrary = clsLibrary.CreateInstance(folder & Path.DirectorySeparatorChar, True)
+        Dim found As Boolean
+        Dim classes = library.GetAllComponents(found).OrderBy(Function(c) c.Name).Select(Function(c) c.DeviceClass)
+        Assert.Equal({"CAP", "R", "U"}, classes)
     End Sub
 
     <Fact>
