@@ -393,7 +393,7 @@ Partial Public Class clsSWFunc
                         swComp = swComps(i - 1)
                         swBox = swComp.GetBox(False, False)
 
-                        If Not swBox Is DBNull.Value Then 'bounding box exists
+                        If Not swBox Is Nothing AndAlso Not swBox Is DBNull.Value Then 'bounding box exists
 
                             ' GetBox gives metres, and the values are scaled to millimetres.
                             ' AddAnnotation divides by 1000 again, so a box from 0.1 to 0.3 m
