@@ -105,4 +105,38 @@ Public Class BuildTests
         Assert.False(Bench.CAD.DeleteComponentByRefDes("R9"))
     End Sub
 
+    <Fact>
+    Public Sub AddingOnlyFilteredOutPlacementsAddsNothingAndRestoresTheUserPreference()
+        Dim objModel As clsECADRevisions = Bench.NewModel()
+        Dim objAssembly As AssemblyDoc = Bench.Build(objModel)
+        Dim objResistor As clsComponent = objModel.objECAD.Boards(0).Components(0)
+        objResistor.FilterOut()
+        ' The preference the add switches off while it places components.
+        Bench.App.SetUserPreferenceToggle(18, True)
+
+        Assert.True(Bench.CAD.AddComponentsToAssembly({objResistor}, "", False, "", False, False))
+
+        Assert.True(Bench.App.GetUserPreferenceToggle(18))
+        Assert.Equal({"", "C1", "R1", "R2"}, Bench.Placed(objAssembly).Keys.OrderBy(Function(k) k))
+    End Sub
+
+    ''' <summary>
+    ''' A package whose part file is missing: setting up or changing its height configuration
+    ''' fails, and parts opened after it are still shown.
+    ''' </summary>
+    <Fact>
+    Public Sub APackageWithoutItsPartLeavesPartsShown()
+        Dim objMissing As New clsComponent
+        objMissing.Name = "MISSING"
+        objMissing.CADPath = Path.Combine(Bench.Folder, "MISSING.SLDPRT")
+        Dim objPlaced As clsInstance = objMissing.AddInstance()
+        objPlaced.RefDes = "U1"
+        objPlaced.InstanceHeight = 2.5
+
+        Assert.False(Bench.CAD.CheckAndAddComponentConfigurations(objMissing))
+        Assert.True(Bench.App.GetDocumentVisible(SolidWorks.Interop.swconst.swDocumentTypes_e.swDocPART))
+        Assert.False(Bench.CAD.ChangeConfigurationByRefDes(objMissing, 0, 2.5))
+        Assert.True(Bench.App.GetDocumentVisible(SolidWorks.Interop.swconst.swDocumentTypes_e.swDocPART))
+    End Sub
+
 End Class
