@@ -777,6 +777,10 @@ Partial Public Class clsSWFunc
             End If
 
         Catch ex As Exception
+            If bOpenLocal Then
+                objSWApp.CloseDoc(PathIn)
+                objSWApp.DocumentVisible(True, 1)
+            End If
             Return False
         End Try
 
