@@ -521,6 +521,7 @@ Partial Public Class clsSWFunc
                             Else
                                 If i = 0 Then
                                     curveArray = Nothing
+                                    i = -1
                                 Else
                                     ReDim Preserve curveArray(i - 1)
                                     i = i - 1
