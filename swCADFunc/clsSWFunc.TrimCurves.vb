@@ -682,7 +682,7 @@ Partial Public Class clsSWFunc
                     ctrPt(2) = (-ctrPt(2) - ypos) / 1000
                 ElseIf lineSegment.segType = cwUDTDEF.clsLineSegment.enumsegType.Circle Then 'Circle so endpt and ctr Pt = startpt
                     'findPt to right of startpt by diameter in x 
-                    ctrPt = startPt
+                    ctrPt = CType(startPt.Clone(), Double())
                     endPt(0) = ctrPt(0) + lineSegment.Diameter / 2000
                     endPt(1) = ctrPt(1)
                     endPt(2) = ctrPt(2)
@@ -726,7 +726,7 @@ Partial Public Class clsSWFunc
                 ElseIf lineSegment.segType = cwUDTDEF.clsLineSegment.enumsegType.Circle Then
                     'Circle so endpt and ctr Pt = startpt
                     'findPt to right of startpt by diameter in x 
-                    ctrPt = startPt
+                    ctrPt = CType(startPt.Clone(), Double())
                     endPt(0) = ctrPt(0)
                     endPt(1) = ctrPt(1) + lineSegment.Diameter / 2000
                     endPt(2) = ctrPt(2)
