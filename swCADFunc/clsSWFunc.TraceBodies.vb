@@ -205,7 +205,8 @@ Partial Public Class clsSWFunc
                                     ' loop goes on.
                                     Try
                                         'add trace by segment(Allegro net and all others)
-                                        If CType(bMultipleEnds, Body2).Operations2(swBodyOperationType_e.swBodyOperationUnion, bodylineseg, iRet) Is Nothing Then bSuccess = False
+                                        Dim unionBodies As Object = CType(bMultipleEnds, Body2).Operations2(swBodyOperationType_e.swBodyOperationUnion, bodylineseg, iRet)
+                                        If unionBodies Is Nothing Then bSuccess = False Else bMultipleEnds = CType(unionBodies(0), Body2)
                                     Catch ex As Exception
                                         bSuccess = False
                                     End Try
