@@ -140,3 +140,65 @@ Public Class BuildTests
     End Sub
 
 End Class
+
+''' <summary>The export wizard on assemblies built from the bench's model.</summary>
+Public Class ExportWizardTests
+    Implements IDisposable
+
+    Private ReadOnly Bench As New Bench
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Bench.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ExportWizardIsShownForAnAssemblyWithoutABoardAfterOneWithABoard()
+        Dim objModel As clsECADRevisions = Bench.NewModel()
+        Bench.Build(objModel)
+        Dim Success As Boolean
+        Assert.NotNull(Bench.CAD.ExportAssembly(Success, False))
+        Dim Alignment As Byte = Bench.CAD.GetCurrentAssyAlignment()
+
+        ' A second assembly with the packages only, aligned as the first.
+        Assert.True(Bench.CAD.CreateCADAssembly("Packages" & cwOPTDEF.clsOptions.Instance.CADAssyExt))
+        Dim objParts As New List(Of clsBaseComponent)(objModel.objECAD.Boards(0).Components)
+        Assert.True(Bench.CAD.AddComponentsToAssembly(objParts.ToArray(), "", False, "", False, False))
+        Assert.True(Bench.CAD.SetCurrentAssyAlignment(Alignment))
+
+        ' With no board to take the alignment from, the wizard is shown rather than skipped.
+        Dim Skipped As Boolean = False
+        AddHandler Bench.CAD.WizardCompleted, Sub() Skipped = True
+        Bench.CAD.ShowExportWizard(False)
+        Assert.False(Skipped)
+    End Sub
+
+End Class
+
+''' <summary>The in-place update of the board of a built assembly.</summary>
+Public Class BoardUpdateTests
+    Implements IDisposable
+
+    Private ReadOnly Bench As New Bench
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Bench.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ABoardThatNowHasPadsIsNotUpdatedInPlace()
+        Dim objModel As clsECADRevisions = Bench.NewModel()
+        Dim objAssembly As AssemblyDoc = Bench.Build(objModel)
+        Dim strBoardName As String = Bench.CAD.GetBoardComponentName(Nothing)
+
+        ' The change is a thicker board; the new board also has a pad, which the update cannot draw.
+        Dim objChanges As clsBoard = objModel.objECAD.CopyOf().Boards(0)
+        objChanges.Height = 2
+        Dim objNewBoard As clsBoard = objModel.objECAD.Boards(0)
+        objNewBoard.AddPad().Name = "P1"
+
+        Assert.False(Bench.CAD.UpdateBoardEntities(strBoardName, objChanges, objNewBoard, ""))
+        Dim Box() As Double = CType(CType(Bench.Placed(objAssembly)("").GetModelDoc2(), PartDoc).GetPartBox(True), Double())
+        Assert.Equal(Bench.Thickness, Math.Round((Box(5) - Box(2)) * 1000, 6))
+    End Sub
+
+End Class
