@@ -512,18 +512,21 @@ Partial Public Class frmMain
                         For Each cb As ComboBox In cbBoxControls
                             If cb.Tag.Equals("cbFilter_" & header.Text) Then
                                 cbBoxControls.Remove(cb)
+                                cb.Dispose()
                                 Exit For
                             End If
                         Next
                         For Each btn As Button In filterBtnControls
                             If btn.Tag.Equals("btnFilter_" & header.Text) Then
                                 filterBtnControls.Remove(btn)
+                                btn.Dispose()
                                 Exit For
                             End If
                         Next
                         For Each btn As Button In clearFilterBtnControls
                             If btn.Tag.Equals("btnClearFilter_" & header.Text) Then
                                 clearFilterBtnControls.Remove(btn)
+                                btn.Dispose()
                                 Exit For
                             End If
                         Next

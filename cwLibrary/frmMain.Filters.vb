@@ -575,18 +575,21 @@ Partial Public Class frmMain
             For Each box As ComboBox In cbBoxControls
                 If box.Tag.Equals("cbFilter_" & header.Text) Then
                     cbBoxControls.Remove(box)
+                    box.Dispose()
                     Exit For
                 End If
             Next
             For Each btn As Button In filterBtnControls
                 If btn.Tag.Equals("btnFilter_" & header.Text) Then
                     filterBtnControls.Remove(btn)
+                    btn.Dispose()
                     Exit For
                 End If
             Next
             For Each btn As Button In clearFilterBtnControls
                 If btn.Tag.Equals("btnClearFilter_" & header.Text) Then
                     clearFilterBtnControls.Remove(btn)
+                    btn.Dispose()
                     Exit For
                 End If
             Next
