@@ -537,6 +537,7 @@ Public Class frmImportPart
                             Dim oUPDATEFORM As New frmUpdate(sShortName, sSubtype)
                             oUPDATEFORM.ShowDialog()
                             bDoAction = oUPDATEFORM.retval
+                            oUPDATEFORM.Dispose()
                         End If
                         If bDoAction = 0 Or bDoAction = 3 Then
                             Try
@@ -576,6 +577,7 @@ Public Class frmImportPart
                             Dim oUPDATEFORM As New frmUpdate(sShortName, sSubtype)
                             oUPDATEFORM.ShowDialog()
                             bDoAction = oUPDATEFORM.retval
+                            oUPDATEFORM.Dispose()
                         End If
                         If bDoAction = 0 Or bDoAction = 3 Then
                             myComponent.CADPath = sNewPath

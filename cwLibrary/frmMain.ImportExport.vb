@@ -489,6 +489,8 @@ Partial Public Class frmMain
         Catch ex As Exception
             MessageBox.Show(cwLanguage.clsLanguage.langStr(1037, AppName) & " " & ex.Message, AppName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             ImportFromFolder2 = False
+        Finally
+            frm.Dispose()
         End Try
     End Function
 
