@@ -96,6 +96,26 @@ Public Class LibraryWindowTests
         Return Library.GetAllComponents(False).Select(Function(comp) comp.Name).OrderBy(Function(name) name).ToArray()
     End Function
 
+    ''' <summary>Adds a custom property, with values for some components (name, value, ...), and shows it as a column through the window.</summary>
+    Private Sub AddPropertyColumn(name As String, ParamArray values As String())
+        Dim id As Integer = Library.AddNewCustomProperty(name)
+        For i As Integer = 0 To values.Length - 1 Step 2
+            Dim component As String = values(i)
+            Library.AddNewCustomPropertyValue(CInt(Library.GetAllComponents(False).Single(Function(comp) comp.Name = component).ID), id, values(i + 1))
+        Next
+        Answers.Enqueue(Sub(dialog)
+                            CType(dialog, frmAddPropertyColumn).cbAddColumn.SelectedItem = name
+                            CType(dialog, frmAddPropertyColumn).btnOK.PerformClick()
+                        End Sub)
+        Window.btnAddNewPropertyColumn.PerformClick()
+    End Sub
+
+    ''' <summary>Opens the filter of a column and gives its box.</summary>
+    Private Function FilterBox(header As String) As ComboBox
+        CType(Window.SplitContainerMain.Panel1.Controls("btnFilter_" & header), Button).PerformClick()
+        Return CType(Window.SplitContainerMain.Panel1.Controls("cbFilter_" & header), ComboBox)
+    End Function
+
     <Fact>
     Public Sub SearchAndColumnFilterNarrowTheList()
         Assert.Equal({"C0603", "R0805", "SOT23"}, Names())
@@ -207,6 +227,73 @@ Public Class LibraryWindowTests
         Window.mnuRemove.PerformClick()
         Assert.Equal({"C0603", "R0805"}, Stored())
         Assert.Equal({"C0603", "R0805"}, Names())
+    End Sub
+
+    <Fact>
+    Public Sub RightClickOnAColumnHeaderOpensItsMenuAtTheCursor()
+        AddPropertyColumn("Supplier")
+        Dim columns As ColumnHeader() = Window.ComponentList.Columns.Cast(Of ColumnHeader)().ToArray()
+        Assert.Equal("Supplier", columns(5).Text)
+
+        ' A right click a few pixels into a header: only the added column may be removed or changed.
+        For Each index As Integer In {5, 0}
+            Dim x As Integer = columns.Take(index).Sum(Function(column) column.Width) + 10
+            Dim cursorAt As Drawing.Point = Window.ComponentList.PointToScreen(New Drawing.Point(x, 10))
+            Cursor.Position = cursorAt
+            Window.mnuRHContext.Show(cursorAt)
+            Application.DoEvents()
+            Assert.True(Window.mnuColHeaderContext.Visible)
+            Assert.Equal(cursorAt, Window.mnuColHeaderContext.Bounds.Location)
+            Assert.Equal(index = 5, Window.mnuColHeaderRemove.Enabled)
+            Assert.Equal(index = 5, Window.mnuColHeaderChange.Enabled)
+            Window.mnuColHeaderContext.Close()
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub FiltersThatNoComponentMeetsLeaveNothingToOpenOrDelete()
+        AddPropertyColumn("Supplier", "C0603", "Acme", "R0805", "Bolt")
+        Dim byName As ComboBox = FilterBox(Window.ComponentList.Columns(0).Text)
+        Dim bySupplier As ComboBox = FilterBox("Supplier")
+        bySupplier.SelectedItem = "Acme"
+        Assert.Equal({"C0603"}, Names())
+
+        byName.SelectedItem = "R0805"
+        Assert.Empty(Names())
+        Dim count As Object = GetType(frmMain).GetProperty("lblCount", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Window)
+        Assert.Equal("0/0", CStr(CallByName(count, "Text", CallType.Get)))
+        Assert.False(Window.mnuOpen.Enabled)
+        Assert.False(Window.mnuEdit.Enabled)
+        Assert.False(Window.mnuDelete.Enabled)
+        Assert.False(Window.mnuRHDelete.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub ImportedNameStartingWithADigitGetsPrefixN()
+        ' .xrf lines of name=part file: the prefix is the name's first character, N for a digit.
+        Dim xrf As String = Path.Combine(Folder, "parts.xrf")
+        File.WriteAllText(xrf, "1N4148=" & Path.Combine(Folder, "1N4148.sldprt") & vbCrLf & "D2=" & Path.Combine(Folder, "D2.sldprt") & vbCrLf)
+        ChooseFile(xrf, 5)
+        Window.mnuFromText.PerformClick()
+        Assert.Equal({"N", "D"}, {"1N4148", "D2"}.Select(Function(name) Library.GetAllComponents(False).Single(Function(comp) comp.Name = name).RefDesPrefix))
+    End Sub
+
+    <Fact>
+    Public Sub PlatformRowImportsItsCustomPropertyAfterTheDocumentID()
+        ' In platform mode a row holds the 15 component fields, the document ID, five predefined property values, then the custom ones.
+        Dim supplier As Integer = Library.AddNewCustomProperty("Supplier")
+        Dim csv As String = Path.Combine(Folder, "platform.csv")
+        File.WriteAllText(csv, "Q1,BC857," & Folder & ",Q1.SLDPRT,Default,1,1,Q,0,0,0,0,0,0,SOT23,DOC-1,p1,p2,p3,p4,p5,Acme" & vbCrLf)
+        clsOptions.Instance.Is3DEXPConnector = True
+        Try
+            ChooseFile(csv)
+            Window.mnuFromText.PerformClick()
+            Dim q1 As cwUDTDEF.clsComponent = Library.GetAllComponents(False).Single(Function(comp) comp.Name = "Q1")
+            Assert.Equal("DOC-1", q1.swDocID)
+            Assert.Equal("Acme", Library.GetCustomComponentPropertiesValue(CInt(q1.ID), supplier))
+        Finally
+            clsOptions.Instance.Is3DEXPConnector = False
+        End Try
     End Sub
 
 End Class
