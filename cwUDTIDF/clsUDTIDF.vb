@@ -571,6 +571,7 @@ Public Class clsUDTIDF
         Dim s As String
         Dim i As Integer
         objBoardFileWriter = New IO.StreamWriter(LibFileName, False)
+        Try
         objBoardFileWriter.WriteLine(".HEADER")
         ' The library header names the source application together with its version. The board
         ' header names only the application.
@@ -652,7 +653,9 @@ Public Class clsUDTIDF
             Next
         End If
 
-        objBoardFileWriter.Close()
+        Finally
+            objBoardFileWriter.Close()
+        End Try
 
         Return True
 
