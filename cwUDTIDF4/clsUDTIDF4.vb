@@ -49,6 +49,7 @@ Public Class clsUDTIDF4
         End Select
 
         objBoardFileWriter = New IO.StreamWriter(FileName, False)
+        Try
 
         objBoardFileWriter.WriteLine("IDF_Header (")
         objBoardFileWriter.WriteLine("  Version 4.0")
@@ -194,7 +195,9 @@ Public Class clsUDTIDF4
             objBoardFileWriter.WriteLine(")")
         Next
 
-        objBoardFileWriter.Close()
+        Finally
+            objBoardFileWriter.Close()
+        End Try
         objBoardFileWriter = Nothing
 
         Return True
