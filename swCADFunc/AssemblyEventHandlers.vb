@@ -270,9 +270,11 @@ Public Partial Class AssemblyEventHandler
 
                         ' ExportAssembly sets ReExportAdditionalComponents through its ByRef
                         ' parameter. Tree data is only shown when it comes back True.
-                        objRevisions = clsSWFunc.Instance.ExportAssembly(ReExportAdditionalComponents, True, True)
-
-                        cwOPTDEF.clsOptions.Instance.AddOnExport = addOnExport
+                        Try
+                            objRevisions = clsSWFunc.Instance.ExportAssembly(ReExportAdditionalComponents, True, True)
+                        Finally
+                            cwOPTDEF.clsOptions.Instance.AddOnExport = addOnExport
+                        End Try
 
 
                         If ReExportAdditionalComponents Then
