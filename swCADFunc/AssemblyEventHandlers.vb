@@ -534,9 +534,12 @@ Public Partial Class AssemblyEventHandler
 
                     ' Keeps the selection change from ZoomByName out of NewSelectionNotify.
                     SuspendNotifications = True '20160923
-                    bRC = clsSWFunc.Instance.ZoomByName(FeatureName, OnTop, True)  'This clears the selection
-                    bRC = clsSWFunc.Instance.SetSelectedItemProperties(sPartName, sPartNumber, "", "")
-                    SuspendNotifications = False    '20160923
+                    Try
+                        bRC = clsSWFunc.Instance.ZoomByName(FeatureName, OnTop, True)  'This clears the selection
+                        bRC = clsSWFunc.Instance.SetSelectedItemProperties(sPartName, sPartNumber, "", "")
+                    Finally
+                        SuspendNotifications = False    '20160923
+                    End Try
                 End If
 
                 If bRC Then
