@@ -44,6 +44,7 @@ Public Class IDFWriteTests
     <Theory>
     <InlineData(3, options.EnumExportUnits.idf_SameAsCAD, " MM")>
     <InlineData(2, options.EnumExportUnits.idf_MilsTenthMil, " THOU")>
+    <InlineData(3, options.EnumExportUnits.idf_MilsTenthMil, " THOU")>
     Public Sub SavedBoardReadsBackToTheSameModel(ByVal Version As Byte, ByVal Units As options.EnumExportUnits, ByVal UnitsField As String)
         Dim model As clsECADRevisions = Open(Samples.Write(Version & ".0", "MM"), Path.Combine(Samples.Folder, "board.emp"))
         Dim expected As String() = Describe(model)
@@ -66,6 +67,29 @@ Public Class IDFWriteTests
         File.WriteAllText(BoardFile, String.Join(vbLf, boardLines).Replace(" TOP PLACED", " TOP ECAD").Replace(" BOTTOM PLACED", " BOTTOM MCAD"))
         Assert.True(objUDTIDF.UDTtoIDFfile(Open(BoardFile, Libraryfile), Version, BoardFile, Libraryfile))
         Assert.Equal(boardLines.Where(Function(l) l.EndsWith("PLACED")), File.ReadAllLines(BoardFile).Where(Function(l) l.EndsWith("PLACED")))
+    End Sub
+
+    ''' <summary>
+    ''' A part placed below the board surface lifts all its placements by the same amount before
+    ''' any is written, so read back they keep the Z offsets between them.
+    ''' </summary>
+    <Fact>
+    Public Sub PlacementsOfAPartBelowTheBoardKeepTheirZOffsetsToEachOther()
+        Dim model As clsECADRevisions = Open(Samples.Write("3.0", "MM"), Path.Combine(Samples.Folder, "board.emp"))
+        Dim resistor As clsComponent = model.objECAD.Boards(0).Components.Single(Function(c) c.Name = "RES0603")
+        resistor.Instances.Single(Function(i) i.RefDes = "R1").Zpos = 0.25
+        resistor.Instances.Single(Function(i) i.RefDes = "R2").Zpos = -0.5
+
+        clsOptions.Instance.ExportUnits = options.EnumExportUnits.idf_SameAsCAD
+        Dim BoardFile As String = Path.Combine(Samples.Folder, "saved.emn")
+        Dim Libraryfile As String = Path.Combine(Samples.Folder, "saved.emp")
+        Assert.True(New cwUDTIDF.clsUDTIDF().UDTtoIDFfile(model, 3, BoardFile, Libraryfile))
+
+        Dim saved As clsComponent = Open(BoardFile, Libraryfile).objECAD.Boards(0).Components.Single(Function(c) c.Name = "RES0603")
+        Dim r1 As Double = saved.Instances.Single(Function(i) i.RefDes = "R1").Zpos
+        Dim r2 As Double = saved.Instances.Single(Function(i) i.RefDes = "R2").Zpos
+        Assert.Equal(0.0, r2, 4)
+        Assert.Equal(0.75, r1 - r2, 4)
     End Sub
 
 End Class
