@@ -136,4 +136,31 @@ Public Class WizardTests
         Assert.Single(library.GetAllComponents(found))
     End Sub
 
+    ''' <summary>The coordinate system marker of a part file followed by the name, two bytes a character.</summary>
+    Private Function PartWithMarker(name As String, lead As String, ucsName As String) As String
+        Dim bytes As New List(Of Byte)(Text.Encoding.ASCII.GetBytes(lead & "moCoordSys_c"))
+        bytes.AddRange({&H1, &H80, &HFF, &HFE, &HFF, &H3})
+        bytes.AddRange(Text.Encoding.Unicode.GetBytes(ucsName))
+        bytes.AddRange(Text.Encoding.ASCII.GetBytes("end"))
+        Dim file As String = Path.Combine(mSource, name)
+        IO.File.WriteAllBytes(file, bytes.ToArray())
+        Return file
+    End Function
+
+    <Fact>
+    Public Sub TheCoordinateSystemMarkerIsFoundAfterAFalseStartAndWithANameBeyondLatin1()
+        Dim saved As String = clsOptions.Instance.UCSName
+        Try
+            clsOptions.Instance.UCSName = "ECAD_ORIGIN"
+            Assert.True(compWizForm.HasCWX(PartWithMarker("a.sldprt", "xxm", "ECAD_ORIGIN")))
+            Assert.False(compWizForm.HasCWX(PartWithMarker("b.sldprt", "xxm", "ECAD_OTHER")))
+
+            ' A name in Japanese, the characters U+539F and U+70B9.
+            clsOptions.Instance.UCSName = ChrW(&H539F) & ChrW(&H70B9)
+            Assert.True(compWizForm.HasCWX(PartWithMarker("c.sldprt", "", ChrW(&H539F) & ChrW(&H70B9))))
+        Finally
+            clsOptions.Instance.UCSName = saved
+        End Try
+    End Sub
+
 End Class
