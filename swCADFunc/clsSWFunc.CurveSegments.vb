@@ -299,7 +299,7 @@ Partial Public Class clsSWFunc
 
                 ' Assigning a face to an Edge variable raises an error. The variable is cleared
                 ' first so that a failed cast leaves it Nothing. This error mode stays active for
-                ' the rest of the function.
+                ' the rest of the loop.
                 On Error Resume Next
                 swEdge = Nothing 'Suppress error if failed.
                 swEdge = resOutlineType(nAAOutlines)
@@ -321,7 +321,7 @@ Partial Public Class clsSWFunc
             Next nAAOutlines
         End If
 
-
+        On Error GoTo 0
         GetLineSegmentsFromComponent = GetLineSegmentsFromOutlines(swOutlines, 1, Orientation, objComponent, objHoles)
 
     End Function
