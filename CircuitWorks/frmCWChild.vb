@@ -1040,6 +1040,7 @@ Public Class frmCWChild
 
          MessageBox.Show(cwLanguage.clsLanguage.langStr(341, FileToDelete) + " " + cwLanguage.clsLanguage.langStr(342), Appname, MessageBoxButtons.OK, MessageBoxIcon.Warning)
       Finally
+         DeleteStatus.Dispose()
          Me.Cursor = Cursors.Default
       End Try
    End Sub
@@ -1340,6 +1341,7 @@ Public Class frmCWChild
                   objRevisions = Nothing
                   SaveECADObject = False
                End If
+               fr.Dispose()
             End If
 
          Case clsECADRevisions.eSourceFormat.EDMD_1_2, clsECADRevisions.eSourceFormat.EDMD_2_0, clsECADRevisions.eSourceFormat.EDMD_3_0

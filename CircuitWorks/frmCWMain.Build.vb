@@ -162,6 +162,7 @@ Partial Public Class frmCWMain
                     End If
                 End If
                 If oSummary.UserCancelled Then
+                    oSummary.Dispose()
                     Return 0
                 End If
 
@@ -179,6 +180,7 @@ Partial Public Class frmCWMain
                 ' and the decal move below both use them.
                 objCADInterface.useTracesDecal = oSummary.UseTraceDecals
                 objCADInterface.storeDecalsInModel = oSummary.StoreDecalInModel
+                oSummary.Dispose()
 
                 If updateDone Then
                     Me.IsAPICall = True

@@ -208,6 +208,7 @@ Partial Public Class frmCWMain
                 ' The dialog is modal, so the status message set above stays until the user closes
                 ' it.
                 objEcadUpdateNotification.ShowDialog()
+                objEcadUpdateNotification.Dispose()
                 objEcadUpdateNotification = Nothing
             End If
             StatusMessage("", 0)

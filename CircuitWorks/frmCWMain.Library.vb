@@ -416,6 +416,7 @@ Partial Public Class frmCWMain
                     Else
                         objRevisions.objECAD.Boards(0).ApplyRules(objRules)
                     End If
+                    frmImportFilters.Dispose()
                 End If
             End If
         End If
