@@ -457,9 +457,7 @@ Partial Public Class frmCWMain
                 clsOptions.Instance.LastFolder = App_Path()
             End If
             vbSave.Filter = ShortAppname & " Filter File (*.cwf)|*.cwf"
-            ' LastFolder ends in a separator, so GetDirectoryName returns the folder itself, e.g.
-            ' "C:\Data\" gives "C:\Data".
-            vbSave.InitialDirectory = Path.GetDirectoryName((clsOptions.Instance.LastFolder))
+            vbSave.InitialDirectory = clsOptions.Instance.LastFolder
             selectedFileName = objRevisions.BoardName
             ' The board name is offered as the default file name.
             vbSave.FileName = selectedFileName
