@@ -959,10 +959,10 @@ namespace EDMD3X
             if (-1 != index)
             {
                 string fname = fileName.Substring(0, index) + Path.DirectorySeparatorChar + "TempIDX.txt";
-                System.IO.StreamWriter sw = File.CreateText(fname);
                 // An archive (.idz) is rewritten in its first .idx entry, which keeps its time.
                 string entryName; DateTime entryTime;
                 System.IO.StreamReader sr = EDMD.EDMDMain.OpenIdxText(fileName, out entryName, out entryTime);
+                System.IO.StreamWriter sw = File.CreateText(fname);
                 string rLine = sr.ReadLine();
                 if (null != rLine)
                 {

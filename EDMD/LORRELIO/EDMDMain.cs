@@ -877,10 +877,10 @@ namespace LORRELIO
                 if (files != null && files.Length > 1) //If the .idx file exists, then allow the C# Code to update the file; otherwise, fail safely by writing a copy of the file that the VB Code has created and then deleting it         
                     return;
                 string tempFileName = directory + Path.DirectorySeparatorChar + "TempIDX.txt";//new file to copy idx over
-                StreamWriter writer = File.CreateText(tempFileName);
                 // An archive (.idz) is rewritten in its first .idx entry, which keeps its time.
                 string entryName; DateTime entryTime;
                 StreamReader idxreader = EDMD.EDMDMain.OpenIdxText(fileName, out entryName, out entryTime);  // open old idx file to read line by line
+                StreamWriter writer = File.CreateText(tempFileName);
                 string readString = idxreader.ReadLine();  // read from original idx file
                 if (readString != null)
                 {
