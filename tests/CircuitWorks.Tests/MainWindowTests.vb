@@ -294,4 +294,52 @@ Public Class MainWindowTests
         Assert.Empty(Main.MdiChildren)
     End Sub
 
+    ''' <summary>Closes the board window, answering Yes to saving and cancelling the file dialog; returns the dialogs' captions.</summary>
+    Private Function CloseCancellingTheSave() As List(Of String)
+        Dim captions As New List(Of String)
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                       captions.Add(f.Text)
+                                       Dim Yes As Button = Descendants(f).OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
+                                       If Yes Is Nothing Then f.DialogResult = DialogResult.Cancel Else Yes.PerformClick()
+                                   Next
+                               End Sub
+            t.Start()
+            Child().Close()
+        End Using
+        Return captions
+    End Function
+
+    <Fact>
+    Public Sub ABoardMadeThickerInItsPropertiesAsksToBeSavedOnCloseAndStaysOpenWhenTheSaveIsCancelled()
+        Main.OpenECADFile(WriteIdf(Folder, "thicker", {}, {".BOARD_OUTLINE MCAD", "1.5", "0 0 0 0", "0 100 0 0", "0 100 50 0", "0 0 50 0", "0 0 0 0", ".END_BOARD_OUTLINE"}))
+        Dim Tree As TreeView = Descendants(Child().ctlUDTTree).OfType(Of TreeView)().First(Function(t) t.Visible)
+        Tree.SelectedNode = AllNodes(Tree.Nodes).First(Function(n) n.Text = "Board outline")
+        RibbonItem(Main.RibbonMain, "btnProperties").RaiseClick()
+        Assert.True(Main.ctlBoard.Visible)
+        ' Thickness, the third field, from 1.5 to 1.75 mm.
+        Descendants(Main.ctlBoard).OfType(Of TextBox)()(2).Text = "1.75"
+        Descendants(Main.ctlBoard).OfType(Of Button)().Single(Function(b) b.Text = "Apply").PerformClick()
+        Assert.Equal(1.75, Child().GetobjRevisions().objECAD.Boards(0).Height, 6)
+        ' The question whether to save, then the file dialog.
+        Assert.Equal(2, CloseCancellingTheSave().Count)
+        Assert.Single(Main.MdiChildren)
+    End Sub
+
+    <Fact>
+    Public Sub SaveAsOfABoardOpenedFromCwxSavesCwxWhenTheFileTypeIsLeftAsShown()
+        Main.OpenECADFile(WriteBoard("again"))
+        Dim cwx As String = Path.Combine(Folder, "again.cwx")
+        Child().GetobjRevisions().ECADFilePath = cwx
+        Child().GetobjRevisions().SourceFormat = clsECADRevisions.eSourceFormat.Cwx
+        Assert.True(Child().SaveECADFile(False))
+        Child().ResetDirtyFlag()
+        Child().Close()
+        Assert.True(Main.OpenECADFile(cwx))
+        CloseDialogs(Sub() Assert.True(Child().SaveECADFile(True)), Path.Combine(Folder, "copy"), 0)
+        Assert.True(File.Exists(Path.Combine(Folder, "copy.cwx")))
+        Assert.False(File.Exists(Path.Combine(Folder, "copy.emn")))
+    End Sub
+
 End Class
