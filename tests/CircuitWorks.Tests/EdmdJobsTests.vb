@@ -832,4 +832,52 @@ Public Class EdmdJobsTests
         CloseDialogs(Sub() Main.TriggerBtnRefreshConnectionClick())
     End Sub
 
+    <Fact>
+    Public Sub PushRefusesACollaboratorNameTypedOverTheOneFound()
+        Dim users As New Dictionary(Of String, String) From {{"mcad", "ticket-m"}, {"ecad", "ticket-e"}}
+        Using server As New PlatformServer.PlatformServer(PlatformServer.PlatformServer.FreePort(), users)
+            server.Start()
+            Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", server.Port.ToString())
+            Try
+                Dim asm As String = Path.Combine(Folder, "retyped.sldasm")
+                File.WriteAllText(asm, "# CAD document" & vbLf & "TYPE" & vbTab & "2" & vbLf & "PLMID" & vbTab & "ASM-0003" & vbLf)
+                App.OpenDoc6(asm, 2, 0, "", 0, 0)
+                OpenBaseline("retyped")
+                SignIn("mcad", "ticket-m")
+                ' The collaborator is found, then another name is typed over it and OK pressed; the push dialog, seen again, is
+                ' cancelled, and every other dialog closed with OK.
+                Dim seen As Boolean = False
+                Using t As New Timer With {.Interval = 100}
+                    AddHandler t.Tick, Sub()
+                                           For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                               If TypeOf f Is EDMDPushPull AndAlso Not seen Then
+                                                   seen = True
+                                                   f.Controls.Find("txtUserName", True)(0).Text = "ECA"
+                                                   DirectCast(f.Controls.Find("btnSearchUser", True)(0), Button).PerformClick()
+                                                   f.Controls.Find("txtUserName", True)(0).Text = "Someone else"
+                                                   ' Pressed from the dialog's own loop, so that this timer goes on answering the dialogs it opens.
+                                                   Dim push As Form = f
+                                                   push.BeginInvoke(Sub() DirectCast(push.Controls.Find("btnOK", True)(0), Button).PerformClick())
+                                               Else
+                                                   f.DialogResult = If(TypeOf f Is EDMDPushPull, DialogResult.Cancel, DialogResult.OK)
+                                               End If
+                                           Next
+                                       End Sub
+                    t.Start()
+                    Main.TriggerBtnPushClick()
+                End Using
+                Assert.True(seen)
+                ' Nothing reached the collaborator found.
+                Dim received As String = Path.Combine(Folder, "received-" & Guid.NewGuid().ToString("N"))
+                Directory.CreateDirectory(received)
+                clsOptions.Instance.EDMDSharedFolder = received
+                SignIn("ecad", "ticket-e")
+                CloseDialogs(Sub() Main.TriggerBtnPullClick())
+                Assert.Empty(Directory.GetFiles(received, "retyped.*"))
+            Finally
+                Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", Nothing)
+            End Try
+        End Using
+    End Sub
+
 End Class
