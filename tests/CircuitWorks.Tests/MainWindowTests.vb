@@ -342,4 +342,33 @@ Public Class MainWindowTests
         Assert.False(File.Exists(Path.Combine(Folder, "copy.emn")))
     End Sub
 
+    <Fact>
+    Public Sub EscapeAndAClickOnTheProgressWindowWithNoBoardOpenAskNothing()
+        ' With no board open nothing is being built, so neither asks whether to stop a build.
+        Dim Progress As Control = CType(GetType(frmCWMain).GetProperty("barProgress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Main), Control)
+        Assert.Empty(CloseDialogs(Sub()
+                                      GetType(Form).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, {New KeyEventArgs(Keys.Escape)})
+                                      GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Progress, {EventArgs.Empty})
+                                  End Sub))
+        Assert.Empty(Main.MdiChildren)
+    End Sub
+
+    <Fact>
+    Public Sub FiltersInTheFileOfAnEarlierVersionHideTheirComponentsAsTheBoardOpens()
+        ' The earlier versions' filter file: a rule a line, its fields parted by tabs (the components named CONN).
+        Dim Filters As String = Path.Combine(Folder, "earlier.filters")
+        File.WriteAllText(Filters, String.Join(vbTab, "51", "Name", "Equals", "CONN"))
+        clsLocalOptions.Instance.ApplyFilters = True
+        clsLocalOptions.Instance.FiltersFile = Filters
+        Try
+            Assert.True(Main.OpenECADFile(WriteBoard("prefiltered")))
+        Finally
+            clsLocalOptions.Instance.ApplyFilters = False
+            clsLocalOptions.Instance.FiltersFile = ""
+        End Try
+        Dim b As clsBoard = Child().GetobjRevisions().objECAD.Boards(0)
+        Assert.True(b.Components.Single(Function(x) x.Instances(0).RefDes = "J1").IsFilteredOut())
+        Assert.False(b.Components.Single(Function(x) x.Instances(0).RefDes = "R1").IsFilteredOut())
+    End Sub
+
 End Class
