@@ -880,4 +880,41 @@ Public Class EdmdJobsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ACommentWithAnAmpersandIsPushedInAFileThatReadsAsXml()
+        Dim users As New Dictionary(Of String, String) From {{"mcad", "ticket-m"}, {"ecad", "ticket-e"}}
+        Using server As New PlatformServer.PlatformServer(PlatformServer.PlatformServer.FreePort(), users)
+            server.Start()
+            Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", server.Port.ToString())
+            Try
+                Dim asm As String = Path.Combine(Folder, "ampersand.sldasm")
+                File.WriteAllText(asm, "# CAD document" & vbLf & "TYPE" & vbTab & "2" & vbLf & "PLMID" & vbTab & "ASM-0003" & vbLf)
+                App.OpenDoc6(asm, 2, 0, "", 0, 0)
+                OpenBaseline("ampersand")
+                SignIn("mcad", "ticket-m")
+                ' Push, with the comment "Fit & finish" typed in its dialog; the other dialogs answered OK.
+                Using t As New Timer With {.Interval = 100}
+                    AddHandler t.Tick, Sub()
+                                           For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                               If TypeOf f Is EDMDPushPull Then
+                                                   f.Controls.Find("txtUserName", True)(0).Text = "ECA"
+                                                   f.Controls.Find("txtComments", True)(0).Text = "Fit & finish"
+                                                   DirectCast(f.Controls.Find("btnSearchUser", True)(0), Button).PerformClick()
+                                                   DirectCast(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
+                                               Else
+                                                   f.DialogResult = DialogResult.OK
+                                               End If
+                                           Next
+                                       End Sub
+                    t.Start()
+                    Main.TriggerBtnPushClick()
+                End Using
+                Dim pushed As Xml.Linq.XDocument = Xml.Linq.XDocument.Load(Path.Combine(Shared_, "ampersand.idx"))
+                Assert.Equal("Fit & finish", pushed.Descendants().First(Function(e) e.Name.LocalName = "Description").Value)
+            Finally
+                Environment.SetEnvironmentVariable("CW_PLATFORM_PORT", Nothing)
+            End Try
+        End Using
+    End Sub
+
 End Class
