@@ -111,8 +111,9 @@ Partial Public Class frmCWMain
                 BuildStateOut = objRevisions.BuildStage
                 Select Case BuildStateOut
                     Case eBuildStage.BuildError, eBuildStage.CleanUp
-                        ' Returns at once, so the remaining components, the progress bar end and
-                        ' the extrusion are skipped.
+                        ' Returns at once, so the remaining components and the extrusion are
+                        ' skipped; the progress bar is ended first.
+                        objCADInterface.EndSWProgressBar()
                         Return BuildStateOut
                 End Select
 

@@ -142,10 +142,10 @@ Partial Public Class frmCWMain
         End Select
         'return the value
         ErrorsFound = retVal
-        ' LastFolder receives the full board file path. Only an error-free read updates it and
+        ' LastFolder receives the board file's folder. Only an error-free read updates it and
         ' saves the options.
         If Not ErrorsFound Then
-            cwOPTDEF.clsOptions.Instance.LastFolder = BoardFile
+            cwOPTDEF.clsOptions.Instance.LastFolder = IO.Path.GetDirectoryName(BoardFile)
             cwOPTDEF.clsOptions.Instance.Save()
         End If
 

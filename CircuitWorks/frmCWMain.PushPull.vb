@@ -153,11 +153,11 @@ Partial Public Class frmCWMain
       ' The temporary name is fixed, so an earlier leftover is overwritten by CreateText.
       Dim tmpIdxFilePath As String = idxFolderPath & IO.Path.DirectorySeparatorChar & "TempIDX.txt"
       Dim idxFile As System.IO.StreamWriter
-      idxFile = System.IO.File.CreateText(tmpIdxFilePath)
       Dim orgFile As System.IO.StreamReader
       ' An archive (.idz) is rewritten in its first .idx entry, which keeps its time.
       Dim entryName As String = Nothing, entryTime As DateTime
       orgFile = EDMD.EDMDMain.OpenIdxText(IdxFileFullPath, entryName, entryTime)
+      idxFile = System.IO.File.CreateText(tmpIdxFilePath)
       Dim fileLine As String = orgFile.ReadLine
       Dim found As Boolean = False
       While Not IsNothing(fileLine)
