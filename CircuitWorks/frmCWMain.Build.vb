@@ -162,6 +162,7 @@ Partial Public Class frmCWMain
                     End If
                 End If
                 If oSummary.UserCancelled Then
+                    oSummary.Dispose()
                     Return 0
                 End If
 
@@ -179,6 +180,7 @@ Partial Public Class frmCWMain
                 ' and the decal move below both use them.
                 objCADInterface.useTracesDecal = oSummary.UseTraceDecals
                 objCADInterface.storeDecalsInModel = oSummary.StoreDecalInModel
+                oSummary.Dispose()
 
                 If updateDone Then
                     Me.IsAPICall = True
@@ -390,6 +392,7 @@ BuildComponent:
                 ' the models should be fetched and built if not existing in library
                 If objRevisions.BuildStage <> clsECADRevisions.eBuildStage.BuildModels0 Then
                     'abort building models and return to construct state
+                    objCADInterface.EndSWProgressBar()
                     Return objRevisions.BuildStage
                 End If
 
@@ -397,6 +400,7 @@ BuildComponent:
                 ' 3 and 4 from StartComponentBuildProcess stop the whole loop. Its Boolean return
                 ' is not used.
                 If RetVal = 3 Or RetVal = 4 Then
+                    objCADInterface.EndSWProgressBar()
                     Return RetVal
                 End If
 
@@ -430,6 +434,7 @@ BuildComponent:
                     If Not System.IO.File.Exists(objComponent.CADPath) Then
                         StartComponentBuildProcess(objComponent, RetVal)
                         If RetVal = 3 Or RetVal = 4 Then
+                            objCADInterface.EndSWProgressBar()
                             Return RetVal
                         End If
                         componentNum = componentNum + 1

@@ -162,6 +162,19 @@ Partial Public Class frmMain
                 ' no values. The list is cleared instead.
                 If componentIDs Is Nothing Or componentIDs.Count = 0 Then
                     ComponentList.Items.Clear()
+                    mnuOpen.Enabled = False
+                    mnuRHOpen.Enabled = False
+                    mnuRHEdit.Enabled = False
+                    mnuEdit.Enabled = False
+                    mnuRHDelete.Enabled = False
+                    mnuDelete.Enabled = False
+                    mnuRHFind.Enabled = False
+                    mnuSelectAll.Enabled = False
+                    mnuExport.Enabled = False
+                    mnuRemove.Enabled = False
+                    lblCount.Text = "0/0"
+                    Text = AppName & " " & langStr(333)
+                    ctlComponent.ClearControl()
                 Else
                     BuildCustomPropertiesFilteredComponentList(componentIDs)
                 End If
@@ -562,18 +575,21 @@ Partial Public Class frmMain
             For Each box As ComboBox In cbBoxControls
                 If box.Tag.Equals("cbFilter_" & header.Text) Then
                     cbBoxControls.Remove(box)
+                    box.Dispose()
                     Exit For
                 End If
             Next
             For Each btn As Button In filterBtnControls
                 If btn.Tag.Equals("btnFilter_" & header.Text) Then
                     filterBtnControls.Remove(btn)
+                    btn.Dispose()
                     Exit For
                 End If
             Next
             For Each btn As Button In clearFilterBtnControls
                 If btn.Tag.Equals("btnClearFilter_" & header.Text) Then
                     clearFilterBtnControls.Remove(btn)
+                    btn.Dispose()
                     Exit For
                 End If
             Next

@@ -270,9 +270,11 @@ Public Partial Class AssemblyEventHandler
 
                         ' ExportAssembly sets ReExportAdditionalComponents through its ByRef
                         ' parameter. Tree data is only shown when it comes back True.
-                        objRevisions = clsSWFunc.Instance.ExportAssembly(ReExportAdditionalComponents, True, True)
-
-                        cwOPTDEF.clsOptions.Instance.AddOnExport = addOnExport
+                        Try
+                            objRevisions = clsSWFunc.Instance.ExportAssembly(ReExportAdditionalComponents, True, True)
+                        Finally
+                            cwOPTDEF.clsOptions.Instance.AddOnExport = addOnExport
+                        End Try
 
 
                         If ReExportAdditionalComponents Then
@@ -350,7 +352,9 @@ Public Partial Class AssemblyEventHandler
             Dim swSelCompModDoc As SolidWorks.Interop.sldworks.ModelDoc2
             swSelCompModDoc = swSelComp.GetModelDoc()
 
-            clsSWFunc.Instance.OpenCADPart(swSelCompModDoc.GetPathName, "")
+            If Not swSelCompModDoc Is Nothing Then
+                clsSWFunc.Instance.OpenCADPart(swSelCompModDoc.GetPathName, "")
+            End If
 
         End If
 
@@ -530,9 +534,12 @@ Public Partial Class AssemblyEventHandler
 
                     ' Keeps the selection change from ZoomByName out of NewSelectionNotify.
                     SuspendNotifications = True '20160923
-                    bRC = clsSWFunc.Instance.ZoomByName(FeatureName, OnTop, True)  'This clears the selection
-                    bRC = clsSWFunc.Instance.SetSelectedItemProperties(sPartName, sPartNumber, "", "")
-                    SuspendNotifications = False    '20160923
+                    Try
+                        bRC = clsSWFunc.Instance.ZoomByName(FeatureName, OnTop, True)  'This clears the selection
+                        bRC = clsSWFunc.Instance.SetSelectedItemProperties(sPartName, sPartNumber, "", "")
+                    Finally
+                        SuspendNotifications = False    '20160923
+                    End Try
                 End If
 
                 If bRC Then

@@ -115,13 +115,13 @@ Partial Public Class clsSWFunc
                                     newSegment.X1 = -arrCurveParam(2)
                                     newSegment.Y1 = arrCurveParam(1)
                                 Case LineSegmentOrientation.NDX
-                                    newSegment.X1 = arrCurveParam(0)
+                                    newSegment.X1 = -arrCurveParam(0)
                                     newSegment.Y1 = arrCurveParam(1)
                                 Case LineSegmentOrientation.NDXnegZ
-                                    newSegment.X1 = arrCurveParam(0)
+                                    newSegment.X1 = -arrCurveParam(0)
                                     newSegment.Y1 = -arrCurveParam(2)
                                 Case LineSegmentOrientation.NDYnegZ
-                                    newSegment.X1 = -arrCurveParam(2)
+                                    newSegment.X1 = arrCurveParam(2)
                                     newSegment.Y1 = arrCurveParam(1)
                             End Select
                         End If
@@ -299,7 +299,7 @@ Partial Public Class clsSWFunc
 
                 ' Assigning a face to an Edge variable raises an error. The variable is cleared
                 ' first so that a failed cast leaves it Nothing. This error mode stays active for
-                ' the rest of the function.
+                ' the rest of the loop.
                 On Error Resume Next
                 swEdge = Nothing 'Suppress error if failed.
                 swEdge = resOutlineType(nAAOutlines)
@@ -321,7 +321,7 @@ Partial Public Class clsSWFunc
             Next nAAOutlines
         End If
 
-
+        On Error GoTo 0
         GetLineSegmentsFromComponent = GetLineSegmentsFromOutlines(swOutlines, 1, Orientation, objComponent, objHoles)
 
     End Function
