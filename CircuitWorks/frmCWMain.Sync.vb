@@ -1,5 +1,5 @@
 Imports System.IO
-Imports Raid = _cw3DXWebClient.API
+Imports PlatformApi = _cw3DXWebClient.API
 Imports EDMD
 Imports EDMD3X
 Imports LORRELIO
@@ -283,13 +283,13 @@ Partial Public Class frmCWMain
                 ' pushed.
                 If (clsOptions.Instance.IsSwXDotWorks And clsOptions.Instance.SW3DExperienceState = clsOptions.E3dExperienceState.sw3DExpActivated) Or (clsOptions.Instance.Is3DEXPConnector And clsOptions.Instance.SW3DExperienceState = clsOptions.E3dExperienceState.sw3DExpActivated) Then
                     Dim filename As String = objLORRELIO.fileName
-                    Dim TaskState As Raid.TaskState
+                    Dim TaskState As PlatformApi.TaskState
                     ' A change opens a new task, and a response moves the existing task to
                     ' Reviewed.
-                    TaskState = Raid.TaskState.Open
+                    TaskState = PlatformApi.TaskState.Open
 
                     If objLORRELIO.MessageType = "Response" Then
-                        TaskState = Raid.TaskState.Reviewed
+                        TaskState = PlatformApi.TaskState.Reviewed
                     End If
 
                     If filename.ToLower.Contains(".idx") Then
@@ -307,10 +307,10 @@ Partial Public Class frmCWMain
                             ' the assigned task is looked up. The user id is the text between the
                             ' first "(" and the first ")", so "Name (user1)" gives "user1".
                             ' Without both brackets it falls back to ECADUserName.
-                            If String.IsNullOrEmpty(mPrevCollaboratorID) And TaskState = Raid.TaskState.Reviewed Then
+                            If String.IsNullOrEmpty(mPrevCollaboratorID) And TaskState = PlatformApi.TaskState.Reviewed Then
                                 fetchPlatformLoginInfo(True)
                                 Dim parentAssemblyPLMID As String = GetAssemblyDocumentPlmId()
-                                platformClient.SearchUserAssignedTask(CType(2, Raid.TaskState), parentAssemblyPLMID, ft.prevCollaboratorID, CType(0, Raid.TaskSynopsis))
+                                platformClient.SearchUserAssignedTask(CType(2, PlatformApi.TaskState), parentAssemblyPLMID, ft.prevCollaboratorID, CType(0, PlatformApi.TaskSynopsis))
                                 Dim ind_start As Integer = ft.prevCollaboratorID.IndexOf("(")
                                 Dim ind_end As Integer = ft.prevCollaboratorID.IndexOf(")")
                                 If -1 <> ind_start And -1 <> ind_end Then
@@ -327,7 +327,7 @@ Partial Public Class frmCWMain
                             ' them.
                             AddHeaderCommentsToIDXFile(objLORRELIO.fileName, ft.DescriptionText)
 
-                            If TaskState = Raid.TaskState.Open Then
+                            If TaskState = PlatformApi.TaskState.Open Then
                                 Dim parentAssemblyPLMID As String = GetAssemblyDocumentPlmId()
                                 ' A task cannot be created without the assembly's PLM id. This
                                 ' return also skips mail, sync flags and refresh.
@@ -337,7 +337,7 @@ Partial Public Class frmCWMain
                                 End If
 
                                 'Create Task and upload file to Platform
-                                platformClient.CreateTaskAndUploadDeliverableFile(objLORRELIO.fileName, parentAssemblyPLMID, Raid.DocumentAttribute.IDX3, CType(2, Raid.TaskSynopsis))
+                                platformClient.CreateTaskAndUploadDeliverableFile(objLORRELIO.fileName, parentAssemblyPLMID, PlatformApi.DocumentAttribute.IDX3, CType(2, PlatformApi.TaskSynopsis))
 
                                 MessageBox.Show(langStr(2935), clsOptions.Instance.AppName, MessageBoxButtons.OK, MessageBoxIcon.Information)
 
@@ -346,8 +346,8 @@ Partial Public Class frmCWMain
                                     obj3DExperiencePanel.SetEcadResponseStatusFlag(True)
                                     obj3DExperiencePanel.SetECADResponseAndTaskStatus()
                                 End If
-                            ElseIf TaskState = Raid.TaskState.Reviewed Then
-                                platformClient.UpdateTaskAndUploadDeliverableFile(objLORRELIO.fileName, TaskState, CType(0, Raid.TaskSynopsis))
+                            ElseIf TaskState = PlatformApi.TaskState.Reviewed Then
+                                platformClient.UpdateTaskAndUploadDeliverableFile(objLORRELIO.fileName, TaskState, CType(0, PlatformApi.TaskSynopsis))
                                 MessageBox.Show(langStr(2936), clsOptions.Instance.AppName, MessageBoxButtons.OK, MessageBoxIcon.Information)
                             End If
                         End If
@@ -432,7 +432,7 @@ Partial Public Class frmCWMain
             platformClient = Nothing
         End If
         If platformClient Is Nothing Then
-            platformClient = New Raid.PlatformClient
+            platformClient = New PlatformApi.PlatformClient
         End If
 
         If Not platformClient.IsPlatformInitialized Then
