@@ -310,7 +310,7 @@ Partial Public Class frmCWMain
                             If String.IsNullOrEmpty(mPrevCollaboratorID) And TaskState = PlatformApi.TaskState.Reviewed Then
                                 fetchPlatformLoginInfo(True)
                                 Dim parentAssemblyPLMID As String = GetAssemblyDocumentPlmId()
-                                platformClient.SearchUserAssignedTask(CType(2, PlatformApi.TaskState), parentAssemblyPLMID, ft.prevCollaboratorID, CType(0, PlatformApi.TaskSynopsis))
+                                platformClient.SearchUserAssignedTask(PlatformApi.TaskState.InWork, parentAssemblyPLMID, ft.prevCollaboratorID, PlatformApi.TaskSynopsis.None)
                                 Dim ind_start As Integer = ft.prevCollaboratorID.IndexOf("(")
                                 Dim ind_end As Integer = ft.prevCollaboratorID.IndexOf(")")
                                 If -1 <> ind_start And -1 <> ind_end Then
@@ -337,7 +337,7 @@ Partial Public Class frmCWMain
                                 End If
 
                                 'Create Task and upload file to Platform
-                                platformClient.CreateTaskAndUploadDeliverableFile(objLORRELIO.fileName, parentAssemblyPLMID, PlatformApi.DocumentAttribute.IDX3, CType(2, PlatformApi.TaskSynopsis))
+                                platformClient.CreateTaskAndUploadDeliverableFile(objLORRELIO.fileName, parentAssemblyPLMID, PlatformApi.DocumentAttribute.IDX3, PlatformApi.TaskSynopsis.EDMD_Incremental)
 
                                 MessageBox.Show(langStr(2935), clsOptions.Instance.AppName, MessageBoxButtons.OK, MessageBoxIcon.Information)
 
@@ -347,7 +347,7 @@ Partial Public Class frmCWMain
                                     obj3DExperiencePanel.SetECADResponseAndTaskStatus()
                                 End If
                             ElseIf TaskState = PlatformApi.TaskState.Reviewed Then
-                                platformClient.UpdateTaskAndUploadDeliverableFile(objLORRELIO.fileName, TaskState, CType(0, PlatformApi.TaskSynopsis))
+                                platformClient.UpdateTaskAndUploadDeliverableFile(objLORRELIO.fileName, TaskState, PlatformApi.TaskSynopsis.None)
                                 MessageBox.Show(langStr(2936), clsOptions.Instance.AppName, MessageBoxButtons.OK, MessageBoxIcon.Information)
                             End If
                         End If
