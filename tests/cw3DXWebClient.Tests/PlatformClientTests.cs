@@ -93,7 +93,7 @@ namespace cw3DXWebClient.Tests
         {
             var ecad = PushAndPull(out _);
             // The pull moved the task to work; the response finds it there and hands it back.
-            ecad.SearchUserAssignedTask((TaskState)2, Assembly, "mcad", (TaskSynopsis)0);
+            ecad.SearchUserAssignedTask(TaskState.InWork, Assembly, "mcad", TaskSynopsis.None);
             ecad.UpdateTaskAndUploadDeliverableFile(WriteIdx("board_response.idx", "<EDMDDataSet>response</EDMDDataSet>"), TaskState.IsAssignedToSupervisor, TaskSynopsis.UNKNOWN);
             Assert.False(ecad.IsTaskAvailableToPull(Assembly));
 
