@@ -322,11 +322,11 @@ Partial Public Class clsSWFunc
     End Sub
 
     Private Function GetLineSegmentsFromSlots(ByRef swFeature As Feature, ByRef slotDirection As Boolean) As cwUDTDEF.clsLineSegment()
-        Dim swEdges As Object
+        Dim swFaces As Object
         Dim swFace As Face2
         Dim totalSegs As Integer = 0
         Dim objLineSegments() As cwUDTDEF.clsLineSegment = Nothing
-        Dim ghotObjBox As Object
+        Dim swEdges As Object
         Dim topPt As Point
         Dim bottomPt As Point
         Dim centerPt As Point
@@ -335,10 +335,10 @@ Partial Public Class clsSWFunc
         Dim radiuis As Double
         Dim Anticlockwise As Boolean
         Dim slotFacecount As Integer = swFeature.GetFaceCount
-        swEdges = swFeature.GetFaces
-        For Each swFace In swEdges
+        swFaces = swFeature.GetFaces
+        For Each swFace In swFaces
             If IsValidFaceToConsider(swFace) = True Then
-                ghotObjBox = swFace.GetEdges
+                swEdges = swFace.GetEdges
                 topPt = New Point(0, 0)
                 bottomPt = New Point(0, 0)
                 centerPt = New Point(0, 0)
@@ -347,7 +347,7 @@ Partial Public Class clsSWFunc
                 Anticlockwise = False
                 ' topPt, bottomPt and centerPt are reset for every face, because
                 ' GetStartEndPtsFromEdges leaves them unchanged when no edge qualifies.
-                GetStartEndPtsFromEdges(ghotObjBox, topPt, bottomPt, centerPt, IsArc, radiuis, Anticlockwise)
+                GetStartEndPtsFromEdges(swEdges, topPt, bottomPt, centerPt, IsArc, radiuis, Anticlockwise)
 
                 ' When a feature has several faces, the last face processed decides slotDirection.
                 slotDirection = Anticlockwise
