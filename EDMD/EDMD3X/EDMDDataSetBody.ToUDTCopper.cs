@@ -156,10 +156,10 @@ namespace EDMD3X {
                 if ((ItemObj.ItemType == "single") && (descr.ToLower().Contains("copper")))
                     foreach (EDMDStratum StratumObj in Stratums()) {
                         if ((StratumObj.id == ItemObj.Shape) && (StratumObj.StratumType == "DesignLayerStratum")) {
-                            foreach (EDMDShapeElement staeObj in ShapeElements()) {
-                                if ((StratumObj.ShapeElement[0] == staeObj.id)) {
+                            foreach (EDMDShapeElement shapeElementObj in ShapeElements()) {
+                                if ((StratumObj.ShapeElement[0] == shapeElementObj.id)) {
                                     foreach (EDMDCurveSet2d cs2dObj in CurveSet2ds()) {
-                                        if ((cs2dObj.id == staeObj.DefiningShape)) {
+                                        if ((cs2dObj.id == shapeElementObj.DefiningShape)) {
                                             // Layers are matched by absolute difference from the
                                             // curve set's bounds. For example, a bound of 0.035
                                             // matches a layer at 0.03 but not one at 0.02. The
@@ -183,7 +183,7 @@ namespace EDMD3X {
                                             EDMDCompositeCurve[] compositeCurves = GetCompositeCurves(cs2dObj);
                                             if ((compositeCurves != null)) {
                                                 cwUDTDEF.clsTrace trc = udtObj.Boards[0].AddTrace();
-                                                trc.Name = staeObj.Description;
+                                                trc.Name = shapeElementObj.Description;
                                                 trc.OnTop = true;
                                                 trc.Shape.OnTop = true;
                                                 cwUDTDEF.clsExtrusion ext = trc.Shape.AddExtrusion();
@@ -237,10 +237,10 @@ namespace EDMD3X {
                     for (int i = 0; i < this.FunctionalItemShape5.Length; ++i) {
                         if ((this.FunctionalItemShape5[i].id == ItemObj.Shape)) {
                             if (this.FunctionalItemShape5[i].FunctionalItemShapeType.ToLower().Contains("condshape"))
-                                foreach (EDMDShapeElement staeObj in ShapeElements()) {
-                                    if ((FunctionalItemShape5[i].ShapeElement == staeObj.id)) {
+                                foreach (EDMDShapeElement shapeElementObj in ShapeElements()) {
+                                    if ((FunctionalItemShape5[i].ShapeElement == shapeElementObj.id)) {
                                         foreach (EDMDCurveSet2d cs2dObj in CurveSet2ds()) {
-                                            if ((cs2dObj.id == staeObj.DefiningShape)) {
+                                            if ((cs2dObj.id == shapeElementObj.DefiningShape)) {
                                                 double delta = 0.01;
                                                 // find layers by matching lower / upper bound details
                                                 double demlower = double.Parse(cs2dObj.LowerBound.Value);
@@ -261,7 +261,7 @@ namespace EDMD3X {
                                                 if ((compositeCurves != null)) {
                                                     cwUDTDEF.clsFilledArea filledArea = new cwUDTDEF.clsFilledArea();
                                                     filledArea.AddInstance();
-                                                    filledArea.Name = staeObj.Description;
+                                                    filledArea.Name = shapeElementObj.Description;
                                                     filledArea.OnTop = true;
                                                     filledArea.Shape.OnTop = true;
                                                     cwUDTDEF.clsExtrusion ext = filledArea.Shape.AddExtrusion();
@@ -317,14 +317,14 @@ namespace EDMD3X {
                                         foreach (EDMDStratum StratumObj in Stratums()) {
                                             if (StratumObj.id == ItemObj2.Shape) {
                                                 foundInStratum = true;
-                                                foreach (EDMDShapeElement staeObj in ShapeElements()) {
-                                                    if ((staeObj.id == StratumObj.ShapeElement[0])) {
+                                                foreach (EDMDShapeElement shapeElementObj in ShapeElements()) {
+                                                    if ((shapeElementObj.id == StratumObj.ShapeElement[0])) {
                                                         foreach (EDMDCurveSet2d cs2dObj in CurveSet2ds()) {
-                                                            if ((staeObj.DefiningShape == cs2dObj.id)) {
+                                                            if ((shapeElementObj.DefiningShape == cs2dObj.id)) {
                                                                 // In the stratum path the pad is placed with the
                                                                 // shape element's own transformation and named from
                                                                 // the element description.
-                                                                DefineNewPAD(udtObj, cs2dObj, staeObj, staeObj.ShapeDescriptionTransformation, "");
+                                                                DefineNewPAD(udtObj, cs2dObj, shapeElementObj, shapeElementObj.ShapeDescriptionTransformation, "");
                                                                 break;
                                                             }
                                                         }
@@ -343,10 +343,10 @@ namespace EDMD3X {
                                         // new to fine backup for OUX files output from StackupCalculator
                                         foreach (EDMDInterStratumFeature isfObj in InterStratumFeatures()) {
                                             if (isfObj.id == ItemObj2.Shape) {
-                                                foreach (EDMDShapeElement staeObj in ShapeElements()) {
-                                                    if (staeObj.id == isfObj.ShapeElement) {
+                                                foreach (EDMDShapeElement shapeElementObj in ShapeElements()) {
+                                                    if (shapeElementObj.id == isfObj.ShapeElement) {
                                                         foreach (EDMDCurveSet2d cs2dObj in CurveSet2ds()) {
-                                                            if (staeObj.DefiningShape == cs2dObj.id) {
+                                                            if (shapeElementObj.DefiningShape == cs2dObj.id) {
                                                                 // The pad is made only if the curve set also appears
                                                                 // in CurveSet2d5. With none present, nothing is
                                                                 // made.
@@ -358,7 +358,7 @@ namespace EDMD3X {
                                                                         // In this path the instance's transformation places
                                                                         // the pad, and the single item's identifier number
                                                                         // names it.
-                                                                        DefineNewPAD(udtObj, cs2dObj, staeObj, ItemObj.ItemInstance.Transformation, ItemObj2.Identifier.Number);
+                                                                        DefineNewPAD(udtObj, cs2dObj, shapeElementObj, ItemObj.ItemInstance.Transformation, ItemObj2.Identifier.Number);
                                                                         break;
                                                                     }
                                                                 }
