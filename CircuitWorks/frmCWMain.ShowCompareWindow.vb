@@ -80,7 +80,7 @@ Partial Public Class frmCWMain
 			End If
 			
 			Dim k As Integer
-			Dim Spaces As Integer
+			Dim instanceIndex As Integer
 			
 			' 9/1/2009 Add in all layer Changes
 			For k = 0 To objCompareIn.objResults.objECAD.nLayers - 1
@@ -435,59 +435,59 @@ Partial Public Class frmCWMain
 				If objCompareIn.objResults.objECAD.Boards(0).nComponents > 0 Then
 					
 					For k = 0 To objCompareIn.objResults.objECAD.Boards(0).nComponents - 1
-						' One row per component instance. k is the component index and Spaces the
+						' One row per component instance. k is the component index and instanceIndex the
 						' instance index, and both go into the Tag. An instance whose Changed
 						' matches no case still gets a row, with its RefDes and an empty second
 						' column.
-						For Spaces = 0 To objCompareIn.objResults.objECAD.Boards(0).Components(k).nInstances - 1
+						For instanceIndex = 0 To objCompareIn.objResults.objECAD.Boards(0).Components(k).nInstances - 1
 							Dim lv As New ListViewItem
 							' sMsg is cleared for every instance because the Y, Z, rotation and
 							' on-top fragments append to it, and the X fragment assigns it only
 							' when Xpos is non-zero.
 							sMsg = ""
 							
-							lv.Text = objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).RefDes
+							lv.Text = objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).RefDes
 							
-							Select Case objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).Changed
+							Select Case objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).Changed
 								
 								Case CW_CH_MOVED
-									lv.SubItems.Add(langStr(1058, objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).RefDes, Obj2))
+									lv.SubItems.Add(langStr(1058, objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).RefDes, Obj2))
 									' With Option Strict Off the Double offset is tested as a
 									' Boolean, so a zero offset on an axis adds no text and any
 									' non-zero offset adds its fragment.
-									If objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).dLocation.Xpos Then
+									If objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).dLocation.Xpos Then
 										If Obj1View Then
 											' In Obj1View the sign is flipped so the offset reads
 											' from Obj1's side. Example with UnitScale 0.0254:
 											' Xpos 0.0127 shows as 0.5, or as -0.5 in Obj1View.
-											sMsg = langStr(185, -Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).dLocation.Xpos / UnitScale, 4)) & sUnits
+											sMsg = langStr(185, -Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).dLocation.Xpos / UnitScale, 4)) & sUnits
 										Else
-											sMsg = langStr(185, Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).dLocation.Xpos / UnitScale, 4)) & sUnits
+											sMsg = langStr(185, Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).dLocation.Xpos / UnitScale, 4)) & sUnits
 										End If
 									End If
-									If objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).dLocation.Ypos Then
+									If objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).dLocation.Ypos Then
 										If Obj1View Then
-											sMsg = sMsg & langStr(186, -Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).dLocation.Ypos / UnitScale, 4)) & sUnits
+											sMsg = sMsg & langStr(186, -Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).dLocation.Ypos / UnitScale, 4)) & sUnits
 										Else
-											sMsg = sMsg & langStr(186, Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).dLocation.Ypos / UnitScale, 4)) & sUnits
+											sMsg = sMsg & langStr(186, Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).dLocation.Ypos / UnitScale, 4)) & sUnits
 										End If
 									End If
-									If objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).dLocation.Zpos Then
+									If objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).dLocation.Zpos Then
 										If Obj1View Then
-											sMsg = sMsg & langStr(187, -Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).dLocation.Zpos / UnitScale, 4)) & sUnits
+											sMsg = sMsg & langStr(187, -Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).dLocation.Zpos / UnitScale, 4)) & sUnits
 										Else
-											sMsg = sMsg & langStr(187, Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).dLocation.Zpos / UnitScale, 4)) & sUnits
+											sMsg = sMsg & langStr(187, Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).dLocation.Zpos / UnitScale, 4)) & sUnits
 										End If
 									End If
 									' Rotation is not divided by UnitScale. The sign is tested
 									' after rounding to 4 places, so a non-zero rotation such as
 									' 0.00003 rounds to 0 and takes message 189, as every negative
 									' value does.
-									If objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).dLocation.Rotation Then
+									If objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).dLocation.Rotation Then
 										If Obj1View Then
-											Rotation = -Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).dLocation.Rotation, 4)
+											Rotation = -Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).dLocation.Rotation, 4)
 										Else
-											Rotation = Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).dLocation.Rotation, 4)
+											Rotation = Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).dLocation.Rotation, 4)
 										End If
 										If Rotation > 0 Then
 											sMsg = sMsg & langStr(188, CDbl(Rotation))
@@ -495,7 +495,7 @@ Partial Public Class frmCWMain
 											sMsg = sMsg & langStr(189, CDbl(Rotation))
 										End If
 									End If
-									If objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).dLocation.OnTop Then
+									If objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).dLocation.OnTop Then
 										sMsg = sMsg & langStr(190)
 									End If
 									lv.ImageIndex = 23
@@ -504,43 +504,43 @@ Partial Public Class frmCWMain
 								' the layer rows.
 								Case CW_CH_DELETED
 									If Obj1View Then
-										lv.SubItems.Add(langStr(1059, objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).RefDes, Obj2))
+										lv.SubItems.Add(langStr(1059, objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).RefDes, Obj2))
 										lv.ImageIndex = 11
 										sMsg = ""
 									Else
-										lv.SubItems.Add(langStr(1060, objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).RefDes, Obj1))
+										lv.SubItems.Add(langStr(1060, objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).RefDes, Obj1))
 										lv.ImageIndex = 3
 										sMsg = ""
 									End If
 								Case CW_CH_ADDED
 									If Obj1View Then
-										lv.SubItems.Add(langStr(1060, objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).RefDes, Obj2))
+										lv.SubItems.Add(langStr(1060, objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).RefDes, Obj2))
 										lv.ImageIndex = 3
 										sMsg = ""
 									Else
-										lv.SubItems.Add(langStr(1059, objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).RefDes, Obj1))
+										lv.SubItems.Add(langStr(1059, objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).RefDes, Obj1))
 										lv.ImageIndex = 11
 										sMsg = ""
 									End If
 								Case CW_CH_HEIGHT
-									lv.SubItems.Add(langStr(2161, objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).RefDes, Obj2))
+									lv.SubItems.Add(langStr(2161, objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).RefDes, Obj2))
 									lv.ImageIndex = 23
 									' The height offset follows the location rule: skipped when
 									' zero, divided by UnitScale, rounded to 4 places and negated
 									' in Obj1View.
-									If objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).dLocation.instanceHeight Then
+									If objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).dLocation.instanceHeight Then
 										If Obj1View Then
-											sMsg = langStr(2162, -Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).dLocation.instanceHeight / UnitScale, 4)) & sUnits
+											sMsg = langStr(2162, -Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).dLocation.instanceHeight / UnitScale, 4)) & sUnits
 										Else
-											sMsg = langStr(2162, Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(Spaces).dLocation.instanceHeight / UnitScale, 4)) & sUnits
+											sMsg = langStr(2162, Math.Round(objCompareIn.objResults.objECAD.Boards(0).Components(k).Instances(instanceIndex).dLocation.instanceHeight / UnitScale, 4)) & sUnits
 										End If
 									End If
 							End Select
 							lv.SubItems.Add(sMsg)
-							lv.Tag = "CO," & k & "," & Spaces
+							lv.Tag = "CO," & k & "," & instanceIndex
 							lv.ToolTipText = lv.Text & ": " & sMsg
 							lvResults.Items.Add(lv)
-						Next Spaces
+						Next instanceIndex
 					Next k
 					bResults = True
 				End If
