@@ -62,11 +62,11 @@ namespace LORRELIO
                             // Index j points only at the original extrusions, since clones are
                             // appended at nExists and later. Every copy therefore starts from an
                             // original and never from a clone.
-                            var copymeTPEx = objECAD.Boards[0].Shape.Extrusions[j];
+                            var sourceExtrusion = objECAD.Boards[0].Shape.Extrusions[j];
                             // AddExtrusion grows the array. Its new last slot, at the old length
                             // nExists, is then overwritten by the copy.
                             objECAD.Boards[0].Shape.AddExtrusion();
-                            objECAD.Boards[0].Shape.Extrusions[nExists] = copymeTPEx.Copy();
+                            objECAD.Boards[0].Shape.Extrusions[nExists] = sourceExtrusion.Copy();
                             objECAD.Boards[0].Shape.Extrusions[nExists].zMaxLayer = i;
                             objECAD.Boards[0].Shape.Extrusions[nExists].zMinLayer = i;
                             objECAD.Boards[0].Shape.Extrusions[nExists].zMin = objECAD.Layers[i].lowerBound;
