@@ -588,11 +588,11 @@ Partial Public Class frmCWMain
         '***************************************
         '	Start
         '***************************************
-        Dim stheTI As New SuperTooltipInfo
-        SetTooltipFooter(stheTI)
-        stheTI.HeaderText = langStr(705)
-        stheTI.BodyText = langStr(481)
-        SuperTooltip1.SetSuperTooltip(btnOpen, stheTI)
+        Dim openTI As New SuperTooltipInfo
+        SetTooltipFooter(openTI)
+        openTI.HeaderText = langStr(705)
+        openTI.BodyText = langStr(481)
+        SuperTooltip1.SetSuperTooltip(btnOpen, openTI)
 
         Dim sveTI As New SuperTooltipInfo
         SetTooltipFooter(sveTI)
@@ -605,11 +605,11 @@ Partial Public Class frmCWMain
         btnOpenMain.Image = objDPIHelper.GetImageResource(rm, "Open", False)
         ' btnOpenMain and btnOpen share header 705 and body 481, and btnSaveMain and btnSave share
         ' 706 and 707. Each button still has its own SuperTooltipInfo.
-        Dim stheTI2 As New SuperTooltipInfo
-        SetTooltipFooter(stheTI2)
-        stheTI2.HeaderText = langStr(705)
-        stheTI2.BodyText = langStr(481)
-        SuperTooltip1.SetSuperTooltip(btnOpenMain, stheTI2)
+        Dim openTI2 As New SuperTooltipInfo
+        SetTooltipFooter(openTI2)
+        openTI2.HeaderText = langStr(705)
+        openTI2.BodyText = langStr(481)
+        SuperTooltip1.SetSuperTooltip(btnOpenMain, openTI2)
 
         btnSaveMain.Text = langStr(709)
         btnSaveMain.Image = objDPIHelper.GetImageResource(rm, "Save", False)
