@@ -304,21 +304,7 @@ Partial Public Class frmMain
 
       Else
 
-        mnuOpen.Enabled = False
-        mnuRHOpen.Enabled = False
-        mnuRHEdit.Enabled = False
-        mnuEdit.Enabled = False
-        mnuRHDelete.Enabled = False
-        mnuDelete.Enabled = False
-        mnuRHFind.Enabled = False
-        mnuSelectAll.Enabled = False
-        mnuExport.Enabled = False
-        mnuRemove.Enabled = False
-        lblCount.Text = "0/0"
-        ' With no components left, the title loses the component name.
-        Me.Text = AppName & " " & clsLanguage.langStr(333)
-
-        ctlComponent.ClearControl()
+        ShowNoComponents()
 
       End If
 
@@ -329,6 +315,26 @@ Partial Public Class frmMain
       Cursor = System.Windows.Forms.Cursors.Default
     End Try
 
+  End Sub
+
+  ''' <summary>
+  ''' With no components in the list, the commands that need one are turned off, the count reads
+  ''' "0/0", and the title and the properties control drop the component shown before.
+  ''' </summary>
+  Private Sub ShowNoComponents()
+    mnuOpen.Enabled = False
+    mnuRHOpen.Enabled = False
+    mnuRHEdit.Enabled = False
+    mnuEdit.Enabled = False
+    mnuRHDelete.Enabled = False
+    mnuDelete.Enabled = False
+    mnuRHFind.Enabled = False
+    mnuSelectAll.Enabled = False
+    mnuExport.Enabled = False
+    mnuRemove.Enabled = False
+    lblCount.Text = "0/0"
+    Me.Text = AppName & " " & clsLanguage.langStr(333)
+    ctlComponent.ClearControl()
   End Sub
 
   Private Sub RefreshComponentListItem(ByRef lvw As ListViewItem, ByRef objComponentIn As cwUDTDEF.clsComponent, ByVal CheckPaths As Boolean)

@@ -427,22 +427,7 @@ Partial Public Class frmMain
                 ' set just before.
                 SortColumns(0)
             Else
-                'disable the open/edit/save/delete menu options
-                mnuOpen.Enabled = False
-                mnuRHOpen.Enabled = False
-                mnuRHEdit.Enabled = False
-                mnuEdit.Enabled = False
-                mnuRHDelete.Enabled = False
-                mnuDelete.Enabled = False
-                mnuRHFind.Enabled = False
-                mnuSelectAll.Enabled = False
-                mnuExport.Enabled = False
-                mnuRemove.Enabled = False
-                lblCount.Text = "0/0"
-                ' An empty result also resets the window title and clears the properties control,
-                ' so nothing from the earlier selection stays shown.
-                Me.Text = AppName & " " & langStr(333)
-                ctlComponent.ClearControl()
+                ShowNoComponents()
             End If
         Catch ex As Exception
             MessageBox.Show(langStr(339) & " " & ex.ToString(), AppName, MessageBoxButtons.OK, MessageBoxIcon.Warning)

@@ -162,19 +162,7 @@ Partial Public Class frmMain
                 ' no values. The list is cleared instead.
                 If componentIDs Is Nothing Or componentIDs.Count = 0 Then
                     ComponentList.Items.Clear()
-                    mnuOpen.Enabled = False
-                    mnuRHOpen.Enabled = False
-                    mnuRHEdit.Enabled = False
-                    mnuEdit.Enabled = False
-                    mnuRHDelete.Enabled = False
-                    mnuDelete.Enabled = False
-                    mnuRHFind.Enabled = False
-                    mnuSelectAll.Enabled = False
-                    mnuExport.Enabled = False
-                    mnuRemove.Enabled = False
-                    lblCount.Text = "0/0"
-                    Text = AppName & " " & langStr(333)
-                    ctlComponent.ClearControl()
+                    ShowNoComponents()
                 Else
                     BuildCustomPropertiesFilteredComponentList(componentIDs)
                 End If
@@ -250,20 +238,7 @@ Partial Public Class frmMain
                 SortAscending = True
                 SortColumns(0)
             Else
-                'Enable or disable the buttons based on the items in the lists
-                mnuOpen.Enabled = False
-                mnuRHOpen.Enabled = False
-                mnuRHEdit.Enabled = False
-                mnuEdit.Enabled = False
-                mnuRHDelete.Enabled = False
-                mnuDelete.Enabled = False
-                mnuRHFind.Enabled = False
-                mnuSelectAll.Enabled = False
-                mnuExport.Enabled = False
-                mnuRemove.Enabled = False
-                lblCount.Text = "0/0"
-                Text = AppName & " " & langStr(333)
-                ctlComponent.ClearControl()
+                ShowNoComponents()
             End If
 
 
