@@ -92,7 +92,7 @@ Public Class EdmdJobsTests
 
     ''' <summary>Runs the action, answering each dialog it shows with OK (or Answer), in the platform components' list
     ''' with the row whose description is Pick; returns their captions.</summary>
-    Private Shared Function CloseDialogs(ByVal Action As Action, Optional ByVal SaveAs As String = Nothing, Optional ByVal Answer As DialogResult = DialogResult.OK, Optional ByVal Pick As String = Nothing) As List(Of String)
+    Private Shared Function CloseDialogs(ByVal Action As Action, Optional ByVal SaveAs As String = Nothing, Optional ByVal Answer As DialogResult = DialogResult.OK, Optional ByVal Pick As String = Nothing, Optional ByVal Comment As String = "Board for review") As List(Of String)
         Dim captions As New List(Of String)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
@@ -101,7 +101,7 @@ Public Class EdmdJobsTests
                                        If TypeOf f Is EDMDPushPull Then
                                            ' The collaborator is looked up by the start of the name.
                                            f.Controls.Find("txtUserName", True)(0).Text = "ECA"
-                                           If f.Controls.Find("txtComments", True)(0).Enabled Then f.Controls.Find("txtComments", True)(0).Text = "Board for review"
+                                           If f.Controls.Find("txtComments", True)(0).Enabled Then f.Controls.Find("txtComments", True)(0).Text = Comment
                                            DirectCast(f.Controls.Find("btnSearchUser", True)(0), Button).PerformClick()
                                            DirectCast(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
                                            Continue For
@@ -892,23 +892,8 @@ Public Class EdmdJobsTests
                 App.OpenDoc6(asm, 2, 0, "", 0, 0)
                 OpenBaseline("ampersand")
                 SignIn("mcad", "ticket-m")
-                ' Push, with the comment "Fit & finish" typed in its dialog; the other dialogs answered OK.
-                Using t As New Timer With {.Interval = 100}
-                    AddHandler t.Tick, Sub()
-                                           For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
-                                               If TypeOf f Is EDMDPushPull Then
-                                                   f.Controls.Find("txtUserName", True)(0).Text = "ECA"
-                                                   f.Controls.Find("txtComments", True)(0).Text = "Fit & finish"
-                                                   DirectCast(f.Controls.Find("btnSearchUser", True)(0), Button).PerformClick()
-                                                   DirectCast(f.Controls.Find("btnOK", True)(0), Button).PerformClick()
-                                               Else
-                                                   f.DialogResult = DialogResult.OK
-                                               End If
-                                           Next
-                                       End Sub
-                    t.Start()
-                    Main.TriggerBtnPushClick()
-                End Using
+                ' Push, with the comment "Fit & finish" typed in its dialog.
+                CloseDialogs(Sub() Main.TriggerBtnPushClick(), Comment:="Fit & finish")
                 Dim pushed As Xml.Linq.XDocument = Xml.Linq.XDocument.Load(Path.Combine(Shared_, "ampersand.idx"))
                 Assert.Equal("Fit & finish", pushed.Descendants().First(Function(e) e.Name.LocalName = "Description").Value)
             Finally

@@ -372,6 +372,9 @@ Public Class HostJobsTests
 
     <Fact>
     Public Sub EscapeDuringTheBuildCancelsItBeforeTheComponentParts()
+        ' Sketch snapping (inference) is off in the host; the build turns it on for the board outline alone.
+        Const SketchInference As Integer = SolidWorks.Interop.swconst.swUserPreferenceToggle_e.swSketchInference
+        Host.SetUserPreferenceToggle(SketchInference, False)
         Main.OpenECADFile(WriteBoard("cancelled"))
         Dim Revisions As clsECADRevisions = Main.MdiChildren.OfType(Of frmCWChild)().Single().GetobjRevisions()
         Dim Pressed As Boolean = False
@@ -389,6 +392,8 @@ Public Class HostJobsTests
         Assert.Empty(Directory.GetFiles(ComponentParts))
         ' No assembly is made.
         Assert.True(Host.ActiveDoc Is Nothing OrElse CType(Host.ActiveDoc, ModelDoc2).GetType() <> 2)
+        ' Snapping is as it was before the build.
+        Assert.False(Host.GetUserPreferenceToggle(SketchInference))
     End Sub
 
     <Fact>
@@ -498,28 +503,6 @@ Public Class HostJobsTests
         Assert.False(RibbonItem(Main.RibbonMain, "btnToCAD").Enabled)
         Assert.Equal(0, Main.Build(False, ""))
         Assert.Null(Host.GetFirstDocument())
-    End Sub
-
-    <Fact>
-    Public Sub ABuildStoppedWithEscapeLeavesTheHostsSketchSnappingAsItWas()
-        ' Sketch snapping (inference) is off in the host; the build turns it on for the board outline alone.
-        Const SketchInference As Integer = SolidWorks.Interop.swconst.swUserPreferenceToggle_e.swSketchInference
-        Host.SetUserPreferenceToggle(SketchInference, False)
-        Main.OpenECADFile(WriteBoard("stopped"))
-        Dim Revisions As clsECADRevisions = Main.MdiChildren.OfType(Of frmCWChild)().Single().GetobjRevisions()
-        Dim Pressed As Boolean = False
-        ' Esc is pressed as the board part opens in the host, before its outline is drawn.
-        Dim Esc As AppNotifyHandler = Function()
-                                          If Pressed OrElse Revisions.BuildStage = clsECADRevisions.eBuildStage.None Then Return 0
-                                          Pressed = True
-                                          GetType(Form).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Main, {New KeyEventArgs(Keys.Escape)})
-                                          Return 0
-                                      End Function
-        AddHandler Host.ActiveDocChangeNotify, Esc
-        Click("btnToCAD")
-        RemoveHandler Host.ActiveDocChangeNotify, Esc
-        Assert.True(Pressed)
-        Assert.False(Host.GetUserPreferenceToggle(SketchInference))
     End Sub
 
 End Class

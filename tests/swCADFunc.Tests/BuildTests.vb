@@ -139,18 +139,7 @@ Public Class BuildTests
         Assert.True(Bench.App.GetDocumentVisible(SolidWorks.Interop.swconst.swDocumentTypes_e.swDocPART))
     End Sub
 
-End Class
-
-''' <summary>The export wizard on assemblies built from the bench's model.</summary>
-Public Class ExportWizardTests
-    Implements IDisposable
-
-    Private ReadOnly Bench As New Bench
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Bench.Dispose()
-    End Sub
-
+    ''' <summary>The export wizard on assemblies built from the bench's model.</summary>
     <Fact>
     Public Sub ExportWizardIsShownForAnAssemblyWithoutABoardAfterOneWithABoard()
         Dim objModel As clsECADRevisions = Bench.NewModel()
@@ -172,18 +161,7 @@ Public Class ExportWizardTests
         Assert.False(Skipped)
     End Sub
 
-End Class
-
-''' <summary>The in-place update of the board of a built assembly.</summary>
-Public Class BoardUpdateTests
-    Implements IDisposable
-
-    Private ReadOnly Bench As New Bench
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Bench.Dispose()
-    End Sub
-
+    ''' <summary>The in-place update of the board of a built assembly.</summary>
     <Fact>
     Public Sub ABoardThatNowHasPadsIsNotUpdatedInPlace()
         Dim objModel As clsECADRevisions = Bench.NewModel()
