@@ -27,14 +27,14 @@ namespace EDMD
 		}
 
 		/// <summary>
-		/// Length factors are given in millimetres per unit: 1 mil = 0.0254 mm and 1 inch = 25.4
-		/// mm.
+		/// Length factors are given in millimetres per unit: 1 mil = 0.0254 mm, 1 inch = 25.4 mm and
+		/// 1 basic unit = 1/38100 inch, as the PADS reader takes it.
 		/// </summary>
 		private const double UnitsMils = 0.0254;
 
 		private const double UnitsInch = 25.4;
 
-		private const double UnitsBasic = 0.0;
+		private const double UnitsBasic = 25.4 / 38100;
 
 		private const double UnitsMM = 1.0;
 
@@ -566,7 +566,7 @@ namespace EDMD
 						case EDMDBase.UnitsEnum.Inches:
 							return valIn * 0.001;
 						case EDMDBase.UnitsEnum.Basic:
-							return Math.Round(valIn * UnitsMils / 0.0, 0);
+							return Math.Round(valIn * UnitsMils / UnitsBasic, 0);
 					}
 					break;
 				case EDMDBase.UnitsEnum.Metric:
@@ -579,7 +579,7 @@ namespace EDMD
 						case EDMDBase.UnitsEnum.Inches:
 							return valIn / UnitsInch;
 						case EDMDBase.UnitsEnum.Basic:
-							return Math.Round(valIn / 0.0, 0);
+							return Math.Round(valIn / UnitsBasic, 0);
 					}
 					break;
 				case EDMDBase.UnitsEnum.Inches:
@@ -592,18 +592,18 @@ namespace EDMD
 						case EDMDBase.UnitsEnum.Inches:
 							return valIn;
 						case EDMDBase.UnitsEnum.Basic:
-							return Math.Round(valIn * UnitsInch / 0.0, 0);
+							return Math.Round(valIn * UnitsInch / UnitsBasic, 0);
 					}
 					break;
 				case EDMDBase.UnitsEnum.Basic:
 					switch (UnitsOut)
 					{
 						case EDMDBase.UnitsEnum.Mils:
-							return valIn * 0.0 / UnitsMils;
+							return valIn * UnitsBasic / UnitsMils;
 						case EDMDBase.UnitsEnum.Metric:
-							return valIn * 0.0;
+							return valIn * UnitsBasic;
 						case EDMDBase.UnitsEnum.Inches:
-							return valIn * 0.0 / UnitsInch;
+							return valIn * UnitsBasic / UnitsInch;
 						case EDMDBase.UnitsEnum.Basic:
 							return Math.Round(valIn, 0);
 					}

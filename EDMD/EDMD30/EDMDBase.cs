@@ -510,11 +510,12 @@ namespace EDMD30
         }
 
         /// <summary>
-        /// Length factors are millimetres per unit: 1 mil = 0.0254 mm and 1 in = 25.4 mm.
+        /// Length factors are millimetres per unit: 1 mil = 0.0254 mm, 1 in = 25.4 mm and 1 basic
+        /// unit = 1/38100 in, as the PADS reader takes it.
         /// </summary>
         const double UnitsMils = 0.0254;
         const double UnitsInch = 25.4;
-        const double UnitsBasic = 0;
+        const double UnitsBasic = 25.4 / 38100;
         const double UnitsMM = 1.0;
         /// <summary>
         /// Degrees per tenth of a degree.

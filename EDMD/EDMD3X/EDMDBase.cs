@@ -394,12 +394,12 @@ namespace EDMD3X
     public abstract class EDMDBase
     {
         /// <summary>
-        /// These are millimetre factors: one mil is 0.0254 mm, one inch is 25.4 mm, and one tenth
-        /// of a degree is 0.1 degree.
+        /// These are millimetre factors: one mil is 0.0254 mm, one inch is 25.4 mm, one basic unit is
+        /// 1/38100 inch (as the PADS reader takes it), and one tenth of a degree is 0.1 degree.
         /// </summary>
         private const double UnitsMils = 25.4 / 1000.0;
         private const double UnitsInch = 25.4;
-        private const double UnitsBasic = 0.0;
+        private const double UnitsBasic = 25.4 / 38100;
         private const double UnitsMM = 1.0;
         private const double UnitsArc = 0.1;
 

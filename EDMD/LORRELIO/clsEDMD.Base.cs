@@ -11,7 +11,7 @@ namespace LORRELIO
 		/// </summary>
 		private const double UnitsMils = 0.0254;  // convert mils to inches then to mm
 		private const double UnitsInch = 25.4;  // convert in to mm
-		private const double UnitsBasic = 0.0;
+		private const double UnitsBasic = 25.4 / 38100;  // 1/38100 in to mm, as the PADS reader takes it
 		private const double UnitsMM = 1.0;  // convert to nothing
 		/// <summary>
 		/// Tenths of degrees: 900 × 0.1 = 90°.

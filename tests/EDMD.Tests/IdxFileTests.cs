@@ -487,6 +487,24 @@ namespace EDMD.Tests
             Assert.Equal(2, latest.index);
         }
 
+        /// <summary>
+        /// A basic unit is 1/38100 inch in each dialect, as the PADS reader takes it: 1 inch is 38100 basic units.
+        /// </summary>
+        [Fact]
+        public void BasicUnitsConvertToAndFromTheOtherLengthUnits()
+        {
+            Assert.Equal(38100, EDMDBase.ConvertUnits(1, EDMDBase.UnitsEnum.Inches, EDMDBase.UnitsEnum.Basic));
+            Assert.Equal(1500, EDMDBase.ConvertUnits(1, EDMDBase.UnitsEnum.Metric, EDMDBase.UnitsEnum.Basic));
+            Assert.Equal(381, EDMDBase.ConvertUnits(10, EDMDBase.UnitsEnum.Mils, EDMDBase.UnitsEnum.Basic));
+            Assert.Equal(25.4, EDMDBase.ConvertUnits(38100, EDMDBase.UnitsEnum.Basic, EDMDBase.UnitsEnum.Metric), 9);
+            Assert.Equal(1000, EDMDBase.ConvertUnits(38100, EDMDBase.UnitsEnum.Basic, EDMDBase.UnitsEnum.Mils), 9);
+            Assert.Equal(1, EDMDBase.ConvertUnits(38100, EDMDBase.UnitsEnum.Basic, EDMDBase.UnitsEnum.Inches), 9);
+            Assert.Equal(38100, EDMD3X.EDMDBase.ConvertUnits(25.4, EDMD3X.EDMDBase.UnitsEnum.Metric, EDMD3X.EDMDBase.UnitsEnum.Basic));
+            Assert.Equal(25.4, EDMD3X.EDMDBase.ConvertUnits(38100, EDMD3X.EDMDBase.UnitsEnum.Basic, EDMD3X.EDMDBase.UnitsEnum.Metric), 9);
+            Assert.Equal(38100, LORRELIO.EDMDBase.ConvertUnits(25.4, LORRELIO.EDMDBase.UnitsEnum.Metric, LORRELIO.EDMDBase.UnitsEnum.Basic));
+            Assert.Equal(25.4, LORRELIO.EDMDBase.ConvertUnits(38100, LORRELIO.EDMDBase.UnitsEnum.Basic, LORRELIO.EDMDBase.UnitsEnum.Metric), 9);
+        }
+
         [Fact]
         public void AnAcceptedOrRejectedPartIsWrittenAndReadBackWithThatAnswer()
         {
