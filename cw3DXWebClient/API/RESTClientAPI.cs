@@ -49,6 +49,10 @@ namespace _cw3DXWebClient.API
             }
             catch (Exception)
             {
+                // No response came back (a network error, a time-out or a bad header), so there
+                // is no status code: the failure itself goes up.
+                if (responseMsg == null)
+                    throw;
                 var ex = new Exception($"{(int)responseMsg.StatusCode}");
                 result = string.Empty;
                 throw ex;
@@ -83,6 +87,8 @@ namespace _cw3DXWebClient.API
             }
             catch (Exception)
             {
+                if (responseMsg == null)
+                    throw;
                 var ex = new Exception($"{(int)responseMsg.StatusCode}");
                 result = string.Empty;
                 throw ex;
@@ -118,6 +124,8 @@ namespace _cw3DXWebClient.API
             }
             catch (Exception)
             {
+                if (responseMsg == null)
+                    throw;
                 var ex = new Exception($"{(int)responseMsg.StatusCode}");
                 result = string.Empty;
                 throw ex;
@@ -150,6 +158,8 @@ namespace _cw3DXWebClient.API
             }
             catch (Exception)
             {
+                if (responseMsg == null)
+                    throw;
                 var ex = new Exception($"{(int)responseMsg.StatusCode}");
                 result = string.Empty;
                 throw ex;
@@ -225,6 +235,8 @@ namespace _cw3DXWebClient.API
             }
             catch (Exception)
             {
+                if (CTresponseMsg == null)
+                    throw;
                 var ex = new Exception($"{(int)CTresponseMsg.StatusCode}");
                 result = string.Empty;
                 throw ex;

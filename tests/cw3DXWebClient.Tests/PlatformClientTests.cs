@@ -2,8 +2,10 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Net.Http;
 using _cw3DXWebClient.API;
 using _cw3DXWebClient.API.Interfaces;
+using _cw3DXWebClient.APIHelper;
 using Xunit;
 
 namespace cw3DXWebClient.Tests
@@ -77,6 +79,23 @@ namespace cw3DXWebClient.Tests
         public void SignInWithWrongTicketFails()
         {
             Assert.False(SignIn("mcad", "not-the-ticket").IsPlatformInitialized);
+        }
+
+        /// <summary>
+        /// A call that gets no answer, as nothing listens at its address, fails with the network error itself.
+        /// </summary>
+        [Fact]
+        public void CallsThatGetNoAnswerFailWithTheNetworkError()
+        {
+            var login = new LoginHelper();
+            login.InitializeClient("ticket-m", _server.PassportUrl, _server.SpaceUrl);
+            var rest = new RESTClientAPI(login);
+            var nowhere = new Uri($"http://127.0.0.1:{PlatformServer.PlatformServer.FreePort()}/space/resources/v1/modeler/tasks");
+            var calls = new Action[] { () => rest.HTTPGetData(nowhere), () => rest.HTTPPostData(nowhere, new StringContent("{}")),
+                () => rest.HTTPPutData(nowhere), () => rest.HTTPDeleteData(nowhere),
+                () => rest.DownloadFileTaskAsync(nowhere, Path.Combine(_folder, "task.idx")).GetAwaiter().GetResult() };
+            foreach (Action call in calls)
+                Assert.IsType<HttpRequestException>(Assert.ThrowsAny<Exception>(call).GetBaseException());
         }
 
         [Fact]
