@@ -270,14 +270,14 @@ namespace cwUDTTree
                                     {
                                         case cwUDTDEF.clsInstance.InstanceChanged.STAUS_CHANGE_ADDED:
                                             {
-                                                ParentTreeNode.ImageIndex = (int)TreeViewImages.BoardDeleteChild;
-                                                ParentTreeNode.SelectedImageIndex = (int)TreeViewImages.BoardDeleteChild;
+                                                ParentTreeNode.ImageIndex = (int)TreeViewImages.BoardAddChild;
+                                                ParentTreeNode.SelectedImageIndex = (int)TreeViewImages.BoardAddChild;
                                                 break;
                                             }
                                         case cwUDTDEF.clsInstance.InstanceChanged.STAUS_CHANGE_DELETED:
                                             {
-                                                ParentTreeNode.ImageIndex = (int)TreeViewImages.BoardAddChild;
-                                                ParentTreeNode.SelectedImageIndex = (int)TreeViewImages.BoardAddChild;
+                                                ParentTreeNode.ImageIndex = (int)TreeViewImages.BoardDeleteChild;
+                                                ParentTreeNode.SelectedImageIndex = (int)TreeViewImages.BoardDeleteChild;
                                                 break;
                                             }
                                         case cwUDTDEF.clsInstance.InstanceChanged.STAUS_CHANGE_MODIFIED:

@@ -66,6 +66,26 @@ public class UDTTreeTests
     }
 
     [Fact]
+    public void BoardExtrusionsOfALaterRevisionShowWhetherTheyWereAddedOrDeleted()
+    {
+        clsECADRevisions design = MakeDesign();
+        clsBoard board = design.objECAD.Boards[0];
+        foreach (var changed in new[] { clsInstance.InstanceChanged.ADDED, clsInstance.InstanceChanged.Deleted })
+        {
+            clsExtrusion ext = board.Shape.AddExtrusion();
+            ext.AddLineSegment();
+            ext.SingleInstance = new clsInstance { Changed = changed };
+        }
+        // With revisions shown, the board's revision (the second) is keyed 3.
+        using (var tree = new ctlUDTTree())
+        {
+            Assert.True(tree.ShowData(ref design, 1, true));
+            var images = Flatten(tree.GetECADTreeView().Nodes).Where(n => ((string)n.Tag ?? "").StartsWith("3,BO,1,1,")).Select(n => n.ImageIndex);
+            Assert.Equal(new[] { (int)ctlUDTTree.enmImages.ExtrusionNew, (int)ctlUDTTree.enmImages.BoardDeleteChild }, images);
+        }
+    }
+
+    [Fact]
     public void SearchTextNarrowsTheTreeToMatchingBranches()
     {
         using (var tree = ShowDesign(MakeDesign()))
