@@ -519,9 +519,7 @@ Public Class frmSWProperties
                 End If
 
 
-            ' Only the group case is handled for these three codes. A single item leaves the
-            ' previously shown control and its data in place, and the title uses the same text
-            ' index as Test Keepout.
+            ' The title uses the same text index as Test Keepout.
             Case "PK", "HK", "SK"  ' Placement Keepout and Height keepout
                 MyBase.Text = langStr(167)
 
@@ -542,6 +540,25 @@ Public Class frmSWProperties
                     End If
 
                     bLoaded = Me.ctlGroup.LoadObjECAD(objRevisions.latest, NodeIn, False)
+
+                Else  ' => Test Point, Silkscreen or Hole Keepout selected
+                    If Not Me.ctlOutline.Visible Then
+                        Me.ctlPad.Visible = False
+                        Me.ctlTrace.Visible = False
+                        Me.ctlFilledArea.Visible = False
+                        Me.ctlInstance.Visible = False
+                        Me.ctlComponent.Visible = False
+                        Me.ctlHole.Visible = False
+
+                        Me.ctlOutline.Visible = True  ' Shared control is toggled Visible to TRUE
+
+                        Me.ctlFileInfo.Visible = False
+                        Me.ctlText.Visible = False
+                        Me.ctlGroup.Visible = False
+                        Me.ctlBoard.Visible = False
+                    End If
+
+                    bLoaded = Me.ctlOutline.LoadUDT(objRevisions.latest, If(NodeIn = "PK", clsBaseComponent.ComponentType.TestPointKeepOut, If(NodeIn = "SK", clsBaseComponent.ComponentType.SilkKeepOut, clsBaseComponent.ComponentType.HoleKeepOut)), CptNoIn - 1, 2)
 
                 End If
 

@@ -179,4 +179,27 @@ Public Class BuildTests
         Assert.Equal(Bench.Thickness, Math.Round((Box(5) - Box(2)) * 1000, 6))
     End Sub
 
+    ''' <summary>The properties window on a single keep-out of each kind the tree lists.</summary>
+    <Fact>
+    Public Sub PropertiesShowTheSelectedKeepoutOfItsKind()
+        Dim objModel As clsECADRevisions = Bench.NewModel()
+        Dim Kinds As New Dictionary(Of String, clsBaseComponent.ComponentType) From {
+            {"PK", clsBaseComponent.ComponentType.TestPointKeepOut}, {"SK", clsBaseComponent.ComponentType.SilkKeepOut},
+            {"HK", clsBaseComponent.ComponentType.HoleKeepOut}}
+        For Each Kind As KeyValuePair(Of String, clsBaseComponent.ComponentType) In Kinds
+            objModel.objECAD.Boards(0).AddKeepout(Kind.Value).Name = Kind.Key & "1"
+        Next
+
+        Using objForm As New swCADFunc.frmSWProperties
+            For Each Kind As String In Kinds.Keys
+                objForm.ShowProperties(objModel, Kind, 1, 0)
+                Assert.Contains(Kind & "1", Shown(objForm))
+            Next
+        End Using
+    End Sub
+
+    Private Shared Function Shown(ByVal Parent As Windows.Forms.Control) As String()
+        Return Parent.Controls.Cast(Of Windows.Forms.Control)().Where(Function(c) c.Visible).SelectMany(Function(c) If(TypeOf c Is Windows.Forms.TextBox, {c.Text}, Shown(c))).ToArray()
+    End Function
+
 End Class
