@@ -476,7 +476,7 @@ Public Class frmSWProperties
                 End If
 
 
-            Case "TK"  ' Test Keepout
+            Case "TK"  ' Trace Keepout
                 MyBase.Text = langStr(167)  '"CircuitWorks Test Keepout Properties"
 
                 If CptNoIn = 0 Then  ' => Group selected
@@ -497,7 +497,7 @@ Public Class frmSWProperties
 
                     bLoaded = Me.ctlGroup.LoadObjECAD(objRevisions.latest, NodeIn, False)
 
-                Else  ' => Test Keepout selected
+                Else  ' => Trace Keepout selected
                     If Not Me.ctlOutline.Visible Then
                         Me.ctlPad.Visible = False
                         Me.ctlTrace.Visible = False
@@ -514,12 +514,12 @@ Public Class frmSWProperties
                         Me.ctlBoard.Visible = False
                     End If
 
-                    bLoaded = Me.ctlOutline.LoadUDT(objRevisions.latest, clsBaseComponent.ComponentType.tdtTestKeepOut, CptNoIn - 1, 2)
+                    bLoaded = Me.ctlOutline.LoadUDT(objRevisions.latest, clsBaseComponent.ComponentType.TraceKeepOut, CptNoIn - 1, 2)
 
                 End If
 
 
-            ' The title uses the same text index as Test Keepout.
+            ' The title uses the same text index as Trace Keepout.
             Case "PK", "HK", "SK"  ' Placement Keepout and Height keepout
                 MyBase.Text = langStr(167)
 

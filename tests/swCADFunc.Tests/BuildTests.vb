@@ -184,7 +184,7 @@ Public Class BuildTests
     Public Sub PropertiesShowTheSelectedKeepoutOfItsKind()
         Dim objModel As clsECADRevisions = Bench.NewModel()
         Dim Kinds As New Dictionary(Of String, clsBaseComponent.ComponentType) From {
-            {"PK", clsBaseComponent.ComponentType.TestPointKeepOut}, {"SK", clsBaseComponent.ComponentType.SilkKeepOut},
+            {"TK", clsBaseComponent.ComponentType.TraceKeepOut}, {"PK", clsBaseComponent.ComponentType.TestPointKeepOut}, {"SK", clsBaseComponent.ComponentType.SilkKeepOut},
             {"HK", clsBaseComponent.ComponentType.HoleKeepOut}}
         For Each Kind As KeyValuePair(Of String, clsBaseComponent.ComponentType) In Kinds
             objModel.objECAD.Boards(0).AddKeepout(Kind.Value).Name = Kind.Key & "1"
