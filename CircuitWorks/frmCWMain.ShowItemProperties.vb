@@ -69,7 +69,7 @@ Partial Public Class frmCWMain
                 End If
             Case "NH", "PH"
                 If ctlHole.LoadUDT(rev, CptID - 1, objSelectedItem.nodeType = "PH") Then shown = ctlHole
-            Case "CK", "RK", "VK", "TK", "PK", "SK", "CI", "RI", "CG", "OO"
+            Case "CK", "RK", "VK", "TK", "PK", "SK", "HK", "CI", "RI", "CG", "OO"
                 Dim list() As clsBaseComponent = rev.objECAD.Boards(0).EntitiesOfNode(objSelectedItem.nodeType)
                 If list IsNot Nothing AndAlso CptID >= 1 AndAlso CptID <= list.Length Then
                     If ctlOutline.LoadUDT(rev, list(CptID - 1).Type, Array.IndexOf(rev.objECAD.Boards(0).EntitiesOfType(list(CptID - 1).Type), list(CptID - 1))) Then shown = ctlOutline

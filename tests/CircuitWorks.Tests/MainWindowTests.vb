@@ -172,6 +172,25 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub AHoleKeepoutSelectedInTheTreeShowsItsProperties()
+        Main.OpenECADFile(WriteBoard("holekeepout"))
+        Dim revs As clsECADRevisions = Child().GetobjRevisions()
+        Dim k As clsKeepout = revs.objECAD.Boards(0).AddKeepout(clsBaseComponent.ComponentType.HoleKeepOut)
+        k.Name = "HK1"
+        k.AddInstance()
+        revs.ECADFilePath = Path.Combine(Folder, "holekeepout.cwx")
+        revs.SourceFormat = clsECADRevisions.eSourceFormat.Cwx
+        Assert.True(Child().SaveECADFile(False))
+        Child().ResetDirtyFlag()
+        Child().Close()
+        Assert.True(Main.OpenECADFile(revs.ECADFilePath))
+        Dim Tree As TreeView = Descendants(Child().ctlUDTTree).OfType(Of TreeView)().First(Function(t) t.Visible)
+        Tree.SelectedNode = AllNodes(Tree.Nodes).First(Function(n) CStr(n.Tag).EndsWith(",HK,1,1"))
+        RibbonItem(Main.RibbonMain, "btnProperties").RaiseClick()
+        Assert.True(Main.ctlOutline.Visible)
+    End Sub
+
+    <Fact>
     Public Sub ABoardWithCapitalsInItsNameOpensWithItsLibraryUnderThatName()
         Dim board As String = WriteBoard("CaseBoard")
         Dim opened As Boolean
