@@ -129,10 +129,10 @@ namespace SolidWorks.Interop.swconst
 
     public enum swLengthUnit_e
     {
-        swCM = 0,
-        swINCHES = 1,
+        swMM = 0,
+        swCM = 1,
         swMETER = 2,
-        swMM = 3,
+        swINCHES = 3,
     }
 
     public enum swMapReferenceType_e

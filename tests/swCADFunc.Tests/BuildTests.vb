@@ -139,6 +139,23 @@ Public Class BuildTests
         Assert.True(Bench.App.GetDocumentVisible(SolidWorks.Interop.swconst.swDocumentTypes_e.swDocPART))
     End Sub
 
+    ''' <summary>
+    ''' A placement given a height of its own: its part gets a configuration of that height, whose
+    ''' height property is in millimetres while the display units are those of the CAD host.
+    ''' </summary>
+    <Fact>
+    Public Sub AChangedPlacementHeightIsStoredInMillimetres()
+        Dim objModel As clsECADRevisions = Bench.NewModel()
+        Dim objAssembly As AssemblyDoc = Bench.Build(objModel)
+        Dim objResistor As clsComponent = objModel.objECAD.Boards(0).Components(0)
+        cwOPTDEF.clsOptions.Instance.DisplayUnits = cwOPTDEF.CwLmDisplayUnit.eSameAsCAD
+
+        Assert.True(Bench.CAD.ChangeConfigurationByRefDes(objResistor, 0, 2.5))
+
+        Dim objPart As ModelDoc2 = Bench.Placed(objAssembly)("R1").GetModelDoc2()
+        Assert.Equal(2.5, CDbl(objPart.GetCustomInfoValue("2.5", cwOPTDEF.clsOptions.Instance.PropCompHeight)), 6)
+    End Sub
+
     ''' <summary>The export wizard on assemblies built from the bench's model.</summary>
     <Fact>
     Public Sub ExportWizardIsShownForAnAssemblyWithoutABoardAfterOneWithABoard()
