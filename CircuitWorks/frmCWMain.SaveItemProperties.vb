@@ -137,6 +137,14 @@ Partial Public Class frmCWMain
             Case "PK"
                 If ctlOutline.Visible Then
                     If RevisionID < 2 Then
+                        ctlOutline.SaveUDT(objRevisions.latest, eCADCompType.PK, CptID - 1)
+                    Else
+                        ctlOutline.SaveUDT(objRevisions.Revisions(RevisionID - 2), eCADCompType.PK, CptID - 1, 1)
+                    End If
+                End If
+            Case "HK"
+                If ctlOutline.Visible Then
+                    If RevisionID < 2 Then
                         ctlOutline.SaveUDT(objRevisions.latest, eCADCompType.HK, CptID - 1)
                     Else
                         ctlOutline.SaveUDT(objRevisions.Revisions(RevisionID - 2), eCADCompType.HK, CptID - 1, 1)

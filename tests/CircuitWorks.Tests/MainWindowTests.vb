@@ -190,6 +190,34 @@ Public Class MainWindowTests
         Assert.True(Main.ctlOutline.Visible)
     End Sub
 
+    ''' <summary>A name typed in the outline panel for a test point keep-out and for a hole keep-out is kept when the tree's selection moves on.</summary>
+    <Fact>
+    Public Sub AKeepoutRenamedInTheOutlinePanelKeepsItsNameWhenTheSelectionMoves()
+        Main.OpenECADFile(WriteBoard("keepoutnames"))
+        Dim revs As clsECADRevisions = Child().GetobjRevisions()
+        For Each Kind As clsBaseComponent.ComponentType In {clsBaseComponent.ComponentType.TestPointKeepOut, clsBaseComponent.ComponentType.HoleKeepOut}
+            Dim k As clsKeepout = revs.objECAD.Boards(0).AddKeepout(Kind)
+            k.Name = "Old"
+            k.AddInstance()
+        Next
+        revs.ECADFilePath = Path.Combine(Folder, "keepoutnames.cwx")
+        revs.SourceFormat = clsECADRevisions.eSourceFormat.Cwx
+        Assert.True(Child().SaveECADFile(False))
+        Child().ResetDirtyFlag()
+        Child().Close()
+        Assert.True(Main.OpenECADFile(revs.ECADFilePath))
+        Dim Tree As TreeView = Descendants(Child().ctlUDTTree).OfType(Of TreeView)().First(Function(t) t.Visible)
+        Dim Nodes As TreeNode() = AllNodes(Tree.Nodes).ToArray()
+        For Each Kind As String In {"PK", "HK", "PK"}
+            ' Selecting the next node saves the edit of the one shown.
+            Tree.SelectedNode = Nodes.First(Function(n) CStr(n.Tag).EndsWith("," & Kind & ",1,1"))
+            RibbonItem(Main.RibbonMain, "btnProperties").RaiseClick()
+            Descendants(Main.ctlOutline).OfType(Of TextBox)().First(Function(t) Not t.ReadOnly).Text = "Renamed " & Kind
+        Next
+        Dim b As clsBoard = Child().GetobjRevisions().objECAD.Boards(0)
+        Assert.Equal({"Renamed PK", "Renamed HK"}, {b.EntitiesOfNode("PK")(0).Name, b.EntitiesOfNode("HK")(0).Name})
+    End Sub
+
     <Fact>
     Public Sub ABoardWithCapitalsInItsNameOpensWithItsLibraryUnderThatName()
         Dim board As String = WriteBoard("CaseBoard")
