@@ -644,9 +644,12 @@ Public Class frmEDMDChanges
                     LORRELIORev.SetChanges(changes3XC)
                 End If
 
-                ' Resetting here keeps the changes collected for one rev from being passed to the
-                ' next rev's SetChanges.
+                ' Resetting here keeps the changes and unticked items collected for one rev from being
+                ' passed to the next rev's SetChanges and ProcessUntickedInstances.
                 changes = Nothing
+                changes3X = Nothing
+                changes3XC = Nothing
+                untickedInstances = Nothing
             Next
         End If
 

@@ -415,6 +415,48 @@ Public Class EdmdJobsTests
     End Sub
 
     <Fact>
+    Public Sub EachChangeSyncedAtOnceSendsAndHoldsBackOnlyItsOwnItems()
+        ' Two changes synced at once, OK in the list of changes with the items given unticked in each.
+        Dim Sync = Sub(Unticked As String())
+                       MoveJ1(Child().GetobjRevisions(), 60)
+                       MoveJ1(Child().GetobjRevisions(), 50)
+                       Using ok As New Timer With {.Interval = 100}
+                           AddHandler ok.Tick, Sub()
+                                                   For Each f As frmEDMDChanges In Application.OpenForms.OfType(Of frmEDMDChanges)().ToList()
+                                                       Dim changes = f.tvChanges.Nodes.Cast(Of DevComponents.AdvTree.Node)().Where(Function(n) n.Nodes.Count > 0).ToList()
+                                                       For i As Integer = 0 To Unticked.Length - 1
+                                                           changes(i).Nodes.Cast(Of DevComponents.AdvTree.Node)().Single(Function(n) n.Text = Unticked(i)).Cells(0).Checked = False
+                                                       Next
+                                                       f.btnOK.PerformClick()
+                                                   Next
+                                               End Sub
+                           ok.Start()
+                           Main.SyncToECAD(False)
+                       End Using
+                   End Sub
+        ' J1 unticked in the first, R1 in the second: the items held back from the second make the new revision, the
+        ' board and its R1 alone.
+        Dim revs As clsECADRevisions = OpenBaseline("unticked")
+        Sync({"J1", "R1"})
+        Assert.Equal(4, revs.nRevisions)
+        Assert.Equal({"", "R1"}, revs.latest.objECAD.Boards(0).Instances.Select(Function(i) i.RefDes))
+        Assert.Equal({"J1"}, revs.Revisions(2).objECAD.Boards(0).GetAllInstances(False).Select(Function(i) i.RefDes))
+        ' The board read from its IDF files and synced to a MENTOR partner: each change file holds its own two parts' changes.
+        CloseDialogs(Sub() Child().Close(), Nothing, DialogResult.Yes)
+        clsOptions.Instance.NewIDX3ECADPARTNER = "MENTOR"
+        Try
+            Assert.True(Main.OpenECADFile(Path.Combine(Folder, "unticked.emn")))
+            Sync({})
+            For Each change As String In {"MCAD_change1.idx", "MCAD_change2.idx"}
+                Dim text As String = File.ReadAllText(Directory.GetFiles(Shared_, change, SearchOption.AllDirectories).Single())
+                Assert.Equal(2, System.Text.RegularExpressions.Regex.Matches(text, "<computational:Changes ").Count)
+            Next
+        Finally
+            clsOptions.Instance.NewIDX3ECADPARTNER = Nothing
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SyncWithNoChangeWritesNothing()
         OpenBaseline("same")
         Dim before As String() = SharedFiles()
