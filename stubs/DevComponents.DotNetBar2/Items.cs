@@ -54,7 +54,7 @@ namespace DevComponents.DotNetBar
             popup.Closed += (s, e) => { m_PopupOpen = false; m_Popup = null; OnPopupClose(); };
         }
 
-        internal void OnPopupOpen() { PopupOpen?.Invoke(this, EventArgs.Empty); }
+        internal void OnPopupOpen() { PopupOpen?.Invoke(this, new PopupOpenEventArgs()); }
         internal void OnPopupClose() { }
     }
 

@@ -354,6 +354,14 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub TheLayersListOpensWithNoBoardOpen()
+        ' Opening it reads the layers' boxes, which no board has made yet.
+        Dim layers As ButtonItem = CType(RibbonItem(Main.RibbonMain, "btnShowLayers"), ButtonItem)
+        layers.Expanded = True
+        layers.Expanded = False
+    End Sub
+
+    <Fact>
     Public Sub FiltersInTheFileOfAnEarlierVersionHideTheirComponentsAsTheBoardOpens()
         ' The earlier versions' filter file: a rule a line, its fields parted by tabs (the components named CONN).
         Dim Filters As String = Path.Combine(Folder, "earlier.filters")
