@@ -116,7 +116,7 @@ Partial Public Class frmOptions
     ''' </summary>
     Private Sub LoadGeneralData()
         ' loads the general tab information, tree display, units etc
-        Dim arrUnits(2) As String
+        Dim arrUnits(1) As String
         Dim arrPriority(2) As String
         Dim arrFormats(1) As String
         Dim arrTreeSortOrder(2) As String
@@ -126,8 +126,7 @@ Partial Public Class frmOptions
         Try
             ' ======================= DISPLAY UNIT VALUES =================================
             arrUnits(0) = langStr(1244)
-            arrUnits(1) = langStr(1291) '"Millimetres"
-            arrUnits(2) = langStr(1151)  '"Mils"
+            arrUnits(1) = langStr(1151)  '"Mils"
 
             arrPriority(0) = langStr(376) '"None"
             arrPriority(1) = langStr(377) '"Component References Only"

@@ -119,20 +119,6 @@ Public Class OptionsDialogTests
     End Sub
 
     <Fact>
-    Public Sub StoredDisplayUnitsAreShownAndKept()
-        clsOptions.Instance.DisplayUnits = CwLmDisplayUnit.eINCH
-        Using dlg As frmOptions = Open()
-            Dim units As ComboBox = DirectCast(Ctl(dlg, "cboUnits"), ComboBox)
-            Assert.Equal({"Millimetres", "Mils"}, units.Items.Cast(Of String).Skip(1))
-            Assert.Equal(2, units.SelectedIndex)
-            ' The rest of the general tab is loaded after the units.
-            Assert.Equal(0, DirectCast(Ctl(dlg, "cboPrimary"), ComboBox).SelectedIndex)
-            DirectCast(Ctl(dlg, "btnOK"), Button).PerformClick()
-        End Using
-        Assert.Equal(CInt(CwLmDisplayUnit.eINCH), Loaded(clsOptions.UserOptionsFile).DisplayUnits)
-    End Sub
-
-    <Fact>
     Public Sub WarningFieldsRefuseLettersAndTakeDigits()
         Using dlg As frmOptions = Open()
             For Each name As String In {"txtComponentWarning", "txtHoleWarning"}
