@@ -9,9 +9,10 @@ Public Enum CwLmDisplayUnit
     eMILS = eINCH
 End Enum
 
+''' <summary>Unit of a stored component height; mm is 0 (the CAD host's units), as its other writers and its readers take it.</summary>
 Public Enum DisplayUnit
     eSameAsCAD = 0
-    eMM = 1
+    eMM = eSameAsCAD
     eINCH = 2
 End Enum
 

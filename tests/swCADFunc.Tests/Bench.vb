@@ -113,7 +113,8 @@ Public Class Bench
 
     ''' <summary>
     ''' Builds the model as the main window does: the board part (outline, then the holes cut
-    ''' through it), one part per package, then the assembly with every placement.
+    ''' through it), one part per package with a configuration for each placement height of its own,
+    ''' then the assembly with every placement.
     ''' </summary>
     Public Function Build(ByVal objRevisions As clsECADRevisions) As AssemblyDoc
         Dim objBoard As clsBoard = objRevisions.objECAD.Boards(0)
@@ -132,6 +133,7 @@ Public Class Bench
         For Each objPackage As clsComponent In objBoard.Components
             Assert.True(CAD.CreateCADPart())
             CAD.ModelGeometry(objPackage, 1, Orientation, clsOptions.Instance.GetCADFeatureName(objPackage.Type), 0, 0, 128, 0, False, "", "", False)
+            CAD.AddComponentConfigurations(objPackage)
             CAD.CreateCoOrdinateSystem(Orientation, clsOptions.Instance.UCSName)
             CAD.AddCustomProperty("", "CW_Number", objPackage.PartNumber)
             CAD.AddCustomProperty("", "CW_Name", objPackage.Name)

@@ -156,6 +156,20 @@ Public Class BuildTests
         Assert.Equal(2.5, CDbl(objPart.GetCustomInfoValue("2.5", cwOPTDEF.clsOptions.Instance.PropCompHeight)), 6)
     End Sub
 
+    ''' <summary>
+    ''' A placement with a height of its own when its part is built: the configuration made for it
+    ''' has its height property in millimetres while the display units are those of the CAD host.
+    ''' </summary>
+    <Fact>
+    Public Sub APlacementHeightAtBuildIsStoredInMillimetres()
+        Dim objModel As clsECADRevisions = Bench.NewModel()
+        objModel.objECAD.Boards(0).Components(0).Instances(0).InstanceHeight = 2.5
+        cwOPTDEF.clsOptions.Instance.DisplayUnits = cwOPTDEF.CwLmDisplayUnit.eSameAsCAD
+
+        Dim objPart As ModelDoc2 = Bench.Placed(Bench.Build(objModel))("R1").GetModelDoc2()
+        Assert.Equal(2.5, CDbl(objPart.GetCustomInfoValue("2.5", cwOPTDEF.clsOptions.Instance.PropCompHeight)), 6)
+    End Sub
+
     ''' <summary>The export wizard on assemblies built from the bench's model.</summary>
     <Fact>
     Public Sub ExportWizardIsShownForAnAssemblyWithoutABoardAfterOneWithABoard()
