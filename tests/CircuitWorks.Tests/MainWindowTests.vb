@@ -171,28 +171,9 @@ Public Class MainWindowTests
         Assert.Equal(8, b.Components.Single(Function(x) x.Instances(0).RefDes = "J1").Height, 3)
     End Sub
 
+    ''' <summary>A hole keep-out and a test point keep-out selected in the tree show the outline panel, and a name typed there is kept when the tree's selection moves on.</summary>
     <Fact>
-    Public Sub AHoleKeepoutSelectedInTheTreeShowsItsProperties()
-        Main.OpenECADFile(WriteBoard("holekeepout"))
-        Dim revs As clsECADRevisions = Child().GetobjRevisions()
-        Dim k As clsKeepout = revs.objECAD.Boards(0).AddKeepout(clsBaseComponent.ComponentType.HoleKeepOut)
-        k.Name = "HK1"
-        k.AddInstance()
-        revs.ECADFilePath = Path.Combine(Folder, "holekeepout.cwx")
-        revs.SourceFormat = clsECADRevisions.eSourceFormat.Cwx
-        Assert.True(Child().SaveECADFile(False))
-        Child().ResetDirtyFlag()
-        Child().Close()
-        Assert.True(Main.OpenECADFile(revs.ECADFilePath))
-        Dim Tree As TreeView = Descendants(Child().ctlUDTTree).OfType(Of TreeView)().First(Function(t) t.Visible)
-        Tree.SelectedNode = AllNodes(Tree.Nodes).First(Function(n) CStr(n.Tag).EndsWith(",HK,1,1"))
-        RibbonItem(Main.RibbonMain, "btnProperties").RaiseClick()
-        Assert.True(Main.ctlOutline.Visible)
-    End Sub
-
-    ''' <summary>A name typed in the outline panel for a test point keep-out and for a hole keep-out is kept when the tree's selection moves on.</summary>
-    <Fact>
-    Public Sub AKeepoutRenamedInTheOutlinePanelKeepsItsNameWhenTheSelectionMoves()
+    Public Sub AKeepoutSelectedInTheTreeShowsItsPropertiesAndKeepsANameTypedThere()
         Main.OpenECADFile(WriteBoard("keepoutnames"))
         Dim revs As clsECADRevisions = Child().GetobjRevisions()
         For Each Kind As clsBaseComponent.ComponentType In {clsBaseComponent.ComponentType.TestPointKeepOut, clsBaseComponent.ComponentType.HoleKeepOut}
@@ -208,10 +189,11 @@ Public Class MainWindowTests
         Assert.True(Main.OpenECADFile(revs.ECADFilePath))
         Dim Tree As TreeView = Descendants(Child().ctlUDTTree).OfType(Of TreeView)().First(Function(t) t.Visible)
         Dim Nodes As TreeNode() = AllNodes(Tree.Nodes).ToArray()
-        For Each Kind As String In {"PK", "HK", "PK"}
+        For Each Kind As String In {"HK", "PK", "HK"}
             ' Selecting the next node saves the edit of the one shown.
             Tree.SelectedNode = Nodes.First(Function(n) CStr(n.Tag).EndsWith("," & Kind & ",1,1"))
             RibbonItem(Main.RibbonMain, "btnProperties").RaiseClick()
+            Assert.True(Main.ctlOutline.Visible)
             Descendants(Main.ctlOutline).OfType(Of TextBox)().First(Function(t) Not t.ReadOnly).Text = "Renamed " & Kind
         Next
         Dim b As clsBoard = Child().GetobjRevisions().objECAD.Boards(0)
