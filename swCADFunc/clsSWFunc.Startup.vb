@@ -67,7 +67,7 @@ Partial Public Class clsSWFunc
 
     ''' <summary>
     ''' The lazy path uses the parameterless constructor, which may start the application and blocks
-    ''' until it connects.
+    ''' until it connects, or until no application runs to connect to.
     ''' </summary>
     Public Shared Function Instance() As clsSWFunc
 
@@ -319,13 +319,13 @@ Partial Public Class clsSWFunc
 
         End If
 
-        ' This polls once a second until an application instance answers GetObject. There is no
-        ' upper bound on the wait, and with On Error Resume Next a failing GetObject simply leaves
-        ' objSWApp Nothing for the next pass.
-        While objSWApp Is Nothing
+        ' This polls once a second until an application instance answers GetObject, and stops
+        ' when no application runs (none was found to start, or it failed to start). With On
+        ' Error Resume Next a failing GetObject simply leaves objSWApp Nothing for the next pass.
+        Do
             objSWApp = DirectCast(GetObject(Nothing, clsOptions.OEMProgId), SldWorks)
             Thread.Sleep(1000)
-        End While
+        Loop While objSWApp Is Nothing AndAlso IsSolidWorksRunning()
 
         If (objSWApp Is Nothing) Then
             ConnectToCAD = False

@@ -210,6 +210,21 @@ Public Class BuildTests
         Assert.Equal(Bench.Thickness, Math.Round((Box(5) - Box(2)) * 1000, 6))
     End Sub
 
+    ''' <summary>The CAD functions made without a host given, as the lazy instance is.</summary>
+    Private Class Unconnected
+        Inherits swCADFunc.clsSWFunc
+    End Class
+
+    ''' <summary>
+    ''' With no host running and none found to start, connecting gives up instead of waiting for one.
+    ''' </summary>
+    <Fact>
+    Public Sub ConnectingGivesUpWhenNoHostRunsOrCanBeStarted()
+        Dim Making As Threading.Tasks.Task(Of Unconnected) = Threading.Tasks.Task.Run(Function() New Unconnected)
+        Assert.True(Making.Wait(TimeSpan.FromSeconds(30)))
+        Making.Result.DetachEventHandlers()
+    End Sub
+
     ''' <summary>The properties window on a single keep-out of each kind the tree lists.</summary>
     <Fact>
     Public Sub PropertiesShowTheSelectedKeepoutOfItsKind()
