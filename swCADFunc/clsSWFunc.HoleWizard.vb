@@ -383,9 +383,11 @@ skip:
                 objFirstFeature = objFirstFeature.GetNextFeature()
             Loop
         Catch
+            RaiseEvent SendFeedback(langStr(610, nameTemp), MessageType.ERRR)
         End Try
-        ' Any exception stops the feature walk. The symbols collected up to then are still
-        ' returned, and the result is Nothing when none was added.
+        ' Any exception stops the feature walk and reports the feature being read as failed. The
+        ' symbols collected up to then are still returned, and the result is Nothing when none was
+        ' added.
         Return objSymbols
 
     End Function
