@@ -488,23 +488,23 @@ Partial Public Class clsSWFunc
 
                     If ((parameters(0) = -normal(0) And parameters(1) = -normal(1) And parameters(2) = -normal(2)) Or _
                         (parameters(0) = normal(0) And parameters(1) = normal(1) And parameters(2) = normal(2))) Then
-                        ' The first matching face sets zMin, and every later matching face
-                        ' overwrites zMax. zMax is therefore the last face in GetFaces order, not
-                        ' the largest value.
+                        ' The first matching face sets both bounds, and every later matching face
+                        ' widens them, so zMin and zMax are the lowest and highest faces.
                         If firstFace = False Then
                             zMin = parameters(index)
+                            zMax = parameters(index)
                             firstFace = True
                         Else
-                            zMax = parameters(index)
+                            zMin = Math.Min(zMin, CDbl(parameters(index)))
+                            zMax = Math.Max(zMax, CDbl(parameters(index)))
                         End If
                     End If
                 Next
             End If
         End If
 
-        ' With only one matching face, zMax stays 0, and the swap still yields zMin <= zMax. For
-        ' example, a single face at 1.6 gives zMin 0 and zMax 1.6. A body of Nothing gives 0 and
-        ' 0.
+        ' A single matching face gives zMin and zMax both at its value. For example, a single
+        ' face at 1.6 gives zMin 1.6 and zMax 1.6. A body of Nothing gives 0 and 0.
         If zMin > zMax Then
             tmp = zMin
             zMin = zMax

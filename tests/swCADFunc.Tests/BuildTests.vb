@@ -229,6 +229,23 @@ Public Class BuildTests
         End Using
     End Sub
 
+    ''' <summary>The Z range of a layer body, which the copper coverage looks up its faces by.</summary>
+    <Fact>
+    Public Sub FaceZsOfABodyAreItsLowestAndHighestFaces()
+        ' A body of three faces along Z, at 0, 1.6 and 0.5 mm in that order, as a board with a pocket cut from underneath.
+        Dim swModeler As Modeler = CType(Bench.App.GetModeler(), Modeler)
+        Dim Disc As Func(Of Double, Body2) = Function(z) CType(CType(swModeler.CreatePlanarSurface2(New Double() {0, 0, z}, New Double() {0, 0, 1}, New Double() {1, 0, 0}), Surface).CreateTrimmedSheet4(
+            New Object() {swModeler.CreateArc(New Double() {0, 0, z}, New Double() {0, 0, 1}, 0.01, New Double() {0.01, 0, z}, New Double() {0.01, 0, z})}, True), Body2)
+        Dim objBody As Body2 = Disc(0)
+        For Each z As Double In {0.0016, 0.0005}
+            objBody = CType(CType(objBody.Operations2(SolidWorks.Interop.swconst.swBodyOperationType_e.swBodyOperationUnion, Disc(z), 0), Object())(0), Body2)
+        Next
+
+        Dim Zs() As Object = {objBody, 0.0, 0.0, CByte(cwOPTDEF.clsOptions.enmOrientation.Top)}
+        GetType(swCADFunc.clsSWFunc).GetMethod("GetFaceZs", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Bench.CAD, Zs)
+        Assert.Equal({0, 1.6}, {Math.Round(CDbl(Zs(1)) * 1000, 6), Math.Round(CDbl(Zs(2)) * 1000, 6)})
+    End Sub
+
     Private Shared Function Shown(ByVal Parent As Windows.Forms.Control) As String()
         Return Parent.Controls.Cast(Of Windows.Forms.Control)().Where(Function(c) c.Visible).SelectMany(Function(c) If(TypeOf c Is Windows.Forms.TextBox, {c.Text}, Shown(c))).ToArray()
     End Function
