@@ -19,8 +19,8 @@ Partial Public Class clsSWFunc
 
     ''' <summary>
     ''' Projects a curve onto the view plane given by Orientation, classifies it as line, arc or
-    ''' hole, and returns coordinates in millimetres. If any API call throws, the segment is
-    ''' returned as filled so far, still in metres and possibly with no type set.
+    ''' hole, and returns coordinates in millimetres. If any API call throws, the error is passed
+    ''' on to the caller.
     ''' </summary>
     Private Function LineSegmentFromSwCurve(ByVal swCurve As SolidWorks.Interop.sldworks.Curve, ByVal Orientation As Byte) As clsLineSegment
         Dim StartParam As Double
@@ -196,7 +196,7 @@ Partial Public Class clsSWFunc
             newSegment.Y2 *= 1000
             Return newSegment
         Catch ex As Exception
-            Return newSegment
+            Throw
         End Try
 
     End Function
