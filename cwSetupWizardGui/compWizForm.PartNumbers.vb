@@ -271,13 +271,16 @@ Partial Public Class compWizForm
                                 'subsequent indices represent partial matches.
 
                                 firstWildCardIndex = fileName.IndexOf(square, firstWildCardIndex)
+                                If firstWildCardIndex = -1 Then Exit For
                             Next
                         End If
                     Else
                         'traverse to the end of the file name
                         firstWildCardIndex = System.IO.Path.GetFileNameWithoutExtension(fileName).Length
                     End If
-                    If previousDelimiter = fnameDelimiter2 Then
+                    If firstWildCardIndex < lastEndIndex Then
+                        ' Trailing text of the pattern that the name lacks: the field keeps its value.
+                    ElseIf previousDelimiter = fnameDelimiter2 Then
                         packageName = System.IO.Path.GetFileNameWithoutExtension(fileName).Substring(lastEndIndex, CType(firstWildCardIndex - lastEndIndex, Integer))
                     ElseIf previousDelimiter = fnameDelimiter1 Then
                         partNumber = System.IO.Path.GetFileNameWithoutExtension(fileName).Substring(lastEndIndex, CType(firstWildCardIndex - lastEndIndex, Integer))

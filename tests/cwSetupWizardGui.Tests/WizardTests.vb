@@ -91,6 +91,20 @@ Public Class WizardTests
     End Sub
 
     <Fact>
+    Public Sub APatternEndingInTextThatANameLacksLeavesThatPartOutAndAddsTheRest()
+        Dim files As String() = {Part("R0805_RES-100_3D.sldprt"), Part("C0603_CAP-22.sldprt")}
+        Dim settings As New compWizForm.CompWizardSettings(files, Nothing, "[Package Name]_[Part Number]_3D", "", "", True, False, True, False)
+
+        Using frm As New compWizForm(settings)
+            frm.Show()
+            GetType(System.Windows.Forms.Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {EventArgs.Empty})
+            Assert.Equal(2, Field(Of Hashtable)(frm, "mComponentsProcessed").Count)
+            Dim found As Boolean
+            Assert.Equal({"R0805/RES-100"}, NewLibrary().GetAllComponents(found).Select(Function(c) c.Name & "/" & c.PartNumber).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AddAllQueuesEveryPartOfTheFolderAndThoseOfItsZip()
         For Each name As String In {"A1.sldprt", "A2.sldprt", "A3.sldprt", "A4.sldprt"}
             Part(name)
