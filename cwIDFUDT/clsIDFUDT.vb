@@ -656,18 +656,6 @@ Public Class clsIDFUDT
                                                         objKeepoutExtrusion.zMaxOffset = StrToDbl(ArrStrings(1)) * Scale
                                                     End If
 
-                                                    ' These values are stored so that later loops of
-                                                    ' this section, which create new extrusions, get the
-                                                    ' same z setup. Only this branch updates them; for
-                                                    ' the other keepout sections, new loops take
-                                                    ' whatever was stored last.
-                                                    KozMinDef = objKeepoutExtrusion.zMinDef
-                                                    KoZMaxDef = objKeepoutExtrusion.zMaxDef
-                                                    KozMinLayer = objKeepoutExtrusion.zMinLayer
-                                                    KoZMaxLayer = objKeepoutExtrusion.zMaxLayer
-                                                    KoBoardSide = objKeepoutInst.OnTop
-                                                    KoZOffset = objKeepoutExtrusion.zMaxOffset
-
                                             End Select
                                             objKeepout.Height = Math.Abs(objKeepoutExtrusion.zMaxOffset)
 
@@ -680,6 +668,15 @@ Public Class clsIDFUDT
                                             XInitial = StrToDbl(ArrStrings(1)) * Scale
                                             YInitial = StrToDbl(ArrStrings(2)) * Scale
                                             OutlineSweepAngle = 0.0#
+                                            ' These values are stored so that later loops of this
+                                            ' section, which create new extrusions, get the same z
+                                            ' setup and side.
+                                            KozMinDef = objKeepoutExtrusion.zMinDef
+                                            KoZMaxDef = objKeepoutExtrusion.zMaxDef
+                                            KozMinLayer = objKeepoutExtrusion.zMinLayer
+                                            KoZMaxLayer = objKeepoutExtrusion.zMaxLayer
+                                            KoBoardSide = objKeepoutInst.OnTop
+                                            KoZOffset = objKeepoutExtrusion.zMaxOffset
 
                                         Case Is > 2
 

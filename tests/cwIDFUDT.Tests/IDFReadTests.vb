@@ -92,6 +92,20 @@ Public Class IDFReadTests
     End Sub
 
     <Fact>
+    Public Sub ASecondLoopOfATopKeepoutStaysOnTopAtTheKeepoutsHeight()
+        Dim BoardFile As String = Samples.Write("3.0", "MM")
+        File.WriteAllText(BoardFile, File.ReadAllText(BoardFile).Replace(".END_PLACE_KEEPOUT", String.Join(vbLf, "1 60 10 0", "1 70 10 0", "1 70 20 0", "1 60 10 0", ".END_PLACE_KEEPOUT")))
+        Dim errors() As clsImportError = Nothing
+        Dim keepout As clsKeepout = Open(BoardFile, errors).objECAD.Boards(0).CompKeepOuts.Single()
+
+        Assert.True(keepout.Instances.Single().OnTop)
+        Dim second As clsExtrusion = keepout.Shape.Extrusions(1)
+        Assert.Equal(3, second.nLineSegments)
+        Assert.Equal({clsExtrusion.enmZdefinition.cwTop, clsExtrusion.enmZdefinition.cwTop}, {second.zMinDef, second.zMaxDef})
+        Assert.Equal(2.54, second.zMaxOffset, 6)
+    End Sub
+
+    <Fact>
     Public Sub PlacementWithoutPartNumberGivesItsImportError()
         Dim errors() As clsImportError = Nothing
         Dim model As clsECADRevisions = Open(Samples.Write("3.0", "MM", "RES0603"), errors)
