@@ -310,8 +310,8 @@ Partial Public Class frmOptions
             arrExportPrecision(8) = "0.00000000"
 
             arrHoleOwner(0) = langStr(1030) '"None"
-            arrHoleOwner(1) = langStr(1031) '"MCAD"
-            arrHoleOwner(2) = langStr(439)  '"ECAD"
+            arrHoleOwner(1) = langStr(439)  '"ECAD"
+            arrHoleOwner(2) = langStr(1031) '"MCAD"
 
             ' Order must match the hole type cases below: NPTH 1, PTH 2, board 3, component 4,
             ' anything else 0.

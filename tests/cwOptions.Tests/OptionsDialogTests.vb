@@ -102,6 +102,18 @@ Public Class OptionsDialogTests
     End Sub
 
     <Fact>
+    Public Sub DefaultHoleOwnerShowsAndStoresTheOwnerItNames()
+        clsOptions.Instance.DefaultHoleOwner = CwLmHoleOwner.eHole_HOLE_OWNER_ECAD
+        Using dlg As frmOptions = Open()
+            Dim owner As ComboBox = DirectCast(Ctl(dlg, "cboHoleOwner"), ComboBox)
+            Assert.Equal("ECAD", owner.Text)
+            owner.SelectedItem = "MCAD"
+            DirectCast(Ctl(dlg, "btnOK"), Button).PerformClick()
+        End Using
+        Assert.Equal(CInt(CwLmHoleOwner.eHole_HOLE_OWNER_MCAD), Loaded(clsOptions.UserOptionsFile).DefaultHoleOwner)
+    End Sub
+
+    <Fact>
     Public Sub ColourPickedForAnEntityTypeIsStored()
         Using dlg As frmOptions = Open()
             DirectCast(Member(dlg, "btnFeatures"), DevComponents.DotNetBar.BaseItem).RaiseClick()
