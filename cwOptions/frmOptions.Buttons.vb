@@ -459,7 +459,7 @@ Partial Public Class frmOptions
 
             ' Sections are written straight into the shared instances in this order. If a later
             ' one throws, for example a non-numeric warning field, the earlier ones stay applied
-            ' while the method returns False and the dialog stays open.
+            ' while the error is shown, the method returns False and the dialog stays open.
             SaveGeneralData()
             SaveIDFImportData()
             SaveIDFExportData()
@@ -479,7 +479,8 @@ Partial Public Class frmOptions
             SaveThermalData()
 
             Return True
-        Catch
+        Catch ex As Exception
+            MessageBox.Show(langStr(375, ex.Message), ShortAppName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End Try
     End Function

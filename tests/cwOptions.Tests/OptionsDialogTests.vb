@@ -131,6 +131,18 @@ Public Class OptionsDialogTests
     End Sub
 
     <Fact>
+    Public Sub OkWithAnEmptyWarningFieldSaysSoAndKeepsTheDialogOpen()
+        Using dlg As frmOptions = Open()
+            Ctl(dlg, "txtHoleWarning").Text = ""
+            Dim shown As Boolean = False
+            AnswerNextWindow(dlg, "OK", choice:=Sub() shown = True)
+            DirectCast(Ctl(dlg, "btnOK"), Button).PerformClick()
+            Assert.True(shown)
+            Assert.True(dlg.Visible)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub WarningFieldsRefuseLettersAndTakeDigits()
         Using dlg As frmOptions = Open()
             For Each name As String In {"txtComponentWarning", "txtHoleWarning"}
