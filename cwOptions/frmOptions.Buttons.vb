@@ -572,6 +572,7 @@ Partial Public Class frmOptions
             If browseFile.ShowDialog() = DialogResult.OK Then
                 Dim prevAdmin As Boolean = False
                 If Not CheckComponentLibraryLocations(browseFile.FileName, showDialog) Then
+                    MessageBox.Show(langStr(2102), AppName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Return
                 End If
                 If showDialog Then
@@ -625,8 +626,9 @@ Partial Public Class frmOptions
                 LoadThermalData(True) 'reading default
             End If
         Catch ex As Exception
-            ' Any failure ends the load silently, leaving whatever the steps before the failure
-            ' had already applied.
+            ' Any failure ends the load with its error, leaving whatever the steps before the
+            ' failure had already applied.
+            MessageBox.Show(langStr(395, ex.Message), AppName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return
         End Try
     End Sub

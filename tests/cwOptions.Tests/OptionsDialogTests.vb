@@ -172,6 +172,43 @@ Public Class OptionsDialogTests
         IO.File.Delete(file)
     End Sub
 
+    ''' <summary>
+    ''' A settings file of the current options and folders as an older version wrote it (a
+    ''' feature type spelt "gt"), in a folder of its own.
+    ''' </summary>
+    Private Shared Function OlderSettingsFile(ByVal name As String, ByVal holeWarning As Integer) As String
+        Dim hybrid As New clsOptions
+        clsOptions.Instance.CopySrcObjectToDest(clsOptions.Instance, hybrid)
+        clsLocalOptions.Instance.CopyLocalToHybridOptions(hybrid)
+        hybrid.HoleWarning = holeWarning
+        hybrid.Features.Add(New clsFeature With {.ComponentType = "gtPad"})
+        Dim file As String = Path.Combine(Path.GetTempPath(), "cwoptions-" & Guid.NewGuid().ToString("N"), name)
+        Directory.CreateDirectory(Path.GetDirectoryName(file))
+        Assert.True(hybrid.SaveHybridObject(hybrid, file))
+        Return file
+    End Function
+
+    <Fact>
+    Public Sub ASettingsFileThatCannotBeLoadedIsReported()
+        Dim notSettings As String = Path.Combine(Path.GetTempPath(), "cwoptions-" & Guid.NewGuid().ToString("N") & ".xml")
+        IO.File.WriteAllText(notSettings, "<notes/>")
+        ' The older file is copied to the temp folder before it is converted; a folder holds its name there.
+        Dim name As String = "cwoptions-" & Guid.NewGuid().ToString("N") & ".xml"
+        Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), name))
+        Dim older As String = OlderSettingsFile(name, 31)
+        For Each file As String In {notSettings, older}
+            Using dlg As frmOptions = Open()
+                Dim shown As Boolean = False
+                AnswerNextWindow(dlg, "Open", file, Sub() AnswerNextWindow(dlg, "OK", choice:=Sub() shown = True))
+                DirectCast(Member(dlg, "btnLoadSettings"), DevComponents.DotNetBar.BaseItem).RaiseClick()
+                Assert.True(shown, file)
+            End Using
+        Next
+        IO.File.Delete(notSettings)
+        Directory.Delete(Path.Combine(Path.GetTempPath(), name))
+        Directory.Delete(Path.GetDirectoryName(older), True)
+    End Sub
+
     <Fact>
     Public Sub ResetRestoresTheDefaults()
         clsOptions.Instance.HoleWarning = 77
