@@ -595,7 +595,7 @@ Partial Public Class frmOptions
                     ' "D:\Share\ecadoptAdmin.xml" becomes the temp path plus "ecadoptAdmin.xml".
                     ' An earlier copy there is overwritten, and the browsed file itself is never
                     ' modified.
-                    TempFolder = TempFolder + browseFile.FileName.Substring(browseFile.FileName.LastIndexOf("\") + 1)
+                    TempFolder = TempFolder + browseFile.FileName.Substring(browseFile.FileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
                     System.IO.File.Copy(browseFile.FileName, TempFolder, True) 'copying selected admin file to temp location
                     'calling previous admin loading
                     If Not CheckAndConvertOlderVersionFile(TempFolder) Then

@@ -174,16 +174,16 @@ Public Class OptionsDialogTests
 
     ''' <summary>
     ''' A settings file of the current options and folders as an older version wrote it (a
-    ''' feature type spelt "gt"), in a folder of its own.
+    ''' feature type spelt "gt"), in the folder given.
     ''' </summary>
-    Private Shared Function OlderSettingsFile(ByVal name As String, ByVal holeWarning As Integer) As String
+    Private Shared Function OlderSettingsFile(ByVal folder As String, ByVal holeWarning As Integer) As String
         Dim hybrid As New clsOptions
         clsOptions.Instance.CopySrcObjectToDest(clsOptions.Instance, hybrid)
         clsLocalOptions.Instance.CopyLocalToHybridOptions(hybrid)
         hybrid.HoleWarning = holeWarning
         hybrid.Features.Add(New clsFeature With {.ComponentType = "gtPad"})
-        Dim file As String = Path.Combine(Path.GetTempPath(), "cwoptions-" & Guid.NewGuid().ToString("N"), name)
-        Directory.CreateDirectory(Path.GetDirectoryName(file))
+        Dim file As String = Path.Combine(folder, "cwoptions-" & Guid.NewGuid().ToString("N") & ".xml")
+        Directory.CreateDirectory(folder)
         Assert.True(hybrid.SaveHybridObject(hybrid, file))
         Return file
     End Function
@@ -192,10 +192,8 @@ Public Class OptionsDialogTests
     Public Sub ASettingsFileThatCannotBeLoadedIsReported()
         Dim notSettings As String = Path.Combine(Path.GetTempPath(), "cwoptions-" & Guid.NewGuid().ToString("N") & ".xml")
         IO.File.WriteAllText(notSettings, "<notes/>")
-        ' The older file is copied to the temp folder before it is converted; a folder holds its name there.
-        Dim name As String = "cwoptions-" & Guid.NewGuid().ToString("N") & ".xml"
-        Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), name))
-        Dim older As String = OlderSettingsFile(name, 31)
+        ' An older file is copied to the temp folder before it is converted, which fails for one already there.
+        Dim older As String = OlderSettingsFile(Path.GetTempPath(), 31)
         For Each file As String In {notSettings, older}
             Using dlg As frmOptions = Open()
                 Dim shown As Boolean = False
@@ -205,8 +203,19 @@ Public Class OptionsDialogTests
             End Using
         Next
         IO.File.Delete(notSettings)
-        Directory.Delete(Path.Combine(Path.GetTempPath(), name))
+        IO.File.Delete(older)
+    End Sub
+
+    <Fact>
+    Public Sub ASettingsFileOfAnOlderVersionLoads()
+        Dim older As String = OlderSettingsFile(Path.Combine(Path.GetTempPath(), "cwoptions-" & Guid.NewGuid().ToString("N")), 33)
+        Using dlg As frmOptions = Open()
+            AnswerNextWindow(dlg, "Open", older)
+            DirectCast(Member(dlg, "btnLoadSettings"), DevComponents.DotNetBar.BaseItem).RaiseClick()
+            Assert.Equal("33", Ctl(dlg, "txtHoleWarning").Text)
+        End Using
         Directory.Delete(Path.GetDirectoryName(older), True)
+        IO.File.Delete(Path.Combine(Path.GetTempPath(), Path.GetFileName(older)))
     End Sub
 
     <Fact>
