@@ -459,7 +459,7 @@ Partial Public Class frmOptions
 
             ' Sections are written straight into the shared instances in this order. If a later
             ' one throws, for example a non-numeric warning field, the earlier ones stay applied
-            ' while the method returns False and the dialog stays open.
+            ' while the error is shown, the method returns False and the dialog stays open.
             SaveGeneralData()
             SaveIDFImportData()
             SaveIDFExportData()
@@ -479,7 +479,8 @@ Partial Public Class frmOptions
             SaveThermalData()
 
             Return True
-        Catch
+        Catch ex As Exception
+            MessageBox.Show(langStr(375, ex.Message), ShortAppName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End Try
     End Function
@@ -571,6 +572,7 @@ Partial Public Class frmOptions
             If browseFile.ShowDialog() = DialogResult.OK Then
                 Dim prevAdmin As Boolean = False
                 If Not CheckComponentLibraryLocations(browseFile.FileName, showDialog) Then
+                    MessageBox.Show(langStr(2102), AppName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Return
                 End If
                 If showDialog Then
@@ -593,7 +595,7 @@ Partial Public Class frmOptions
                     ' "D:\Share\ecadoptAdmin.xml" becomes the temp path plus "ecadoptAdmin.xml".
                     ' An earlier copy there is overwritten, and the browsed file itself is never
                     ' modified.
-                    TempFolder = TempFolder + browseFile.FileName.Substring(browseFile.FileName.LastIndexOf("\") + 1)
+                    TempFolder = TempFolder + browseFile.FileName.Substring(browseFile.FileName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
                     System.IO.File.Copy(browseFile.FileName, TempFolder, True) 'copying selected admin file to temp location
                     'calling previous admin loading
                     If Not CheckAndConvertOlderVersionFile(TempFolder) Then
@@ -624,8 +626,9 @@ Partial Public Class frmOptions
                 LoadThermalData(True) 'reading default
             End If
         Catch ex As Exception
-            ' Any failure ends the load silently, leaving whatever the steps before the failure
-            ' had already applied.
+            ' Any failure ends the load with its error, leaving whatever the steps before the
+            ' failure had already applied.
+            MessageBox.Show(langStr(395, ex.Message), AppName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return
         End Try
     End Sub

@@ -102,6 +102,18 @@ Public Class OptionsDialogTests
     End Sub
 
     <Fact>
+    Public Sub DefaultHoleOwnerShowsAndStoresTheOwnerItNames()
+        clsOptions.Instance.DefaultHoleOwner = CwLmHoleOwner.eHole_HOLE_OWNER_ECAD
+        Using dlg As frmOptions = Open()
+            Dim owner As ComboBox = DirectCast(Ctl(dlg, "cboHoleOwner"), ComboBox)
+            Assert.Equal("ECAD", owner.Text)
+            owner.SelectedItem = "MCAD"
+            DirectCast(Ctl(dlg, "btnOK"), Button).PerformClick()
+        End Using
+        Assert.Equal(CInt(CwLmHoleOwner.eHole_HOLE_OWNER_MCAD), Loaded(clsOptions.UserOptionsFile).DefaultHoleOwner)
+    End Sub
+
+    <Fact>
     Public Sub ColourPickedForAnEntityTypeIsStored()
         Using dlg As frmOptions = Open()
             DirectCast(Member(dlg, "btnFeatures"), DevComponents.DotNetBar.BaseItem).RaiseClick()
@@ -116,6 +128,18 @@ Public Class OptionsDialogTests
         Dim pad As clsFeature = Loaded(clsOptions.UserOptionsFile).GetFeature(clsBaseComponent.ComponentType.Pad)
         Assert.Equal({10, 20, 30}, {CInt(pad.ModelRed), CInt(pad.ModelGreen), CInt(pad.ModelBlue)})
         Assert.Equal(192, CInt(pad.PreviewRed))
+    End Sub
+
+    <Fact>
+    Public Sub OkWithAnEmptyWarningFieldSaysSoAndKeepsTheDialogOpen()
+        Using dlg As frmOptions = Open()
+            Ctl(dlg, "txtHoleWarning").Text = ""
+            Dim shown As Boolean = False
+            AnswerNextWindow(dlg, "OK", choice:=Sub() shown = True)
+            DirectCast(Ctl(dlg, "btnOK"), Button).PerformClick()
+            Assert.True(shown)
+            Assert.True(dlg.Visible)
+        End Using
     End Sub
 
     <Fact>
@@ -146,6 +170,52 @@ Public Class OptionsDialogTests
             Assert.Equal("31", Ctl(dlg, "txtHoleWarning").Text)
         End Using
         IO.File.Delete(file)
+    End Sub
+
+    ''' <summary>
+    ''' A settings file of the current options and folders as an older version wrote it (a
+    ''' feature type spelt "gt"), in the folder given.
+    ''' </summary>
+    Private Shared Function OlderSettingsFile(ByVal folder As String, ByVal holeWarning As Integer) As String
+        Dim hybrid As New clsOptions
+        clsOptions.Instance.CopySrcObjectToDest(clsOptions.Instance, hybrid)
+        clsLocalOptions.Instance.CopyLocalToHybridOptions(hybrid)
+        hybrid.HoleWarning = holeWarning
+        hybrid.Features.Add(New clsFeature With {.ComponentType = "gtPad"})
+        Dim file As String = Path.Combine(folder, "cwoptions-" & Guid.NewGuid().ToString("N") & ".xml")
+        Directory.CreateDirectory(folder)
+        Assert.True(hybrid.SaveHybridObject(hybrid, file))
+        Return file
+    End Function
+
+    <Fact>
+    Public Sub ASettingsFileThatCannotBeLoadedIsReported()
+        Dim notSettings As String = Path.Combine(Path.GetTempPath(), "cwoptions-" & Guid.NewGuid().ToString("N") & ".xml")
+        IO.File.WriteAllText(notSettings, "<notes/>")
+        ' An older file is copied to the temp folder before it is converted, which fails for one already there.
+        Dim older As String = OlderSettingsFile(Path.GetTempPath(), 31)
+        For Each file As String In {notSettings, older}
+            Using dlg As frmOptions = Open()
+                Dim shown As Boolean = False
+                AnswerNextWindow(dlg, "Open", file, Sub() AnswerNextWindow(dlg, "OK", choice:=Sub() shown = True))
+                DirectCast(Member(dlg, "btnLoadSettings"), DevComponents.DotNetBar.BaseItem).RaiseClick()
+                Assert.True(shown, file)
+            End Using
+        Next
+        IO.File.Delete(notSettings)
+        IO.File.Delete(older)
+    End Sub
+
+    <Fact>
+    Public Sub ASettingsFileOfAnOlderVersionLoads()
+        Dim older As String = OlderSettingsFile(Path.Combine(Path.GetTempPath(), "cwoptions-" & Guid.NewGuid().ToString("N")), 33)
+        Using dlg As frmOptions = Open()
+            AnswerNextWindow(dlg, "Open", older)
+            DirectCast(Member(dlg, "btnLoadSettings"), DevComponents.DotNetBar.BaseItem).RaiseClick()
+            Assert.Equal("33", Ctl(dlg, "txtHoleWarning").Text)
+        End Using
+        Directory.Delete(Path.GetDirectoryName(older), True)
+        IO.File.Delete(Path.Combine(Path.GetTempPath(), Path.GetFileName(older)))
     End Sub
 
     <Fact>
