@@ -988,7 +988,8 @@ namespace cwUDTTree
         }
 
         /// <summary>
-        /// Releases the designer-created components before the base control is disposed.
+        /// Releases the designer-created components and the selection manager's handlers before the
+        /// base control is disposed.
         /// </summary>
         protected override void Dispose(bool disposing)
         {
@@ -996,6 +997,8 @@ namespace cwUDTTree
             {
                 components.Dispose();
             }
+            clsSelectionManager.InstanceSelected -= clsSelectionManager_InstanceSelected;
+            clsSelectionManager.SelectionContextClicked -= clsSelectionManager_SelectionContextClicked;
             base.Dispose(disposing);
         }
     }

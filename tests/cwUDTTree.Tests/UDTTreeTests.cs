@@ -121,6 +121,18 @@ public class UDTTreeTests
     }
 
     [Fact]
+    public void ADisposedTreeNoLongerHandlesTheSelectionManagersEvents()
+    {
+        var tree = ShowDesign(MakeDesign());
+        tree.Dispose();
+        foreach (var name in new[] { "InstanceSelectedEvent", "SelectionContextClickedEvent" })
+        {
+            var handlers = (System.Delegate)typeof(clsSelectionManager).GetField(name, System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.NonPublic).GetValue(null);
+            Assert.DoesNotContain(tree, (handlers?.GetInvocationList() ?? new System.Delegate[0]).Select(h => h.Target));
+        }
+    }
+
+    [Fact]
     public void SortOrdersTheNodesBelowTheFirstLevel()
     {
         using (var tree = ShowDesign(MakeDesign()))
