@@ -497,7 +497,7 @@ Public Class frmEDMDChanges
                             If mainRev.MessageType = "Response" Then
                                 partNumber = extrusion.SingleInstance.EDMDAssemblyID
                             Else
-                                partNumber = "PCB" + extrusion.Name.Substring(13)
+                                partNumber = "PCB" + Mid(extrusion.Name, 14)
                             End If
 
                             newChildNode.Tag = New EDMDChangeTag(mainRev.changes.AbstractChanges(iExtr - 1), extrusion.SingleInstance, mainRev.MessageType = "Response")

@@ -874,6 +874,19 @@ Public Class EdmdJobsTests
         CloseDialogs(Sub() Main.TriggerBtnRefreshConnectionClick())
     End Sub
 
+    ''' <summary>A change with a board cut-out added on the MCAD side, which has no name yet, lists the cut-out under its identifier.</summary>
+    <Fact>
+    Public Sub TheChangeListShowsANewBoardCutoutByItsIdentifier()
+        Dim rev As clsRevision = New clsECADRevisions().AddRevision()
+        Dim cutout As clsExtrusion = rev.objECAD.AddBoard().Shape.AddExtrusion()
+        cutout.Identifier = "CUTOUT_7"
+        cutout.SingleInstance = New clsInstance With {.Changed = clsInstance.InstanceChanged.ADDED}
+        Dim change As New LORRELIO.EDMDMain With {.MessageType = "Change", .changes = New LORRELIO.EDMDChanges With {.AbstractChanges = {New LORRELIO.EDMDAbstractChange()}}}
+        Using f As New frmEDMDChanges({change}, {rev})
+            Assert.Equal({"CUTOUT_7"}, f.tvChanges.Nodes(0).Nodes.Cast(Of DevComponents.AdvTree.Node)().Select(Function(n) n.Text))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub PushRefusesACollaboratorNameTypedOverTheOneFound()
         Dim users As New Dictionary(Of String, String) From {{"mcad", "ticket-m"}, {"ecad", "ticket-e"}}
