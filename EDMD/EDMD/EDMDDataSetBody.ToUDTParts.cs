@@ -444,8 +444,12 @@ public partial class EDMDDataSetBody : EDMDBase {
                     iteminsts = GetLatestInstances(iteminsts);
                     if (iteminsts != null)
                     {
+                        // Each instance starts from a copy of the item's component, so a part
+                        // number or package of its own never renames a component already stored.
+                        clsComponent itemComp = comp;
                         foreach (EDMDItemInstance inst in iteminsts)
                         {
+                            comp = (clsComponent)itemComp.CopyOf();
                             xpos = inst.GetX(mUnits, UnitsEnum.Metric);
                             ypos = inst.GetY(mUnits, UnitsEnum.Metric);
                             angle = inst.GetRotation(AngularUnitsEnum.Degs);
@@ -490,7 +494,7 @@ public partial class EDMDDataSetBody : EDMDBase {
                                 }
                             }
                             // An existing component with the same key absorbs this instance, so
-                            // the newly built comp is dropped for it.
+                            // the copy made for it is dropped.
                             if (compTab.ContainsKey(instkey) == true)
                             {
                                 comp = (clsComponent)compTab[instkey];

@@ -791,8 +791,12 @@ namespace EDMD30
 
             if (itemInstances != null)
             {
+              // Each placement starts from a copy of the item's part, so a part number or package
+              // of its own never renames a part already stored.
+              clsComponent itemPart = part;
               foreach (EDMDItemInstance itemInstance in itemInstances)
               {
+                part = (clsComponent)itemPart.CopyOf();
                 xLoc = itemInstance.GetX(mUnits, UnitsEnum.Metric);
                 yLoc = itemInstance.GetY(mUnits, UnitsEnum.Metric);
                 angle = itemInstance.GetRotation(AngularUnitsEnum.Degs);
@@ -848,7 +852,7 @@ namespace EDMD30
                   } 
                 }   
 
-                // Reusing the stored part means the new part object built above is dropped when
+                // Reusing the stored part means the copy made for this placement is dropped when
                 // the key already exists.
                 if (udtCompsToParts.ContainsKey(partNumberRef))
                 {

@@ -826,9 +826,13 @@ namespace EDMD3X
 
                             itemInstances = GetItemInstancesByItemName(item.id, Items());
                             itemInstances = GetLatestInstances(itemInstances);
+                            // Each placement starts from a copy of the item's part, so a part
+                            // number or package of its own never renames a part already stored.
+                            clsComponent itemPart = outPart;
                             if (itemInstances != null)
                                 foreach (EDMDItemInstance itemInstance in itemInstances)
                                 {
+                                    outPart = (clsComponent)itemPart.CopyOf();
                                     x = itemInstance.GetX(mUnits, UnitsEnum.Metric);
                                     y = itemInstance.GetY(mUnits, UnitsEnum.Metric);
                                     rot = itemInstance.GetRotation(AngularUnitsEnum.Degs);
@@ -881,9 +885,9 @@ namespace EDMD3X
 
                                     // Placements are grouped by the upper-cased "PARTNUM_PKGNAME"
                                     // key, so later placements of the same part and package are
-                                    // added to the component created first. The freshly built
-                                    // outPart is then dropped, along with the height and shape set
-                                    // on it above.
+                                    // added to the component created first. The copy made for
+                                    // this placement is then dropped, along with the height and
+                                    // shape set on it above.
                                     if (foundParts.ContainsKey(itemCompName))
                                         outPart = (clsComponent)foundParts[itemCompName];
                                     else

@@ -564,8 +564,12 @@ namespace LORRELIO
                             {
                                 isMechanical = this.IsMechanicalComponent(ref compItem);
                                 if (isMechanical) { comp.Type = clsBaseComponent.ComponentType.MECHANICAL; }
+                                // Each instance starts from a copy of the item's component, so a
+                                // part number or package of its own never renames a stored one.
+                                clsComponent itemComp = comp;
                                 foreach (EDMDItemInstance instListItem in compItemInstances)
                                 {
+                                    comp = (clsComponent)itemComp.CopyOf();
                                     num1 = instListItem.GetX(this.mUnits, EDMDBase.UnitsEnum.Metric);
                                     num2 = instListItem.GetY(this.mUnits, EDMDBase.UnitsEnum.Metric);
                                     num3 = instListItem.GetRotation(EDMDBase.AngularUnitsEnum.Degs);
@@ -630,7 +634,7 @@ namespace LORRELIO
                                         }
                                     }
                                     // Instances with the same key join the component stored first.
-                                    // The new comp built for this item is then dropped, along with
+                                    // The copy made for this instance is then dropped, along with
                                     // its shape and height.
                                     if (ht.ContainsKey(assembleToName))
                                     {

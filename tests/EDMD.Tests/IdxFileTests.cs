@@ -399,6 +399,58 @@ namespace EDMD.Tests
             Assert.Equal(new[] { "C1", "R1", "U1" }, board.Components.Select(c => c.Instances.Single().RefDes).OrderBy(r => r));
         }
 
+        /// <summary>
+        /// R1 and R2 of one package share their geometry item, R2 with a part number of its own: each dialect's reader gives
+        /// each part number its own component.
+        /// </summary>
+        [Fact]
+        public void AnInstanceWithAPartNumberOfItsOwnGetsItsOwnComponentInEachDialect()
+        {
+            Func<clsBaseComponent.ComponentType, clsBaseComponent.ComponentType, clsECADRevisions> twoResistors = (boardType, partType) =>
+            {
+                clsECADRevisions revs = Board(boardType, partType);
+                revs.objECAD.Boards[0].Components[0].Instances[0].ID = "R0603::1";
+                clsInstance r2 = revs.objECAD.Boards[0].Components[0].AddInstance();
+                r2.ID = "R0603::2";
+                r2.RefDes = "R2";
+                r2.Xpos = 30;
+                r2.Ypos = 20;
+                return revs;
+            };
+            // The 2.x writer gives the instances one item and no part number of their own; the others give each instance its own item.
+            Func<string, string> in2x = xml => xml.Replace("<foundation:Name>R2</foundation:Name>", "<foundation:UserProperty xsi:type=\"property:EDMDUserSimpleProperty\">"
+                + "<property:Key><foundation:SystemScope>ECADSYSTEM</foundation:SystemScope><foundation:ObjectName>PARTNUM</foundation:ObjectName></property:Key>"
+                + "<property:Value>RES-22K</property:Value></foundation:UserProperty><foundation:Name>R2</foundation:Name>");
+            Func<string, string> in3x = xml =>
+            {
+                string itemOfR1 = System.Text.RegularExpressions.Regex.Match(xml.Substring(xml.IndexOf("<property:Value>R1<")), "<pdm:Item>[^<]*</pdm:Item>").Value;
+                int r2 = xml.IndexOf("<property:Value>R2<");
+                string rest = new System.Text.RegularExpressions.Regex("<pdm:Item>[^<]*</pdm:Item>").Replace(xml.Substring(r2), itemOfR1, 1);
+                return xml.Substring(0, r2) + new System.Text.RegularExpressions.Regex(">RES-10K<").Replace(rest, ">RES-22K<", 1);
+            };
+            var files = new[] { "2x", "3x", "new" }.Select(d => Path.Combine(Directory.CreateDirectory(Path.Combine(folder, d)).FullName, "BRD1.idx")).ToArray();
+            Assert.True(EDMDMain.FromUDT("BRD1", twoResistors(clsBaseComponent.ComponentType.Area, clsBaseComponent.ComponentType.Part), -1, EDMDBase.UnitsEnum.Metric,
+                EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM", Namespaces.EDMDSchemaVersion.v20, ".", false).Save(files[0], true, false, Namespaces.EDMDSchemaVersion.v20, ".", true));
+            Assert.True(EDMD3X.EDMDMain.FromUDT("BRD1", twoResistors(clsBaseComponent.ComponentType.Board_Fill, clsBaseComponent.ComponentType.Component), -1, EDMD3X.EDMDBase.UnitsEnum.Metric,
+                EDMD3X.EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM", EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", false).Save(files[1], true, false, EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", true));
+            Assert.True(LORRELIO.EDMDMain.FromUDT("BRD1", twoResistors(clsBaseComponent.ComponentType.enBoard, clsBaseComponent.ComponentType.enComponent), -1, LORRELIO.EDMDBase.UnitsEnum.Metric,
+                LORRELIO.EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM", LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", false).Save(files[2], true, false, LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", true));
+            File.WriteAllText(files[0], in2x(File.ReadAllText(files[0])));
+            File.WriteAllText(files[1], in3x(File.ReadAllText(files[1])));
+            File.WriteAllText(files[2], in3x(File.ReadAllText(files[2])));
+
+            clsImportError[] errors = null;
+            clsECADRevisions current3x = null, currentNew = null;
+            string lastChange = "";
+            foreach (clsECADRevisions revs in new[] { Load2x(files[0]),
+                EDMD3X.EDMDMain.ToUDTAll(files[1], ".", ref errors, EDMD3X.EDMDMain.Load(files[1], ".", ref errors, null), false, ref current3x),
+                LORRELIO.EDMDMain.ToUDTAll(files[2], ".", ref errors, LORRELIO.EDMDMain.Load(files[2], ".", ref errors, null), false, ref currentNew, ref lastChange, true) })
+            {
+                Assert.Equal(new[] { "RES-10K R1", "RES-22K R2" }, LoadedBoard(revs).Components
+                    .Select(c => c.PartNumber + " " + string.Join(",", c.Instances.Select(i => i.RefDes))).OrderBy(t => t));
+            }
+        }
+
         /// <summary>The next revision moves R1 as the compare marks it; its board id names a later version.</summary>
         private static void MoveR1InNextRevision(clsECADRevisions revs)
         {
