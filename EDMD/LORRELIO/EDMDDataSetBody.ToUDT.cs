@@ -1038,10 +1038,8 @@ namespace LORRELIO
 
             foreach (EDMDItem item in Items())
             {
-                // String.Compare returns -1 when Description sorts before "StackupLayer", ignoring
-                // case, so this test is a sort-order comparison and not an equality check. Any
-                // assembly whose description sorts at or after that text gets through.
-                if ("assembly" == item.ItemType && (-1 != String.Compare(item.Description, "StackupLayer", true)))
+                // Only an assembly whose description is "StackupLayer", ignoring case, is a layer.
+                if ("assembly" == item.ItemType && (0 == String.Compare(item.Description, "StackupLayer", true)))
                 {
                     string str_UpperBound, str_LowerBound;
                     str_UpperBound = str_LowerBound = "0";

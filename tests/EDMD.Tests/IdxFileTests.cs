@@ -451,6 +451,24 @@ namespace EDMD.Tests
             }
         }
 
+        /// <summary>A board change's stack-up is read from its StackupLayer assemblies alone, not from other assemblies beside them.</summary>
+        [Fact]
+        public void ABoardChangeTakesItsLayersFromTheStackupLayerAssembliesAlone()
+        {
+            string[] keys = { "LowerBound", "UpperBound", "LayerType" };
+            Func<string, string, string[], LORRELIO.EDMDItem> assembly = (name, description, values) => new LORRELIO.EDMDItem { Name = name, Description = description,
+                ItemType = "assembly", UserProperty = values.Select((v, i) => (LORRELIO.EDMDUserProperty)new LORRELIO.EDMDUserSimpleProperty10(false, false,
+                    new LORRELIO.EDMDName("ECADSYSTEM", keys[i]), v)).ToArray() };
+            var body = new LORRELIO.EDMDDataSetBody();
+            body.Item5 = new[] { assembly("PCB", "Top assembly", new string[0]), assembly("CORE", "StackupLayer", new[] { "0", "1.6", "Dielectric" }) };
+            clsUDTDEF ecad = new clsUDTDEF();
+            AddRectangle(ecad.AddBoard().Shape.AddExtrusion(), Outline);
+
+            body.ReadStackupLayerInformationFromBoardChange(ref ecad);
+
+            Assert.Equal(new[] { "CORE 1.6" }, ecad.Layers.Select(l => l.name + " " + l.height));
+        }
+
         /// <summary>The next revision moves R1 as the compare marks it; its board id names a later version.</summary>
         private static void MoveR1InNextRevision(clsECADRevisions revs)
         {
