@@ -86,6 +86,8 @@ namespace LORRELIO
 			// earlier changes.
 			bool bGeometryChangeDetected = false;
 			bool bCutOutChangeDetected = false;
+			// The change that matched, which the response answers.
+			EDMDChange matchedChange = null;
 			
 			// Process changes if they exist
 			if ( cwOPTDEF.clsOptions.Instance.UseNewIDX3Project == true )
@@ -153,7 +155,10 @@ namespace LORRELIO
 								// Leaves the change loop, and the check below leaves the
 								// transaction loop, so the first matching change wins.
 								if(bGeometryChangeDetected || bCutOutChangeDetected)
+								{
+									matchedChange = chg;
 									break;
+								}
 							}
 						}
 						if(bGeometryChangeDetected || bCutOutChangeDetected)
@@ -165,11 +170,10 @@ namespace LORRELIO
 			// Create a board control item
 			if(bGeometryChangeDetected)
 			{
-				// Item number and sequence are always taken from the first change of the first
-				// transaction, whichever transaction matched.
-				string old_itemNum = mPreviousChanges.AbstractChanges[0].Change[0].NewItem.Number;
+				// Item number and sequence are taken from the matching change.
+				string old_itemNum = matchedChange.NewItem.Number;
 
-				int old_seq = mPreviousChanges.AbstractChanges[0].Change[0].NewItem.Sequence;
+				int old_seq = matchedChange.NewItem.Sequence;
 
 				foreach (clsBoard board1 in objRev.objECAD.Boards)
 				{
@@ -178,9 +182,9 @@ namespace LORRELIO
 							old_itemNum, boardRev, ref changes);
 				}
 
-				// The new transaction id comes from the earlier changes and replaces the copied id
-				// a few lines below.
-				string[] new_transIds = GetTransactionIds(mPreviousChanges);
+				// The new transaction id is the matching change's and replaces the copied id a few
+				// lines below.
+				string[] new_transIds = { GetPropertyValueByName("IDX_TRANSACTION_ID", matchedChange.UserProperty) };
 				
 				// At this point changes cannot be null, because baseLine is false whenever a
 				// Response carries previous changes.
@@ -188,12 +192,12 @@ namespace LORRELIO
 				if(mPreviousChanges!=null)
 				{
 					abc = changes.AddChange("",global::System.Environment.UserName,
-						new EDMDIdentifier(scope,mPreviousChanges.AbstractChanges[0].Change[0].id,1,0,1),null,false);
-					abc.Change[0].id = mPreviousChanges.AbstractChanges[0].Change[0].id;
+						new EDMDIdentifier(scope,matchedChange.id,1,0,1),null,false);
+					abc.Change[0].id = matchedChange.id;
 					abc.Change[0].Actor = global::System.Environment.UserName;
 					abc.Change[0].PredecessorItem = null;
 					abc.Change[0].NewItem = new EDMDIdentifier();
-					abc.Change[0].NewItem.Name = mPreviousChanges.AbstractChanges[0].Change[0].NewItem.Name;
+					abc.Change[0].NewItem.Name = matchedChange.NewItem.Name;
 					abc.Change[0].NewItem.Description = "THIS IS THE NEW VERSION";
 					abc.Change[0].NewItem.SystemScope = "Common";
 
@@ -210,14 +214,14 @@ namespace LORRELIO
 					if(bCutOutChangeDetected)
 					{
 						abc.Change[0].NewItem.Sequence = old_seq+1;
-						recs = GetHistoryRecordsFromChangesById(mPreviousChanges.AbstractChanges[0].Change[0].NewItem.Number);
+						recs = GetHistoryRecordsFromChangesById(matchedChange.NewItem.Number);
 					}
 					else
 					{
 						abc.Change[0].NewItem.Sequence = old_seq;
 						// History is looked up by item name here and by item number in the cutout
 						// path.
-						recs = GetHistoryRecordsFromChangesById(mPreviousChanges.AbstractChanges[0].Change[0].NewItem.Name);
+						recs = GetHistoryRecordsFromChangesById(matchedChange.NewItem.Name);
 					}
 					abc.Change[0].SetProperties(new_transIds[0],"ECADSYSTEM","SolidWorks","",
 						"",EDMDChange.EDMDTransactionTypeEnum.IDX_OBJECT_BOARD,EDMDChange.EDMDTransactionStateEnum.Accept,

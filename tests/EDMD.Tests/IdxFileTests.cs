@@ -469,6 +469,38 @@ namespace EDMD.Tests
             Assert.Equal(new[] { "CORE 1.6" }, ecad.Layers.Select(l => l.name + " " + l.height));
         }
 
+        /// <summary>A response to a message whose board outline change comes after a part's change answers the outline change.</summary>
+        [Fact]
+        public void AResponseToABoardOutlineChangeAnswersThatChange()
+        {
+            Func<string, string, string, int, LORRELIO.EDMDTransaction> transaction = (id, subType2, number, sequence) =>
+            {
+                var trans = new LORRELIO.EDMDTransaction(id, "", "", "ECAD", null);
+                LORRELIO.EDMDChange change = trans.Change[0];
+                change.id = id;
+                change.NewItem = new LORRELIO.EDMDIdentifier("ECADSYSTEM", number, 1, 0, sequence) { Name = number };
+                change.UserProperty = new[] { new[] { "IDX_TRANSACTION_ID", id }, new[] { "IDX_TRANSACTION_TYPE", "IDX_TRANSACTION_TYPE_CHANGE" },
+                    new[] { "IDX_TRANSACTION_SUBTYPE1", "IDX_TRANSACTION_TYPE_MODIFY" }, new[] { "IDX_TRANSACTION_SUBTYPE2", subType2 } }
+                    .Select(p => (LORRELIO.EDMDUserProperty)new LORRELIO.EDMDUserSimpleProperty10(false, false, new LORRELIO.EDMDName("ECADSYSTEM", p[0]), p[1])).ToArray();
+                return trans;
+            };
+            clsECADRevisions revs = Board(clsBaseComponent.ComponentType.enBoard, clsBaseComponent.ComponentType.enComponent);
+            clsLayer top = revs.objECAD.AddLayer();
+            top.type = clsLayer.layerType.CONDUCTIVE;
+            top.lowerBound = 1.6;
+            top.upperBound = 1.635;
+            MoveR1InNextRevision(revs);
+            revs.Revisions[1].Owner = clsRevision.RevisionOwner.ECAD;
+            revs.Revisions[1].EDMDChangeObject = new LORRELIO.EDMDChanges { AbstractChanges = new[] {
+                transaction("T1", "IDX_OBJECT_COMPONENT", "R1_ITEM", 1), transaction("T2", "IDX_OBJECT_BOARD_OUTLINE", "BRD_ITEM", 3) } };
+
+            LORRELIO.EDMDMain response = LORRELIO.EDMDMain.FromUDT("BRD1", revs, 1, LORRELIO.EDMDBase.UnitsEnum.Metric, LORRELIO.EDMDBase.AngularUnitsEnum.Degs,
+                "MCADSYSTEM", LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", false, "Response");
+
+            LORRELIO.EDMDChange answer = response.changes.AbstractChanges.Single().Change[0];
+            Assert.Equal(new object[] { "T2", "BRD_ITEM", "BRD_ITEM", 3 }, new object[] { answer.id, answer.NewItem.Number, answer.NewItem.Name, answer.NewItem.Sequence });
+        }
+
         /// <summary>The next revision moves R1 as the compare marks it; its board id names a later version.</summary>
         private static void MoveR1InNextRevision(clsECADRevisions revs)
         {
