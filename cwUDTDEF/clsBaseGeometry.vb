@@ -178,6 +178,8 @@ Public Class clsBaseGeometry
     ''' <summary>A copy that shares no state with this shape.</summary>
     Public Function CopyOf() As clsBaseGeometry
         Dim objCopy As clsBaseGeometry = CType(MemberwiseClone(), clsBaseGeometry)
+        ' A shape whose extrusions the readers cleared to Nothing is copied as it is.
+        If Extrusions Is Nothing Then Return objCopy
         objCopy.Extrusions = CType(Extrusions.Clone(), clsExtrusion())
         For i As Integer = 0 To objCopy.Extrusions.Length - 1
             If objCopy.Extrusions(i) IsNot Nothing Then

@@ -63,6 +63,14 @@ Public Class EntityTests
     End Sub
 
     <Fact>
+    Public Sub ACopyOfAComponentWhoseShapeHasNoExtrusionsHasNoneEither()
+        Dim objSource As clsComponent = NewComponentWithInstances()
+        objSource.Shape.Extrusions = Nothing
+
+        Assert.Null(objSource.CopyOf().Shape.Extrusions)
+    End Sub
+
+    <Fact>
     Public Sub ArcGivesItsCentreLengthAndTurnsTheOtherWayWhenReflected()
         Dim objExtrusion As New clsExtrusion
         Dim objArc As clsLineSegment = objExtrusion.AddLineSegment()
