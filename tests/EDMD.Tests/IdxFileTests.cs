@@ -399,6 +399,108 @@ namespace EDMD.Tests
             Assert.Equal(new[] { "C1", "R1", "U1" }, board.Components.Select(c => c.Instances.Single().RefDes).OrderBy(r => r));
         }
 
+        /// <summary>
+        /// R1 and R2 of one package share their geometry item, R2 with a part number of its own: each dialect's reader gives
+        /// each part number its own component.
+        /// </summary>
+        [Fact]
+        public void AnInstanceWithAPartNumberOfItsOwnGetsItsOwnComponentInEachDialect()
+        {
+            Func<clsBaseComponent.ComponentType, clsBaseComponent.ComponentType, clsECADRevisions> twoResistors = (boardType, partType) =>
+            {
+                clsECADRevisions revs = Board(boardType, partType);
+                revs.objECAD.Boards[0].Components[0].Instances[0].ID = "R0603::1";
+                clsInstance r2 = revs.objECAD.Boards[0].Components[0].AddInstance();
+                r2.ID = "R0603::2";
+                r2.RefDes = "R2";
+                r2.Xpos = 30;
+                r2.Ypos = 20;
+                return revs;
+            };
+            // The 2.x writer gives the instances one item and no part number of their own; the others give each instance its own item.
+            Func<string, string> in2x = xml => xml.Replace("<foundation:Name>R2</foundation:Name>", "<foundation:UserProperty xsi:type=\"property:EDMDUserSimpleProperty\">"
+                + "<property:Key><foundation:SystemScope>ECADSYSTEM</foundation:SystemScope><foundation:ObjectName>PARTNUM</foundation:ObjectName></property:Key>"
+                + "<property:Value>RES-22K</property:Value></foundation:UserProperty><foundation:Name>R2</foundation:Name>");
+            Func<string, string> in3x = xml =>
+            {
+                string itemOfR1 = System.Text.RegularExpressions.Regex.Match(xml.Substring(xml.IndexOf("<property:Value>R1<")), "<pdm:Item>[^<]*</pdm:Item>").Value;
+                int r2 = xml.IndexOf("<property:Value>R2<");
+                string rest = new System.Text.RegularExpressions.Regex("<pdm:Item>[^<]*</pdm:Item>").Replace(xml.Substring(r2), itemOfR1, 1);
+                return xml.Substring(0, r2) + new System.Text.RegularExpressions.Regex(">RES-10K<").Replace(rest, ">RES-22K<", 1);
+            };
+            var files = new[] { "2x", "3x", "new" }.Select(d => Path.Combine(Directory.CreateDirectory(Path.Combine(folder, d)).FullName, "BRD1.idx")).ToArray();
+            Assert.True(EDMDMain.FromUDT("BRD1", twoResistors(clsBaseComponent.ComponentType.Area, clsBaseComponent.ComponentType.Part), -1, EDMDBase.UnitsEnum.Metric,
+                EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM", Namespaces.EDMDSchemaVersion.v20, ".", false).Save(files[0], true, false, Namespaces.EDMDSchemaVersion.v20, ".", true));
+            Assert.True(EDMD3X.EDMDMain.FromUDT("BRD1", twoResistors(clsBaseComponent.ComponentType.Board_Fill, clsBaseComponent.ComponentType.Component), -1, EDMD3X.EDMDBase.UnitsEnum.Metric,
+                EDMD3X.EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM", EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", false).Save(files[1], true, false, EDMD3X.Namespaces.EDMDSchemaVersion.v30, ".", true));
+            Assert.True(LORRELIO.EDMDMain.FromUDT("BRD1", twoResistors(clsBaseComponent.ComponentType.enBoard, clsBaseComponent.ComponentType.enComponent), -1, LORRELIO.EDMDBase.UnitsEnum.Metric,
+                LORRELIO.EDMDBase.AngularUnitsEnum.Degs, "ECADSYSTEM", LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", false).Save(files[2], true, false, LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", true));
+            File.WriteAllText(files[0], in2x(File.ReadAllText(files[0])));
+            File.WriteAllText(files[1], in3x(File.ReadAllText(files[1])));
+            File.WriteAllText(files[2], in3x(File.ReadAllText(files[2])));
+
+            clsImportError[] errors = null;
+            clsECADRevisions current3x = null, currentNew = null;
+            string lastChange = "";
+            foreach (clsECADRevisions revs in new[] { Load2x(files[0]),
+                EDMD3X.EDMDMain.ToUDTAll(files[1], ".", ref errors, EDMD3X.EDMDMain.Load(files[1], ".", ref errors, null), false, ref current3x),
+                LORRELIO.EDMDMain.ToUDTAll(files[2], ".", ref errors, LORRELIO.EDMDMain.Load(files[2], ".", ref errors, null), false, ref currentNew, ref lastChange, true) })
+            {
+                Assert.Equal(new[] { "RES-10K R1", "RES-22K R2" }, LoadedBoard(revs).Components
+                    .Select(c => c.PartNumber + " " + string.Join(",", c.Instances.Select(i => i.RefDes))).OrderBy(t => t));
+            }
+        }
+
+        /// <summary>A board change's stack-up is read from its StackupLayer assemblies alone, not from other assemblies beside them.</summary>
+        [Fact]
+        public void ABoardChangeTakesItsLayersFromTheStackupLayerAssembliesAlone()
+        {
+            string[] keys = { "LowerBound", "UpperBound", "LayerType" };
+            Func<string, string, string[], LORRELIO.EDMDItem> assembly = (name, description, values) => new LORRELIO.EDMDItem { Name = name, Description = description,
+                ItemType = "assembly", UserProperty = values.Select((v, i) => (LORRELIO.EDMDUserProperty)new LORRELIO.EDMDUserSimpleProperty10(false, false,
+                    new LORRELIO.EDMDName("ECADSYSTEM", keys[i]), v)).ToArray() };
+            var body = new LORRELIO.EDMDDataSetBody();
+            body.Item5 = new[] { assembly("PCB", "Top assembly", new string[0]), assembly("CORE", "StackupLayer", new[] { "0", "1.6", "Dielectric" }) };
+            clsUDTDEF ecad = new clsUDTDEF();
+            AddRectangle(ecad.AddBoard().Shape.AddExtrusion(), Outline);
+
+            body.ReadStackupLayerInformationFromBoardChange(ref ecad);
+
+            Assert.Equal(new[] { "CORE 1.6" }, ecad.Layers.Select(l => l.name + " " + l.height));
+        }
+
+        /// <summary>A response to a message whose board outline change comes after a part's change answers the outline change.</summary>
+        [Fact]
+        public void AResponseToABoardOutlineChangeAnswersThatChange()
+        {
+            Func<string, string, string, int, LORRELIO.EDMDTransaction> transaction = (id, subType2, number, sequence) =>
+            {
+                var trans = new LORRELIO.EDMDTransaction(id, "", "", "ECAD", null);
+                LORRELIO.EDMDChange change = trans.Change[0];
+                change.id = id;
+                change.NewItem = new LORRELIO.EDMDIdentifier("ECADSYSTEM", number, 1, 0, sequence) { Name = number };
+                change.UserProperty = new[] { new[] { "IDX_TRANSACTION_ID", id }, new[] { "IDX_TRANSACTION_TYPE", "IDX_TRANSACTION_TYPE_CHANGE" },
+                    new[] { "IDX_TRANSACTION_SUBTYPE1", "IDX_TRANSACTION_TYPE_MODIFY" }, new[] { "IDX_TRANSACTION_SUBTYPE2", subType2 } }
+                    .Select(p => (LORRELIO.EDMDUserProperty)new LORRELIO.EDMDUserSimpleProperty10(false, false, new LORRELIO.EDMDName("ECADSYSTEM", p[0]), p[1])).ToArray();
+                return trans;
+            };
+            clsECADRevisions revs = Board(clsBaseComponent.ComponentType.enBoard, clsBaseComponent.ComponentType.enComponent);
+            clsLayer top = revs.objECAD.AddLayer();
+            top.type = clsLayer.layerType.CONDUCTIVE;
+            top.lowerBound = 1.6;
+            top.upperBound = 1.635;
+            MoveR1InNextRevision(revs);
+            revs.Revisions[1].Owner = clsRevision.RevisionOwner.ECAD;
+            revs.Revisions[1].EDMDChangeObject = new LORRELIO.EDMDChanges { AbstractChanges = new[] {
+                transaction("T1", "IDX_OBJECT_COMPONENT", "R1_ITEM", 1), transaction("T2", "IDX_OBJECT_BOARD_OUTLINE", "BRD_ITEM", 3) } };
+
+            LORRELIO.EDMDMain response = LORRELIO.EDMDMain.FromUDT("BRD1", revs, 1, LORRELIO.EDMDBase.UnitsEnum.Metric, LORRELIO.EDMDBase.AngularUnitsEnum.Degs,
+                "MCADSYSTEM", LORRELIO.Namespaces.EDMDSchemaVersion.v30, ".", false, "Response");
+
+            LORRELIO.EDMDChange answer = response.changes.AbstractChanges.Single().Change[0];
+            Assert.Equal(new object[] { "T2", "BRD_ITEM", "BRD_ITEM", 3 }, new object[] { answer.id, answer.NewItem.Number, answer.NewItem.Name, answer.NewItem.Sequence });
+        }
+
         /// <summary>The next revision moves R1 as the compare marks it; its board id names a later version.</summary>
         private static void MoveR1InNextRevision(clsECADRevisions revs)
         {
