@@ -98,6 +98,21 @@ namespace cw3DXWebClient.Tests
                 Assert.IsType<HttpRequestException>(Assert.ThrowsAny<Exception>(call).GetBaseException());
         }
 
+        /// <summary>
+        /// A download that cannot be written, as its folder is gone, gives no file name.
+        /// </summary>
+        [Fact]
+        public void FailedDownloadGivesNoFileName()
+        {
+            var login = new LoginHelper();
+            login.InitializeClient("ticket-m", _server.PassportUrl, _server.SpaceUrl);
+            var docs = new DocumentHelper(login, new RESTClientAPI(login));
+            string created = docs.CreateNewDocumentWithRelatedFiles(WriteIdx("board.idx", "<EDMDDataSet/>"), DocumentAttribute.MAIN);
+            string id = (string)Newtonsoft.Json.Linq.JObject.Parse(created)["data"][0]["id"];
+            Assert.Equal("board.idx", docs.DownloadTaskDeliverable(id, Directory.CreateDirectory(Path.Combine(_folder, "pulled")).FullName));
+            Assert.Equal("", docs.DownloadTaskDeliverable(id, Path.Combine(_folder, "gone")));
+        }
+
         [Fact]
         public void TaskWithUploadedIdzIsDownloadedByAssigneeByteForByte()
         {
