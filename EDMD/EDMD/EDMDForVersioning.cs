@@ -295,7 +295,7 @@ namespace EDMD
             EDMDUserProperty prop = null;
             string strUnitValue = "";
 
-            if (this.Body != null)
+            if (this.Body != null && this.Body.ExternalSources() != null)
             {
                 for (int i = 0; i < this.Body.ExternalSources().Length; i++)
                 {

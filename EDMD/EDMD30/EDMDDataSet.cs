@@ -440,7 +440,7 @@ namespace EDMD30
         {
             EDMDUserProperty Prop = null;
 
-            if (Body != null)
+            if ((Body != null) && (Body.ExternalSources() != null))
             {
 
                 foreach (EDMDExternalSource extSrc in Body.ExternalSources())

@@ -352,7 +352,7 @@ namespace EDMD3X
         clsECADRevisions.IDFUnits GetIDFUnits()
         {
             EDMDUserProperty prop = null;
-            if (this.Body != null)
+            if ((this.Body != null) && (this.Body.ExternalSources() != null))
             {
                 foreach (EDMDExternalSource src in this.Body.ExternalSources())
                 {

@@ -340,7 +340,7 @@ namespace LORRELIO
       private clsECADRevisions.IDFUnits GetIDFUnits()
       {
          EDMDUserProperty oProperty = null;
-         if (this.Body != null)
+         if (this.Body != null && this.Body.ExternalSources() != null)
          {
             foreach (EDMDExternalSource oExtSource in this.Body.ExternalSources())
             {

@@ -577,6 +577,18 @@ namespace EDMD.Tests
             Assert.Equal(new[] { 30.0, 40.0 }, new[] { after.Xpos, after.Ypos });
         }
 
+        /// <summary>A data set whose body names no external source takes millimetres as its IDF units in each dialect.</summary>
+        [Fact]
+        public void ABodyWithoutExternalSourcesHasMillimetreIdfUnits()
+        {
+            foreach (object dataSet in new object[] { new EDMDDataSet { Body = new EDMDDataSetBody() },
+                new EDMD3X.EDMDDataSet { Body = new EDMD3X.EDMDDataSetBody() }, new LORRELIO.EDMDDataSet { Body = new LORRELIO.EDMDDataSetBody() } })
+            {
+                Assert.Equal(clsECADRevisions.IDFUnits.MM, dataSet.GetType().GetMethod("GetIDFUnits",
+                    System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(dataSet, null));
+            }
+        }
+
         [Fact]
         public void AChangeDatedAfterNoonIsTheLatestInItsHistory()
         {
