@@ -447,6 +447,8 @@ namespace LORRELIO
                 foreach (EDMDAssemblyComponent assyCompItem in this.AssemblyComponents())
                 {
                     isMechanical = false;
+                    lower = 0.0;
+                    upper = 0.0;
                     compItem = base.GetItemByShapeId(assyCompItem.id, Items());
                     if (compItem != null)
                     {
