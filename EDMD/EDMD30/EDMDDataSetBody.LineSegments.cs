@@ -672,11 +672,11 @@ namespace EDMD30
                                 if (p.GetCircle() != null)
                                 {
                                     points[points.Length - 1].SetCircle(p.GetCircle());
-                                    points[points.Length - 1].GetCircle().Center = prefix + "POINT" + (CartesianPoint5.Length + 1).ToString();
+                                    points[points.Length - 1].GetCircle().Center = prefix + "POINT" + (CartesianPoint5.Length + points.Length).ToString();
                                     if (CircleCentre5 == null)                                    
-                                        points[points.Length - 1].GetCircle().id = prefix + "CIRCLECENTER1";
+                                        points[points.Length - 1].GetCircle().id = prefix + "CIRCLECENTER" + Array.FindAll(points, q => q.GetCircle() != null).Length.ToString();
                                     else                                    
-                                        points[points.Length - 1].GetCircle().id = prefix + "CIRCLECENTER" + (CircleCentre5.Length + 1).ToString();
+                                        points[points.Length - 1].GetCircle().id = prefix + "CIRCLECENTER" + (CircleCentre5.Length + Array.FindAll(points, q => q.GetCircle() != null).Length).ToString();
                                     points[points.Length - 1].GetCircle().Description = p.GetCircle().Description;
                                     points[points.Length - 1].GetCircle().Diameter = p.GetCircle().Diameter;
                                 }
