@@ -317,6 +317,7 @@ Public Class SwAddin
             '''''''''''''''''''''''''''''''''''''''''
             'Setup Command Group
             Dim iDocOpenGrpID As Integer
+            Dim iDocExportGrpID As Integer
             Dim iImportGrpID As Integer
             Dim iAnnotateGrpID As Integer
             Dim iSettingsGrpID As Integer
@@ -357,7 +358,7 @@ Public Class SwAddin
             ' just above. Changing the strip images means checking these indices.
             iDocOpenGrpID = iCmdGroup.AddCommandItem2(cOpen & "...", -1, langStr(cwLanguage.importedLanguage.OPEN), cOpen, 0, "OpenIDFFile_Item", _
             "Tb0_FuncUpdate", 0, swCommandItemType_e.swMenuItem Or swCommandItemType_e.swToolbarItem)
-            iDocOpenGrpID = iCmdGroup.AddCommandItem2(langStr(cwLanguage.importedLanguage.EXPORT) & "...", -1, langStr(cwLanguage.importedLanguage.EXPORT_DESC), _
+            iDocExportGrpID = iCmdGroup.AddCommandItem2(langStr(cwLanguage.importedLanguage.EXPORT) & "...", -1, langStr(cwLanguage.importedLanguage.EXPORT_DESC), _
                 langStr(cwLanguage.importedLanguage.EXPORT), 1, "ExportIDF_Item", "Tb1_FuncUpdate", 2, _
                     swCommandItemType_e.swMenuItem Or swCommandItemType_e.swToolbarItem)
 
@@ -432,6 +433,7 @@ Public Class SwAddin
                 cmdIDs = New Integer(2) {}
                 txtType = New Integer(2) {}
 
+                cmdIDs(0) = iCmdGroup.CommandID(iDocExportGrpID)
                 txtType(0) = CInt(swCommandTabButtonTextDisplay_e.swCommandTabButton_TextBelow)
                 cmdIDs(1) = iCmdGroup.CommandID(iAnnotateGrpID)
                 txtType(1) = CInt(swCommandTabButtonTextDisplay_e.swCommandTabButton_TextBelow)

@@ -100,6 +100,10 @@ Public Class AddinTests
             Assert.NotNull(GetType(SwAddin).GetMethod(name))
         Next
         Assert.Equal(2, App.GetCommandManager(7).Tabs.Count)
+        ' Each tab shows each of the five commands once.
+        For Each tab As CommandTab In App.GetCommandManager(7).Tabs
+            Assert.Equal(items.Select(Function(i) i.CommandId).OrderBy(Function(c) c), tab.Boxes.SelectMany(Function(b) b.Commands).OrderBy(Function(c) c))
+        Next
     End Sub
 
     <Fact>
