@@ -156,6 +156,9 @@ Partial Public Class clsSWFunc
                     cacheTime = cachedir
                 End If
             Next
+            If cacheTime.Length = 0 Then
+                Exit Sub
+            End If
             arrcache = IO.Directory.GetFiles(cacheTime, "*.*")
             For i As Integer = 0 To arrcache.Count - 1
                 ' File.Delete fails on read-only files, so attributes are reset first. Only

@@ -210,6 +210,17 @@ Public Class BuildTests
         Assert.Equal(Bench.Thickness, Math.Round((Box(5) - Box(2)) * 1000, 6))
     End Sub
 
+    ''' <summary>
+    ''' An upload folder without subfolders: with no document open there is no board to upload, and
+    ''' there is no cache folder to empty.
+    ''' </summary>
+    <Fact>
+    Public Sub AnUploadFolderWithoutSubfoldersIsNoError()
+        GetType(swCADFunc.clsSWFunc).GetField("uploadedfilePath", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Bench.CAD, Bench.Folder)
+        Assert.False(Bench.CAD.UploadModelTo3dExperiecne(Path.Combine(Bench.Folder, "Bench.SLDPRT"), "", True, ""))
+        Bench.CAD.DeleteLatestCacheDir()
+    End Sub
+
     ''' <summary>The CAD functions made without a host given, as the lazy instance is.</summary>
     Private Class Unconnected
         Inherits swCADFunc.clsSWFunc
