@@ -511,10 +511,10 @@ Partial Public Class frmOptions
 
         Select Case clsOptions.Instance.EDMDExportUnits
             Case CWEDMDDisplayUnits.eMil
-                Me.cboEDMDUnits.SelectedIndex = 1
+                Me.cboEDMDUnits.SelectedIndex = 2
 
             Case CWEDMDDisplayUnits.eMm
-                Me.cboEDMDUnits.SelectedIndex = 2
+                Me.cboEDMDUnits.SelectedIndex = 1
 
             Case Else
                 Me.cboEDMDUnits.SelectedIndex = 0

@@ -637,13 +637,13 @@ Partial Public Class frmOptions
 
         clsOptions.Instance.UseEDMD = chkUseEDMD.Checked
 
-        ' Index and stored value differ: index 1 stores 0, index 2 stores 2, and index 0 or no
-        ' selection stores 1.
+        ' Index and stored value differ: index 1 (millimetres) stores 2, index 2 (mils) stores 0,
+        ' and index 0 or no selection stores 1.
         Select Case cboEDMDUnits.SelectedIndex
             Case 1
-                clsOptions.Instance.EDMDExportUnits = 0
-            Case 2
                 clsOptions.Instance.EDMDExportUnits = 2
+            Case 2
+                clsOptions.Instance.EDMDExportUnits = 0
             Case Else
                 clsOptions.Instance.EDMDExportUnits = 1
         End Select

@@ -486,7 +486,8 @@ namespace EDMD
 		}
 
 		/// <summary>
-		/// Maps export codes 0, 1 and 2; any other byte falls back to metric.
+		/// Maps the export units option: 0 (mils) to Mils, 1 (same as the CAD host) and 2 (millimetres)
+		/// to Metric; any other byte falls back to metric.
 		/// </summary>
 		public static EDMDBase.UnitsEnum UnitsEnumFromExportUnits(byte units)
 		{
@@ -497,7 +498,7 @@ namespace EDMD
 				case 1:
 					return EDMDBase.UnitsEnum.Metric;
 				case 2:
-					return EDMDBase.UnitsEnum.Inches;
+					return EDMDBase.UnitsEnum.Metric;
 				default:
 					return EDMDBase.UnitsEnum.Metric;
 			}

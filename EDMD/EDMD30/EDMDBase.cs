@@ -493,7 +493,8 @@ namespace EDMD30
         }
 
         /// <summary>
-        /// Export code 0 is mils, 1 is metric and 2 is inches; every other code is metric.
+        /// Export code 0 is mils, 1 (same as the CAD host) and 2 (millimetres) are metric; every other
+        /// code is metric.
         /// </summary>
         public static EDMDBase.UnitsEnum UnitsEnumFromExportUnits(byte units)
         {
@@ -504,7 +505,7 @@ namespace EDMD30
                 case 1:
                     return EDMDBase.UnitsEnum.Metric;
                 case 2:
-                    return EDMDBase.UnitsEnum.Inches;
+                    return EDMDBase.UnitsEnum.Metric;
             }
             return EDMDBase.UnitsEnum.Metric;
         }

@@ -940,7 +940,8 @@ namespace EDMD3X
             }
         }
         /// <summary>
-        /// 0, 1 and 2 map to Mils, Metric and Inches. Any other byte falls back to Metric.
+        /// 0 (mils) maps to Mils, 1 (same as the CAD host) and 2 (millimetres) to Metric. Any other
+        /// byte falls back to Metric.
         /// </summary>
         public static UnitsEnum UnitsEnumFromExportUnits(byte units)
         {
@@ -951,7 +952,7 @@ namespace EDMD3X
                 case (byte)1:
                     return UnitsEnum.Metric;
                 case (byte)2:
-                    return UnitsEnum.Inches;
+                    return UnitsEnum.Metric;
                 default:
                     return UnitsEnum.Metric;
             }

@@ -535,7 +535,8 @@ namespace LORRELIO
 			return UnitsEnum.Metric;
 		}
 		/// <summary>
-		/// Export byte codes: 0 is mils, 1 is metric and 2 is inches. Any other code gives Metric.
+		/// Export byte codes: 0 is mils, 1 (same as the CAD host) and 2 (millimetres) are metric. Any
+		/// other code gives Metric.
 		/// </summary>
 		static public UnitsEnum UnitsEnumFromExportUnits(byte units)
 		{
@@ -546,7 +547,7 @@ namespace LORRELIO
 				case 1:
 					return UnitsEnum.Metric;
 				case 2:
-					return UnitsEnum.Inches;
+					return UnitsEnum.Metric;
 			}
 			return UnitsEnum.Metric;
 		}

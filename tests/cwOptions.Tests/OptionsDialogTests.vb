@@ -114,6 +114,23 @@ Public Class OptionsDialogTests
     End Sub
 
     <Fact>
+    Public Sub EDMDExportUnitsShowAndStoreTheUnitNamedAndTheWritersTakeIt()
+        clsOptions.Instance.EDMDExportUnits = CWEDMDDisplayUnits.eMil
+        Using dlg As frmOptions = Open()
+            Dim units As ComboBox = DirectCast(Ctl(dlg, "cboEDMDUnits"), ComboBox)
+            Assert.Equal("Mils", units.Text)
+            units.SelectedItem = "Millimetres"
+            DirectCast(Ctl(dlg, "btnOK"), Button).PerformClick()
+        End Using
+        Dim stored As Byte = CByte(Loaded(clsOptions.UserOptionsFile).EDMDExportUnits)
+        Assert.Equal(CInt(CWEDMDDisplayUnits.eMm), CInt(stored))
+        Assert.Equal(EDMD.EDMDBase.UnitsEnum.Mils, EDMD.EDMDBase.UnitsEnumFromExportUnits(CWEDMDDisplayUnits.eMil))
+        Assert.Equal(EDMD.EDMDBase.UnitsEnum.Metric, EDMD.EDMDBase.UnitsEnumFromExportUnits(stored))
+        Assert.Equal(EDMD3X.EDMDBase.UnitsEnum.Metric, EDMD3X.EDMDBase.UnitsEnumFromExportUnits(stored))
+        Assert.Equal(LORRELIO.EDMDBase.UnitsEnum.Metric, LORRELIO.EDMDBase.UnitsEnumFromExportUnits(stored))
+    End Sub
+
+    <Fact>
     Public Sub ColourPickedForAnEntityTypeIsStored()
         Using dlg As frmOptions = Open()
             DirectCast(Member(dlg, "btnFeatures"), DevComponents.DotNetBar.BaseItem).RaiseClick()
