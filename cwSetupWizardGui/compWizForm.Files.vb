@@ -441,6 +441,8 @@ Partial Public Class compWizForm
             End If
 
 
+        Catch ex As UnauthorizedAccessException
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, Me.Text)
         Catch ex As Exception
 
         End Try
