@@ -235,13 +235,12 @@ Partial Public Class clsSWFunc
 
                                 Case clsBaseComponent.ComponentType.RouteKeepIn
                                     If (itemToUpdate = "" Or itemToUpdate = "RI") AndAlso objBoardChangesIn.nRouteKeepIns > 0 Then
-                                        ' A feature matches a changed item when its name contains
-                                        ' the item's name. Matching is by substring, so an item
-                                        ' named "A1" also matches a feature whose name contains
-                                        ' "A10". Only the first match is deleted before the
-                                        ' restart.
+                                        ' A feature matches a changed item when its name, less
+                                        ' the kind's feature name, is the item's name, so an item
+                                        ' named "A1" does not match the feature of "A10". Only the
+                                        ' first match is deleted before the restart.
                                         For k = 0 To objBoardChangesIn.nRouteKeepIns - 1
-                                            If swFeat.Name.Contains(objBoardChangesIn.RouteKeepIns(k).Name) Then
+                                            If IsFeatureOfItem(swFeat.Name, GeomType, objBoardChangesIn.RouteKeepIns(k).Name) Then
                                                 swFeat.Select(False)
                                                 ' Keep area and group features are deleted through
                                                 ' objSWModel. The rebuild and the cleared name list
@@ -263,7 +262,7 @@ Partial Public Class clsSWFunc
                                 Case clsBaseComponent.ComponentType.CompKeepIn
                                     If (itemToUpdate = "" Or itemToUpdate = "CI") AndAlso objBoardChangesIn.nCompKeepIns > 0 Then
                                         For k = 0 To objBoardChangesIn.nCompKeepIns - 1
-                                            If swFeat.Name.Contains(objBoardChangesIn.CompKeepIns(k).Name) Then
+                                            If IsFeatureOfItem(swFeat.Name, GeomType, objBoardChangesIn.CompKeepIns(k).Name) Then
                                                 swFeat.Select(False)
                                                 objSWModel.EditDelete()
                                                 If blnParentSelected And Not swSubFeat Is Nothing Then
@@ -281,7 +280,7 @@ Partial Public Class clsSWFunc
                                 Case clsBaseComponent.ComponentType.RouteKeepOut
                                     If (itemToUpdate = "" Or itemToUpdate = "RK") AndAlso objBoardChangesIn.nRouteKeepOuts > 0 Then
                                         For k = 0 To objBoardChangesIn.nRouteKeepOuts - 1
-                                            If swFeat.Name.Contains(objBoardChangesIn.RouteKeepOuts(k).Name) Then
+                                            If IsFeatureOfItem(swFeat.Name, GeomType, objBoardChangesIn.RouteKeepOuts(k).Name) Then
                                                 swFeat.Select(False)
                                                 objSWModel.EditDelete()
                                                 If blnParentSelected And Not swSubFeat Is Nothing Then
@@ -299,7 +298,7 @@ Partial Public Class clsSWFunc
                                 Case clsBaseComponent.ComponentType.CompKeepOut
                                     If (itemToUpdate = "" Or itemToUpdate = "CK") AndAlso objBoardChangesIn.nCompKeepOuts > 0 Then
                                         For k = 0 To objBoardChangesIn.nCompKeepOuts - 1
-                                            If swFeat.Name.Contains(objBoardChangesIn.CompKeepOuts(k).Name) Then
+                                            If IsFeatureOfItem(swFeat.Name, GeomType, objBoardChangesIn.CompKeepOuts(k).Name) Then
                                                 swFeat.Select(False)
                                                 objSWModel.EditDelete()
                                                 If blnParentSelected And Not swSubFeat Is Nothing Then
@@ -317,7 +316,7 @@ Partial Public Class clsSWFunc
                                 Case clsBaseComponent.ComponentType.ViaKeepOut
                                     If (itemToUpdate = "" Or itemToUpdate = "VK") AndAlso objBoardChangesIn.nViaKeepOuts > 0 Then
                                         For k = 0 To objBoardChangesIn.nViaKeepOuts - 1
-                                            If swFeat.Name.Contains(objBoardChangesIn.ViaKeepOuts(k).Name) Then
+                                            If IsFeatureOfItem(swFeat.Name, GeomType, objBoardChangesIn.ViaKeepOuts(k).Name) Then
                                                 swFeat.Select(False)
                                                 objSWModel.EditDelete()
                                                 If blnParentSelected And Not swSubFeat Is Nothing Then
@@ -335,7 +334,7 @@ Partial Public Class clsSWFunc
                                 Case clsBaseComponent.ComponentType.TraceKeepOut
                                     If (itemToUpdate = "" Or itemToUpdate = "TK") AndAlso objBoardChangesIn.nTraceKeepOuts > 0 Then
                                         For k = 0 To objBoardChangesIn.nTraceKeepOuts - 1
-                                            If swFeat.Name.Contains(objBoardChangesIn.TraceKeepOuts(k).Name) Then
+                                            If IsFeatureOfItem(swFeat.Name, GeomType, objBoardChangesIn.TraceKeepOuts(k).Name) Then
                                                 swFeat.Select(False)
                                                 objSWModel.EditDelete()
                                                 If blnParentSelected And Not swSubFeat Is Nothing Then
@@ -353,7 +352,7 @@ Partial Public Class clsSWFunc
                                 Case clsBaseComponent.ComponentType.TestPointKeepOut
                                     If (itemToUpdate = "" Or itemToUpdate = "PK") AndAlso objBoardChangesIn.nTestPKeepOuts > 0 Then
                                         For k = 0 To objBoardChangesIn.nTestPKeepOuts - 1
-                                            If swFeat.Name.Contains(objBoardChangesIn.TestPKeepOuts(k).Name) Then
+                                            If IsFeatureOfItem(swFeat.Name, GeomType, objBoardChangesIn.TestPKeepOuts(k).Name) Then
                                                 swFeat.Select(False)
                                                 objSWModel.EditDelete()
                                                 If blnParentSelected And Not swSubFeat Is Nothing Then
@@ -371,7 +370,7 @@ Partial Public Class clsSWFunc
                                 Case clsBaseComponent.ComponentType.SilkKeepOut
                                     If (itemToUpdate = "" Or itemToUpdate = "SK") AndAlso objBoardChangesIn.nSilkKeepOuts > 0 Then
                                         For k = 0 To objBoardChangesIn.nSilkKeepOuts - 1
-                                            If swFeat.Name.Contains(objBoardChangesIn.SilkKeepOuts(k).Name) Then
+                                            If IsFeatureOfItem(swFeat.Name, GeomType, objBoardChangesIn.SilkKeepOuts(k).Name) Then
                                                 swFeat.Select(False)
                                                 objSWModel.EditDelete()
                                                 If blnParentSelected And Not swSubFeat Is Nothing Then
@@ -389,7 +388,7 @@ Partial Public Class clsSWFunc
                                 Case clsBaseComponent.ComponentType.HoleKeepOut
                                     If (itemToUpdate = "" Or itemToUpdate = "HK") AndAlso objBoardChangesIn.nHoleKeepOuts > 0 Then
                                         For k = 0 To objBoardChangesIn.nHoleKeepOuts - 1
-                                            If swFeat.Name.Contains(objBoardChangesIn.HoleKeepOuts(k).Name) Then
+                                            If IsFeatureOfItem(swFeat.Name, GeomType, objBoardChangesIn.HoleKeepOuts(k).Name) Then
                                                 swFeat.Select(False)
                                                 objSWModel.EditDelete()
                                                 If blnParentSelected And Not swSubFeat Is Nothing Then
@@ -407,7 +406,7 @@ Partial Public Class clsSWFunc
                                 Case clsBaseComponent.ComponentType.OtherOutline
                                     If (itemToUpdate = "" Or itemToUpdate = "OO") AndAlso objBoardChangesIn.nOtherOutlines > 0 Then
                                         For k = 0 To objBoardChangesIn.nOtherOutlines - 1
-                                            If swFeat.Name.Contains(objBoardChangesIn.OtherOutlines(k).Name) Then
+                                            If IsFeatureOfItem(swFeat.Name, GeomType, objBoardChangesIn.OtherOutlines(k).Name) Then
                                                 swFeat.Select(False)
                                                 objSWModel.EditDelete()
                                                 If blnParentSelected And Not swSubFeat Is Nothing Then
@@ -502,7 +501,7 @@ Partial Public Class clsSWFunc
                                 Case clsBaseComponent.ComponentType.CompGroup
                                     If (itemToUpdate = "" Or itemToUpdate = "CG") AndAlso objBoardChangesIn.nCompGroups > 0 Then
                                         For k = 0 To objBoardChangesIn.nCompGroups - 1
-                                            If swFeat.Name.Contains(objBoardChangesIn.CompGroups(k).Name) Then
+                                            If IsFeatureOfItem(swFeat.Name, GeomType, objBoardChangesIn.CompGroups(k).Name) Then
                                                 swFeat.Select(False)
                                                 objSWModel.EditDelete()
                                                 If blnParentSelected And Not swSubFeat Is Nothing Then
@@ -520,7 +519,7 @@ Partial Public Class clsSWFunc
                                 Case clsBaseComponent.ComponentType.SoldermaskKeepOut
                                     If (itemToUpdate = "" Or itemToUpdate = "SM") AndAlso objBoardChangesIn.nSoldermaskKeepOuts > 0 Then
                                         For k = 0 To objBoardChangesIn.nSoldermaskKeepOuts - 1
-                                            If swFeat.Name.Contains(objBoardChangesIn.SoldermaskKeepOuts(k).Name) Then
+                                            If IsFeatureOfItem(swFeat.Name, GeomType, objBoardChangesIn.SoldermaskKeepOuts(k).Name) Then
                                                 swFeat.Select(False)
                                                 objSWModel.EditDelete()
                                                 If blnParentSelected And Not swSubFeat Is Nothing Then
@@ -619,7 +618,7 @@ Partial Public Class clsSWFunc
                 objSWModel.EditPart2(True, True, editStatus)
                 objSWModel.ClearSelection2(True)
                 ' The item's name goes into the feature name. That is what lets a later walk find
-                ' this feature by substring match.
+                ' this feature by the item's name.
                 strFeatureName = GetFeatureName(clsBaseComponent.ComponentType.RouteKeepIn, sFeatureTree, objBoardChangesIn.RouteKeepIns(i).Name)
                 clsOptions.Instance.GetGeometryColour(False, clsBaseComponent.ComponentType.RouteKeepIn, rgbRed, rgbGreen, rgbBlue, rgbTrans)
                 ModelGeometry(objBoardChangesIn.RouteKeepIns(i), lngCurrentAssyAlignment, strFeatureName, rgbRed, rgbGreen, rgbBlue, rgbTrans, strSketchPlaneName)
@@ -785,6 +784,16 @@ Partial Public Class clsSWFunc
             UpdateBoardEntities = False
         End If
 
+    End Function
+
+    ''' <summary>
+    ''' Whether a feature is the one drawn for an item: both names are the same once the kind's
+    ''' feature name is taken out of them, as the export reads an item's name back from its
+    ''' feature. "Keep A1" is the feature of item "A1" or "Keep A1", not of "A10".
+    ''' </summary>
+    Private Function IsFeatureOfItem(ByVal FeatureName As String, ByVal ItemType As clsBaseComponent.ComponentType, ByVal ItemName As String) As Boolean
+        Dim strKindName As String = clsOptions.Instance.GetCADFeatureName(ItemType)
+        Return LTrim(Replace(FeatureName, strKindName, "", , , CompareMethod.Text)) = LTrim(Replace(ItemName, strKindName, "", , , CompareMethod.Text))
     End Function
 #End Region
 

@@ -25,7 +25,8 @@ Public Class Bench
         Dim Names As New Dictionary(Of clsBaseComponent.ComponentType, String) From {
             {clsBaseComponent.ComponentType.Board, "Board"}, {clsBaseComponent.ComponentType.Component, "Component"},
             {clsBaseComponent.ComponentType.Hole, "Hole"},
-            {clsBaseComponent.ComponentType.ctHole_NPTH, "NPTH"}, {clsBaseComponent.ComponentType.ctHole_PTH, "PTH"}}
+            {clsBaseComponent.ComponentType.ctHole_NPTH, "NPTH"}, {clsBaseComponent.ComponentType.ctHole_PTH, "PTH"},
+            {clsBaseComponent.ComponentType.RouteKeepOut, "Route Keep-out"}}
         For Each Named As KeyValuePair(Of clsBaseComponent.ComponentType, String) In Names
             clsOptions.Instance.Features.Insert(0, New clsFeature With {.FeatureType = Named.Key, .FeatureName = Named.Value})
         Next
@@ -128,6 +129,10 @@ Public Class Bench
             CAD.ModelGeometry(objHole, 0, Orientation, objHole.Name, 0, 0, 0, 0, objHole.Xpos, objHole.Ypos, 0, False, False, "", "", False)
         Next
         CAD.ExtrudeAndColour(clsOptions.Instance.GetCADFeatureName(clsBaseComponent.ComponentType.ctHole_NPTH), objBoard.NonPlatedHoles(0).Shape.Extrusions(0), 0, 0, 0, 0, 0, False)
+        ' Each route keep-out as a feature of its own, named by its kind and its name.
+        For Each objKeepout As clsKeepout In If(objBoard.RouteKeepOuts, {})
+            CAD.ModelGeometry(objKeepout, 1, Orientation, clsOptions.Instance.GetCADFeatureName(objKeepout.Type) & " " & objKeepout.Name, 0, 0, 0, 0, False, "", "", False)
+        Next
         Assert.True(CAD.SaveActivePartDoc(objBoard.CADPath, True, plmID, True))
 
         For Each objPackage As clsComponent In objBoard.Components

@@ -210,6 +210,42 @@ Public Class BuildTests
         Assert.Equal(Bench.Thickness, Math.Round((Box(5) - Box(2)) * 1000, 6))
     End Sub
 
+    ''' <summary>
+    ''' The in-place update of a keep-out of a built board: only its own feature is drawn again,
+    ''' also where another keep-out's name holds its name.
+    ''' </summary>
+    <Fact>
+    Public Sub UpdatingAKeepoutRedrawsItAndLeavesTheOthers()
+        Dim objModel As clsECADRevisions = Bench.NewModel()
+        Dim objNewBoard As clsBoard = objModel.objECAD.Boards(0)
+        For Each Name As String In {"A1", "A10"}
+            Dim objKeepout As clsKeepout = objNewBoard.AddKeepout(clsBaseComponent.ComponentType.RouteKeepOut)
+            objKeepout.Name = Name
+            Dim objArea As clsExtrusion = objKeepout.Shape.AddExtrusion()
+            objArea.zMax = 1
+            Dim Corners(,) As Double = {{20, 5}, {40, 5}, {40, 15}, {20, 15}}
+            For i As Integer = 0 To 3
+                Dim objSide As clsLineSegment = objArea.AddLineSegment()
+                objSide.x1 = Corners(i, 0) : objSide.y1 = Corners(i, 1) : objSide.x2 = Corners((i + 1) Mod 4, 0) : objSide.y2 = Corners((i + 1) Mod 4, 1)
+            Next
+        Next
+        Dim objAssembly As AssemblyDoc = Bench.Build(objModel)
+
+        ' A1 alone has changed.
+        Dim objChanges As New clsBoard
+        objChanges.AddExistingKeepout(objNewBoard.RouteKeepOuts(0))
+        Assert.True(Bench.CAD.UpdateBoardEntities(Bench.CAD.GetBoardComponentName(Nothing), objChanges, objNewBoard, "RK"))
+
+        Dim Names As New List(Of String)
+        Dim swFeat As Feature = CType(Bench.Placed(objAssembly)("").GetModelDoc2(), ModelDoc2).FirstFeature()
+        Do While swFeat IsNot Nothing
+            Names.Add(swFeat.Name)
+            swFeat = swFeat.GetNextFeature()
+        Loop
+        ' A10 is left as it was, and A1 is drawn again after it.
+        Assert.Equal({"Route Keep-out A10", "Route Keep-out A1"}, Names.Where(Function(n) n.StartsWith("Route")))
+    End Sub
+
     ''' <summary>The CAD functions made without a host given, as the lazy instance is.</summary>
     Private Class Unconnected
         Inherits swCADFunc.clsSWFunc
