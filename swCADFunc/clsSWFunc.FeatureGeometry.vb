@@ -88,6 +88,8 @@ Partial Public Class clsSWFunc
 			End If
 
 			While Not objFeature Is Nothing
+				' No feature takes its origin from the one before it: only a keep hole sketch sets one below.
+				dX = 0 : dY = 0
 				objFeature.GetTypeName()
 
 				If objFeature.IsSuppressed = False Then
