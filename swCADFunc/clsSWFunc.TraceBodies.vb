@@ -105,7 +105,7 @@ Partial Public Class clsSWFunc
     End Function
 
 
-    Private Function AddTraceToBody(ByVal baseBody As SolidWorks.Interop.sldworks.Body, ByVal trace As cwUDTDEF.clsTrace, ByVal layerNoMax As Integer, _
+    Private Function AddTraceToBody(ByRef baseBody As SolidWorks.Interop.sldworks.Body, ByVal trace As cwUDTDEF.clsTrace, ByVal layerNoMax As Integer, _
                                     ByVal layerNoMin As Integer, ByVal offsetFromBoard As Double, ByRef bSuccess As Boolean, ByVal thickenEachSegment As Boolean, _
                                     ByVal feedbackfunc As ShowFeedback, ByRef traceAdded As Boolean, ByVal onlyTopAndBottom As Boolean, ByRef zHeight As Double, ByRef swModeler As SolidWorks.Interop.sldworks.Modeler, ByRef swMathUtility As SolidWorks.Interop.sldworks.MathUtility)
         Dim bodylineseg, bMultipleEnds, newBoday As Body2
@@ -115,6 +115,7 @@ Partial Public Class clsSWFunc
         Dim bodies() As Body2 = Nothing
         Dim bodyCount As Integer = 0
         Dim freebodies() As Body2 = Nothing
+        Dim joinedBodies As Object
 
         bSuccess = True
         traceAdded = False
@@ -186,11 +187,13 @@ Partial Public Class clsSWFunc
                                             newBoday = AddViasToBody(newBoday, trace, layerNoMax, layerNoMin, offsetFromBoard, feedbackfunc, onlyTopAndBottom, swModeler, swMathUtility)
                                             ' A failed union stops the whole trace and returns
                                             ' Nothing. Segments and extrusions not yet handled are
-                                            ' left out.
-                                            If CType(baseBody, Body).Operations2(swBodyOperationType_e.swBodyOperationUnion, newBoday, iRet) Is Nothing Then
+                                            ' left out. A union that works becomes the base.
+                                            joinedBodies = CType(baseBody, Body).Operations2(swBodyOperationType_e.swBodyOperationUnion, newBoday, iRet)
+                                            If joinedBodies Is Nothing Then
                                                 bSuccess = False
                                                 Return Nothing
                                             Else
+                                                baseBody = joinedBodies(0)
                                                 traceAdded = True
                                             End If
                                         Else
@@ -235,10 +238,12 @@ Partial Public Class clsSWFunc
                         newBoday = swModeler.ThickenSheet(bMultipleEnds, extrusion.LineWidth / 2000, swThickenDirection_e.swThickenBothSides)
                         If Not newBoday Is Nothing Then
                             newBoday = AddViasToBody(newBoday, trace, layerNoMax, layerNoMin, offsetFromBoard, feedbackfunc, onlyTopAndBottom, swModeler, swMathUtility)
-                            If CType(baseBody, Body).Operations2(swBodyOperationType_e.swBodyOperationUnion, newBoday, iRet) Is Nothing Then
+                            joinedBodies = CType(baseBody, Body).Operations2(swBodyOperationType_e.swBodyOperationUnion, newBoday, iRet)
+                            If joinedBodies Is Nothing Then
                                 bSuccess = False
                                 Return Nothing
                             Else
+                                baseBody = joinedBodies(0)
                                 traceAdded = True
                             End If
                         Else
@@ -248,8 +253,11 @@ Partial Public Class clsSWFunc
                             If Not freebodies Is Nothing Then
                                 For Each fbody As Body2 In freebodies
                                     fbody = AddViasToBody(fbody, trace, layerNoMax, layerNoMin, offsetFromBoard, feedbackfunc, onlyTopAndBottom, swModeler, swMathUtility)
-                                    If CType(baseBody, Body).Operations2(swBodyOperationType_e.swBodyOperationUnion, fbody, iRet) Is Nothing Then
+                                    joinedBodies = CType(baseBody, Body).Operations2(swBodyOperationType_e.swBodyOperationUnion, fbody, iRet)
+                                    If joinedBodies Is Nothing Then
                                         bSuccess = False
+                                    Else
+                                        baseBody = joinedBodies(0)
                                     End If
                                 Next
                             Else
@@ -308,8 +316,9 @@ Partial Public Class clsSWFunc
                     iRet = GetBuildStage(objRevisions)
                     If iRet = 1 Then  ' clsECADRevisions.eBuildStage.NOTCANCELED
                         ' Traces with variable widths are thickened per segment, because the
-                        ' combined sheet is thickened with the single LineWidth only. The returned
-                        ' body is not used here.
+                        ' combined sheet is thickened with the single LineWidth only. The trace is
+                        ' joined into baseBody, which is passed by reference; the returned body is
+                        ' not used here.
                         AddTraceToBody(baseBody, trace, layerNoMax, layerNoMin, offsetFromBoard, bSuccess, trace.Shape.Extrusions(0).variableLineWidth, feedbackfunc, traceAdded, onlyTopAndBottom, zHeight, swModeler, swMathUtility)
                         If traceAdded = True Then
                             ' This counts traces where traceAdded is True, and message 11 reports

@@ -297,6 +297,30 @@ Public Class BuildTests
         Assert.Equal({0, 1.6}, {Math.Round(CDbl(Zs(1)) * 1000, 6), Math.Round(CDbl(Zs(2)) * 1000, 6)})
     End Sub
 
+    ''' <summary>The copper of a layer: a trace is joined to the layer's body.</summary>
+    <Fact>
+    Public Sub ATraceIsJoinedToItsLayerBody()
+        Dim swModeler As Modeler = CType(Bench.App.GetModeler(), Modeler)
+        ' A 20 mm square layer of copper 0.035 mm thick on top of a 1.6 mm board.
+        Dim objLayer As Body2 = CType(swModeler.ThickenSheet(CType(CType(swModeler.CreatePlanarSurface2(New Double() {0, 0, 0.0016}, New Double() {0, 0, 1}, New Double() {1, 0, 0}), Surface).CreateTrimmedSheet4(
+            New Object() {swModeler.CreateArc(New Double() {0, 0, 0.0016}, New Double() {0, 0, 1}, 0.01, New Double() {0.01, 0, 0.0016}, New Double() {0.01, 0, 0.0016})}, True), Body2), 0.000035, 1), Body2)
+        ' A 10 mm trace 0.2 mm wide on the top layer, beside the layer body.
+        Dim objTrace As New clsTrace
+        objTrace.Shape.OnTop = True
+        Dim objCopper As clsExtrusion = objTrace.Shape.AddExtrusion()
+        objCopper.zMinLayer = 1 : objCopper.zMaxLayer = 1 : objCopper.zMin = 1.6 : objCopper.zMax = 1.635 : objCopper.LineWidth = 0.2
+        Dim objLine As clsLineSegment = objCopper.AddLineSegment()
+        objLine.x1 = 20 : objLine.y1 = 20 : objLine.x2 = 30 : objLine.y2 = 20
+        Dim objRevisions As New clsECADRevisions
+        objRevisions.BuildStage = CType(1, clsECADRevisions.eBuildStage)
+
+        Dim Args() As Object = {objRevisions, objLayer, New clsTrace() {objTrace}, 0, 0, 0.0, 0, New swCADFunc.clsSWFunc.ShowFeedback(Sub(m, i) Return), New swCADFunc.clsSWFunc.ProgressBarValue(Sub(n, o) Return), False, 0.0, 1, swModeler, Bench.App.GetMathUtility()}
+        Dim objCopperBody As Body2 = CType(GetType(swCADFunc.clsSWFunc).GetMethod("AddTracesToBody", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Bench.CAD, Args), Body2)
+        ' The copper reaches from the layer's edge at -10 mm to the trace's end at 30 mm.
+        Dim Box() As Double = CType(objCopperBody.GetBodyBox(), Double())
+        Assert.Equal({-10, 30}, {Math.Round(Box(0) * 1000, 6), Math.Round(Box(3) * 1000, 6)})
+    End Sub
+
     Private Shared Function Shown(ByVal Parent As Windows.Forms.Control) As String()
         Return Parent.Controls.Cast(Of Windows.Forms.Control)().Where(Function(c) c.Visible).SelectMany(Function(c) If(TypeOf c Is Windows.Forms.TextBox, {c.Text}, Shown(c))).ToArray()
     End Function
