@@ -290,7 +290,10 @@ Partial Public Class clsSWFunc
 
             End If
 
-            objTracesPadsBody = AddTracesToBody(objRevisions, objTracesPadsBody, objTraces, pId, nCount, -prevThickConsumed, buildStage, feedbackfunc, progbarFunc, OnlyTopAndBottom, tracesHeight, pTargetPL, swModeler, swMath)
+            ' Without a base there is nothing to add the traces to, as for pads and filled areas.
+            If Not objTracesPadsBody Is Nothing Then
+              objTracesPadsBody = AddTracesToBody(objRevisions, objTracesPadsBody, objTraces, pId, nCount, -prevThickConsumed, buildStage, feedbackfunc, progbarFunc, OnlyTopAndBottom, tracesHeight, pTargetPL, swModeler, swMath)
+            End If
 
             ' Any stage other than noError after the trace pass ends the whole build and returns
             ' that stage.
@@ -302,8 +305,9 @@ Partial Public Class clsSWFunc
               Continue For
             End If
 
-            If Not asOneFeature Then
-              For Each objTracesBody2 In pBodyArr
+            ' The feature is made from the body the traces were added to.
+            If Not asOneFeature AndAlso Not objTracesPadsBody Is Nothing Then
+              For Each objTracesBody2 In {objTracesPadsBody}
                 Dim swFeature As SolidWorks.Interop.sldworks.Feature = pPartDoc.CreateFeatureFromBody3(objTracesBody2, True, 2)
 
                 ' SelectByID2 finds these features again by name for colouring below, so keep both
@@ -379,6 +383,8 @@ Partial Public Class clsSWFunc
                   progbarFunc.Invoke(s1, s3)
                 End If
               Next
+              ' As one feature, the body the pads were added to is the layer's copper from here on.
+              If asOneFeature Then objTracesPadsBody = objPadsBody
 
               ' After an undo, the revision's stage is reset so later steps still run, while the
               ' local buildStage keeps undo_Operation. A break returns at once.
@@ -464,6 +470,7 @@ Partial Public Class clsSWFunc
                   progbarFunc.Invoke(s1, s3)
                 End If
               Next
+              If asOneFeature Then objTracesPadsBody = objCopperAreas
 
               Select Case buildStage
                 Case cwUDTDEF.clsECADRevisions.eBuildStage.noError
@@ -542,7 +549,8 @@ Partial Public Class clsSWFunc
               End If
             End If
 
-            If Not pBodyArr Is Nothing Then
+            ' With no base there is no copper body to measure or to make a feature from.
+            If Not pBodyArr Is Nothing AndAlso Not objTracesPadsBody Is Nothing Then
               For Each b2 As SolidWorks.Interop.sldworks.Body2 In pBodyArr
 
                 Dim strLayerName As String = objECAD.Layers(pTargetPL).name

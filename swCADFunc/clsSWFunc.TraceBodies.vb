@@ -367,8 +367,8 @@ Partial Public Class clsSWFunc
     ''' De Extrusions array wordt gesorteerd en voorbereid voor de bouw van de board objecten
     ''' </summary>
     Private Function OrderExtrusions(ByVal extrusions() As cwUDTDEF.clsExtrusion) As cwUDTDEF.clsExtrusion()
-        ' Base definitions come first and keep their input order, then every extrusion whose type
-        ' is not 0. Nothing or empty input returns Nothing.
+        ' Base definitions come first and keep their input order, then every other extrusion in
+        ' its input order. Nothing or empty input returns Nothing.
         Dim i As Integer = 0
         Dim newExts() As clsExtrusion = Nothing
         If Not extrusions Is Nothing Then
@@ -381,7 +381,7 @@ Partial Public Class clsSWFunc
                 End If
             Next
             For Each extrusion As clsExtrusion In extrusions
-                If Not extrusion.ExtrudeType = 0 Then
+                If Not extrusion.ExtrudeType = enmExtrudeType.BaseDefinition Then
                     ReDim Preserve newExts(i)
                     newExts(i) = extrusion
                     i += 1

@@ -321,6 +321,39 @@ Public Class BuildTests
         Assert.Equal({-10, 30}, {Math.Round(Box(0) * 1000, 6), Math.Round(Box(3) * 1000, 6)})
     End Sub
 
+    ''' <summary>
+    ''' The copper of a board of one layer with a 2 mm square pad on the copper layer above it: a
+    ''' plain extrusion, as the pad's, makes a solid, and a layer whose base cannot be made, as a
+    ''' board outline without curves, is passed over.
+    ''' </summary>
+    <Fact>
+    Public Sub CopperIsMadeFromPlainExtrusionsAndALayerWithoutABaseIsPassedOver()
+        Assert.True(Bench.CAD.CreateCADPart())
+        Dim objRevisions As New clsECADRevisions
+        Dim objBoard As clsBoard = objRevisions.objECAD.AddBoard()
+        objBoard.Height = 1.6
+        objBoard.Shape.AddExtrusion().zMax = 1.6
+        Dim objPad As clsPad = objBoard.AddPad()
+        objPad.Xpos = 10 : objPad.Ypos = 10
+        Dim objCopper As clsExtrusion = objPad.Shape.AddExtrusion()
+        objCopper.zMinLayer = 1 : objCopper.zMaxLayer = 1 : objCopper.zMin = 1.6 : objCopper.zMax = 1.635
+        Dim Corners(,) As Double = {{-1, -1}, {1, -1}, {1, 1}, {-1, 1}}
+        For i As Integer = 0 To 3
+            Dim objSide As clsLineSegment = objCopper.AddLineSegment()
+            objSide.x1 = Corners(i, 0) : objSide.y1 = Corners(i, 1) : objSide.x2 = Corners((i + 1) Mod 4, 0) : objSide.y2 = Corners((i + 1) Mod 4, 1)
+        Next
+        objRevisions.objECAD.AddLayer().height = 1.6
+        objRevisions.objECAD.AddLayer().height = 0.035
+        objRevisions.objECAD.Layers(1).Pads = {objPad}
+
+        Dim Args() As Object = {Nothing, objPad.Shape.Extrusions, objPad.Xpos, objPad.Ypos, 0.0, False, True, False, 0.0, 0.0, Nothing, False, Bench.App.GetModeler(), Bench.App.GetMathUtility()}
+        GetType(swCADFunc.clsSWFunc).GetMethod("AddExtrusionsToBody", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Bench.CAD, Args)
+        Dim Box() As Double = CType(CType(Args(0), Body2).GetBodyBox(), Double())
+        Assert.Equal({9, 9, 11, 11}, {Box(0), Box(1), Box(3), Box(4)}.Select(Function(v) Math.Round(v * 1000, 6)))
+
+        Assert.Equal(clsECADRevisions.eBuildStage.noError, CType(Bench.CAD.ModelTracesPads(objRevisions, asOneFeature:=True, feedbackfunc:=Sub(m, i) Return, progbarFunc:=Sub(n, o) Return), clsECADRevisions.eBuildStage))
+    End Sub
+
     Private Shared Function Shown(ByVal Parent As Windows.Forms.Control) As String()
         Return Parent.Controls.Cast(Of Windows.Forms.Control)().Where(Function(c) c.Visible).SelectMany(Function(c) If(TypeOf c Is Windows.Forms.TextBox, {c.Text}, Shown(c))).ToArray()
     End Function
