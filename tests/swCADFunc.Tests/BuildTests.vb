@@ -301,7 +301,7 @@ Public Class BuildTests
     <Fact>
     Public Sub ATraceIsJoinedToItsLayerBody()
         Dim swModeler As Modeler = CType(Bench.App.GetModeler(), Modeler)
-        ' A 20 mm square layer of copper 0.035 mm thick on top of a 1.6 mm board.
+        ' A layer of copper 0.035 mm thick, a disc 20 mm across, on top of a 1.6 mm board.
         Dim objLayer As Body2 = CType(swModeler.ThickenSheet(CType(CType(swModeler.CreatePlanarSurface2(New Double() {0, 0, 0.0016}, New Double() {0, 0, 1}, New Double() {1, 0, 0}), Surface).CreateTrimmedSheet4(
             New Object() {swModeler.CreateArc(New Double() {0, 0, 0.0016}, New Double() {0, 0, 1}, 0.01, New Double() {0.01, 0, 0.0016}, New Double() {0.01, 0, 0.0016})}, True), Body2), 0.000035, 1), Body2)
         ' A 10 mm trace 0.2 mm wide on the top layer, beside the layer body.
@@ -312,6 +312,7 @@ Public Class BuildTests
         Dim objLine As clsLineSegment = objCopper.AddLineSegment()
         objLine.x1 = 20 : objLine.y1 = 20 : objLine.x2 = 30 : objLine.y2 = 20
         Dim objRevisions As New clsECADRevisions
+        ' The stage the trace pass reads as going on.
         objRevisions.BuildStage = CType(1, clsECADRevisions.eBuildStage)
 
         Dim Args() As Object = {objRevisions, objLayer, New clsTrace() {objTrace}, 0, 0, 0.0, 0, New swCADFunc.clsSWFunc.ShowFeedback(Sub(m, i) Return), New swCADFunc.clsSWFunc.ProgressBarValue(Sub(n, o) Return), False, 0.0, 1, swModeler, Bench.App.GetMathUtility()}
