@@ -221,6 +221,42 @@ Public Class BuildTests
         Bench.CAD.DeleteLatestCacheDir()
     End Sub
 
+    ''' <summary>
+    ''' The in-place update of a keep-out of a built board: only its own feature is drawn again,
+    ''' also where another keep-out's name holds its name.
+    ''' </summary>
+    <Fact>
+    Public Sub UpdatingAKeepoutRedrawsItAndLeavesTheOthers()
+        Dim objModel As clsECADRevisions = Bench.NewModel()
+        Dim objNewBoard As clsBoard = objModel.objECAD.Boards(0)
+        For Each Name As String In {"A1", "A10"}
+            Dim objKeepout As clsKeepout = objNewBoard.AddKeepout(clsBaseComponent.ComponentType.RouteKeepOut)
+            objKeepout.Name = Name
+            Dim objArea As clsExtrusion = objKeepout.Shape.AddExtrusion()
+            objArea.zMax = 1
+            Dim Corners(,) As Double = {{20, 5}, {40, 5}, {40, 15}, {20, 15}}
+            For i As Integer = 0 To 3
+                Dim objSide As clsLineSegment = objArea.AddLineSegment()
+                objSide.x1 = Corners(i, 0) : objSide.y1 = Corners(i, 1) : objSide.x2 = Corners((i + 1) Mod 4, 0) : objSide.y2 = Corners((i + 1) Mod 4, 1)
+            Next
+        Next
+        Dim objAssembly As AssemblyDoc = Bench.Build(objModel)
+
+        ' A1 alone has changed.
+        Dim objChanges As New clsBoard
+        objChanges.AddExistingKeepout(objNewBoard.RouteKeepOuts(0))
+        Assert.True(Bench.CAD.UpdateBoardEntities(Bench.CAD.GetBoardComponentName(Nothing), objChanges, objNewBoard, "RK"))
+
+        Dim Names As New List(Of String)
+        Dim swFeat As Feature = CType(Bench.Placed(objAssembly)("").GetModelDoc2(), ModelDoc2).FirstFeature()
+        Do While swFeat IsNot Nothing
+            Names.Add(swFeat.Name)
+            swFeat = swFeat.GetNextFeature()
+        Loop
+        ' A10 is left as it was, and A1 is drawn again after it.
+        Assert.Equal({"Route Keep-out A10", "Route Keep-out A1"}, Names.Where(Function(n) n.StartsWith("Route")))
+    End Sub
+
     ''' <summary>The CAD functions made without a host given, as the lazy instance is.</summary>
     Private Class Unconnected
         Inherits swCADFunc.clsSWFunc
@@ -270,6 +306,64 @@ Public Class BuildTests
         Dim Zs() As Object = {objBody, 0.0, 0.0, CByte(cwOPTDEF.clsOptions.enmOrientation.Top)}
         GetType(swCADFunc.clsSWFunc).GetMethod("GetFaceZs", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Bench.CAD, Zs)
         Assert.Equal({0, 1.6}, {Math.Round(CDbl(Zs(1)) * 1000, 6), Math.Round(CDbl(Zs(2)) * 1000, 6)})
+    End Sub
+
+    ''' <summary>The copper of a layer: a trace is joined to the layer's body.</summary>
+    <Fact>
+    Public Sub ATraceIsJoinedToItsLayerBody()
+        Dim swModeler As Modeler = CType(Bench.App.GetModeler(), Modeler)
+        ' A layer of copper 0.035 mm thick, a disc 20 mm across, on top of a 1.6 mm board.
+        Dim objLayer As Body2 = CType(swModeler.ThickenSheet(CType(CType(swModeler.CreatePlanarSurface2(New Double() {0, 0, 0.0016}, New Double() {0, 0, 1}, New Double() {1, 0, 0}), Surface).CreateTrimmedSheet4(
+            New Object() {swModeler.CreateArc(New Double() {0, 0, 0.0016}, New Double() {0, 0, 1}, 0.01, New Double() {0.01, 0, 0.0016}, New Double() {0.01, 0, 0.0016})}, True), Body2), 0.000035, 1), Body2)
+        ' A 10 mm trace 0.2 mm wide on the top layer, beside the layer body.
+        Dim objTrace As New clsTrace
+        objTrace.Shape.OnTop = True
+        Dim objCopper As clsExtrusion = objTrace.Shape.AddExtrusion()
+        objCopper.zMinLayer = 1 : objCopper.zMaxLayer = 1 : objCopper.zMin = 1.6 : objCopper.zMax = 1.635 : objCopper.LineWidth = 0.2
+        Dim objLine As clsLineSegment = objCopper.AddLineSegment()
+        objLine.x1 = 20 : objLine.y1 = 20 : objLine.x2 = 30 : objLine.y2 = 20
+        Dim objRevisions As New clsECADRevisions
+        ' The stage the trace pass reads as going on.
+        objRevisions.BuildStage = CType(1, clsECADRevisions.eBuildStage)
+
+        Dim Args() As Object = {objRevisions, objLayer, New clsTrace() {objTrace}, 0, 0, 0.0, 0, New swCADFunc.clsSWFunc.ShowFeedback(Sub(m, i) Return), New swCADFunc.clsSWFunc.ProgressBarValue(Sub(n, o) Return), False, 0.0, 1, swModeler, Bench.App.GetMathUtility()}
+        Dim objCopperBody As Body2 = CType(GetType(swCADFunc.clsSWFunc).GetMethod("AddTracesToBody", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Bench.CAD, Args), Body2)
+        ' The copper reaches from the layer's edge at -10 mm to the trace's end at 30 mm.
+        Dim Box() As Double = CType(objCopperBody.GetBodyBox(), Double())
+        Assert.Equal({-10, 30}, {Math.Round(Box(0) * 1000, 6), Math.Round(Box(3) * 1000, 6)})
+    End Sub
+
+    ''' <summary>
+    ''' The copper of a board of one layer with a 2 mm square pad on the copper layer above it: a
+    ''' plain extrusion, as the pad's, makes a solid, and a layer whose base cannot be made, as a
+    ''' board outline without curves, is passed over.
+    ''' </summary>
+    <Fact>
+    Public Sub CopperIsMadeFromPlainExtrusionsAndALayerWithoutABaseIsPassedOver()
+        Assert.True(Bench.CAD.CreateCADPart())
+        Dim objRevisions As New clsECADRevisions
+        Dim objBoard As clsBoard = objRevisions.objECAD.AddBoard()
+        objBoard.Height = 1.6
+        objBoard.Shape.AddExtrusion().zMax = 1.6
+        Dim objPad As clsPad = objBoard.AddPad()
+        objPad.Xpos = 10 : objPad.Ypos = 10
+        Dim objCopper As clsExtrusion = objPad.Shape.AddExtrusion()
+        objCopper.zMinLayer = 1 : objCopper.zMaxLayer = 1 : objCopper.zMin = 1.6 : objCopper.zMax = 1.635
+        Dim Corners(,) As Double = {{-1, -1}, {1, -1}, {1, 1}, {-1, 1}}
+        For i As Integer = 0 To 3
+            Dim objSide As clsLineSegment = objCopper.AddLineSegment()
+            objSide.x1 = Corners(i, 0) : objSide.y1 = Corners(i, 1) : objSide.x2 = Corners((i + 1) Mod 4, 0) : objSide.y2 = Corners((i + 1) Mod 4, 1)
+        Next
+        objRevisions.objECAD.AddLayer().height = 1.6
+        objRevisions.objECAD.AddLayer().height = 0.035
+        objRevisions.objECAD.Layers(1).Pads = {objPad}
+
+        Dim Args() As Object = {Nothing, objPad.Shape.Extrusions, objPad.Xpos, objPad.Ypos, 0.0, False, True, False, 0.0, 0.0, Nothing, False, Bench.App.GetModeler(), Bench.App.GetMathUtility()}
+        GetType(swCADFunc.clsSWFunc).GetMethod("AddExtrusionsToBody", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Bench.CAD, Args)
+        Dim Box() As Double = CType(CType(Args(0), Body2).GetBodyBox(), Double())
+        Assert.Equal({9, 9, 11, 11}, {Box(0), Box(1), Box(3), Box(4)}.Select(Function(v) Math.Round(v * 1000, 6)))
+
+        Assert.Equal(clsECADRevisions.eBuildStage.noError, CType(Bench.CAD.ModelTracesPads(objRevisions, asOneFeature:=True, feedbackfunc:=Sub(m, i) Return, progbarFunc:=Sub(n, o) Return), clsECADRevisions.eBuildStage))
     End Sub
 
     Private Shared Function Shown(ByVal Parent As Windows.Forms.Control) As String()
