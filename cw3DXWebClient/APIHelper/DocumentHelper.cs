@@ -327,7 +327,7 @@ namespace _cw3DXWebClient.APIHelper
         /// </summary>
         /// <param name="DocID">Document ID to be downloaded</param>
         /// <param name="FilePath">Document file path in the file system</param>
-        /// <returns>Returns the name of the downloaded file, or an empty string if no download ticket was obtained, the file name points outside the target folder or the download failed</returns>
+        /// <returns>Returns the name of the downloaded file, or an empty string if no download ticket was obtained, the file name points outside the target folder or the download failed and left no file of that name</returns>
         public string DownloadTaskDeliverable(string DocID, string FilePath)
         {
             _loginHelper.WriteLogData($"Start DownloadTaskDeliverable() - DocID: {DocID}, FilePath: {FilePath}");
@@ -378,7 +378,9 @@ namespace _cw3DXWebClient.APIHelper
                     catch (Exception fileEx)
                     {
                         int.TryParse(fileEx.Message, out int iretval);
-                        fileName = string.Empty;
+                        // A file of that name that was there before stays, and its name is kept.
+                        if (!File.Exists(FilePath))
+                            fileName = string.Empty;
                         _RESTClientAPI.HandleHttpResponseExceptions("Failed to download the task deliverable", iretval);
                     }
                 }
